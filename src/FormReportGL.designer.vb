@@ -1,0 +1,49 @@
+Partial Class FormReportGL
+    Inherits MasterForm
+
+    Friend WithEvents lboxFields As ListBox
+    Friend WithEvents lblNoSearch As Label
+    Friend WithEvents btnCalcFromPrior As Button
+    Friend WithEvents btnCalcFromNext As Button
+    Friend WithEvents btnCalcThruPrior As Button
+    Friend WithEvents btnCalcThruNext As Button
+    Friend WithEvents lblCalcDate1 As Label
+    Friend WithEvents lblCalcDate2 As Label
+    Friend WithEvents lblMonths As Label
+    Friend WithEvents lblHistory As Label
+    Friend WithEvents RB1 As RadioButton
+    Friend WithEvents RB2 As RadioButton
+    Friend WithEvents PanelHistory As Panel
+    Friend WithEvents lblGoNow As Label
+    Friend WithEvents PanelFuture As Panel
+    Friend WithEvents RB4 As RadioButton
+    Friend WithEvents RB3 As RadioButton
+    Friend WithEvents RBExpandYes As RadioButton
+    Friend WithEvents RBExpandNo As RadioButton
+    Friend WithEvents lblFutureText As Label
+    Friend WithEvents lblRenewRecords As Label
+    Friend WithEvents tboxRenewRecords As TextBox
+    Friend WithEvents tboxInvisible As TextBox
+    Friend WithEvents CBExportReport As CheckBox
+    Friend WithEvents lblDP1 As Label
+    Friend WithEvents DP1 As DateTimePicker
+    Private WithEvents LblLimit As Label
+    Friend WithEvents PanelScreens As Panel
+    Friend WithEvents LabelF1 As Label
+    Friend WithEvents LBar1 As Label
+    Friend WithEvents LabelPrintPrefs As Label
+    Friend WithEvents LBar2 As Label
+    Friend WithEvents LabelEsc As Label
+    Friend WithEvents LBar3 As Label
+    Friend WithEvents LabelPrintRecords As Label
+    Friend WithEvents LabelPrintTotals As Label
+    Friend WithEvents LabelCRTRecords As Label
+    Friend WithEvents LabelCRTTotals As Label
+    Friend WithEvents LabelExportGo As Label
+    Friend WithEvents LabelFutureGo As Label
+    Friend WithEvents LabelSendToPrinter As Label
+    Friend WithEvents LbExportReport As Label
+    Friend WithEvents lblAnyDate As Label
+    Friend WithEvents TboxNotes As TextBox
+    Friend WithEvents LblNotes As Label
+End Class

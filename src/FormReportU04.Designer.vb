@@ -1,0 +1,57 @@
+Partial Class FormReportU04
+    Inherits RENLAVO.MasterForm
+
+    Friend WithEvents lblCalc As Label
+    Friend WithEvents lblCalcFrom As Label
+    Friend WithEvents lblCaclThru As Label
+    Friend WithEvents tboxCalcFrom As TextBox
+    Friend WithEvents tboxCalcThru As TextBox
+    Friend WithEvents PanelAcq As Panel
+    Friend WithEvents tboxAcqThru As TextBox
+    Friend WithEvents lblAcqThru As Label
+    Friend WithEvents lblAcqFrom As Label
+    Friend WithEvents lblAcq As Label
+    Friend WithEvents tboxAcqFrom As TextBox
+    Friend WithEvents PanelReview As Panel
+    Friend WithEvents tboxReviewThru As TextBox
+    Friend WithEvents lblReviewThru As Label
+    Friend WithEvents lblReviewFrom As Label
+    Friend WithEvents lblReview As Label
+    Friend WithEvents tboxReviewFrom As TextBox
+    Friend WithEvents PanelAltBegin As Panel
+    Friend WithEvents tboxAltBeginThru As TextBox
+    Friend WithEvents lblAltBeginThru As Label
+    Friend WithEvents lblAltBeginFrom As Label
+    Friend WithEvents lblAltBegin As Label
+    Friend WithEvents tboxAltBeginFrom As TextBox
+    Friend WithEvents PanelTakePrior As Panel
+    Friend WithEvents lblTakePriorThru As Label
+    Friend WithEvents lblTakePriorFrom As Label
+    Friend WithEvents lblTakePrior As Label
+    Friend WithEvents tboxTakePriorFrom As TextBox
+    Friend WithEvents tboxReportName As TextBox
+    Friend WithEvents PanelFields As Panel
+    Friend WithEvents lblFields As Label
+    Friend WithEvents PanelValues As Panel
+    Friend WithEvents lblValues As Label
+    Friend WithEvents tboxValues As TextBox
+    Friend WithEvents PanelDisposed As Panel
+    Friend WithEvents tboxDisposedThru As TextBox
+    Friend WithEvents lblDisposedThru As Label
+    Friend WithEvents lblDisposedFrom As Label
+    Friend WithEvents tboxDisposedFrom As TextBox
+    Friend WithEvents lblDisposed As Label
+    Friend WithEvents PanelReportName As Panel
+    Friend WithEvents lblReportName As Label
+    Friend WithEvents tboxValuesDisplay As TextBox
+    Friend WithEvents tboxTakePriorThru As TextBox
+    Friend WithEvents lblReportFormat As Label
+    Friend WithEvents lblError As Label
+    Friend WithEvents lblNavigate As Label
+    Friend WithEvents BtnF7 As Button
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents ContextMenu1 As ContextMenu
+    Friend WithEvents lboxFields As ListBox
+    Friend WithEvents lblNoSearch As Label
+    Friend WithEvents btnCalcFromPrior As Button
+End Class

@@ -1,0 +1,4 @@
+Partial Class FormSpreadImport
+    Inherits RENLAVO.MasterForm
+
+End Class

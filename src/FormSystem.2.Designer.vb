@@ -1,0 +1,4 @@
+Partial Class FormSystem
+    Inherits MasterForm
+
+End Class

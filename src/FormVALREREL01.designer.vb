@@ -1,0 +1,56 @@
+Partial Class FormVALREREL01
+    Inherits RENLAVO.MasterForm
+
+    Friend WithEvents LabelPrincipal As System.Windows.Forms.Label
+    Friend WithEvents LabelRate As System.Windows.Forms.Label
+    Friend WithEvents LabelExpense As System.Windows.Forms.Label
+    Friend WithEvents LabelPayment As System.Windows.Forms.Label
+    Friend WithEvents LabelTerm As System.Windows.Forms.Label
+    Friend WithEvents LabelIncome As System.Windows.Forms.Label
+    Friend WithEvents TboxPrincipal As System.Windows.Forms.TextBox
+    Friend WithEvents TboxRate As System.Windows.Forms.TextBox
+    Friend WithEvents TboxPayment As System.Windows.Forms.TextBox
+    Friend WithEvents TboxTerm As System.Windows.Forms.TextBox
+    Friend WithEvents TboxIncome As System.Windows.Forms.TextBox
+    Friend WithEvents TboxExpense As System.Windows.Forms.TextBox
+    Friend WithEvents TboxPrincipalC As System.Windows.Forms.TextBox
+    Friend WithEvents LabelClick As System.Windows.Forms.Label
+    Friend WithEvents BtnPrincipal As System.Windows.Forms.Button
+    Friend WithEvents BtnRate As System.Windows.Forms.Button
+    Friend WithEvents BtnPayment As System.Windows.Forms.Button
+    Friend WithEvents BtnTerm As System.Windows.Forms.Button
+    Friend WithEvents TboxRateC As System.Windows.Forms.TextBox
+    Friend WithEvents TboxPaymentC As System.Windows.Forms.TextBox
+    Friend WithEvents TboxTermC As System.Windows.Forms.TextBox
+    Friend WithEvents BtnEIR As System.Windows.Forms.Button
+    Friend WithEvents TboxEIRC As System.Windows.Forms.TextBox
+    Friend WithEvents ColumnHeader0 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader6 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader7 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader8 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents BtnDisplay As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents RB1 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB3 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB5 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB4 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents LabelF4 As System.Windows.Forms.Label
+    Friend WithEvents LabelF5 As System.Windows.Forms.Label
+    Friend WithEvents TBoxOverride As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents LabelTermBalloon As System.Windows.Forms.Label
+    Friend WithEvents TBoxTermBalloon As System.Windows.Forms.TextBox
+    Friend WithEvents LabelF6 As System.Windows.Forms.Label
+    Friend WithEvents TBoxRepriceAt As System.Windows.Forms.TextBox
+    Friend WithEvents LabelRepriceAt As System.Windows.Forms.Label
+    Friend WithEvents TBoxRepriceBy As System.Windows.Forms.TextBox
+End Class

@@ -1,0 +1,54 @@
+Partial Class FormVALREREL01Trinity
+    Inherits MasterForm
+
+    Friend WithEvents TboxRate As TextBox
+    Friend WithEvents TboxPayment As TextBox
+    Friend WithEvents TboxTerm As TextBox
+    Friend WithEvents TboxIncome As TextBox
+    Friend WithEvents TboxExpense As TextBox
+    Friend WithEvents TboxPrincipalC As TextBox
+    Friend WithEvents LabelClick As Label
+    Friend WithEvents BtnPrincipal As Button
+    Friend WithEvents BtnRate As Button
+    Friend WithEvents BtnPayment As Button
+    Friend WithEvents BtnTerm As Button
+    Friend WithEvents TboxRateC As TextBox
+    Friend WithEvents TboxPaymentC As TextBox
+    Friend WithEvents TboxTermC As TextBox
+    Friend WithEvents BtnEIR As Button
+    Friend WithEvents TboxEIRC As TextBox
+    Friend WithEvents ColumnHeader0 As ColumnHeader
+    Friend WithEvents ColumnHeader1 As ColumnHeader
+    Friend WithEvents ColumnHeader2 As ColumnHeader
+    Friend WithEvents ColumnHeader3 As ColumnHeader
+    Friend WithEvents ColumnHeader4 As ColumnHeader
+    Friend WithEvents ColumnHeader5 As ColumnHeader
+    Friend WithEvents ColumnHeader6 As ColumnHeader
+    Friend WithEvents ColumnHeader7 As ColumnHeader
+    Friend WithEvents ColumnHeader8 As ColumnHeader
+    Friend WithEvents BtnDisplay As Button
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents RB1 As RadioButton
+    Friend WithEvents RB2 As RadioButton
+    Friend WithEvents RB3 As RadioButton
+    Friend WithEvents RB5 As RadioButton
+    Friend WithEvents RB4 As RadioButton
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents LabelF4 As Label
+    Friend WithEvents LabelF5 As Label
+    Friend WithEvents TBoxOverride As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents LabelTermBalloon As Label
+    Friend WithEvents TBoxTermBalloon As TextBox
+    Friend WithEvents LabelF6 As Label
+    Friend WithEvents TBoxRepriceAt As TextBox
+    Friend WithEvents LabelRepriceAt As Label
+    Friend WithEvents TBoxRepriceBy As TextBox
+    Friend WithEvents LabelF8 As Label
+    Friend WithEvents LabelF9 As Label
+    Friend WithEvents TBoxConstantPrincipal As TextBox
+    Friend WithEvents LabelConstantPrincipal As Label
+    Friend WithEvents LabelRepriceBy As Label
+End Class

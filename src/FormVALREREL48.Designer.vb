@@ -1,0 +1,62 @@
+Partial Class FormVALREREL48
+    Inherits RENLAVO.MasterForm
+
+    Friend WithEvents LabelPrincipal As System.Windows.Forms.Label
+    Friend WithEvents LabelRate As System.Windows.Forms.Label
+    Friend WithEvents LabelExpense As System.Windows.Forms.Label
+    Friend WithEvents LabelPayment As System.Windows.Forms.Label
+    Friend WithEvents LabelTerm As System.Windows.Forms.Label
+    Friend WithEvents LabelIncome As System.Windows.Forms.Label
+    Friend WithEvents TboxPrincipal As System.Windows.Forms.TextBox
+    Friend WithEvents TboxRate As System.Windows.Forms.TextBox
+    Friend WithEvents TboxPayment As System.Windows.Forms.TextBox
+    Friend WithEvents TboxTerm As System.Windows.Forms.TextBox
+    Friend WithEvents TboxIncome As System.Windows.Forms.TextBox
+    Friend WithEvents TboxExpense As System.Windows.Forms.TextBox
+    Friend WithEvents TboxPrincipalC As System.Windows.Forms.TextBox
+    Friend WithEvents LabelClick As System.Windows.Forms.Label
+    Friend WithEvents BtnPrincipal As System.Windows.Forms.Button
+    Friend WithEvents BtnRate As System.Windows.Forms.Button
+    Friend WithEvents BtnPayment As System.Windows.Forms.Button
+    Friend WithEvents BtnTerm As System.Windows.Forms.Button
+    Friend WithEvents TboxRateC As System.Windows.Forms.TextBox
+    Friend WithEvents TboxPaymentC As System.Windows.Forms.TextBox
+    Friend WithEvents TboxTermC As System.Windows.Forms.TextBox
+    Friend WithEvents BtnEIR As System.Windows.Forms.Button
+    Friend WithEvents TboxEIRC As System.Windows.Forms.TextBox
+
+    Friend WithEvents ColumnHeader0 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader6 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader7 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents BtnDisplay As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents RB1 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB3 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB5 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB4 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents LabelF4 As System.Windows.Forms.Label
+    Friend WithEvents LabelF5 As System.Windows.Forms.Label
+    Friend WithEvents TBoxOverride As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents RB6 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents DP1 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents DP2 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents RB7 As System.Windows.Forms.RadioButton
+    Friend WithEvents LabelF6 As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxTotals As System.Windows.Forms.GroupBox
+    Friend WithEvents CB1 As System.Windows.Forms.CheckBox
+    Friend WithEvents CBFiscalMonth As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelFiscal As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,21 @@
+Partial Class FormVALREREL501Retro
+    Inherits MasterForm
+
+    Friend WithEvents ContextMenu2 As System.Windows.Forms.ContextMenu
+    Friend WithEvents LabelF6 As System.Windows.Forms.Label
+    Friend WithEvents ColumnHeader9 As ColumnHeader
+    Friend WithEvents ColumnHeader10 As ColumnHeader
+    Friend WithEvents ColumnHeader11 As ColumnHeader
+    Friend WithEvents ColumnHeader12 As ColumnHeader
+    Friend WithEvents Label7 As Label
+    Friend WithEvents LabelF7 As Label
+    Friend WithEvents LabelCopyRow As Label
+    Friend WithEvents TboxCopyRow As TextBox
+    Friend WithEvents LabelF8 As Label
+    Friend WithEvents LabelF9 As Label
+    Friend WithEvents CBFontSize As ComboBox
+    Friend WithEvents LabelExcel As Label
+    Friend WithEvents LabelF11 As Label
+    Friend WithEvents ColumnHeader13 As ColumnHeader
+    Friend WithEvents Label8 As Label
+End Class

@@ -1,0 +1,962 @@
+Partial Class FormVALREREL59
+    Inherits RENLAVO.MasterForm
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(FormVALREREL59))
+        Me.RTB1 = New System.Windows.Forms.RichTextBox
+        Me.ContextMenu1 = New System.Windows.Forms.ContextMenu
+        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.ColumnHeader0 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader1 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader2 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader3 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader4 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader5 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader6 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader7 = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeader13 = New System.Windows.Forms.ColumnHeader
+        Me.PanelScreens = New System.Windows.Forms.Panel
+        Me.LabelF7 = New System.Windows.Forms.Label
+        Me.LabelF4 = New System.Windows.Forms.Label
+        Me.LBAR8 = New System.Windows.Forms.Label
+        Me.LBar4 = New System.Windows.Forms.Label
+        Me.LBar6 = New System.Windows.Forms.Label
+        Me.LBar3 = New System.Windows.Forms.Label
+        Me.LabelF1 = New System.Windows.Forms.Label
+        Me.LBar2 = New System.Windows.Forms.Label
+        Me.LabelF3 = New System.Windows.Forms.Label
+        Me.LabelF6 = New System.Windows.Forms.Label
+        Me.Label7 = New System.Windows.Forms.Label
+        Me.LabelF2 = New System.Windows.Forms.Label
+        Me.LabelF11 = New System.Windows.Forms.Label
+        Me.LabelF9 = New System.Windows.Forms.Label
+        Me.LabelF8 = New System.Windows.Forms.Label
+        Me.LabelF5 = New System.Windows.Forms.Label
+        Me.Panel1 = New System.Windows.Forms.Panel
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.CBFontSize = New System.Windows.Forms.ComboBox
+        Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
+        Me.LabelInput = New System.Windows.Forms.Label
+        Me.LabelCalculated = New System.Windows.Forms.Label
+        Me.LabelPrincipal = New System.Windows.Forms.Label
+        Me.LabelRate = New System.Windows.Forms.Label
+        Me.LabelExpense = New System.Windows.Forms.Label
+        Me.LabelIncome = New System.Windows.Forms.Label
+        Me.LabelPayment = New System.Windows.Forms.Label
+        Me.LabelTerm = New System.Windows.Forms.Label
+        Me.TboxPrincipal = New System.Windows.Forms.TextBox
+        Me.TboxRate = New System.Windows.Forms.TextBox
+        Me.TboxPayment = New System.Windows.Forms.TextBox
+        Me.TboxTerm = New System.Windows.Forms.TextBox
+        Me.TboxIncome = New System.Windows.Forms.TextBox
+        Me.TboxExpense = New System.Windows.Forms.TextBox
+        Me.TboxPrincipalC = New System.Windows.Forms.TextBox
+        Me.LabelClick = New System.Windows.Forms.Label
+        Me.BtnPrincipal = New System.Windows.Forms.Button
+        Me.BtnRate = New System.Windows.Forms.Button
+        Me.BtnPayment = New System.Windows.Forms.Button
+        Me.BtnTerm = New System.Windows.Forms.Button
+        Me.TboxRateC = New System.Windows.Forms.TextBox
+        Me.TboxPaymentC = New System.Windows.Forms.TextBox
+        Me.TboxTermC = New System.Windows.Forms.TextBox
+        Me.BtnEIR = New System.Windows.Forms.Button
+        Me.TboxEIRC = New System.Windows.Forms.TextBox
+        Me.BtnDisplay = New System.Windows.Forms.Button
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox
+        Me.RB4 = New System.Windows.Forms.RadioButton
+        Me.RB5 = New System.Windows.Forms.RadioButton
+        Me.RB3 = New System.Windows.Forms.RadioButton
+        Me.RB2 = New System.Windows.Forms.RadioButton
+        Me.RB1 = New System.Windows.Forms.RadioButton
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.TBoxOverride = New System.Windows.Forms.TextBox
+        Me.Label3 = New System.Windows.Forms.Label
+        Me.Label4 = New System.Windows.Forms.Label
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox
+        Me.RB6 = New System.Windows.Forms.RadioButton
+        Me.RB7 = New System.Windows.Forms.RadioButton
+        Me.Label5 = New System.Windows.Forms.Label
+        Me.Label6 = New System.Windows.Forms.Label
+        Me.DP1 = New System.Windows.Forms.DateTimePicker
+        Me.DP2 = New System.Windows.Forms.DateTimePicker
+        Me.RTB2 = New System.Windows.Forms.RichTextBox
+        Me.ContextMenu2 = New System.Windows.Forms.ContextMenu
+        Me.LabelCopyRow = New System.Windows.Forms.Label
+        Me.TboxCopyRow = New System.Windows.Forms.TextBox
+        Me.GroupBoxTotals = New System.Windows.Forms.GroupBox
+        Me.CBJumpTo = New System.Windows.Forms.CheckBox
+        Me.CB1 = New System.Windows.Forms.CheckBox
+        Me.CBFiscalMonth = New System.Windows.Forms.ComboBox
+        Me.LabelFiscal = New System.Windows.Forms.Label
+        Me.PanelScreens.SuspendLayout()
+        Me.Panel1.SuspendLayout()
+        Me.GroupBox1.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.GroupBoxTotals.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'RTB1
+        '
+        Me.RTB1.BackColor = System.Drawing.Color.White
+        Me.RTB1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.RTB1.ContextMenu = Me.ContextMenu1
+        Me.RTB1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.RTB1.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.RTB1.ForeColor = System.Drawing.Color.Black
+        Me.RTB1.Location = New System.Drawing.Point(480, 43)
+        Me.RTB1.Name = "RTB1"
+        Me.RTB1.ReadOnly = True
+        Me.RTB1.Size = New System.Drawing.Size(304, 255)
+        Me.RTB1.TabIndex = 96
+        Me.RTB1.TabStop = False
+        Me.RTB1.Text = "RTB1"
+        '
+        'ListView1
+        '
+        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ListView1.BackColor = System.Drawing.Color.White
+        Me.ListView1.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader0, Me.ColumnHeader1, Me.ColumnHeader2, Me.ColumnHeader3, Me.ColumnHeader4, Me.ColumnHeader5, Me.ColumnHeader6, Me.ColumnHeader7, Me.ColumnHeader13})
+        Me.ListView1.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ListView1.ForeColor = System.Drawing.Color.Black
+        Me.ListView1.FullRowSelect = True
+        Me.ListView1.GridLines = True
+        Me.ListView1.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
+        Me.ListView1.Location = New System.Drawing.Point(1, 0)
+        Me.ListView1.Name = "ListView1"
+        Me.ListView1.Size = New System.Drawing.Size(780, 102)
+        Me.ListView1.TabIndex = 97
+        Me.ListView1.TabStop = False
+        Me.ListView1.View = System.Windows.Forms.View.Details
+        '
+        'ColumnHeader0
+        '
+        Me.ColumnHeader0.Text = "Month"
+        Me.ColumnHeader0.Width = 90
+        '
+        'ColumnHeader1
+        '
+        Me.ColumnHeader1.Text = "Interest+Par"
+        Me.ColumnHeader1.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader1.Width = 80
+        '
+        'ColumnHeader2
+        '
+        Me.ColumnHeader2.Text = "Interest"
+        Me.ColumnHeader2.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader2.Width = 105
+        '
+        'ColumnHeader3
+        '
+        Me.ColumnHeader3.Text = "ThisPeriod"
+        Me.ColumnHeader3.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader3.Width = 90
+        '
+        'ColumnHeader4
+        '
+        Me.ColumnHeader4.Text = "Interest@EIR"
+        Me.ColumnHeader4.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader4.Width = 105
+        '
+        'ColumnHeader5
+        '
+        Me.ColumnHeader5.Text = "Par"
+        Me.ColumnHeader5.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader5.Width = 120
+        '
+        'ColumnHeader6
+        '
+        Me.ColumnHeader6.Text = "DeferralBal"
+        Me.ColumnHeader6.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader6.Width = 90
+        '
+        'ColumnHeader7
+        '
+        Me.ColumnHeader7.Text = "CarryingAmount"
+        Me.ColumnHeader7.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.ColumnHeader7.Width = 90
+        '
+        'ColumnHeader13
+        '
+        Me.ColumnHeader13.Text = ""
+        '
+        'PanelScreens
+        '
+        Me.PanelScreens.BackColor = System.Drawing.Color.FromArgb(CType(CType(212, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(200, Byte), Integer))
+        Me.PanelScreens.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.PanelScreens.Controls.AddRange(New System.Windows.Forms.Control() {Me.LabelF7, Me.LabelF4, Me.LBAR8, Me.LBar4, Me.LBar6, Me.LBar3, Me.LabelF1, Me.LBar2, Me.LabelF3, Me.LabelF6, Me.Label7, Me.LabelF2})
+        Me.PanelScreens.Location = New System.Drawing.Point(0, 468)
+        Me.PanelScreens.Name = "PanelScreens"
+        Me.PanelScreens.Size = New System.Drawing.Size(800, 44)
+        Me.PanelScreens.TabIndex = 104
+        '
+        'LabelF7
+        '
+        Me.LabelF7.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF7.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF7.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF7.ForeColor = System.Drawing.Color.Black
+        Me.LabelF7.Image = CType(resources.GetObject("LabelF7.Image"), System.Drawing.Image)
+        Me.LabelF7.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF7.Location = New System.Drawing.Point(123, 12)
+        Me.LabelF7.Name = "LabelF7"
+        Me.LabelF7.Size = New System.Drawing.Size(104, 16)
+        Me.LabelF7.TabIndex = 135
+        Me.LabelF7.Text = "       Open Excel  F7"
+        Me.LabelF7.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'LabelF4
+        '
+        Me.LabelF4.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF4.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF4.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF4.ForeColor = System.Drawing.Color.Black
+        Me.LabelF4.Image = CType(resources.GetObject("LabelF4.Image"), System.Drawing.Image)
+        Me.LabelF4.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF4.Location = New System.Drawing.Point(676, 12)
+        Me.LabelF4.Name = "LabelF4"
+        Me.LabelF4.Size = New System.Drawing.Size(96, 16)
+        Me.LabelF4.TabIndex = 89
+        Me.LabelF4.Text = "       Finished  F4"
+        Me.LabelF4.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'LBAR8
+        '
+        Me.LBAR8.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LBAR8.Location = New System.Drawing.Point(460, 0)
+        Me.LBAR8.Name = "LBAR8"
+        Me.LBAR8.Size = New System.Drawing.Size(3, 43)
+        Me.LBAR8.TabIndex = 88
+        '
+        'LBar4
+        '
+        Me.LBar4.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LBar4.Location = New System.Drawing.Point(600, 0)
+        Me.LBar4.Name = "LBar4"
+        Me.LBar4.Size = New System.Drawing.Size(3, 43)
+        Me.LBar4.TabIndex = 87
+        '
+        'LBar6
+        '
+        Me.LBar6.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LBar6.Location = New System.Drawing.Point(666, 0)
+        Me.LBar6.Name = "LBar6"
+        Me.LBar6.Size = New System.Drawing.Size(3, 43)
+        Me.LBar6.TabIndex = 66
+        '
+        'LBar3
+        '
+        Me.LBar3.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LBar3.Location = New System.Drawing.Point(324, 0)
+        Me.LBar3.Name = "LBar3"
+        Me.LBar3.Size = New System.Drawing.Size(3, 43)
+        Me.LBar3.TabIndex = 58
+        '
+        'LabelF1
+        '
+        Me.LabelF1.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF1.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF1.ForeColor = System.Drawing.Color.Black
+        Me.LabelF1.Image = CType(resources.GetObject("LabelF1.Image"), System.Drawing.Image)
+        Me.LabelF1.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF1.Location = New System.Drawing.Point(2, 12)
+        Me.LabelF1.Name = "LabelF1"
+        Me.LabelF1.Size = New System.Drawing.Size(110, 16)
+        Me.LabelF1.TabIndex = 3
+        Me.LabelF1.Text = "       Enlarge Help  F1"
+        Me.LabelF1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'LBar2
+        '
+        Me.LBar2.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LBar2.Location = New System.Drawing.Point(232, 0)
+        Me.LBar2.Name = "LBar2"
+        Me.LBar2.Size = New System.Drawing.Size(3, 43)
+        Me.LBar2.TabIndex = 55
+        '
+        'LabelF3
+        '
+        Me.LabelF3.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF3.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF3.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF3.ForeColor = System.Drawing.Color.Black
+        Me.LabelF3.Image = CType(resources.GetObject("LabelF3.Image"), System.Drawing.Image)
+        Me.LabelF3.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF3.Location = New System.Drawing.Point(332, 12)
+        Me.LabelF3.Name = "LabelF3"
+        Me.LabelF3.Size = New System.Drawing.Size(124, 16)
+        Me.LabelF3.TabIndex = 86
+        Me.LabelF3.Text = "       Copy Schedule  F3"
+        Me.LabelF3.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF3.Visible = False
+        '
+        'LabelF6
+        '
+        Me.LabelF6.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF6.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF6.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF6.ForeColor = System.Drawing.Color.Black
+        Me.LabelF6.Image = CType(resources.GetObject("LabelF6.Image"), System.Drawing.Image)
+        Me.LabelF6.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF6.Location = New System.Drawing.Point(240, 12)
+        Me.LabelF6.Name = "LabelF6"
+        Me.LabelF6.Size = New System.Drawing.Size(80, 16)
+        Me.LabelF6.TabIndex = 91
+        Me.LabelF6.Text = "       Paste  F6"
+        Me.LabelF6.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'Label7
+        '
+        Me.Label7.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.Label7.Location = New System.Drawing.Point(116, 0)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(3, 43)
+        Me.Label7.TabIndex = 134
+        '
+        'LabelF2
+        '
+        Me.LabelF2.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF2.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF2.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF2.ForeColor = System.Drawing.Color.Black
+        Me.LabelF2.Image = CType(resources.GetObject("LabelF2.Image"), System.Drawing.Image)
+        Me.LabelF2.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF2.Location = New System.Drawing.Point(472, 12)
+        Me.LabelF2.Name = "LabelF2"
+        Me.LabelF2.Size = New System.Drawing.Size(124, 16)
+        Me.LabelF2.TabIndex = 56
+        Me.LabelF2.Text = "       Print Schedule  F2"
+        Me.LabelF2.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF2.Visible = False
+        '
+        'LabelF11
+        '
+        Me.LabelF11.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF11.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF11.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF11.ForeColor = System.Drawing.Color.Black
+        Me.LabelF11.Image = CType(resources.GetObject("LabelF11.Image"), System.Drawing.Image)
+        Me.LabelF11.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF11.Location = New System.Drawing.Point(668, 428)
+        Me.LabelF11.Name = "LabelF11"
+        Me.LabelF11.Size = New System.Drawing.Size(88, 16)
+        Me.LabelF11.TabIndex = 141
+        Me.LabelF11.Text = "       Graph   F11"
+        Me.LabelF11.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF11.Visible = False
+        '
+        'LabelF9
+        '
+        Me.LabelF9.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF9.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF9.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF9.ForeColor = System.Drawing.Color.Black
+        Me.LabelF9.Image = CType(resources.GetObject("LabelF9.Image"), System.Drawing.Image)
+        Me.LabelF9.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF9.Location = New System.Drawing.Point(496, 440)
+        Me.LabelF9.Name = "LabelF9"
+        Me.LabelF9.Size = New System.Drawing.Size(62, 16)
+        Me.LabelF9.TabIndex = 140
+        Me.LabelF9.Text = "      Methods  F9"
+        Me.LabelF9.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF9.Visible = False
+        '
+        'LabelF8
+        '
+        Me.LabelF8.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF8.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF8.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF8.ForeColor = System.Drawing.Color.Black
+        Me.LabelF8.Image = CType(resources.GetObject("LabelF8.Image"), System.Drawing.Image)
+        Me.LabelF8.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF8.Location = New System.Drawing.Point(664, 444)
+        Me.LabelF8.Name = "LabelF8"
+        Me.LabelF8.Size = New System.Drawing.Size(88, 16)
+        Me.LabelF8.TabIndex = 138
+        Me.LabelF8.Text = "       Reports  F8"
+        Me.LabelF8.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF8.Visible = False
+        '
+        'LabelF5
+        '
+        Me.LabelF5.BackColor = System.Drawing.Color.Transparent
+        Me.LabelF5.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.LabelF5.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelF5.ForeColor = System.Drawing.Color.Black
+        Me.LabelF5.Image = CType(resources.GetObject("LabelF5.Image"), System.Drawing.Image)
+        Me.LabelF5.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF5.Location = New System.Drawing.Point(352, 152)
+        Me.LabelF5.Name = "LabelF5"
+        Me.LabelF5.Size = New System.Drawing.Size(40, 16)
+        Me.LabelF5.TabIndex = 90
+        Me.LabelF5.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.LabelF5.Visible = False
+        '
+        'Panel1
+        '
+        Me.Panel1.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListView1})
+        Me.Panel1.Location = New System.Drawing.Point(5, 310)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(780, 116)
+        Me.Panel1.TabIndex = 106
+        '
+        'CBFontSize
+        '
+        Me.CBFontSize.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBFontSize.Location = New System.Drawing.Point(424, 244)
+        Me.CBFontSize.MaxDropDownItems = 50
+        Me.CBFontSize.Name = "CBFontSize"
+        Me.CBFontSize.Size = New System.Drawing.Size(44, 21)
+        Me.CBFontSize.TabIndex = 138
+        Me.CBFontSize.Text = "1"
+        Me.CBFontSize.Visible = False
+        '
+        'OpenFileDialog1
+        '
+        Me.OpenFileDialog1.RestoreDirectory = True
+        '
+        'LabelInput
+        '
+        Me.LabelInput.Location = New System.Drawing.Point(16, 176)
+        Me.LabelInput.Name = "LabelInput"
+        Me.LabelInput.Size = New System.Drawing.Size(44, 16)
+        Me.LabelInput.TabIndex = 107
+        Me.LabelInput.Text = "Input"
+        Me.LabelInput.Visible = False
+        '
+        'LabelCalculated
+        '
+        Me.LabelCalculated.Location = New System.Drawing.Point(212, 180)
+        Me.LabelCalculated.Name = "LabelCalculated"
+        Me.LabelCalculated.Size = New System.Drawing.Size(92, 16)
+        Me.LabelCalculated.TabIndex = 108
+        Me.LabelCalculated.Text = "(ex: 100,000.00)"
+        Me.LabelCalculated.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'LabelPrincipal
+        '
+        Me.LabelPrincipal.Location = New System.Drawing.Point(316, 228)
+        Me.LabelPrincipal.Name = "LabelPrincipal"
+        Me.LabelPrincipal.Size = New System.Drawing.Size(24, 16)
+        Me.LabelPrincipal.TabIndex = 43
+        Me.LabelPrincipal.Text = "Par"
+        Me.LabelPrincipal.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelPrincipal.Visible = False
+        '
+        'LabelRate
+        '
+        Me.LabelRate.Location = New System.Drawing.Point(340, 228)
+        Me.LabelRate.Name = "LabelRate"
+        Me.LabelRate.Size = New System.Drawing.Size(62, 16)
+        Me.LabelRate.TabIndex = 110
+        Me.LabelRate.Text = "Coupon Rate"
+        Me.LabelRate.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelRate.Visible = False
+        '
+        'LabelExpense
+        '
+        Me.LabelExpense.Location = New System.Drawing.Point(552, 444)
+        Me.LabelExpense.Name = "LabelExpense"
+        Me.LabelExpense.Size = New System.Drawing.Size(108, 16)
+        Me.LabelExpense.TabIndex = 111
+        Me.LabelExpense.Text = "Costs (ex: 425.13)"
+        Me.LabelExpense.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelExpense.Visible = False
+        '
+        'LabelIncome
+        '
+        Me.LabelIncome.Location = New System.Drawing.Point(2, 154)
+        Me.LabelIncome.Name = "LabelIncome"
+        Me.LabelIncome.Size = New System.Drawing.Size(112, 16)
+        Me.LabelIncome.TabIndex = 112
+        Me.LabelIncome.Text = "Maturity TO Date"
+        Me.LabelIncome.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        '
+        'LabelPayment
+        '
+        Me.LabelPayment.Location = New System.Drawing.Point(428, 136)
+        Me.LabelPayment.Name = "LabelPayment"
+        Me.LabelPayment.Size = New System.Drawing.Size(30, 16)
+        Me.LabelPayment.TabIndex = 11
+        Me.LabelPayment.Text = "PP"
+        Me.LabelPayment.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelPayment.Visible = False
+        '
+        'LabelTerm
+        '
+        Me.LabelTerm.Location = New System.Drawing.Point(236, 196)
+        Me.LabelTerm.Name = "LabelTerm"
+        Me.LabelTerm.Size = New System.Drawing.Size(22, 16)
+        Me.LabelTerm.TabIndex = 114
+        Me.LabelTerm.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelTerm.Visible = False
+        '
+        'TboxPrincipal
+        '
+        Me.TboxPrincipal.Location = New System.Drawing.Point(316, 244)
+        Me.TboxPrincipal.MaxLength = 15
+        Me.TboxPrincipal.Name = "TboxPrincipal"
+        Me.TboxPrincipal.Size = New System.Drawing.Size(86, 20)
+        Me.TboxPrincipal.TabIndex = 0
+        Me.TboxPrincipal.Text = "100,000.00"
+        Me.TboxPrincipal.Visible = False
+        '
+        'TboxRate
+        '
+        Me.TboxRate.Location = New System.Drawing.Point(124, 176)
+        Me.TboxRate.MaxLength = 8
+        Me.TboxRate.Name = "TboxRate"
+        Me.TboxRate.Size = New System.Drawing.Size(86, 20)
+        Me.TboxRate.TabIndex = 1
+        Me.TboxRate.Text = "6.125"
+        '
+        'TboxPayment
+        '
+        Me.TboxPayment.Location = New System.Drawing.Point(436, 160)
+        Me.TboxPayment.MaxLength = 13
+        Me.TboxPayment.Name = "TboxPayment"
+        Me.TboxPayment.Size = New System.Drawing.Size(30, 20)
+        Me.TboxPayment.TabIndex = 2
+        Me.TboxPayment.Text = "98.62"
+        Me.TboxPayment.Visible = False
+        '
+        'TboxTerm
+        '
+        Me.TboxTerm.Location = New System.Drawing.Point(420, 112)
+        Me.TboxTerm.MaxLength = 15
+        Me.TboxTerm.Name = "TboxTerm"
+        Me.TboxTerm.Size = New System.Drawing.Size(42, 20)
+        Me.TboxTerm.TabIndex = 3
+        Me.TboxTerm.Text = "1/1/2008"
+        Me.TboxTerm.Visible = False
+        '
+        'TboxIncome
+        '
+        Me.TboxIncome.Location = New System.Drawing.Point(118, 152)
+        Me.TboxIncome.MaxLength = 15
+        Me.TboxIncome.Name = "TboxIncome"
+        Me.TboxIncome.Size = New System.Drawing.Size(86, 20)
+        Me.TboxIncome.TabIndex = 4
+        Me.TboxIncome.Text = "12/31/2008"
+        '
+        'TboxExpense
+        '
+        Me.TboxExpense.Location = New System.Drawing.Point(416, 440)
+        Me.TboxExpense.MaxLength = 15
+        Me.TboxExpense.Name = "TboxExpense"
+        Me.TboxExpense.Size = New System.Drawing.Size(24, 20)
+        Me.TboxExpense.TabIndex = 6
+        Me.TboxExpense.Text = ""
+        Me.TboxExpense.Visible = False
+        '
+        'TboxPrincipalC
+        '
+        Me.TboxPrincipalC.Location = New System.Drawing.Point(20, 440)
+        Me.TboxPrincipalC.MaxLength = 15
+        Me.TboxPrincipalC.Name = "TboxPrincipalC"
+        Me.TboxPrincipalC.Size = New System.Drawing.Size(28, 20)
+        Me.TboxPrincipalC.TabIndex = 13
+        Me.TboxPrincipalC.Text = ""
+        Me.TboxPrincipalC.Visible = False
+        '
+        'LabelClick
+        '
+        Me.LabelClick.Location = New System.Drawing.Point(424, 268)
+        Me.LabelClick.Name = "LabelClick"
+        Me.LabelClick.Size = New System.Drawing.Size(40, 16)
+        Me.LabelClick.TabIndex = 122
+        Me.LabelClick.Text = "Calcul"
+        Me.LabelClick.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelClick.Visible = False
+        '
+        'BtnPrincipal
+        '
+        Me.BtnPrincipal.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.BtnPrincipal.Location = New System.Drawing.Point(64, 444)
+        Me.BtnPrincipal.Name = "BtnPrincipal"
+        Me.BtnPrincipal.Size = New System.Drawing.Size(48, 20)
+        Me.BtnPrincipal.TabIndex = 7
+        Me.BtnPrincipal.TabStop = False
+        Me.BtnPrincipal.Text = "Calculate Principal"
+        Me.BtnPrincipal.Visible = False
+        '
+        'BtnRate
+        '
+        Me.BtnRate.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.BtnRate.Location = New System.Drawing.Point(172, 440)
+        Me.BtnRate.Name = "BtnRate"
+        Me.BtnRate.Size = New System.Drawing.Size(60, 20)
+        Me.BtnRate.TabIndex = 8
+        Me.BtnRate.TabStop = False
+        Me.BtnRate.Text = "Calculate Rate"
+        Me.BtnRate.Visible = False
+        '
+        'BtnPayment
+        '
+        Me.BtnPayment.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.BtnPayment.Location = New System.Drawing.Point(276, 444)
+        Me.BtnPayment.Name = "BtnPayment"
+        Me.BtnPayment.Size = New System.Drawing.Size(36, 20)
+        Me.BtnPayment.TabIndex = 9
+        Me.BtnPayment.TabStop = False
+        Me.BtnPayment.Text = "Calculate Payment"
+        Me.BtnPayment.Visible = False
+        '
+        'BtnTerm
+        '
+        Me.BtnTerm.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.BtnTerm.Location = New System.Drawing.Point(364, 440)
+        Me.BtnTerm.Name = "BtnTerm"
+        Me.BtnTerm.Size = New System.Drawing.Size(44, 20)
+        Me.BtnTerm.TabIndex = 10
+        Me.BtnTerm.TabStop = False
+        Me.BtnTerm.Text = "Calculate Term"
+        Me.BtnTerm.Visible = False
+        '
+        'TboxRateC
+        '
+        Me.TboxRateC.Location = New System.Drawing.Point(128, 444)
+        Me.TboxRateC.MaxLength = 15
+        Me.TboxRateC.Name = "TboxRateC"
+        Me.TboxRateC.Size = New System.Drawing.Size(36, 20)
+        Me.TboxRateC.TabIndex = 14
+        Me.TboxRateC.Text = ""
+        Me.TboxRateC.Visible = False
+        '
+        'TboxPaymentC
+        '
+        Me.TboxPaymentC.Location = New System.Drawing.Point(244, 440)
+        Me.TboxPaymentC.MaxLength = 15
+        Me.TboxPaymentC.Name = "TboxPaymentC"
+        Me.TboxPaymentC.Size = New System.Drawing.Size(24, 20)
+        Me.TboxPaymentC.TabIndex = 15
+        Me.TboxPaymentC.Text = ""
+        Me.TboxPaymentC.Visible = False
+        '
+        'TboxTermC
+        '
+        Me.TboxTermC.Location = New System.Drawing.Point(332, 440)
+        Me.TboxTermC.MaxLength = 15
+        Me.TboxTermC.Name = "TboxTermC"
+        Me.TboxTermC.Size = New System.Drawing.Size(24, 20)
+        Me.TboxTermC.TabIndex = 16
+        Me.TboxTermC.Text = ""
+        Me.TboxTermC.Visible = False
+        '
+        'BtnEIR
+        '
+        Me.BtnEIR.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.BtnEIR.Location = New System.Drawing.Point(320, 176)
+        Me.BtnEIR.Name = "BtnEIR"
+        Me.BtnEIR.Size = New System.Drawing.Size(62, 20)
+        Me.BtnEIR.TabIndex = 11
+        Me.BtnEIR.TabStop = False
+        Me.BtnEIR.Text = "Click to calculate"
+        '
+        'TboxEIRC
+        '
+        Me.TboxEIRC.Location = New System.Drawing.Point(356, 200)
+        Me.TboxEIRC.MaxLength = 15
+        Me.TboxEIRC.Name = "TboxEIRC"
+        Me.TboxEIRC.Size = New System.Drawing.Size(86, 20)
+        Me.TboxEIRC.TabIndex = 5
+        Me.TboxEIRC.Text = ""
+        Me.TboxEIRC.Visible = False
+        '
+        'BtnDisplay
+        '
+        Me.BtnDisplay.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        Me.BtnDisplay.Location = New System.Drawing.Point(68, 176)
+        Me.BtnDisplay.Name = "BtnDisplay"
+        Me.BtnDisplay.Size = New System.Drawing.Size(56, 20)
+        Me.BtnDisplay.TabIndex = 12
+        Me.BtnDisplay.TabStop = False
+        Me.BtnDisplay.Text = "Display/Update Schedule"
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.AddRange(New System.Windows.Forms.Control() {Me.RB4, Me.RB5, Me.RB3})
+        Me.GroupBox1.Location = New System.Drawing.Point(8, 200)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(120, 92)
+        Me.GroupBox1.TabIndex = 18
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Payments Per Year"
+        Me.GroupBox1.Visible = False
+        '
+        'RB4
+        '
+        Me.RB4.Checked = True
+        Me.RB4.Location = New System.Drawing.Point(8, 44)
+        Me.RB4.Name = "RB4"
+        Me.RB4.Size = New System.Drawing.Size(94, 18)
+        Me.RB4.TabIndex = 3
+        Me.RB4.TabStop = True
+        Me.RB4.Text = "2 semi-annual"
+        '
+        'RB5
+        '
+        Me.RB5.Location = New System.Drawing.Point(8, 16)
+        Me.RB5.Name = "RB5"
+        Me.RB5.Size = New System.Drawing.Size(76, 18)
+        Me.RB5.TabIndex = 4
+        Me.RB5.Text = "1 annual"
+        '
+        'RB3
+        '
+        Me.RB3.Location = New System.Drawing.Point(8, 70)
+        Me.RB3.Name = "RB3"
+        Me.RB3.Size = New System.Drawing.Size(78, 18)
+        Me.RB3.TabIndex = 2
+        Me.RB3.Text = "4 quarterly"
+        '
+        'RB2
+        '
+        Me.RB2.Location = New System.Drawing.Point(464, 444)
+        Me.RB2.Name = "RB2"
+        Me.RB2.Size = New System.Drawing.Size(56, 18)
+        Me.RB2.TabIndex = 1
+        Me.RB2.Text = "12 monthly"
+        Me.RB2.Visible = False
+        '
+        'RB1
+        '
+        Me.RB1.Checked = True
+        Me.RB1.Location = New System.Drawing.Point(8, 16)
+        Me.RB1.Name = "RB1"
+        Me.RB1.Size = New System.Drawing.Size(64, 16)
+        Me.RB1.TabIndex = 0
+        Me.RB1.TabStop = True
+        Me.RB1.Text = "360 Day"
+        '
+        'Label1
+        '
+        Me.Label1.BackColor = System.Drawing.SystemColors.Info
+        Me.Label1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(400, 164)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(24, 20)
+        Me.Label1.TabIndex = 123
+        Me.Label1.Tag = "SKIP"
+        Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.Label1.Visible = False
+        '
+        'Label2
+        '
+        Me.Label2.Location = New System.Drawing.Point(260, 204)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(84, 16)
+        Me.Label2.TabIndex = 124
+        Me.Label2.Text = "Effective Rate"
+        Me.Label2.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.Label2.Visible = False
+        '
+        'TBoxOverride
+        '
+        Me.TBoxOverride.Location = New System.Drawing.Point(332, 268)
+        Me.TBoxOverride.MaxLength = 15
+        Me.TBoxOverride.Name = "TBoxOverride"
+        Me.TBoxOverride.Size = New System.Drawing.Size(86, 20)
+        Me.TBoxOverride.TabIndex = 6
+        Me.TBoxOverride.Text = ""
+        Me.TBoxOverride.Visible = False
+        '
+        'Label3
+        '
+        Me.Label3.Location = New System.Drawing.Point(244, 272)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(84, 16)
+        Me.Label3.TabIndex = 126
+        Me.Label3.Text = "OEIR"
+        Me.Label3.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.Label3.Visible = False
+        '
+        'Label4
+        '
+        Me.Label4.Location = New System.Drawing.Point(240, 228)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(64, 16)
+        Me.Label4.TabIndex = 127
+        Me.Label4.Text = "Enter any OVERRIDE effective interest rate for the schedule to use"
+        Me.Label4.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.Label4.Visible = False
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.AddRange(New System.Windows.Forms.Control() {Me.RB6, Me.RB1, Me.RB7})
+        Me.GroupBox2.Location = New System.Drawing.Point(140, 200)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(96, 92)
+        Me.GroupBox2.TabIndex = 128
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Basis"
+        Me.GroupBox2.Visible = False
+        '
+        'RB6
+        '
+        Me.RB6.Location = New System.Drawing.Point(8, 44)
+        Me.RB6.Name = "RB6"
+        Me.RB6.Size = New System.Drawing.Size(64, 16)
+        Me.RB6.TabIndex = 1
+        Me.RB6.Text = "365 Day"
+        '
+        'RB7
+        '
+        Me.RB7.Location = New System.Drawing.Point(8, 70)
+        Me.RB7.Name = "RB7"
+        Me.RB7.Size = New System.Drawing.Size(56, 16)
+        Me.RB7.TabIndex = 133
+        Me.RB7.Text = "Actual"
+        '
+        'Label5
+        '
+        Me.Label5.Location = New System.Drawing.Point(240, 248)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Size = New System.Drawing.Size(72, 16)
+        Me.Label5.TabIndex = 129
+        Me.Label5.Text = "(ex: 6.125)"
+        Me.Label5.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.Label5.Visible = False
+        '
+        'Label6
+        '
+        Me.Label6.Location = New System.Drawing.Point(328, 156)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(20, 16)
+        Me.Label6.TabIndex = 130
+        Me.Label6.Text = "(ex:  98.64 or actual $Paid)"
+        Me.Label6.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.Label6.Visible = False
+        '
+        'DP1
+        '
+        Me.DP1.Location = New System.Drawing.Point(268, 152)
+        Me.DP1.MaxDate = New Date(2199, 12, 31, 0, 0, 0, 0)
+        Me.DP1.MinDate = New Date(1900, 1, 1, 0, 0, 0, 0)
+        Me.DP1.Name = "DP1"
+        Me.DP1.Size = New System.Drawing.Size(52, 20)
+        Me.DP1.TabIndex = 131
+        Me.DP1.TabStop = False
+        Me.DP1.Value = New Date(2008, 2, 22, 0, 0, 0, 0)
+        Me.DP1.Visible = False
+        '
+        'DP2
+        '
+        Me.DP2.Location = New System.Drawing.Point(208, 152)
+        Me.DP2.MaxDate = New Date(2199, 12, 31, 0, 0, 0, 0)
+        Me.DP2.MinDate = New Date(1900, 1, 1, 0, 0, 0, 0)
+        Me.DP2.Name = "DP2"
+        Me.DP2.Size = New System.Drawing.Size(60, 20)
+        Me.DP2.TabIndex = 132
+        Me.DP2.TabStop = False
+        '
+        'RTB2
+        '
+        Me.RTB2.BackColor = System.Drawing.Color.White
+        Me.RTB2.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.RTB2.ContextMenu = Me.ContextMenu2
+        Me.RTB2.Cursor = System.Windows.Forms.Cursors.Default
+        Me.RTB2.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.RTB2.ForeColor = System.Drawing.Color.Black
+        Me.RTB2.Location = New System.Drawing.Point(5, 43)
+        Me.RTB2.Name = "RTB2"
+        Me.RTB2.ReadOnly = True
+        Me.RTB2.Size = New System.Drawing.Size(472, 24)
+        Me.RTB2.TabIndex = 133
+        Me.RTB2.TabStop = False
+        Me.RTB2.Text = "RB2 is an import error listing and covers this whole quadrant"
+        '
+        'LabelCopyRow
+        '
+        Me.LabelCopyRow.Location = New System.Drawing.Point(408, 184)
+        Me.LabelCopyRow.Name = "LabelCopyRow"
+        Me.LabelCopyRow.Size = New System.Drawing.Size(60, 16)
+        Me.LabelCopyRow.TabIndex = 136
+        Me.LabelCopyRow.Text = "Copied from row"
+        Me.LabelCopyRow.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.LabelCopyRow.Visible = False
+        '
+        'TboxCopyRow
+        '
+        Me.TboxCopyRow.Location = New System.Drawing.Point(440, 216)
+        Me.TboxCopyRow.MaxLength = 15
+        Me.TboxCopyRow.Name = "TboxCopyRow"
+        Me.TboxCopyRow.Size = New System.Drawing.Size(28, 20)
+        Me.TboxCopyRow.TabIndex = 137
+        Me.TboxCopyRow.Text = "1"
+        Me.TboxCopyRow.Visible = False
+        '
+        'GroupBoxTotals
+        '
+        Me.GroupBoxTotals.Controls.AddRange(New System.Windows.Forms.Control() {Me.CBJumpTo, Me.CB1, Me.CBFiscalMonth, Me.LabelFiscal})
+        Me.GroupBoxTotals.Location = New System.Drawing.Point(4, 72)
+        Me.GroupBoxTotals.Name = "GroupBoxTotals"
+        Me.GroupBoxTotals.Size = New System.Drawing.Size(392, 72)
+        Me.GroupBoxTotals.TabIndex = 139
+        Me.GroupBoxTotals.TabStop = False
+        Me.GroupBoxTotals.Text = "Totals"
+        '
+        'CBJumpTo
+        '
+        Me.CBJumpTo.CausesValidation = False
+        Me.CBJumpTo.Location = New System.Drawing.Point(8, 42)
+        Me.CBJumpTo.Name = "CBJumpTo"
+        Me.CBJumpTo.Size = New System.Drawing.Size(232, 20)
+        Me.CBJumpTo.TabIndex = 137
+        Me.CBJumpTo.Text = "Jump to current month when importing"
+        '
+        'CB1
+        '
+        Me.CB1.Checked = True
+        Me.CB1.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.CB1.Location = New System.Drawing.Point(8, 18)
+        Me.CB1.Name = "CB1"
+        Me.CB1.Size = New System.Drawing.Size(182, 20)
+        Me.CB1.TabIndex = 133
+        Me.CB1.Text = "Display quarterly, annual totals"
+        '
+        'CBFiscalMonth
+        '
+        Me.CBFiscalMonth.Items.AddRange(New Object() {"12", "11", "10", "9", "8", "7", "6", "5", "4", "3", "2", "1"})
+        Me.CBFiscalMonth.Location = New System.Drawing.Point(196, 18)
+        Me.CBFiscalMonth.Name = "CBFiscalMonth"
+        Me.CBFiscalMonth.Size = New System.Drawing.Size(44, 21)
+        Me.CBFiscalMonth.TabIndex = 0
+        Me.CBFiscalMonth.Text = "12"
+        '
+        'LabelFiscal
+        '
+        Me.LabelFiscal.Location = New System.Drawing.Point(242, 20)
+        Me.LabelFiscal.Name = "LabelFiscal"
+        Me.LabelFiscal.Size = New System.Drawing.Size(142, 20)
+        Me.LabelFiscal.TabIndex = 1
+        Me.LabelFiscal.Text = "Fiscal year ending month"
+        '
+        'FormVALREREL59
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.ClientSize = New System.Drawing.Size(792, 545)
+        Me.ContextMenu = Me.ContextMenu1
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.GroupBoxTotals, Me.CBFontSize, Me.TboxCopyRow, Me.LabelCopyRow, Me.RTB2, Me.DP2, Me.Label6, Me.Label5, Me.Label4, Me.Label3, Me.TBoxOverride, Me.Label2, Me.Label1, Me.GroupBox1, Me.BtnDisplay, Me.TboxEIRC, Me.BtnEIR, Me.TboxTermC, Me.TboxPaymentC, Me.TboxRateC, Me.BtnTerm, Me.BtnPayment, Me.BtnRate, Me.BtnPrincipal, Me.TboxPrincipalC, Me.TboxExpense, Me.TboxIncome, Me.TboxTerm, Me.TboxPayment, Me.TboxRate, Me.TboxPrincipal, Me.LabelTerm, Me.LabelPayment, Me.LabelIncome, Me.LabelExpense, Me.LabelRate, Me.LabelPrincipal, Me.LabelCalculated, Me.LabelInput, Me.Panel1, Me.PanelScreens, Me.RTB1, Me.GroupBox2, Me.RB2, Me.LabelF5, Me.DP1, Me.LabelClick, Me.LabelF9, Me.LabelF11, Me.LabelF8})
+        Me.Name = "FormVALREREL59"
+        Me.Tag = "S04"
+        Me.PanelScreens.ResumeLayout(False)
+        Me.Panel1.ResumeLayout(False)
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBoxTotals.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class

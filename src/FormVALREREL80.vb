@@ -1,0 +1,52 @@
+Option Explicit On
+
+Imports System.Data.SqlClient
+Imports System.ComponentModel
+Imports System.Drawing.Printing
+
+
+Partial Public Class FormVALREREL80
+    Inherits MasterForm
+
+#Region " Windows Form Designer generated code "
+
+    ''' <summary>
+    ''' WithEvents lets methods bind to these controls with a Handles clause. Assigning a new
+    ''' control to one of these fields moves its handlers to that control. Friend keeps the fields
+    ''' visible to code elsewhere in this assembly.
+    ''' </summary>
+    Friend WithEvents DP2 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents RB7 As System.Windows.Forms.RadioButton
+    Friend WithEvents RTB2 As System.Windows.Forms.RichTextBox
+    ''' <summary>
+    ''' This is the older ContextMenu class, not ContextMenuStrip. It attaches through a control's
+    ''' ContextMenu property.
+    ''' </summary>
+    Friend WithEvents ContextMenu2 As System.Windows.Forms.ContextMenu
+    Friend WithEvents LabelF6 As System.Windows.Forms.Label
+    Friend WithEvents ColumnHeader9 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader10 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader11 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader12 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents LabelF7 As System.Windows.Forms.Label
+    Friend WithEvents LabelCopyRow As System.Windows.Forms.Label
+    Friend WithEvents TboxCopyRow As System.Windows.Forms.TextBox
+    Friend WithEvents LabelF8 As System.Windows.Forms.Label
+    Friend WithEvents LabelF9 As System.Windows.Forms.Label
+    Friend WithEvents LabelF11 As System.Windows.Forms.Label
+    Friend WithEvents CBFontSize As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelMonthsToCalculate As System.Windows.Forms.Label
+    Friend WithEvents CBQuickCalcs As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelMaturedRecords As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxBeginDate As System.Windows.Forms.GroupBox
+    Friend WithEvents RB9 As System.Windows.Forms.RadioButton
+    Friend WithEvents RB8 As System.Windows.Forms.RadioButton
+    Friend WithEvents ColumnHeader13 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader14 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader15 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents CBReconDisplay As System.Windows.Forms.CheckBox
+    Friend WithEvents ColumnHeader16 As System.Windows.Forms.ColumnHeader
+#End Region
+
+End Class

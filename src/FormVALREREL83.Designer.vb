@@ -1,0 +1,42 @@
+Partial Class FormVALREREL83
+    Inherits MasterForm
+
+    Friend WithEvents RB7 As System.Windows.Forms.RadioButton
+    Friend WithEvents LabelF6 As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxTotals As System.Windows.Forms.GroupBox
+    Friend WithEvents CB1 As System.Windows.Forms.CheckBox
+    Friend WithEvents TBoxDesired As System.Windows.Forms.TextBox
+    Friend WithEvents TBoxDesiredPriceDollars As System.Windows.Forms.TextBox
+    Friend WithEvents TBoxDesiredPricePercent As System.Windows.Forms.TextBox
+    Friend WithEvents TBoxDesiredDiscount As System.Windows.Forms.TextBox
+    Friend WithEvents PanelDesired As System.Windows.Forms.Panel
+    Friend WithEvents LabelDPrice As System.Windows.Forms.Label
+    Friend WithEvents LabelDPriceP As System.Windows.Forms.Label
+    Friend WithEvents LabelDDiscount As System.Windows.Forms.Label
+    Friend WithEvents LabelDesired As System.Windows.Forms.Label
+    Friend WithEvents TBoxCallDate As System.Windows.Forms.TextBox
+    Friend WithEvents LabelCallDate As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents TBoxConvertibleDate As System.Windows.Forms.TextBox
+    Friend WithEvents LabelConvertibleDate As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents LabelConvertibleRate As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents TBoxConvertibleRate As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents TboxNewCallDate As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents LblNewCallDate As System.Windows.Forms.Label
+    Friend WithEvents LblNewCallPrice As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents TboxNewCallPrice As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents RB361 As System.Windows.Forms.RadioButton
+    Friend WithEvents LabelF8 As System.Windows.Forms.Label
+    Friend WithEvents CBFiscalMonth As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelFiscal As System.Windows.Forms.Label
+    Friend WithEvents LabelF9 As System.Windows.Forms.Label
+    Friend WithEvents CB2 As System.Windows.Forms.CheckBox
+
+End Class
