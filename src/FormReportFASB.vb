@@ -12,7 +12,7 @@ Partial Public Class FormReportFASB
     Private JVMenu As System.Windows.Forms.MenuItem
     Private sMatrixHeadings() As String
 
-    Private sAuditFile2 As String
+
 
     Private alMoveCursorArray As ArrayList
 
@@ -23,17 +23,17 @@ Partial Public Class FormReportFASB
     Private aTestArray As ArrayList
     Private alIDs As ArrayList
     Private alHistoryFiles As ArrayList
-    Private sHistoryFileNamePriorMonth As String
+
     Private bStartBox As TextBox
     Private bTempHelpBox As TextBox
 
-    Private dDollarWtdPctEnd As Decimal
-    Private dDollarWeightedRemainingEnd As Decimal
-    Private dAmountWtdPctBegin As Decimal
-    Private dAmountWtdPctEnd As Decimal
-    Private dAmountWeightedTermEnd As Decimal
-    Private dCalcDollarsRemainEnd As Decimal
-    Private dCalcDollarsTermEnd As Decimal
+
+
+
+
+
+
+
 
     Dim alFutureExportRecords As ArrayList
     Dim smFutureDates() As String
@@ -44,13 +44,13 @@ Partial Public Class FormReportFASB
     Private alFBalance As ArrayList
     Private alFSalvage As ArrayList
     Private alFEndedTerm As ArrayList
-    Private dOKImportAmountTotal As Decimal
+
     Dim alReportExport As ArrayList
     Private sReportFormat As String
     Private iSubTotal As Integer
     Private sLine As String
     Dim salLines As ArrayList
-    Private iMax As Integer
+
 
     ''' <summary>
     ''' Disposing this container also disposes every component that was added to it.

@@ -5,7 +5,7 @@ Imports System.Threading
 Partial Public Class FormVALREREL20New
     Inherits RENLAVO.MasterForm
 
-    Private iRecordsWereSwitched As Integer
+
     Private bAlwaysDoTotalsOnly As Boolean
     Private bIShowedDemoMessage As Boolean
     Private alPass1Interest As ArrayList

@@ -3,25 +3,25 @@ Imports System.IO
 Partial Public Class FormVALREREL20New
   Inherits MasterForm
 
-  Dim bAlwaysDoTotalsOnly As Boolean
+
   Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
-  Friend WithEvents ListView1 As System.Windows.Forms.ListView
+
   Friend WithEvents DP1 As System.Windows.Forms.DateTimePicker
   Friend WithEvents DP2 As System.Windows.Forms.DateTimePicker
   Dim sJVChoice As String
   Dim sJVFileName As String
-  Private mMenuF2 As System.Windows.Forms.MenuItem
-  Private mMenuF3 As System.Windows.Forms.MenuItem
 
-  Dim alPass1Interest As ArrayList
-  Dim iSecondPeriodMonths As Integer
-  Dim alPastedArray, alReDoArray As ArrayList
+
+
+
+
+
   Dim sWasDate As String
-  Dim bTheyPasted As Boolean
+
   Dim sCalcDate As String
-  Dim alMoveCursorArray As ArrayList
-  Friend WithEvents RTB2 As System.Windows.Forms.RichTextBox
-  Dim bIAmLoaded As Boolean
+
+
+
   Private mMenuRefresh As System.Windows.Forms.MenuItem
   Private mMenuF6 As System.Windows.Forms.MenuItem
 

@@ -9,17 +9,17 @@ Partial Public Class FormVALREREL501Retro
 	Inherits MasterForm
 
     'Top menu items most visible boxes
-    Private alPaydownChanges As ArrayList 'Each paydown change detected goes into this array. Reset after processing
-    Private alPaydownErrorList As ArrayList 'Each paydown change detected without a corresponding row on the guide sheet
-    Private bDisplayExpenseAsNegative As Boolean
-    Private bAlwaysDoTotalsOnly As Boolean
-    Private dSubtotalsOnlyThresholdCount As Integer 'When the number of imported records exceeds this value the system will warn you
-    Private sJVChoice As String
-    Private bIAmLoaded As Boolean 'If true then do not reset the column widths
-    Private sIncome As String
-    Private sPurchase As String
-    Private sMature As String
-    Private sPD As String  'Label for the balances column and purchase, maturity, paydown column headers
+
+
+
+
+
+
+
+
+
+
+
 
 
     Private Sub psubMyMainMenu()

@@ -1,26 +1,26 @@
 Partial Public Class FormVALREREL501Retro
     Inherits MasterForm
 
-    Dim dFourFeesTotal() As Double
-    Dim sFourFeesID As String
+
+
     ''' <summary>
     ''' Row is the type index 0 to 3; column 1 holds the pre extension, column 2 the post extension
     ''' and column 3 the divisor, so each rate is column 1 or 2 over column 3.
     ''' </summary>
-    Dim dGroupTotalExtensions(,) As Double
-    Dim dWorksheetTotalExtensions(,) As Double
+
+
     ''' <summary>
     ''' Every row these subs add to ListView1 is paired with one "No" entry here, keeping both lists
     ''' the same length.
     ''' </summary>
-    Dim alindex As ArrayList
+
     ''' <summary>
     ''' Rows 0 and 3 are both shown as None, row 1 as Income and row 2 as Expense; column 0 is the
     ''' count and column 2 the book value shown through modbrackets.
     ''' </summary>
-    Dim dGroupTotals(,) As Double
-    Dim dWorksheetTotals(,) As Double
-    Dim bDoTotalsOnly As Boolean
+
+
+
 
 
     ''' <summary>

@@ -6,16 +6,16 @@ Imports Microsoft.VisualBasic
 Partial Public Class FormVALREREL501Retro
     Inherits MasterForm
 
-    Private iMaxImportColumns As Integer
+
     ''' <summary>
     ''' True only while psubF7 hands imported rows to psubF6; pfunPasteData then treats the rows in
     ''' alPastedArray as already loaded.
     ''' </summary>
-    Private bTheFileWasImported As Boolean
 
-    Private bThisIsSecondPass As Boolean
-    Private sRTB2 As String
-    Private sExcelReportFileNameOpened As String
+
+
+
+
 
 
     Private alPastedArray As ArrayList
@@ -23,16 +23,16 @@ Partial Public Class FormVALREREL501Retro
     ''' <summary>
     ''' pfunPasteData reads the clipboard only while this is True.
     ''' </summary>
-    Private bTheyPasted As Boolean
 
-    Private dnoterate As Double
-    Private dEIR As Double
-    Private dpaymentsperyear As Double
-    Private ddaysinyear As Double
+
+
+
+
+
     ''' <summary>
     ''' 0 means no override.
     ''' </summary>
-    Private dEIRoverride As Double
+
 
 
     ''' <summary>

@@ -4,7 +4,7 @@ Option Explicit On
 Partial Public Class FormVALREREL501Retro
     Inherits MasterForm
 
-    Dim sCalcDateRetain As String
+
     ''' <summary>
     ''' Opens a schedule for the double-clicked loan. The view globals are reset first and again at
     ''' FARFORWARD, so 0 and 9999 are the resting values between runs.
@@ -458,10 +458,10 @@ FARFORWARD:
     End Sub
 
     Dim alPass1Interest As ArrayList
-    Dim iSecondPeriodMonths As Integer
 
-    Dim alReDoArray As ArrayList
-    Dim sWasDate As String
+
+
+
 
     ''' <summary>
     ''' The schedule is re-run only when a previous date exists, rows are waiting in alReDoArray,

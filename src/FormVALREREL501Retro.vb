@@ -71,7 +71,7 @@ Partial Public Class FormVALREREL501Retro
     ''' this name unless it is reassigned. alPass1Interest has no initializer and starts as Nothing,
     ''' so it must be assigned before any member is called on it.
     ''' </summary>
-    Dim sJVFileName As String = "JVFileChoices501-" & ModCustomer.imCompanyNumber & ".txt", bThereWereErrors As Boolean = False,  iMaxImportColumns As Integer = 400,  bTheFileWasImported As Boolean = False,  iMaturedEarly As Int32 = 0,  bDoingIssueCosts As Boolean = False,  bIShowedDemoMessage As Boolean = False,  alPass1Interest As ArrayList,  bThisIsSecondPass As Boolean = False,  iSecondPeriodMonths As Int32 = 0
+    Dim sJVFileName As String = "JVFileChoices501-" & ModCustomer.imCompanyNumber & ".txt", bThereWereErrors As Boolean = False,  iMaxImportColumns As Integer = 400,  bTheFileWasImported As Boolean = False,  iMaturedEarly As Int32 = 0,  bDoingIssueCosts As Boolean = False,  bIShowedDemoMessage As Boolean = False,  bThisIsSecondPass As Boolean = False,  iSecondPeriodMonths As Int32 = 0
     Dim sScheduleTotalLines As String = "", iAmScheduleTotalLines As Int32 = 0, sRTB2 As String = "", bIncludeTheJournal As Boolean = True
     Dim bNewRecordsReport As Boolean = False,  bZeroBalanceReport As Boolean = False,  bTakeAllThisMonth As Boolean = False,  bInterestAccrualReport As Boolean = False,  sAccrualJVisFor As String = "",  sExtraReportTitle As String = ""
     Dim bParAmortizationReport As Boolean = False,  sParAmortizeThruDate As String = ""
@@ -80,7 +80,7 @@ Partial Public Class FormVALREREL501Retro
     ''' sExcelFileName and alPastedArray have no initializer and start as Nothing. Only alReDoArray
     ''' is created here, so the other list must be created before it is used.
     ''' </summary>
-    Dim bFirstRowPastedOkay As Boolean = False, sExcelFileName As String, bOurExcelFileExists As Boolean = False, alPastedArray As ArrayList, alReDoArray As New ArrayList,   sWasDate As String = "",  bTheyPasted As Boolean = True,  sCalcDate As String = "",  bUseYield As Boolean = False
+    Dim bFirstRowPastedOkay As Boolean = False, sExcelFileName As String, bOurExcelFileExists As Boolean = False, alReDoArray As New ArrayList,   sWasDate As String = "",  bTheyPasted As Boolean = True,  sCalcDate As String = "",  bUseYield As Boolean = False
     Dim iAmImportErrorCount As Integer = 0,  bIamsecondRBchange As Boolean = False
     Dim mMenuF5 As New MenuItem("Assigned")
     ''' <summary>

@@ -5,7 +5,7 @@ Imports System.Drawing
 Partial Public Class FormVALREREL71
     Inherits MasterForm
 
-    Dim dpaymentsperyear As Double
+
 
     Private Sub psubMyMainMenu()
         Dim nwTtry As New MainMenu

@@ -334,6 +334,6 @@ Partial Public Class FormVALREREL71
     End Sub
 
 
-    Dim dEIR, dincome, dexpense As Double
+
 
 End Class

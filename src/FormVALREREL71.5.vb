@@ -1,7 +1,7 @@
 Partial Public Class FormVALREREL71
     Inherits MasterForm
 
-    Private dnoterate As Double
+
 
     ''' <summary>
     ''' Builds the whole help text for the input screen as one string, section by section, in the

@@ -11,10 +11,10 @@ Imports System
 Partial Public Class FormVALREREL71
     Inherits MasterForm
 
-    Dim dterm As Double
-    Dim dpayment As Double
-    Dim dadjustedprincipal As Double
-    Dim ddeferral As Double
+
+
+
+
 
     ''' <summary>
     ''' Validates every input box and writes the parsed values into samRecord and the form-level

@@ -13,30 +13,30 @@ Partial Public Class FormVALREREL72Bonds
     Inherits MasterForm
 #Region "   Windows Form Designer generated code "
 
-    Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
-    Friend WithEvents PanelScreens As System.Windows.Forms.Panel
-    Friend WithEvents Panel1 As System.Windows.Forms.Panel ' For Delegates
-    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
-    Friend WithEvents LabelClick As System.Windows.Forms.Label
-    Friend WithEvents RB1 As System.Windows.Forms.RadioButton
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
-    Friend WithEvents RB6 As System.Windows.Forms.RadioButton
-    Friend WithEvents DP1 As System.Windows.Forms.DateTimePicker
-    Friend WithEvents RTB2 As System.Windows.Forms.RichTextBox
-    Friend WithEvents LabelCopyRow As System.Windows.Forms.Label
-    Friend WithEvents TboxCopyRow As System.Windows.Forms.TextBox
-    Friend WithEvents CBFontSize As System.Windows.Forms.ComboBox
-    Friend WithEvents LabelMonthsToCalculate As System.Windows.Forms.Label
-    Friend WithEvents CBQuickCalcs As System.Windows.Forms.ComboBox
-    Friend WithEvents LabelMaturedRecords As System.Windows.Forms.Label
-    Friend WithEvents GroupBoxBeginDate As System.Windows.Forms.GroupBox
-    Friend WithEvents RB9 As System.Windows.Forms.RadioButton
-    Friend WithEvents RB8 As System.Windows.Forms.RadioButton
-    Friend WithEvents GroupBoxDisplayPremium As System.Windows.Forms.GroupBox
-    Friend WithEvents RBPremiumIsMinus As System.Windows.Forms.RadioButton
-    Friend WithEvents RBPremiumIsPlus As System.Windows.Forms.RadioButton
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
 
 #End Region
 
@@ -45,31 +45,31 @@ Partial Public Class FormVALREREL72Bonds
     ' changing the approach to Top middle of the list box and using the radio buttons instead
     Dim menustrip1 As MenuStrip
     Dim menuFileOpen, menuFilePasteRecords, menuFilePrintPrefs, menuFileBondPrefs As ToolStripMenuItem
-    Dim menuFileAppendA, menuFileAppendB, menuFileReports, menuFileCopy As ToolStripMenuItem
+    Dim menuFileAppendA, menuFileAppendB As ToolStripMenuItem
     Dim menuFileCalculator, menufileExit, menufileMarketingScreen, menufileMarketingExpandLV As ToolStripMenuItem
     Dim menuViewListViewPrefs, menuViewListViewFontSize As ToolStripMenuItem
-    Dim menuReportsReportList, menuReportsThisScreen As ToolStripMenuItem
+    Dim menuReportsReportList As ToolStripMenuItem
     Dim menuHelpTopics, menuHelpEnlarge, menuHelpAbout As ToolStripMenuItem
     Dim menuHelpPrices, menuHelpEmail, menuHelpCall As ToolStripMenuItem
     ''' <summary>
     ''' False by default. It is restored from samRecord(6), where only "T" sets it.
     ''' </summary>
-    Dim bAppendRowNumber As Boolean
+
     ''' <summary>
     ''' Original headers of ListView columns 12 to 15, saved before psubInitialize blanks them.
     ''' </summary>
     Dim scol12, scol13, scol14, scol15 As String
     Dim sThisYearQC, sLastYearQC As String
     Dim mMenuF5 As System.Windows.Forms.MenuItem
-    Dim alMoveCursorArray As ArrayList
+
     ''' <summary>
     ''' While False, psubSetLV1ColumnNames also recomputes the report widths.
     ''' </summary>
-    Dim bIAmLoaded As Boolean
+
     '
-    Dim mMenuNETReport, mMenuNETReport2, mMenuFP, mMenuF2 As MenuItem
-    Dim mmenuF8, mmenuF11 As MenuItem
-    Dim mMenuF3 As MenuItem
+
+    Dim mmenuF8 As MenuItem
+
     Dim mMenuRefresh As MenuItem
     Dim sPrincipal As String
 #End Region

@@ -14,8 +14,7 @@ Partial Public Class FormVALREREL72CyleVia
     Dim bIToldThemAboutExcludedRecords As Boolean
     Dim iTotalRecordsExcluded As Integer
     Dim _
-            alIDNumbers As ArrayList, _
-            alIDindex As ArrayList
+            alIDNumbers As ArrayList
     Dim sImportHeader As String
     Dim iMatured As Integer
     Dim iMaturedEarly As Integer

@@ -9,12 +9,12 @@ Partial Public Class FormVALREREL72CyleVia
     Private mMenuF5 As System.Windows.Forms.MenuItem
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
-    Private mMenuNETReport2 As MenuItem
-    Private mMenuFP As MenuItem
-    Private mMenuF2 As MenuItem
+
+
+
     Private mmenuF8 As MenuItem
     Private mmenuF11 As MenuItem
-    Private mMenuF3 As MenuItem
+
     Private mMenuRefresh As MenuItem
 
     Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox

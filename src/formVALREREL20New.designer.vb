@@ -7,9 +7,9 @@ Partial Public Class FormVALREREL20New
     Friend WithEvents LabelF7 As System.Windows.Forms.Label
     Friend WithEvents TboxCopyRow As System.Windows.Forms.TextBox
     Friend WithEvents LabelCopyRow As System.Windows.Forms.Label
-    Friend WithEvents LabelF8 As System.Windows.Forms.Label
+
     Friend WithEvents LabelF9 As System.Windows.Forms.Label
-    Friend WithEvents LabelF11 As System.Windows.Forms.Label
+
     Friend WithEvents LabelMonthsToCalculate As System.Windows.Forms.Label
     Friend WithEvents LabelError As System.Windows.Forms.Label
     Friend WithEvents BtnRecalculate As System.Windows.Forms.Button
@@ -17,5 +17,5 @@ Partial Public Class FormVALREREL20New
     Friend WithEvents TboxCalcDays As System.Windows.Forms.TextBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents LabelExcel As System.Windows.Forms.Label
-    Friend WithEvents CBFontSize As ComboBox
+
 End Class
