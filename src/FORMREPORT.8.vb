@@ -307,7 +307,7 @@ Partial Public Class FormReport
 
                     qsubPBar(0, almRecords.Count, "Saving History File")
 
-                    Dim swWrite As IO.StreamWriter
+                    Dim swWrite As System.IO.StreamWriter
                     Dim i, iCount As Integer
                     iCount = 0
 
@@ -319,7 +319,7 @@ Partial Public Class FormReport
                         ' truncates any file already at that path.
                         ModForm.qsubArchive(sqFullFileName, 0)
                         imError = 0
-                        swWrite = IO.File.CreateText(sqFullFileName)
+                        swWrite = System.IO.File.CreateText(sqFullFileName)
                         For i = 0 To almRecords.Count - 1
                             swWrite.WriteLine(almRecords(i))
                             iCount += 1
@@ -337,7 +337,7 @@ Partial Public Class FormReport
                         End If
 
                         'Save the notes file at this point because the user may not have gotten to the point of saving and the notes will be gone.
-                        If bmAdditionalReporting AndAlso IO.File.Exists(smmodIDNotesFileName) Then
+                        If bmAdditionalReporting AndAlso System.IO.File.Exists(smmodIDNotesFileName) Then
                             Dim sTempNotesFile As String = sHistoryFilePath & sTempYear & amCF(2).Substring(0, 2) & smmodIDNotesFileName
                             Try
                                 ' This local alWork hides the class field, so reading the notes
@@ -366,7 +366,7 @@ Partial Public Class FormReport
                                 sHistoryCostCenterFileName = sqFullFileName & "\" & sTempYear & amCF(2).Substring(0, 2) & smMasterCostCenters
                                 ModForm.qsubArchive(sHistoryCostCenterFileName, 0)
                                 imError = 0
-                                swWrite = IO.File.CreateText(sHistoryCostCenterFileName)
+                                swWrite = System.IO.File.CreateText(sHistoryCostCenterFileName)
                                 For i = 0 To almCostCenters.Count - 1
                                     swWrite.WriteLine(almCostCenters.Item(i))
                                 Next
@@ -386,7 +386,7 @@ Partial Public Class FormReport
                                 sHistoryMethodsFileName = sqFullFileName & "\" & sTempYear & amCF(2).Substring(0, 2) & smMasterMethodNames
                                 ModForm.qsubArchive(sHistoryMethodsFileName, 0)
                                 imError = 0
-                                swWrite = IO.File.CreateText(sHistoryMethodsFileName)
+                                swWrite = System.IO.File.CreateText(sHistoryMethodsFileName)
                                 For i = 0 To almMethods.Count - 1
                                     swWrite.WriteLine(almMethods.Item(i))
                                 Next

@@ -426,7 +426,7 @@ Partial Public Class FormVALREREL501Retro
             End With
             Exit Sub
         End If
-        If IO.File.Exists(smVALRERELPresets) Then
+        If System.IO.File.Exists(smVALRERELPresets) Then
             Try
                 ' The first "Input Data" entry is unpacked. samRecord(3) = "F" then selects RB6,
                 ' and anything else selects RB1.

@@ -239,8 +239,8 @@ Partial Public Class MasterForm
             dFontSizing = PrintFont.GetHeight()
             dFontSizing += 20
             Dim ofont As XFont
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyle.Regular)
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyle.Regular)
+            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Regular)
+            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Regular)
             Dim fFontHeight As Single = ofont.Height
             If fFontHeight < 9 Then fFontHeight = 9
             fFontHeight += imPixels
@@ -249,22 +249,22 @@ Partial Public Class MasterForm
             Dim sText As String = "Contoso Ledger Company"
             fBarcodeLeft = 100
             fLineLeft = 100
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyle.Bold)
+            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Bold)
             ' The second argument is the vertical position, so fLineLeft moves each text line down
             ' the page. With CenterLeft, only the rectangle's left edge and height place the text;
             ' the width of 1 does not limit it.
             orect = New XRect(fBarcodeLeft, fLineLeft, 1, ofont.Height)
-            osolidBrush = Brushes.DarkGreen
+            osolidBrush = XBrushes.DarkGreen
             opdfgraphic.DrawString(sText, ofont, osolidBrush, orect, XStringFormats.CenterLeft)
 
-            osolidBrush = Brushes.Black
+            osolidBrush = XBrushes.Black
 
             ' Vertical positions work out to 100 for the header, then 180, 220 and 260 for the
             ' contact lines, 400 for the price line, 440 for the alex line from index 1, and 490
             ' for the italic note.
             fLineLeft += 40
             dFontSizing = dFontSizing - 10
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyle.Regular)
+            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Regular)
             For iJ = 1 To 5
                 Select Case iJ
                     Case 1
@@ -286,7 +286,7 @@ Partial Public Class MasterForm
             fLineLeft += 50
             sText = "(if your browser does not support pdf links, copy and paste a link, such as to the browser's URL window)"
             dFontSizing = dFontSizing - 5
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyle.Italic)
+            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Italic)
             orect = New XRect(fBarcodeLeft, fLineLeft, 1, ofont.Height)
             opdfgraphic.DrawString(sText, ofont, osolidBrush, orect, XStringFormats.CenterLeft)
 

@@ -12,7 +12,7 @@ Partial Public Class MasterForm
             qsubFontNormal()
 
             Dim dFontHeight As Double = PrintFont.GetHeight()
-            Dim font As New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyle.Regular)
+            Dim font As New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
 
             ' Index p-1 holds the first body row of page p. Page 1 has no stored value, so the
             ' list starts with an empty entry.
@@ -131,7 +131,7 @@ Partial Public Class MasterForm
                 If salpagein.Count > 0 Then
                     qsubFontNormal()
 
-                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyle.Regular)
+                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
                     Dim iLineHeight As Single = font.Height
                     If iLineHeight < 9 Then iLineHeight = 9
                     iLineHeight += imPixels
@@ -351,7 +351,7 @@ NotBoxed:
 
                                     qsubFontUnderline()
 
-                                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyle.Underline)
+                                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Underline)
 
                                     imUnderlineSelect = 1
                                 End If
@@ -545,29 +545,29 @@ NotBoxed:
                                                         Dim smFile As String = UCase(saz(0))
                                                         Select Case smFile
                                                             Case "ST1"
-                                                                printPen.Color = ModColorST1
+                                                                printPen.Color = PdfSharp.Drawing.XColor.FromArgb(ModColorST1.ToArgb())
 
                                                             Case "ST2"
-                                                                printPen.Color = ModColorST2
+                                                                printPen.Color = PdfSharp.Drawing.XColor.FromArgb(ModColorST2.ToArgb())
 
                                                             Case "ST3"
-                                                                printPen.Color = ModColorST3
+                                                                printPen.Color = PdfSharp.Drawing.XColor.FromArgb(ModColorST3.ToArgb())
 
                                                             Case "ST4"
-                                                                printPen.Color = ModColorST4
+                                                                printPen.Color = PdfSharp.Drawing.XColor.FromArgb(ModColorST4.ToArgb())
 
                                                             Case "ST5"
 
-                                                                printPen.Color = ModColorST5
+                                                                printPen.Color = PdfSharp.Drawing.XColor.FromArgb(ModColorST5.ToArgb())
                                                             Case "ST6"
 
-                                                                printPen.Color = ModColorST6
+                                                                printPen.Color = PdfSharp.Drawing.XColor.FromArgb(ModColorST6.ToArgb())
 
                                                             Case "RED"
-                                                                printPen.Color = System.Drawing.Color.Red
+                                                                printPen.Color = PdfSharp.Drawing.XColors.Red
 
                                                             Case Else
-                                                                printPen.Color = System.Drawing.Color.Blue
+                                                                printPen.Color = PdfSharp.Drawing.XColors.Blue
                                                         End Select
                                                         dbl = dbl / 100
                                                         ' For example, 50 with imXs 754 gives a bar 377
@@ -652,7 +652,7 @@ EndOfThisLine:
                             If imUnderlineSelect = 2 Then
                                 qsubFontNormal()
 
-                                font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyle.Regular)
+                                font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
                                 imUnderlineSelect = 0
                             End If
                             If imUnderlineSelect = 1 Then imUnderlineSelect = 2
