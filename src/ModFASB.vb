@@ -109,7 +109,7 @@ Module ModFASB
     Friend sFASBColumnMatrixKJ As String = ""
     Friend sFASBImportFileName As String = ""
     Friend sFASBCalcThruDate As String = ""
-    Private ibumper As Integer = 1
+    Friend ibumper As Integer = 1
     ''' <summary>
     ''' Payment date for rows that leave it blank, and the fallback for blank begin dates.
     ''' </summary>
@@ -125,7 +125,7 @@ Module ModFASB
     Friend SFASBCategoryIfDeferralZero As String = "I"
     Friend bFASBPrintOriginalBalance As Boolean = False
     ' FASB Import file
-    Private iUnpackLoop As Integer = 0
+    Friend iUnpackLoop As Integer = 0
     ''' <summary>
     ''' True only when the last unpacked row was mapped and passed validation.
     ''' </summary>

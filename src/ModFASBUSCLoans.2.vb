@@ -2,7 +2,7 @@ Option Compare Text
 
 Partial Module ModFASBUSCLoans
 
-    Private bVALREREL10RecordsAreSamRecords As Boolean
+    Friend bVALREREL10RecordsAreSamRecords As Boolean
 
     Friend Function modfunFASBUSCloansCreateMultipleRecordsForMultipleFees(sCalcThruDate As String, alin As ArrayList) As ArrayList
 

@@ -1,0 +1,3 @@
+Public Class FormProgressBar
+    Inherits System.Windows.Forms.Form
+End Class
