@@ -1,7 +1,7 @@
 Imports System.Collections
 Imports System.Data
 Imports System.IO
-Imports System.Data.OleDb
+Imports JetExcel
 Imports System.Text.RegularExpressions
 
 

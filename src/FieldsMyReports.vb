@@ -5,6 +5,11 @@ Imports System.Runtime.InteropServices.Marshal
 
 Public Class FieldsMyReports
 
+    ' Name of a Method to copy from, and a Method's name before and after its editing.
+    Private smCopyFromMethod As String = ""
+    Private smOriginalMethodName As String = ""
+    Private smProposedMethodName As String = ""
+
     Private Sub psubInitialize()
         'This needs to fill all boxes with alMethodArray contents and load alBoxes and alSortTypeBoxes
 

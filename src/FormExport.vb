@@ -200,6 +200,27 @@ Public Class FormExport
         End If
         pfunremovecomma = sNewList
     End Function
+    ''' <summary>
+    ''' Lists the comma separated export fields of sList, one "number  name" a line, in
+    ''' lblExportName, and leaves in sTestResults the entries that name no field in use.
+    ''' </summary>
+    Private Sub psubPopulatelblExportName(ByVal sList As String)
+        sTestResults = ""
+        Dim sText As String = ""
+        For Each sEntry As String In Split(sList, ",")
+            sEntry = Trim(sEntry)
+            If sEntry <> "" Then
+                Dim k As Integer = 0
+                If IsNumeric(sEntry) Then k = CInt(sEntry)
+                If k >= 1 And k <= moddata.imMaxFields AndAlso moddata.iaFLen(k) > 0 Then
+                    sText &= CStr(k) & "  " & moddata.saFName(k) & moddata.smFeed
+                Else
+                    sTestResults &= "Invalid field: " & sEntry & moddata.smFeed
+                End If
+            End If
+        Next
+        lblExportName.Text = sText
+    End Sub
 #Region "methods which focus on bounds"
     ' ---- methods that focus on bounds (size and shape of screen)
     Private Function pfunTestLength() As Boolean

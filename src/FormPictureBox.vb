@@ -1,5 +1,6 @@
 Public Class FormPictureBox
     Dim pb As PictureBox
+    Friend imPictureBoxNumber As Integer 'which picture the opener asks for: 1 allocation report, 2 projections report
 
     Private Sub FormPictureBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Call ModForm.qsubSetFormSizes(Me)

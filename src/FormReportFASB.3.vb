@@ -244,17 +244,17 @@ Partial Public Class FormReportFASB
 
                         Select Case UCase(ModFASB.sFASBImportTableName)
                             Case "STANDARD1" 'apr24 hardcoded XX-XXXXXXX-0Y
-                                modsubFASBReadImportFile(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text)
+                                modsubPDQReadImportFile(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text)
 
                             Case "STANDARD", "AIRFORCECU"
-                                modsubFASBReadImportFileNEW(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text)
+                                modsubPDQReadImportFile(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text)
                             Case "COMMON", "COMMONBALLOON"
 
-                                modsubFASBCOMMON(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text, bFASBFuture)
+                                modsubFASBbondCommon(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text, bFASBFuture)
 
                             ' Unknown table names are read the same way as COMMON.
                             Case Else
-                                modsubFASBCOMMON(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text, bFASBFuture)
+                                modsubFASBbondCommon(Me, sHistoryFileName, sHistoryFileNamePriorMonth, Me.tboxCalcThru.Text, bFASBFuture)
                         End Select
 
                     Case "PDQ"

@@ -21,7 +21,7 @@ Partial Public Class FormSpreadSheet
         qsubDoing(False, " ")
     End Sub
 
-    Private Sub FormSpreadSheet_Resize(sender As Object, e As System.EventArgs)
+    Private Sub FormSpreadSheet_Resize(sender As Object, e As System.EventArgs) Handles MyBase.Resize
         ' Every width below is its base plus this amount, e.g. 200 gives panel 1000, text area
         ' 995, list 990.
         Dim lincrease As Integer = modColorfunHowWideAmI(Me)

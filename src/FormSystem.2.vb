@@ -44,7 +44,7 @@ Partial Public Class FormSystem
 
         ' Substring(0, 1) throws on an empty code, so smAPPU must hold at least one character here
         ' and again at the U-label step.
-        If smAPPU.Substring(0, 1) = "U" Then
+        If smAPPU.Substring(0, 1) = "U" Or smAPPU = "VALREREL" Then
             ' psubUstuff runs only when exactly one company is listed.
             If imCompanyCount = 1 Then psubUstuff()
 
@@ -114,7 +114,7 @@ Partial Public Class FormSystem
         sTempCompanyName = qfunampersand(smLicensee)
 
         lblCompanies.Text = "Company/File listing for " & sTempCompanyName
-        lblLicensedTo.Text = qfunampersand(smLicenseDesc)
+        lblLicensedTo.Text = qfunampersand(smLicenseDescription)
         lblCompanyName.Text = "To: " & sTempCompanyName
 
         ' The demonstration file takes precedence over the multi-installation text. Otherwise a
@@ -123,8 +123,8 @@ Partial Public Class FormSystem
             lblLicensedTo.Text = "Demonstration software and files"
             lblCompanyName.Text = sTempCompanyName
 
-        ElseIf InStr(UCase(smLicenseDesc), "MULTI", CompareMethod.Text) > 0 Then
-            lblLicensedTo.Text = smLicenseDesc
+        ElseIf InStr(UCase(smLicenseDescription), "MULTI", CompareMethod.Text) > 0 Then
+            lblLicensedTo.Text = smLicenseDescription
 
         Else
             lblLicensedTo.Text = "Licensed as a single installation system"
@@ -367,10 +367,10 @@ Partial Public Class FormSystem
 
         End If
 
-        ' U-prefixed applications get one extra shortcut. The default caption depends on
+        ' U-prefixed applications and VALREREL get one extra shortcut. The default caption depends on
         ' bmU02isEOM, and the codes listed below replace it. U05 appends to the base tooltip,
         ' while U06, U07 and VALREREL replace it outright.
-        If smAPPU.Substring(0, 1) = "U" Then
+        If smAPPU.Substring(0, 1) = "U" Or smAPPU = "VALREREL" Then
             Dim L As New Label
 
             With L
@@ -753,8 +753,9 @@ Partial Public Class FormSystem
             PanelScreens.Top = RTBHeader.Top + RTBHeader.Height + 1
         End If
 
-        ' The menu index layout below applies only to the classic MainMenu.
-        If bmUse2019MenuStrip = False Then
+        ' The menu index layout below applies only to the classic MainMenu. ABQ and PDQ also name
+        ' their import file and fill the header here, whichever menu is in use.
+        If bmUse2019MenuStrip = False Or smAPPU = "ABQ" Or smAPPU = "PDQ" Then
             Select Case smAPPU
                 Case "ALQ", "ABQ", "SLQ", "RTQ", "PDQ"
                     Select Case smAPPU
@@ -885,9 +886,11 @@ Partial Public Class FormSystem
                     End Select
 
                     'general image
-                    For i = 2 To 10
-                        MainMenu1.MenuItems(3).MenuItems(i).Visible = False
-                    Next
+                    If bmUse2019MenuStrip = False Then
+                        For i = 2 To 10
+                            MainMenu1.MenuItems(3).MenuItems(i).Visible = False
+                        Next
+                    End If
 
                 Case "LSQ", "GLQ", "FDS"
                     MainMenu1.MenuItems(0).MenuItems(0).Visible = bTempDisplayReportList

@@ -84,18 +84,18 @@ Public Class FormViewPPQ : Inherits MasterForm
                 Case 0
                     ListView1.Columns.Item(i).Text = "ID"
                 Case 1
-                    ListView1.Columns.Item(i).Text = moddata.saFName.Item(1)
+                    ListView1.Columns.Item(i).Text = moddata.saFName(1)
                 Case 2
-                    ListView1.Columns.Item(i).Text = moddata.saFName.Item(2)
+                    ListView1.Columns.Item(i).Text = moddata.saFName(2)
                 Case 3
-                    ListView1.Columns.Item(i).Text = moddata.saFName.Item(3)
+                    ListView1.Columns.Item(i).Text = moddata.saFName(3)
                 Case 4
-                    ListView1.Columns.Item(i).Text = moddata.saFName.Item(4)
+                    ListView1.Columns.Item(i).Text = moddata.saFName(4)
                 Case 5
                     If moddata.smAPPU = "DEQ" Then
-                        ListView1.Columns.Item(i).Text = moddata.saFName.Item(10)
+                        ListView1.Columns.Item(i).Text = moddata.saFName(10)
                     Else
-                        ListView1.Columns.Item(i).Text = moddata.saFName.Item(9)
+                        ListView1.Columns.Item(i).Text = moddata.saFName(9)
                     End If
             End Select
         Next i
@@ -119,17 +119,17 @@ Public Class FormViewPPQ : Inherits MasterForm
 
                 modUnpack(CStr(moddata.almRecords(i)))
 
-                filler = New ListViewItem(moddata.samRecord.Item(30))
-                alids.Add(moddata.samRecord.Item(30))
+                filler = New ListViewItem(moddata.samRecord(30))
+                alids.Add(moddata.samRecord(30))
                 With filler.SubItems
-                    .Add(moddata.samRecord.Item(1))
-                    .Add(moddata.samRecord.Item(2))
-                    .Add(ShowAnyDate(moddata.samRecord.Item(3)))
-                    .Add(moddata.samRecord.Item(4))
+                    .Add(moddata.samRecord(1))
+                    .Add(moddata.samRecord(2))
+                    .Add(ShowAnyDate(moddata.samRecord(3)))
+                    .Add(moddata.samRecord(4))
                     If moddata.smAPPU = "DEQ" Then
-                        .Add(moddata.samRecord.Item(10))
+                        .Add(moddata.samRecord(10))
                     Else
-                        .Add(moddata.samRecord.Item(9))
+                        .Add(moddata.samRecord(9))
                     End If
                 End With
                 modLVAdd(ListView1, filler)
@@ -333,7 +333,7 @@ Public Class FormViewPPQ : Inherits MasterForm
         ss &= smFeed
         ss &= cmBold & "Histories" & smFeed
         ss &= "If the software contains the History option:" & smFeed
-        ss &= "     Historical " & modAmoType & " from a record's " & moddata.saFName.Item(3) & " forward will be included." & smFeed
+        ss &= "     Historical " & modAmoType & " from a record's " & moddata.saFName(3) & " forward will be included." & smFeed
         ss &= "     Changes to field values from one month to the next will be displayed." & smFeed
         ss &= "     " & cmSplit & cmItalic & cmFont08 & "(History files created by Monthly Posting must exist for the above to function properly)" & smFeed
         ss &= smFeed

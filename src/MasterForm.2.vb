@@ -533,7 +533,7 @@ Partial Public Class MasterForm
 
     End Function
     Friend Function qfunMsgBox(ByVal qText As String, ByVal qMsg As String, ByVal qBtn As String, _
-                              ByVal qdefault As String, ByVal qsound As String) As String
+                              ByVal qdefault As String, Optional ByVal qsound As String = "") As String
         'PURPOSE:  This routine manages messages to the user.
 
         'PASSED:  qBtn must be Y/N; Y/N/C; or O

@@ -91,7 +91,7 @@ Partial Public Class MasterForm
     Friend qrect As Rectangle
 
     'Required by the Windows Form Designer
-    Private components As System.ComponentModel.IContainer
+    Friend components As System.ComponentModel.IContainer
 
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
     Friend WithEvents btnEscape As System.Windows.Forms.Button
@@ -239,8 +239,8 @@ Partial Public Class MasterForm
             dFontSizing = PrintFont.GetHeight()
             dFontSizing += 20
             Dim ofont As XFont
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Regular)
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Regular)
+            ofont = New XFont(PrintFont.FontFamily.Name, dFontSizing, XFontStyleEx.Regular)
+            ofont = New XFont(PrintFont.FontFamily.Name, dFontSizing, XFontStyleEx.Regular)
             Dim fFontHeight As Single = ofont.Height
             If fFontHeight < 9 Then fFontHeight = 9
             fFontHeight += imPixels
@@ -249,7 +249,7 @@ Partial Public Class MasterForm
             Dim sText As String = "Contoso Ledger Company"
             fBarcodeLeft = 100
             fLineLeft = 100
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Bold)
+            ofont = New XFont(PrintFont.FontFamily.Name, dFontSizing, XFontStyleEx.Bold)
             ' The second argument is the vertical position, so fLineLeft moves each text line down
             ' the page. With CenterLeft, only the rectangle's left edge and height place the text;
             ' the width of 1 does not limit it.
@@ -264,7 +264,7 @@ Partial Public Class MasterForm
             ' for the italic note.
             fLineLeft += 40
             dFontSizing = dFontSizing - 10
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Regular)
+            ofont = New XFont(PrintFont.FontFamily.Name, dFontSizing, XFontStyleEx.Regular)
             For iJ = 1 To 5
                 Select Case iJ
                     Case 1
@@ -286,7 +286,7 @@ Partial Public Class MasterForm
             fLineLeft += 50
             sText = "(if your browser does not support pdf links, copy and paste a link, such as to the browser's URL window)"
             dFontSizing = dFontSizing - 5
-            ofont = New XFont(PrintFont.FontFamily, dFontSizing, XFontStyleEx.Italic)
+            ofont = New XFont(PrintFont.FontFamily.Name, dFontSizing, XFontStyleEx.Italic)
             orect = New XRect(fBarcodeLeft, fLineLeft, 1, ofont.Height)
             opdfgraphic.DrawString(sText, ofont, osolidBrush, orect, XStringFormats.CenterLeft)
 

@@ -9,10 +9,11 @@ Partial Public Class MasterForm
         Dim smError As String = "", jj As Integer
         Try
             Dim imPgnullCount As Integer
+            ModPDFsubSetFontResolver()
             qsubFontNormal()
 
             Dim dFontHeight As Double = PrintFont.GetHeight()
-            Dim font As New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
+            Dim font As New PdfSharp.Drawing.XFont(PrintFont.FontFamily.Name, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
 
             ' Index p-1 holds the first body row of page p. Page 1 has no stored value, so the
             ' list starts with an empty entry.
@@ -131,7 +132,7 @@ Partial Public Class MasterForm
                 If salpagein.Count > 0 Then
                     qsubFontNormal()
 
-                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
+                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily.Name, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
                     Dim iLineHeight As Single = font.Height
                     If iLineHeight < 9 Then iLineHeight = 9
                     iLineHeight += imPixels
@@ -351,7 +352,7 @@ NotBoxed:
 
                                     qsubFontUnderline()
 
-                                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Underline)
+                                    font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily.Name, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Underline)
 
                                     imUnderlineSelect = 1
                                 End If
@@ -652,7 +653,7 @@ EndOfThisLine:
                             If imUnderlineSelect = 2 Then
                                 qsubFontNormal()
 
-                                font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
+                                font = New PdfSharp.Drawing.XFont(PrintFont.FontFamily.Name, dFontHeight, PdfSharp.Drawing.XFontStyleEx.Regular)
                                 imUnderlineSelect = 0
                             End If
                             If imUnderlineSelect = 1 Then imUnderlineSelect = 2

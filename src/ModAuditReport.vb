@@ -1,4 +1,7 @@
 Module ModAuditReport
+    ' "P" while a master-file Record Listing (PPQ, DEQ, FXQ, ACR) is open; FormSort and
+    ' FormViewDescriptions list that application's fields for it.
+    Friend smAppType As String = ""
     'Prepared 9/9/11
 
 

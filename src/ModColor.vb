@@ -68,7 +68,7 @@ Module ModColor
     Friend imOptionBoxIsForFindListViewColumn As Integer = -1 '' the intial column a list view was choses for a search box
     Friend smOptionBoxIsForFindListViewColumnName As String = "" '' the intial column a list view was choses for a search box
 
-    Friend alModColorChangeFontsForTheseForms As ArrayList
+    Friend alModColorChangeFontsForTheseForms As New ArrayList
 
     Friend bModUseColors As Boolean = True 'Use the 2019 Colors 
     Friend FColors As New FormTestColors
@@ -967,5 +967,24 @@ Module ModColor
         Call psubModColorSaveModUseColors(bModUseColors)
         Call psubModColorSetFontSizes()
     End Sub
+
+    ''' <summary>
+    ''' The two bond settings of Print Preferences (lines 9 and 10 of the file) as they stand, for the
+    ''' opening text of the bond screens.
+    ''' </summary>
+    Friend Function modfunPrintPrefsBondSettings() As String
+        Dim s As String = cmItalic & cmFont08 & "Print Preferences settings for bonds:" & smFeed
+        If bmBondTakeFinalBalanceIfSold Then
+            s &= cmItalic & cmFont08 & "     A sold bond does not take its deferral balance." & smFeed
+        Else
+            s &= cmItalic & cmFont08 & "     A sold bond takes its deferral balance in the month sold." & smFeed
+        End If
+        If bmACalledCallableBondRequiresASaleDate Then
+            s &= cmItalic & cmFont08 & "     A called bond without a Redeemed Date keeps going." & smFeed
+        Else
+            s &= cmItalic & cmFont08 & "     A called bond ends when called." & smFeed
+        End If
+        Return s & smFeed
+    End Function
 
 End Module

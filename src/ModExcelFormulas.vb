@@ -87,13 +87,13 @@ Partial Module ModExcelFormulas
                         smxlWorkSheet.Cells(irowcnt, 1) = ModFASBUSCLoans501.dRetroArray(idc, 2)
                         stemp = smxlWorkSheet.UsedRange.Cells(irowcnt, 1).Value.ToString
                     Else
-                        ' A zero flow becomes a space, which is text, and NPV skips text cells
+                        ' A zero flow becomes a space, which is text, and IRR skips text cells
                         ' rather than counting them as periods.
                         smxlWorkSheet.Cells(irowcnt, 1) = " "
                     End If
                 Next idc
                 istop = irowcnt + 1
-                smxlWorkSheet.Cells(istop, 1) = "=NPV(3213.27157/36500,a1:a" & CStr(istop - 1) & ")"
+                smxlWorkSheet.Cells(istop, 1) = "=IRR(a1:a" & CStr(istop - 1) & ")"
                 dCalculatedIRR = smxlWorkSheet.UsedRange.Cells(istop, 1).Value.ToString
                 stemp = smxlWorkSheet.UsedRange.Cells(1, 1).Value.ToString & "   |    " &
                 smxlWorkSheet.UsedRange.Cells(istop - 1, 1).Value.ToString

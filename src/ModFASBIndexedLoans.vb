@@ -1428,7 +1428,7 @@ Module ModFASBIndexedLoans
                             ' On a sale the amortization takes the whole remaining deferral so
                             ' book equals face, unless either ModFASB flag keeps the regular
                             ' amount.
-                            If Not ModFASB.bmAndersenTax And Not ModFASB.bmBondTakeFinalBalanceIfSold Then
+                            If Not ModFASB.bmBrivatiaTax And Not ModFASB.bmBondTakeFinalBalanceIfSold Then
                                 If bPayment Then
                                     dAmortization = dCF - dCFOriginal
                                 Else
@@ -1538,7 +1538,7 @@ Module ModFASBIndexedLoans
                                 dReconFace = 0.0
                                 dReconProceeds = 0.0
                             End If
-                            If Not ModFASB.bmAndersenTax And Not ModFASB.bmBondTakeFinalBalanceIfSold Then
+                            If Not ModFASB.bmBrivatiaTax And Not ModFASB.bmBondTakeFinalBalanceIfSold Then
                                 If bPayment Then
                                     dAmortization = dCF - dCFOriginal
                                 Else

@@ -493,6 +493,8 @@ Module ModFASBbondCommon
                         samRecord(26) = Format(dDeferralReductionThisPeriod, "#,##0.00")
                         samRecord(23) = saAmort(5) & "\" & saAmort(6)
                         samRecord(29) = saAmort(7)
+                        ' An effective rate of 0 was solved by the amortization; it is kept.
+                        If CDbl(samRecord(16)) = 0 Then samRecord(16) = saAmort(2)
                     Else ' Calculate the amortization and return the amortization data.
                         ' This branch handles new or changed records. Nothing has been recognized
                         ' before, so the amount for this period and the accumulated amount are
@@ -505,6 +507,8 @@ Module ModFASBbondCommon
                         samRecord(7) = saAmort(8)
                         samRecord(23) = saAmort(5) & "\" & saAmort(6)
                         samRecord(29) = saAmort(7)
+                        ' An effective rate of 0 was solved by the amortization; it is kept.
+                        If CDbl(samRecord(16)) = 0 Then samRecord(16) = saAmort(2)
                     End If
                     '
                     '

@@ -5,8 +5,8 @@ Module ModLabel
                         ByVal qheight As Integer,
                         ByVal bEnabled As Boolean,
                         ByVal qText1 As String,
-                        ByVal qText2 As String,
-                        ByVal bSetMouseEnter As Boolean)
+                        Optional ByVal qText2 As String = "",
+                        Optional ByVal bSetMouseEnter As Boolean = True)
 
         qlabel.Text = modLabelSetText(qlabel, qText1)
         ' A nonzero height replaces the label's height; zero keeps the current one.

@@ -60,7 +60,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub ListView1_ColumnClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs)
+    Private Sub ListView1_ColumnClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListView1.ColumnClick
 
         Dim eA As New System.EventArgs
 
@@ -200,7 +200,7 @@ Partial Public Class SetupEdit
             End If
         End If
     End Sub
-    Private Sub ListView1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ListView1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListView1.KeyUp
 
         Dim sKeyCode As String
         Dim iSaveRow As Integer
@@ -221,7 +221,7 @@ Partial Public Class SetupEdit
         Call psubButtonSet()
 
     End Sub
-    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
 
         ' Double-click does not edit while in Delete Several mode, and does not edit a record
         ' flagged "Delete"; for a flagged record a message is shown instead.
@@ -239,7 +239,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
 
         If LabelApply.Visible = True Then
             ' The label shows the current selection count only while Apply is on screen, that is,
@@ -247,7 +247,7 @@ Partial Public Class SetupEdit
             LabelApply.Text = ("      Apply to " & CStr(ListView1.SelectedItems.Count) & modfunPlural(ListView1.SelectedItems.Count, " record.", " records."))
         End If
     End Sub
-    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
 
         Dim o As System.Windows.Forms.Control
         Dim sName As String
@@ -351,7 +351,7 @@ Partial Public Class SetupEdit
         End With
 
     End Sub
-    Private Sub ListView1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListView1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseUp
         Dim iSaveRow As Integer
 
         iSaveRow = iRow
@@ -379,7 +379,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub Fields_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub Fields_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         If bqMustEnd = False Then
 
@@ -400,7 +400,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub SetupEdit_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub SetupEdit_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
 
         ' The clipboard check runs only after more than 30 clipboard uses on this screen.
         If iClipBoardCount > 30 Then
@@ -434,7 +434,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub lblKeyin_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lblKeyin_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblKeyin.MouseUp
 
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Exit Sub
@@ -452,12 +452,12 @@ Partial Public Class SetupEdit
     Dim bWasFileSorted As Boolean
     Dim bShiftKey As Boolean
     Dim sRTBLinks() As String
-    Private Sub SetupEdit_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub SetupEdit_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyCode = Keys.ShiftKey Then
             bShiftKey = False
         End If
     End Sub
-    Private Sub SetupEdit_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub SetupEdit_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DoubleClick
 
         Dim sMsg As String
 
@@ -494,7 +494,7 @@ Partial Public Class SetupEdit
         Call psubFocus()
 
     End Sub
-    Private Sub timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         ' The flag must be set before psubClose so that Closing skips the escape and cancel
         ' checks.
@@ -504,7 +504,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub lblRTB1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lblRTB1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblRTB1.MouseDown
 
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             lblRTB1.Visible = False
@@ -513,7 +513,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
 
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Try
@@ -532,7 +532,7 @@ Partial Public Class SetupEdit
 
     End Sub
 
-    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp
 
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Call psubF1()

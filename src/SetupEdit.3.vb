@@ -408,7 +408,7 @@ Partial Public Class SetupEdit
 		'not used, at leat not yet.
 	End Sub
 	
-	Private Sub SetupEdit_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub SetupEdit_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
 		Dim iExtra As Integer = modColorfunHowWideAmI(Me)
         Try
             ' Widths grow with the extra width reported for the form. Example: iExtra 200 gives a

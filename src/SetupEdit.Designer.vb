@@ -1,6 +1,7 @@
 Partial Class SetupEdit
     Inherits MasterForm
 
+    Private components As System.ComponentModel.IContainer
     Friend WithEvents LBar1 As Label
     Friend WithEvents LabelF2 As Label
     Friend WithEvents LBar2 As Label
@@ -36,5 +37,19 @@ Partial Class SetupEdit
     Friend WithEvents LabelAutoPaste As Label
     Friend WithEvents LabelViewAll As Label
     Friend WithEvents LabelHideLabels As Label
+    Friend WithEvents LabelF1 As Label
+    Friend WithEvents lblHeading As Label
+    Friend WithEvents lblDemo As Label
+    Friend WithEvents lblclick1 As Label
+    Friend WithEvents lblClick2 As Label
+    Friend WithEvents ColumnHeader1 As ColumnHeader
+    Friend WithEvents ColumnHeader2 As ColumnHeader
+    Friend WithEvents ColumnHeader3 As ColumnHeader
+    Friend WithEvents ColumnHeader4 As ColumnHeader
+    Friend WithEvents ColumnHeader5 As ColumnHeader
+    Friend WithEvents ColumnHeader6 As ColumnHeader
+    Friend WithEvents ColumnHeader7 As ColumnHeader
+    Friend WithEvents ColumnHeader8 As ColumnHeader
+    Friend WithEvents ColumnHeader9 As ColumnHeader
 
 End Class

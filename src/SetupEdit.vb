@@ -5,7 +5,7 @@ Imports PdfSharp.Pdf
 Partial Public Class SetupEdit : Inherits MasterForm
 
 
-    Private Sub MasterPPQ_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub MasterPPQ_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
 
         ' CStr of the key code gives its number as text, so every code below is compared as a

@@ -293,6 +293,7 @@ Partial Module ModExcelFormulas
                 releaseObject(smxlapp) 'needed to release the active x com component
                 releaseObject(smxlWorkBook)
                 releaseObject(smxlWorkSheet)
+                modExcelCloseVariables()
 
                 ' Opens the saved workbook for the user.
                 ModForm.qsubShell(sFile, "Excel", True)

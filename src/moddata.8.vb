@@ -632,4 +632,10 @@ ThisOneDone:
         bmClipboardActive = False
         msExportFileName = ""  'IF PASTE USED THIS VARIABLE
     End Sub
+    ''' <summary>
+    ''' Shows the details of a failure (the exception text) so that it can be passed on to support.
+    ''' </summary>
+    Sub modomsgForDebug(ByVal sMessage As String)
+        ModForm.qfunMsgBox(sMessage, "Debug information", "O", "O", "")
+    End Sub
 End Module

@@ -164,6 +164,7 @@ Partial Module moddata
 
 #Region "Global variables"
     Friend smAuditCalcDate As String = ""
+    Friend sCalcDate As String = "" 'MM/DD/YYYY calculation date of the screen that runs a calculation
     Friend iMyFormTop As Integer = 0
     Friend iMyFormHeight As Integer = 0
     Friend sqModFullFileName As String = ""
@@ -282,6 +283,8 @@ Partial Module moddata
     Friend smPrintOptions As String = ""
     Friend modPrintDocSettings As New Printing.PageSettings
     Friend imodPrintedReports As Integer = 0
+    Friend bmAlwaysUseDefaultPrinter As Boolean = False 'print prefs line 5: reports go straight to the default printer
+    Friend bmDarker As Boolean = False 'print prefs: darker print lines, set by FormPrintPrefs on save
 #End Region
 
     Friend bmCancelPBar As Boolean = False

@@ -1,0 +1,81 @@
+''' <summary>
+''' The error window of MasterForm.qsubQuickError: smHelpFileName is the caption and
+''' smHelpDescription the message. The text can be selected and copied for e-mailing.
+''' </summary>
+Public Class FormError
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents btnCopy As System.Windows.Forms.Button
+
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+
+    Private Sub InitializeComponent()
+        Me.RTB1 = New System.Windows.Forms.RichTextBox()
+        Me.btnOK = New System.Windows.Forms.Button()
+        Me.btnCopy = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'RTB1
+        '
+        Me.RTB1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.RTB1.Location = New System.Drawing.Point(8, 8)
+        Me.RTB1.Name = "RTB1"
+        Me.RTB1.ReadOnly = True
+        Me.RTB1.Size = New System.Drawing.Size(576, 312)
+        Me.RTB1.TabIndex = 2
+        '
+        'btnCopy
+        '
+        Me.btnCopy.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnCopy.Location = New System.Drawing.Point(8, 328)
+        Me.btnCopy.Name = "btnCopy"
+        Me.btnCopy.Size = New System.Drawing.Size(120, 26)
+        Me.btnCopy.TabIndex = 1
+        Me.btnCopy.Text = "&Copy message"
+        '
+        'btnOK
+        '
+        Me.btnOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.btnOK.Location = New System.Drawing.Point(504, 328)
+        Me.btnOK.Name = "btnOK"
+        Me.btnOK.Size = New System.Drawing.Size(80, 26)
+        Me.btnOK.TabIndex = 0
+        Me.btnOK.Text = "OK"
+        '
+        'FormError
+        '
+        Me.AcceptButton = Me.btnOK
+        Me.ClientSize = New System.Drawing.Size(592, 362)
+        Me.Controls.Add(Me.RTB1)
+        Me.Controls.Add(Me.btnCopy)
+        Me.Controls.Add(Me.btnOK)
+        Me.MinimizeBox = False
+        Me.Name = "FormError"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Error"
+        Me.ResumeLayout(False)
+    End Sub
+
+    Private Sub FormError_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Trim(smHelpFileName) <> "" Then Me.Text = smHelpFileName
+        Me.Icon = ModForm.Icon
+        ModDocumentation.psubModDocCreateRichTextBox(RTB1, True, smHelpDescription)
+    End Sub
+
+    Private Sub btnCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCopy.Click
+        ModForm.qsubSetDataObjectFromText(RTB1.Text)
+    End Sub
+
+    Private Sub FormError_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+        ModForm.New22October2014_Closed(sender, e)
+    End Sub
+
+End Class

@@ -1,0 +1,91 @@
+Option Strict Off
+Option Explicit On
+
+' Designer part of FormVALREREL72Bonds: the controls its code and its InitializeComponent use, and the form's
+' own fields.
+Partial Public Class FormVALREREL72Bonds
+
+    Dim bCashDueReport As Boolean
+    Dim bColumnFisAcquisitionCosts As Boolean
+    Dim bColumnFisIssueCosts As Boolean
+    Dim bCouponStatusReport As Boolean
+    Dim bDidAnyAllocationsOccur As Boolean
+    Dim bDoCouponAccruals As Boolean
+    Dim bDoingRowHeaderReport As Boolean
+    Dim bErrorOccurred As Boolean
+    Dim bField36GainOnSaleIsActive As Boolean
+    Dim bField47CashBasisBondWasSoldinaPriorYear As Boolean
+    Dim bFinalizedReport As Boolean
+    Dim bIAmReadingSAMrecords As Boolean
+    Dim bIamsecondRBchange As Boolean
+    Dim bIncludeDetail As Boolean
+    Dim bIncludeTheJournal As Boolean
+    Dim bInterestAccrualActualReport As Boolean
+    Dim bInterestAccrualReport As Boolean
+    Dim bInterestAccrualReversal As Boolean
+    Dim bInterestAmoNETreport As Boolean
+    Dim bIssueCostsAreGreaterThanZero As Boolean
+    Dim bMarketQuoteReport As Boolean
+    Dim bNewRecordsReport As Boolean
+    Dim bOIDcolumnisIssueCosts As Boolean
+    Dim bOKtoImportColumnHeaders As Boolean
+    Dim bOmniProjectionsReport As Boolean
+    Dim bOurExcelFileExists As Boolean
+    Dim bParAmortizationReport As Boolean
+    Dim bTakeAllThisMonth As Boolean
+    Dim bTheFileWasImported As Boolean
+    Dim bTheyWereRemindedAboutGoingBackInTime As Boolean
+    Dim bThisIsSecondPass As Boolean
+    Dim bUseReportView As Boolean
+    Dim bUseYield As Boolean
+    Dim dadjustedprincipal As Double
+    Dim ddaysinyear As Double
+    Dim ddeferral As Double
+    Dim dEIR As Double
+    Dim dEIRoverride As Double
+    Dim dexpense As Double
+    Dim dGroupRecognitionDiscounts As Double
+    Dim dGroupRecognitionPremiums As Double
+    Dim dincome As Double
+    Dim dIssueCostBalance As Double
+    Dim dMyCouponInterest As Double
+    Dim dnoterate As Double
+    Dim dOIDaccumulated As Double
+    Dim dOIDthisperiod As Double
+    Dim dpayment As Double
+    Dim dpaymentsperyear As Double
+    Dim dprincipal As Double
+    Dim dterm As Double
+    Dim iAmImportErrorCount As Integer
+    Dim iAmScheduleTotalLines As Integer
+    Dim ibShortCountOkayToImport As Integer
+    Dim iExcludedRecordsCount As Integer
+    Dim iField36GainOnSaleIsActive As Integer
+    Dim iField45Column As Integer
+    Dim iField46Column As Integer
+    Dim iField47CashBasisBondWasSoldinaPriorYear As Integer
+    Dim iField47Column As Integer
+    Dim iKeepMyFormHeight As Integer
+    Dim iMaxImportColumns As Integer
+    Dim iSelectedReport As Integer
+    Dim mMenuKen As System.Windows.Forms.MenuItem
+    Dim mMenuOpenExcel As System.Windows.Forms.MenuItem
+    Dim sAccrualJVisFor As String
+    Dim sColumnHeaderError As String
+    Dim sExcelFileName As String
+    Dim sExpense As String
+    Dim sExtraReportTitle As String
+    Dim sGroupHeader As String
+    Dim sIncome As String
+    Dim sMature As String
+    Dim sParAmortizeThruDate As String
+    Dim sPD As String
+    Dim sPurchase As String
+    Dim sRTB2 As String
+    Dim sRTBLinks() As String
+    Dim sScheduleTotalLines As String
+    Dim sSingleWorksheetName As String
+    Dim sWorksheetName As String
+    Dim sWorksheetRow As String
+
+End Class

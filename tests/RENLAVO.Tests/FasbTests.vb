@@ -1,0 +1,280 @@
+' FASB import-table applications (issue 8): ABQ bonds and PDQ loans, and the bond amortization
+' the bond calculators share (ModFASBbondAmortize, ModFASBClients, ModFASBbondCommon,
+' ModFASBUSCLoans). The sample files are those shipped in data/ for ABQ (company 10) and PDQ (11).
+Imports RENLAVO
+
+Public Class FasbTests
+
+    ' data/ of the checkout, found from the test assembly's folder upward.
+    Private Shared Function DataFolder() As String
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While d IsNot Nothing
+            If File.Exists(Path.Combine(d.FullName, "data", "FASBabq10.txt")) Then Return Path.Combine(d.FullName, "data")
+            d = d.Parent
+        End While
+        Throw New FileNotFoundException("data/FASBabq10.txt")
+    End Function
+
+    ' A scratch copy of the ABQ sample files, made the current folder as the program's start does.
+    Private Shared Function AbqWorkFolder() As String
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-fasb-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sName As String In {"FASBabq10.txt", "GLTABLE.txt", "Unitpdq11.txt"}
+            File.Copy(Path.Combine(DataFolder(), sName), Path.Combine(sWork, sName))
+        Next
+        Directory.SetCurrentDirectory(sWork)
+        Return sWork
+    End Function
+
+    Private Shared Sub NewRecord()
+        moddata.imMaxFields = 30
+        ReDim moddata.samRecord(moddata.imMaxFields)
+        For i As Integer = 0 To moddata.imMaxFields
+            moddata.samRecord(i) = ""
+        Next
+        moddata.samRecord(0) = " "
+    End Sub
+
+    ' A bond in samRecord the way the bond calculators and the import table hold it.
+    Private Shared Sub SetBond(sPurchase As String, sMaturity As String, sPar As String, sPricePercent As String, sCoupon As String, sFrequency As String)
+        NewRecord()
+        moddata.samRecord(3) = sPurchase
+        moddata.samRecord(22) = sMaturity
+        moddata.samRecord(2) = sPar
+        moddata.samRecord(28) = sPricePercent
+        moddata.samRecord(1) = sCoupon
+        moddata.samRecord(20) = sFrequency
+        moddata.samRecord(21) = "360"
+    End Sub
+
+    Private Shared Function Fields(sRow As Object) As String()
+        Return Split(CStr(sRow), moddata.cmChar)
+    End Function
+
+    ' The calculated records, keyed by ID (field 30); element n is field n. Bond reversal records
+    ' (field 6 holding "R") are left out.
+    Private Shared Function RecordsById(Optional bBonds As Boolean = True) As Dictionary(Of String, String())
+        Dim d As New Dictionary(Of String, String())
+        For Each o As Object In moddata.almRecords
+            Dim s() As String = Split(" " & moddata.cmChar & CStr(o), moddata.cmChar)
+            If Not bBonds OrElse InStr(s(6), "R") = 0 Then d(s(30).TrimEnd("*"c)) = s
+        Next
+        Return d
+    End Function
+
+    Private Shared Sub RunBonds(sHistory As String, sCalcThru As String)
+        NewRecord()
+        moddata.smAPPU = "ABQ"
+        ModFASB.sFASBImportTableName = "STANDARD"
+        ModFASB.sFASBImportFileName = "FASBabq10.txt"
+        ModFASB.sFASBGLTableName = "GLTABLE.txt"
+        ModFASB.alFASBErrors = New ArrayList
+        ModCustomer.samCompanies(0, 9) = "GLNames10.txt"
+        ModFASBbondCommon.modsubFASBbondCommon(New System.Windows.Forms.Form, "", sHistory, sCalcThru, False)
+    End Sub
+
+    ' B1: the bond reports' records from the import file, then a month later from that history:
+    ' the history month goes on from the prior accumulated amortization to the same amounts a
+    ' calculation from the purchase date gives.
+    <Fact>
+    Public Sub BondReportsAmortizeTheImportFileAndCarryOnFromHistory()
+        Dim sWork As String = AbqWorkFolder()
+        RunBonds("", "11/30/2024")
+        Assert.Equal("BCOMMON", ModFASB.sFASBImportTableName)
+        Dim dNovember = RecordsById()
+        Assert.Equal(6, dNovember.Count)
+        ' Discount bond: accreted, deferral = accumulated + unamortized, carrying = cost + accumulated.
+        Dim b1 As String() = dNovember("B1001")
+        Assert.Equal("I", b1(6))
+        Assert.Equal(3500D, CDec(b1(25)) + CDec(b1(26)))
+        Assert.Equal(96500D + CDec(b1(25)), CDec(b1(29)))
+        Assert.True(CDec(b1(25)) > 0D)
+        ' Premium bond: carrying falls from cost toward par.
+        Dim b2 As String() = dNovember("B1002")
+        Assert.Equal("E", b2(6))
+        Assert.Equal(51625D - CDec(b2(25)), CDec(b2(29)))
+        ' GL accounts come from the GL table: the discount accretion debits 1410 and credits income 4410.
+        Assert.Equal("1410", b1(9))
+        Assert.Equal("4410", b1(10))
+
+        ' The history file name starts with its year and month, as the screen saves it.
+        Dim sHistory As String = "202411Bonds10.txt"
+        File.WriteAllLines(Path.Combine(sWork, sHistory), moddata.almRecords.Cast(Of String)().ToArray())
+
+        RunBonds(sHistory, "12/31/2024")
+        Dim dDecember = RecordsById()
+        Dim b1Dec As String() = dDecember("B1001")
+        Dim dThisMonth As Decimal = CDec(b1Dec(24))
+        Assert.True(dThisMonth > 0D)
+        Assert.Equal(CDec(b1(25)) + dThisMonth, CDec(b1Dec(25)))
+
+        Dim alFromPurchase As ArrayList = ModFASBbondAmortize.modfunFASBBondAmortize("01/15/2023", "01/15/2033", "100,000.00", "96,500.00", "4.00000", "0", "360", "12/31/2024", "2", False, "0.00", "3,500.00")
+        Dim sLast() As String = Fields(alFromPurchase(alFromPurchase.Count - 1))
+        Assert.Equal(CDec(sLast(3)), CDec(b1Dec(25)))
+        Assert.Equal(CDec(sLast(7)), CDec(b1Dec(29)))
+    End Sub
+
+    ' B2: FASB 91 loan fees from the PDQ import file (ModPDQ, the Report Options screen's import):
+    ' each loan's deferred fee is recognized over the loan, recognized plus deferred is the fee,
+    ' and at payoff all of it is recognized.
+    <Fact>
+    Public Sub LoanFeesAmortizeFromTheImportFile()
+        AbqWorkFolder()
+        moddata.smAPPU = "PDQ"
+        ModFASB.sFASBImportTableName = "STANDARD"
+        ModFASB.sFASBImportFileName = "Unitpdq11.txt"
+        ModFASB.alFASBErrors = New ArrayList From {"Error Exception listing"}
+        ModPDQ.modsubPDQReadImportFile(New System.Windows.Forms.Form, "", "", "12/31/2024")
+        Assert.Equal(1, ModFASB.alFASBErrors.Count)
+        Dim d = RecordsById(False)
+        Assert.Equal(4, d.Count)
+        Dim l2 As String() = d("L2002")
+        Assert.Equal(1200D, CDec(l2(25)) + CDec(l2(26)))
+        Assert.True(CDec(l2(25)) > 0D AndAlso CDec(l2(26)) > 0D)
+
+        ModFASB.alFASBErrors = New ArrayList From {"Error Exception listing"}
+        ModPDQ.modsubPDQReadImportFile(New System.Windows.Forms.Form, "", "", "12/31/2099")
+        Dim l2End As String() = RecordsById(False)("L2002")
+        Assert.Equal(1200D, CDec(l2End(25)))
+        Assert.Equal(0D, CDec(l2End(26)))
+    End Sub
+
+    ' B3/B5: a bond's schedule built month by month, each month started from the carrying amount
+    ' and accumulated total the month before returned (FormViewABQbonds, FormKENforBonds), equals
+    ' the schedule in one run and ends at par with the whole deferral amortized.
+    <Fact>
+    Public Sub BondScheduleMonthByMonthEndsAtParAtMaturity()
+        Dim alWhole As ArrayList = ModFASBbondAmortize.modfunFASBBondAmortize("03/01/2022", "03/01/2030", "50,000.00", "51,625.00", "6.00000", "0", "360", "", "2", False, "0.00", "1,625.00")
+        Dim sEnd() As String = Fields(alWhole(alWhole.Count - 1))
+        Assert.Equal("03/01/2030", sEnd(0))
+        Assert.Equal(50000D, CDec(sEnd(7)))
+        Assert.Equal(1625D, CDec(sEnd(3)))
+        Assert.Equal(0D, CDec(sEnd(4)))
+
+        Dim sCarry As String = "51,625.00"
+        Dim sAccumulated As String = "0.00"
+        Dim sEIR As String = Fields(alWhole(0))(2)
+        Dim dtMonth As New Date(2022, 3, 1)
+        For i As Integer = 0 To alWhole.Count - 1
+            Dim sStart As String = If(i = 0, "03/01/2022", ChangeDateToMDY(dtMonth))
+            Dim al As ArrayList = ModFASBbondAmortize.modfunFASBBondAmortize(sStart, "03/01/2030", "50,000.00", sCarry, "6.00000", sEIR, "360", ChangeDateToMDY(dtMonth), "2", False, sAccumulated, "1,625.00")
+            Dim s() As String = Fields(al(al.Count - 1))
+            Assert.Equal(Fields(alWhole(i))(7), s(7))
+            Assert.Equal(Fields(alWhole(i))(3), s(3))
+            sCarry = s(7) : sAccumulated = s(3)
+            dtMonth = dtMonth.AddMonths(1)
+        Next
+        Assert.Equal("0.00", Fields(alWhole(alWhole.Count - 1))(4))
+    End Sub
+
+    ' B4: the client's import table. ABQ offers the bond tables, and a loan table name left from
+    ' another company is replaced by the common bond table, which the bond import reads.
+    <Fact>
+    Public Sub ClientImportTablesOfTheApplication()
+        moddata.smAPPU = "ABQ"
+        Dim alTables As ArrayList = ModFASBClients.psubFASBcurrentTables()
+        Dim sNames = alTables.Cast(Of String)().Select(Function(s) Split(s, moddata.cmChar)(0)).ToList()
+        Assert.Equal({"BCOMMON", "BWELTETEC"}, sNames.ToArray())
+        ModFASB.sFASBImportTableName = "STANDARD"
+        ModFASBClients.psubFASBGetClientParameters()
+        Assert.Equal("BCOMMON", ModFASB.sFASBImportTableName)
+        Assert.Equal("BCOMMON", ModFASBClients.sFASBClientCode)
+        moddata.smAPPU = "PDQ"
+        Assert.Contains("STANDARD", ModFASBClients.psubFASBcurrentTables().Cast(Of String)().Select(Function(s) Split(s, moddata.cmChar)(0)))
+    End Sub
+
+    ' The effective rate solved for a bond's price gives that price back, and with it the
+    ' discount accretes to par at maturity without a final-month plug.
+    <Fact>
+    Public Sub EffectiveRateSolvedFromPriceGivesThePriceBack()
+        SetBond("01/15/2023", "01/15/2033", "100000", "96.5", "4", "2")
+        Dim dEIR As Double = ModFASBbondAmortize.modfunFASBBondCalculateRate()
+        Assert.True(dEIR > 4.0 AndAlso dEIR < 5.0)
+        Dim dPrice As Double = ModFASBbondAmortize.pfunFASBBondGetPurchasePrice(dEIR)
+        Assert.InRange(dPrice, 96499.5, 96500.5)
+        Dim al As ArrayList = ModFASBbondAmortize.modfunFASBBondAmortize("01/15/2023", "01/15/2033", "100,000.00", "96,500.00", "4.00000", Format(dEIR, "0.00000"), "360", "", "2", False, "0.00", "3,500.00")
+        Dim dLast As Decimal = CDec(Fields(al(al.Count - 1))(1))
+        Dim dBefore As Decimal = CDec(Fields(al(al.Count - 2))(1))
+        Assert.InRange(dLast, 0D, dBefore)
+    End Sub
+
+    ' A zero-rate bond earns no coupon; its whole discount accretes at the effective rate.
+    <Fact>
+    Public Sub ZeroRateBondAccretesItsDiscountToPar()
+        Dim al As ArrayList = ModFASBbondAmortize.modfunFASBBondAmortize("07/01/2021", "07/01/2031", "25,000.00", "19,500.00", "0.00000", "0", "360", "", "1", False, "0.00", "5,500.00")
+        For Each o As Object In al
+            Assert.Equal(0D, CDec(Fields(o)(5)))
+        Next
+        Dim s() As String = Fields(al(al.Count - 1))
+        Assert.Equal(25000D, CDec(s(7)))
+        Assert.Equal(5500D, CDec(s(3)))
+        ' Effective interest: the yearly accretion grows with the carrying amount.
+        Assert.True(CDec(Fields(al(100))(1)) > CDec(Fields(al(10))(1)))
+    End Sub
+
+    ' A bond bought at par has nothing to amortize, and its interest on carrying is the coupon.
+    <Fact>
+    Public Sub ParBondHasNoAmortization()
+        Dim al As ArrayList = ModFASBbondAmortize.modfunFASBBondAmortize("06/30/2020", "06/30/2027", "10,000.00", "10,000.00", "5.00000", "0", "360", "12/31/2024", "4", False, "0.00", "0.00")
+        Dim s() As String = Fields(al(al.Count - 1))
+        Assert.Equal(0D, CDec(s(3)))
+        Assert.Equal(CDec(s(5)), CDec(s(6)))
+        Assert.Equal(10000D, CDec(s(7)))
+    End Sub
+
+    ' A callable bond called early: the call month writes off the rest and no month follows.
+    <Fact>
+    Public Sub CalledBondWritesOffTheRestInTheCallMonth()
+        SetBond("01/01/2024", "01/01/2034", "100,000.00", "104", "6", "2")
+        moddata.samRecord(12) = "01/01/2034"
+        moddata.samRecord(4) = "4,000.00"
+        Dim al As ArrayList = ModFASBbondAmortizeStraightLine.modfunFASBStraightLineAmortization("", "07/15/2026")
+        Dim s() As String = Fields(al(al.Count - 1))
+        Assert.Equal("07/01/2026", s(0))
+        Assert.Equal(0D, CDec(s(6)))
+        Assert.Equal(4000D, CDec(s(7)))
+        Assert.True(CDec(s(3)) > CDec(Fields(al(al.Count - 2))(3)))
+    End Sub
+
+    ' CHANGES rows ("#" in column A) after a bond row become paydowns keyed ID + smdot + YYYYMM,
+    ' and a paydown above par is refused with its message.
+    <Fact>
+    Public Sub BondChangesRowsBecomePaydownsAndBadOnesAreRefused()
+        SetBond("01/01/2024", "01/01/2034", "100,000.00", "100", "5", "2")
+        moddata.samRecord(30) = "B77"
+        ModFASBClients.alFASBLoanPaydownNumbers = New ArrayList
+        ModFASBClients.alFASBLoanPaydownAmounts = New ArrayList
+        Dim T As String = moddata.cmChar
+        Dim al As New ArrayList From {"B77" & T & "x", "#" & T & "5000" & T & "03/15/2025", "#" & T & "200000" & T & "04/15/2025", "B78" & T & "y"}
+        Dim sMsg As String = ModFASBClients.modfunFASBChangesIntoBondArray("P", 0, al)
+        Assert.Equal(1, ModFASBClients.alFASBLoanPaydownNumbers.Count)
+        Assert.Equal("B77" & moddata.smdot & "202503", ModFASBClients.alFASBLoanPaydownNumbers(0))
+        Dim sEntry() As String = Split(CStr(ModFASBClients.alFASBLoanPaydownAmounts(0)), moddata.smdot)
+        Assert.Equal("03/15/2025", sEntry(1))
+        Assert.Equal(5000D, CDec(sEntry(2)))
+        Assert.Contains("200000", sMsg)
+    End Sub
+
+    ' A rate change on a loan with a calculated payment re-solves the payment over the payments
+    ' left and the effective rate on the carrying amount; a payment that can not repay fails.
+    <Fact>
+    Public Sub LoanRateChangeResolvesPaymentAndEffectiveRate()
+        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        moddata.samRecord(20) = "12"
+        moddata.samRecord(21) = "360"
+        moddata.samRecord(30) = "L1"
+        ModFASB.alFASBErrors = New ArrayList
+        ModFASBUSCLoans.psubAdjustRateDueToRateChange(True, "", 100000, 99000, 120, 120, 1060.66, True, 0.08, 0.0823)
+        Assert.False(ModFASBUSCLoans.bRateChangeErrorOccurred)
+        Assert.InRange(RENLAVO.dNewAdjustedPandI, 1213.0, 1214.0)
+        Assert.Equal(8.0, ModFASBUSCLoans.dNewAdjustedInterestRate, 5)
+        Assert.True(ModFASBUSCLoans.dNewAdjustedEIR > 8.0)
+
+        ModFASBUSCLoans.bChevronPaymentIsActive = True
+        ModFASBUSCLoans.psubAdjustRateDueToRateChange(True, "", 100000, 99000, 120, 120, 500, True, 0.08, 0.0823)
+        ModFASBUSCLoans.bChevronPaymentIsActive = False
+        Assert.True(ModFASBUSCLoans.bRateChangeErrorOccurred)
+        Assert.Equal(1, ModFASB.alFASBErrors.Count)
+    End Sub
+
+End Class

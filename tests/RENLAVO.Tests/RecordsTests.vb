@@ -1,0 +1,490 @@
+' Master-file records (issue 5): the Record Listing (SetupEdit) and its Field Editing screen
+' (FieldsABC), spreadsheet import and edit-using (FormSpreadSheet), MyReports, description files
+' and allocation methods, on a scratch copy of the sample PPQ company (company 1 of data/).
+' The screens are driven as a user drives them: their routines are called, and the modal screens
+' they open are answered by ScreenDriver.
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports RENLAVO
+
+Public Class RecordsTests
+
+#Region "Set-up"
+
+    Private Shared Function FolderHolding(sRelative As String) As String
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While d IsNot Nothing
+            If File.Exists(Path.Combine(d.FullName, sRelative)) Then Return Path.GetDirectoryName(Path.Combine(d.FullName, sRelative))
+            d = d.Parent
+        End While
+        Throw New FileNotFoundException(sRelative)
+    End Function
+
+    ' A scratch copy of data/ (and this part's import files) made the current folder, company 1
+    ' (PPQ) loaded and its Master File read, as the System Menu leaves them.
+    Private Shared Function PpqWorkFolder() As String
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-records-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(FolderHolding(Path.Combine("data", "System.txt")))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        For Each sFile As String In Directory.GetFiles(FolderHolding(Path.Combine("tests", "RENLAVO.Tests", "data", "ImportRecords.txt")))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        Directory.SetCurrentDirectory(sWork)
+        ModCustomer.psubModCustomerReadSystem()
+        ModCustomer.psubModCustomerPPQ()
+        moddata.almRecords = moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master File")
+        Return sWork
+    End Function
+
+    Private Shared Function MasterLines() As List(Of String())
+        Dim l As New List(Of String())
+        For Each sLine As String In File.ReadAllLines(ModCustomer.sqFileMaster)
+            If sLine.Trim() <> "" Then l.Add(Split(" " & vbTab & sLine, vbTab))
+        Next
+        Return l
+    End Function
+
+    Private Shared Function CallPrivate(o As Object, sName As String, ParamArray args() As Object) As Object
+        Return o.GetType().GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
+    End Function
+
+    Private Shared Sub SetPrivate(o As Object, sName As String, value As Object)
+        o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(o, value)
+    End Sub
+
+    ' Windows Forms wants a single-threaded apartment; a step that hangs fails instead.
+    Private Shared Sub RunSta(body As Action)
+        Dim err As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    body()
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        If Not t.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("a screen was left open")
+        If err IsNot Nothing Then Throw New Exception(err.ToString())
+    End Sub
+
+    ' Answers the modal screens that open while a routine runs: a message box gets its default
+    ' button (or the answer given), a screen of a given type gets the action given for it, once.
+    Private Class ScreenDriver
+        Implements IDisposable
+        Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 100}
+        Private ReadOnly actions As New Dictionary(Of Type, Action(Of Form))
+        Friend ReadOnly Messages As New List(Of String)
+        Friend Answer As String = ""
+
+        Sub New()
+            AddHandler tmr.Tick, AddressOf Tick
+            tmr.Start()
+        End Sub
+
+        Sub OnScreen(t As Type, a As Action(Of Form))
+            actions(t) = a
+        End Sub
+
+        Private Sub Tick(sender As Object, e As EventArgs)
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If Not f.Visible Then Continue For
+                If TypeOf f Is FormMessageBox Then
+                    Messages.Add(moddata.smHelpDescription)
+                    Dim s As String = Answer
+                    If s = "" Then s = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                    moddata.smMsgBox(1) = s
+                    CallPrivate(f, "psubclose")
+                ElseIf actions.ContainsKey(f.GetType()) Then
+                    Dim a As Action(Of Form) = actions(f.GetType())
+                    actions.Remove(f.GetType())
+                    a(f)
+                End If
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            tmr.Stop()
+            tmr.Dispose()
+        End Sub
+    End Class
+
+    ' The Record Listing as the System Menu opens it, shown so that its Load runs; new IDs are
+    ' assigned by the system so no ID question is asked.
+    Private Shared Function OpenRecordListing() As SetupEdit
+        Dim f As New SetupEdit
+        f.Show()
+        Application.DoEvents()
+        SetPrivate(f, "bSystemAssignsIDs", True)
+        Return f
+    End Function
+
+    ' On the Field Editing screen: types a description and clicks Finished.
+    Private Shared Function FinishWithDescription(sDescription As String) As Action(Of Form)
+        Return Sub(f As Form)
+                   Dim fields As FieldsABC = CType(f, FieldsABC)
+                   fields.tboxDesc.Text = sDescription
+                   CallPrivate(fields, "psubF4")
+               End Sub
+    End Function
+
+#End Region
+
+#Region "M1 Record Listing"
+
+    ' F6: a new record copied from the Default record is saved with the next ID and calculated.
+    <Fact>
+    Public Sub AddedRecordIsSavedWithTheNextIdAndCalculated()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim iBefore As Integer = MasterLines().Count
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FieldsABC), FinishWithDescription("Added by test"))
+                       Dim f As SetupEdit = OpenRecordListing()
+                       CallPrivate(f, "psubCreateNewRecord", 0)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(iBefore + 1, l.Count)
+                   Dim rec As String() = l(l.Count - 1)
+                   Assert.Equal("Added by test", rec(1))
+                   Assert.Equal(iBefore, CInt(rec(30)))
+                   Assert.Equal(moddata.smDate, rec(23))
+               End Sub)
+    End Sub
+
+    ' F7: the selected record's changed field is saved, and its amounts are calculated again.
+    <Fact>
+    Public Sub EditedRecordIsSavedAndRecalculated()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim iBefore As Integer = MasterLines().Count
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FieldsABC), FinishWithDescription("Edited by test"))
+                       Dim f As SetupEdit = OpenRecordListing()
+                       SetPrivate(f, "iRow", 1)
+                       CallPrivate(f, "psubEditSelectedRecord", 1)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(iBefore, l.Count)
+                   Assert.Equal("Edited by test", l(1)(1))
+                   Assert.Equal(moddata.smDate, l(1)(23))
+               End Sub)
+    End Sub
+
+    ' F5: a copy of the selected record keeps its fields and gets a new ID.
+    <Fact>
+    Public Sub DuplicatedRecordCopiesTheSelectedRecordUnderANewId()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim source As String() = MasterLines()(2)
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FieldsABC), Sub(f As Form) CallPrivate(f, "psubF4"))
+                       Dim f As SetupEdit = OpenRecordListing()
+                       SetPrivate(f, "iRow", 2)
+                       CallPrivate(f, "psubCreateNewRecord", 1)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Dim l As List(Of String()) = MasterLines()
+                   Dim copy As String() = l(l.Count - 1)
+                   Assert.NotEqual(source(30), copy(30))
+                   Assert.Equal(source(1), copy(1))
+                   Assert.Equal(source(4), copy(4))
+                   Assert.Equal(source(9), copy(9))
+               End Sub)
+    End Sub
+
+    ' F9 flags the record; Finished removes it from the Master File.
+    <Fact>
+    Public Sub DeletedRecordIsRemovedFromTheMasterFile()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim l0 As List(Of String()) = MasterLines()
+                   Dim sGone As String = l0(1)(30)
+                   Using d As New ScreenDriver
+                       Dim f As SetupEdit = OpenRecordListing()
+                       SetPrivate(f, "iRow", 1)
+                       CallPrivate(f, "psubDeleteRecord")
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(l0.Count - 1, l.Count)
+                   Assert.DoesNotContain(l, Function(r) r(30) = sGone)
+                   Assert.Equal("Default", l(0)(30))
+               End Sub)
+    End Sub
+
+    ' F9 a second time takes the flag off again: nothing is deleted.
+    <Fact>
+    Public Sub SecondDeleteUndoesTheFlag()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim iBefore As Integer = MasterLines().Count
+                   Using d As New ScreenDriver
+                       Dim f As SetupEdit = OpenRecordListing()
+                       SetPrivate(f, "iRow", 1)
+                       CallPrivate(f, "psubDeleteRecord")
+                       CallPrivate(f, "psubDeleteRecord")
+                       Assert.NotEqual("Delete", f.ListView1.Items(1).SubItems(0).Text)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Assert.Equal(iBefore, MasterLines().Count)
+               End Sub)
+    End Sub
+
+    ' The demo refuses a record beyond its cap, and the Field Editing screen never opens.
+    <Fact>
+    Public Sub DemoCapRefusesTheNextRecord()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Assert.True(ModCustomer.bShortFile)
+                   Dim iBefore As Integer = MasterLines().Count
+                   Dim bOpened As Boolean = False
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FieldsABC), Sub(f As Form)
+                                                          bOpened = True
+                                                          CallPrivate(f, "psubF4")
+                                                      End Sub)
+                       Dim f As SetupEdit = OpenRecordListing()
+                       moddata.ibShortCount = f.ListView1.Items.Count
+                       CallPrivate(f, "psubCreateNewRecord", 0)
+                       CallPrivate(f, "psubF4")
+                       Assert.Contains(d.Messages, Function(s) s.Contains("maximum"))
+                   End Using
+                   Assert.False(bOpened)
+                   Assert.Equal(iBefore, MasterLines().Count)
+               End Sub)
+    End Sub
+
+#End Region
+
+#Region "M2, M3 spreadsheets"
+
+    Private Shared Sub WriteFieldTable()
+        ' Field Table: A description, B begin date, C amount, D method, E term, F and G the GL
+        ' accounts (line 0 "F": add to the Master File).
+        Dim al As New List(Of String) From {"F"}
+        For i As Integer = 1 To 31
+            al.Add(" ")
+        Next
+        al(1) = "A" : al(3) = "B" : al(4) = "C" : al(6) = "D" : al(7) = "E" : al(9) = "F" : al(10) = "G"
+        File.WriteAllLines("ImportColumns" & ModCustomer.imCompanyNumber & ".txt", al)
+    End Sub
+
+    Private Shared Sub ImportFile(sFile As String)
+        ModCustomer.bmSSAddNew = True
+        WriteFieldTable()
+        Using d As New ScreenDriver
+            Dim f As New FormSpreadSheet
+            f.Show()
+            Application.DoEvents()
+            Dim rows As ArrayList = CType(CallPrivate(f, "pfunFileRows", Path.GetFullPath(sFile)), ArrayList)
+            CallPrivate(f, "psubStepTwo", rows)
+            CallPrivate(f, "psubStepThree")
+        End Using
+    End Sub
+
+    ' M2: the worksheet rows (header row skipped) are added with new IDs.
+    <Fact>
+    Public Sub ImportFromTabTextAddsItsRows()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim iBefore As Integer = MasterLines().Count
+                   ImportFile("ImportRecords.txt")
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(iBefore + 2, l.Count)
+                   Assert.Equal("Office lease deposit", l(iBefore)(1))
+                   Assert.Equal("1200.00", l(iBefore)(4))
+                   Assert.Equal("6300", l(iBefore)(9))
+                   Assert.Equal("Trade show booth", l(iBefore + 1)(1))
+                   Assert.NotEqual(l(iBefore)(30), l(iBefore + 1)(30))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ImportFromCsvAddsItsRows()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim iBefore As Integer = MasterLines().Count
+                   ImportFile("ImportRecords.csv")
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(iBefore + 1, l.Count)
+                   Assert.Equal("Website hosting", l(iBefore)(1))
+               End Sub)
+    End Sub
+
+    ' M3: records copied out (Step 1 layout), one description changed, read back: that record
+    ' is updated in place and no record is added.
+    <Fact>
+    Public Sub EditUsingASpreadsheetUpdatesTheRecordOfTheSameId()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   ModCustomer.bmSSAddNew = False
+                   Dim l0 As List(Of String()) = MasterLines()
+                   Using d As New ScreenDriver
+                       Dim f As New FormSpreadSheet
+                       f.Show()
+                       Application.DoEvents()
+                       CallPrivate(f, "psubStepOne")
+                       Dim rows As New ArrayList
+                       For Each sLine As String In Clipboard.GetText().Replace(vbCrLf, vbLf).Split(CChar(vbLf))
+                           If sLine.Trim() <> "" Then rows.Add(sLine)
+                       Next
+                       Assert.Equal(l0.Count, rows.Count)
+                       rows(1) = "Changed in a worksheet" & CStr(rows(1)).Substring(CStr(rows(1)).IndexOf(vbTab))
+                       CallPrivate(f, "psubStepTwo", rows)
+                       CallPrivate(f, "psubStepThree")
+                   End Using
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(l0.Count, l.Count)
+                   Assert.Equal("Changed in a worksheet", l(1)(1))
+                   Assert.Equal(l0(1)(30), l(1)(30))
+                   Assert.Equal(l0(2)(1), l(2)(1))
+               End Sub)
+    End Sub
+
+    ' A worksheet ID already in the Master File is refused on import.
+    <Fact>
+    Public Sub ImportRefusesAnIdAlreadyInTheMasterFile()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   ModCustomer.bmSSAddNew = True
+                   WriteFieldTable()
+                   Dim lines As List(Of String) = File.ReadAllLines("ImportColumns1.txt").ToList()
+                   lines(30) = "H"
+                   File.WriteAllLines("ImportColumns1.txt", lines)
+                   Dim sTaken As String = MasterLines()(1)(30)
+                   Using d As New ScreenDriver
+                       Dim f As New FormSpreadSheet
+                       f.Show()
+                       Application.DoEvents()
+                       Dim rows As New ArrayList From {Join({"Duplicate ID", "01/01/2027", "100.00", "1", "12", "6300", "1400", CStr(CLng(sTaken))}, vbTab)}
+                       CallPrivate(f, "psubStepTwo", rows)
+                       Assert.Equal(0, CType(f.GetType().GetField("alnew", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ArrayList).Count)
+                       Assert.False(f.LabelStep3.Visible)
+                   End Using
+               End Sub)
+    End Sub
+
+#End Region
+
+#Region "M9, M10, M12"
+
+    ' M9: a new MyReports definition is saved to MyReports.txt.
+    <Fact>
+    Public Sub MyReportsDefinitionIsSaved()
+        RunSta(Sub()
+                   Dim sWork As String = PpqWorkFolder()
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FieldsMyReports), Sub(f As Form)
+                                                                CType(f, FieldsMyReports).TboxDescription.Text = "Balances by vendor"
+                                                                CallPrivate(f, "psubF4")
+                                                            End Sub)
+                       Dim f As New SetupEditMyReports
+                       f.Show()
+                       Application.DoEvents()
+                       CallPrivate(f, "psubCreateNewRecord", 0)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Dim sFile As String = Directory.GetFiles(sWork, "MyReports.txt", SearchOption.AllDirectories).Single()
+                   Assert.Contains(File.ReadAllLines(sFile), Function(s) s.StartsWith("Balances by vendor" & vbTab))
+               End Sub)
+    End Sub
+
+    ' M10: a value and description entered in the GL names Description File are saved to it.
+    <Fact>
+    Public Sub DescriptionFileIsSaved()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim sFile As String = ModCustomer.samCompanies(0, 9)
+                   Dim iBefore As Integer = File.ReadAllLines(sFile).Count(Function(s) s.Trim() <> "")
+                   ModCustomer.imDescriptionFile = 9
+                   Using d As New ScreenDriver
+                       Dim f As New FormDescriptions
+                       f.Show()
+                       Application.DoEvents()
+                       f.DG1(iBefore, 0) = "9999"
+                       f.DG1(iBefore, 1) = "Suspense"
+                       CallPrivate(f, "psubSave")
+                       f.Close()
+                   End Using
+                   Dim lines As String() = File.ReadAllLines(sFile)
+                   Assert.Contains(lines, Function(s) s = "9999" & vbTab & "Suspense")
+                   Assert.Equal(iBefore + 1, lines.Count(Function(s) s.Trim() <> ""))
+               End Sub)
+    End Sub
+
+    ' M12: a Method and its Recipients are saved to the Methods and Recipients files.
+    <Fact>
+    Public Sub AllocationMethodAndRecipientsAreSaved()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Using d As New ScreenDriver
+                       Dim f As New SetupEditPMethods
+                       f.Show()
+                       Application.DoEvents()
+                       f.tboxName.Text = "emp"
+                       f.tboxDescription.Text = "Allocate by employee count"
+                       CallPrivate(f, "btnAddMethod_Click", f, EventArgs.Empty)
+                       f.tboxRecipient.Text = "001" : f.tboxRecipientName.Text = "Sales" : f.tboxUnits.Text = "3"
+                       CallPrivate(f, "btnAddRecipient_Click", f, EventArgs.Empty)
+                       f.tboxRecipient.Text = "002" : f.tboxRecipientName.Text = "Service" : f.tboxUnits.Text = "1"
+                       CallPrivate(f, "btnAddRecipient_Click", f, EventArgs.Empty)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Assert.Contains(File.ReadAllLines(ModAllocate.smMasterMethodNames), Function(s) s = "EMP" & vbTab & "Allocate by employee count")
+                   Dim centers As String() = File.ReadAllLines(ModAllocate.smMasterCostCenters)
+                   Assert.Equal(2, centers.Length)
+                   Assert.Equal("EMP" & vbTab & "001" & vbTab & "Sales" & vbTab & "3", centers(0))
+               End Sub)
+    End Sub
+
+    ' Allocation: the longest Method Name found in the account wins (SQUARE, not SQ), each
+    ' Recipient takes its share of the Units, and the last takes the rounding remainder.
+    <Fact>
+    Public Sub AllocationSplitsByUnitsWithTheRemainderOnTheLastRecipient()
+        ModAllocate.almMethods = New ArrayList From {"SQ" & vbTab & "short", "SQUARE" & vbTab & "long"}
+        ModAllocate.almCostCenters = New ArrayList From {"SQUARE" & vbTab & "01" & vbTab & "A" & vbTab & "1",
+                                                        "SQUARE" & vbTab & "02" & vbTab & "B" & vbTab & "2",
+                                                        "SQ" & vbTab & "99" & vbTab & "C" & vbTab & "1"}
+        ModCustomer.salPage = New ArrayList
+        ListViewStateReset()
+        Dim alIn As New ArrayList From {ModAllocate.modfunAllocatePackJVArray("6100square", "Rent", "January", "D", 100D, ""),
+                                        ModAllocate.modfunAllocatePackJVArray("1400", "Prepaid", "January", "C", 100D, "")}
+        Dim alOut As ArrayList = ModAllocate.modfunAllocateAllocate(alIn, False, True)
+        Assert.True(ModAllocate.bmDidAnyAllocationsOccur)
+        Assert.Equal(3, alOut.Count)
+        ModAllocate.modsubAllocateUnpackJVArray(CStr(alOut(0)))
+        Assert.Equal("610001", ModGlobals.smJVGLNumber)
+        Assert.Equal(33.33D, ModAllocate.dmJournalAmount)
+        ModAllocate.modsubAllocateUnpackJVArray(CStr(alOut(1)))
+        Assert.Equal("610002", ModGlobals.smJVGLNumber)
+        Assert.Equal(66.67D, ModAllocate.dmJournalAmount)
+        Assert.Equal(CStr(alIn(1)), CStr(alOut(2)))
+    End Sub
+
+    ' A Recipient "77*999" goes in the Method's place and its part after "*" at the end.
+    <Fact>
+    Public Sub AllocationWrapsARecipientWithAnAsterisk()
+        ModAllocate.almMethods = New ArrayList From {"EMP" & vbTab & ""}
+        ModAllocate.almCostCenters = New ArrayList From {"EMP" & vbTab & "77*999" & vbTab & "" & vbTab & "1"}
+        ModCustomer.salPage = New ArrayList
+        ListViewStateReset()
+        Dim alOut As ArrayList = ModAllocate.modfunAllocateAllocate(New ArrayList From {ModAllocate.modfunAllocatePackJVArray("EMP8800", "", "", "D", 10D, "")}, False, False)
+        ModAllocate.modsubAllocateUnpackJVArray(CStr(alOut(0)))
+        Assert.Equal("778800999", ModGlobals.smJVGLNumber)
+        Assert.Equal(10D, ModAllocate.dmJournalAmount)
+    End Sub
+
+    Private Shared Sub ListViewStateReset()
+        ModListView.MLV = New ArrayList
+        ModListView.MLVColumns = New ArrayList
+    End Sub
+
+#End Region
+
+End Class

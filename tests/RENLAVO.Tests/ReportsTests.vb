@@ -1,0 +1,278 @@
+' Reports (issue 6): the Report Options screen (FormReport) and its task stream, the report view,
+' monthly posting (history and upload files), the audit comparison, the PDF of a report and the
+' graph of the master file. The sample company is company 1 (PPQ) of data/; the Print Work
+' presets and a January 2026 history file come from tests/RENLAVO.Tests/data/.
+Imports System.Windows.Forms
+Imports RENLAVO
+
+Public Class ReportsTests
+
+    ' A folder of the checkout holding sFile, found from the test assembly's folder upward.
+    Private Shared Function CheckoutFolder(ByVal sFile As String) As String
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While d IsNot Nothing
+            If File.Exists(Path.Combine(d.FullName, sFile)) Then Return d.FullName
+            d = d.Parent
+        End While
+        Throw New FileNotFoundException(sFile)
+    End Function
+
+    ' A scratch copy of data/ with the test presets and history, started as company 1.
+    Private Shared Function StartCompany() As String
+        Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-reports-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(Path.Combine(sRoot, "data"))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        Dim sTestData As String = Path.Combine(sRoot, "tests", "RENLAVO.Tests", "data")
+        File.Copy(Path.Combine(sTestData, "Print.ppq"), Path.Combine(sWork, "Print.ppq"), True)
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(My.MyApplication.pfunStartUp(sWork))
+        ModListView.alProgressBar = New ArrayList
+        Return sWork
+    End Function
+
+    Private Shared Function HistoryFile() As String
+        Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
+        Return Path.Combine(sRoot, "tests", "RENLAVO.Tests", "data", "EOM2026File1", "202601Master1.ppq")
+    End Function
+
+    ' Runs the report tasks sTasks for January 2026 on the Report Options screen; every report
+    ' view that opens is read (its rows, cells joined by "|") and closed.
+    Private Shared Function RunReport(ByVal f As FormReport, ByVal sTitle As String, ByVal sTasks As String) As List(Of String)
+        Dim alRows As New List(Of String)
+        ModCustomer.samReports(0, 1) = sTitle
+        ModCustomer.samReports(0, 2) = sTasks
+        f.tboxCalcFrom.Text = "01/31/2026"
+        f.tboxCalcThru.Text = "01/31/2026"
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each o As Form In Application.OpenForms
+                                   Dim v As FormReportView = TryCast(o, FormReportView)
+                                   If v IsNot Nothing AndAlso v.Visible Then
+                                       For Each item As ListViewItem In v.ListView1.Items
+                                           Dim s As String = ""
+                                           For Each c As ListViewItem.ListViewSubItem In item.SubItems
+                                               s &= c.Text & "|"
+                                           Next
+                                           alRows.Add(s)
+                                       Next
+                                       v.Close()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            f.psubDoReports()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Return alRows
+    End Function
+
+    <Fact>
+    Public Sub TrialBalanceShowsEachSampleRecordAndTheTotalOnTheReportView()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim f As New FormReport
+        Try
+            f.Show()
+            Application.DoEvents()
+            Dim alRows As List(Of String) = RunReport(f, "Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01")
+            Dim sAll As String = String.Join(vbLf, alRows)
+            Assert.Contains("Insurance premium 2026", sAll)
+            Assert.Contains("Software maintenance", sAll)
+            Assert.Contains("Rent paid in advance", sAll)
+            ' January 2026: only the premium has begun, 12,000.00 over 12 months.
+            Assert.Contains("1,000.00", sAll)
+            Assert.Contains("23,400.00", sAll)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MonthlyPostingWritesTheHistoryFileAndTheUploadFile()
+        Dim sWork As String = StartCompany()
+        ModCustomer.imReportNumber = 2
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        bmCreateHistory = True
+        bmUpload = True
+        Dim f As New FormReport
+        Try
+            f.Show()
+            Application.DoEvents()
+            ModCustomer.bEOM = True
+            f.RB1.Checked = True
+            RunReport(f, "Monthly Posting: History and Upload files [EOMCRT", "READ CW00 SW01 PW01 UW03 SA00")
+        Finally
+            ModCustomer.bEOM = False
+            f.Close()
+        End Try
+        Dim sHistory As String = Path.Combine(sWork, "EOM2026File1", "202601Master1.ppq")
+        Assert.True(File.Exists(sHistory))
+        Assert.Equal(4, File.ReadAllLines(sHistory).Length)
+        Dim sUpload As String = File.ReadAllText(Path.Combine(sWork, "Upload1.txt"))
+        ' One line a general ledger account: 1,000.00 to expense 6100 and from prepaid 1400.
+        Assert.Contains("A00001", sUpload)
+        Assert.Contains("6100", sUpload)
+        Assert.Contains("1400", sUpload)
+        Assert.Contains("00000100000", sUpload)
+    End Sub
+
+    <Fact>
+    Public Sub AuditComparesTheJanuaryHistoryWithTheMaster()
+        StartCompany()
+        Dim alOld As ArrayList = moddata.modDataFunReadAnyFile(HistoryFile(), "History file")
+        Dim alNew As ArrayList = moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master file")
+        alOld.RemoveAt(0)
+        alNew.RemoveAt(0)
+        ModCustomer.salPage = New ArrayList
+        ModAuditReport.ModAuditCompareTheFiles("January, 2026 History File", alOld, "current Master File", alNew, False, HistoryFile(), ModCustomer.sqFileMaster)
+        Dim sPage As String = String.Join(vbLf, ModCustomer.salPage.ToArray())
+        ' ID 1 changed its amount (10,000.00 to 12,000.00); ID 4 is gone from the master.
+        Assert.Contains("Insurance premium 2026", sPage)
+        Assert.Contains("Security deposit", sPage)
+        Dim sChanged As String = String.Join(vbLf, moddata.almRecords.ToArray())
+        Assert.Contains("000000000001", sChanged)
+        Assert.Contains("000000000004", sChanged)
+        Assert.DoesNotContain("000000000002", sChanged)
+    End Sub
+
+    <Fact>
+    Public Sub PopulateAdobeWritesTheReportLinesIntoThePdf()
+        StartCompany()
+        moddata.bmPDFmessageWasDisplayed = True
+        Dim alLines As New ArrayList From {"Demo Company - Prepaid Expenses", "Trial Balance Subsidiary Listing", "Insurance premium 2026   12,000.00   1,000.00", "Report Total   23,400.00"}
+        moddata.imTitleLines = 2
+        Dim sError As String = moddata.ModForm.pfunCreatePDF(alLines)
+        Assert.Equal("", sError)
+        Dim sPdf As String = moddata.modfungetVALRERELUserFolderpath() & moddata.smPDFfilename
+        Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf.Replace("\", Path.DirectorySeparatorChar.ToString()), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Dim sb As New System.Text.StringBuilder
+        For Each page As PdfSharp.Pdf.PdfPage In doc.Pages
+            CollectText(PdfSharp.Pdf.Content.ContentReader.ReadContent(page), sb)
+        Next
+        Dim sText As String = sb.ToString()
+        Assert.Contains("Insurance premium 2026", sText)
+        Assert.Contains("Report Total", sText)
+    End Sub
+
+    Private Shared Sub CollectText(ByVal o As PdfSharp.Pdf.Content.Objects.CObject, ByVal sb As System.Text.StringBuilder)
+        If TypeOf o Is PdfSharp.Pdf.Content.Objects.CString Then
+            sb.Append(CType(o, PdfSharp.Pdf.Content.Objects.CString).Value)
+        ElseIf TypeOf o Is PdfSharp.Pdf.Content.Objects.COperator Then
+            CollectText(CType(o, PdfSharp.Pdf.Content.Objects.COperator).Operands, sb)
+        ElseIf TypeOf o Is PdfSharp.Pdf.Content.Objects.CSequence Then
+            For Each c As PdfSharp.Pdf.Content.Objects.CObject In CType(o, PdfSharp.Pdf.Content.Objects.CSequence)
+                CollectText(c, sb)
+            Next
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub ReportViewShowsTheRowsAndOnlyThePrintingViewPrints()
+        StartCompany()
+        Dim fill As Action = Sub()
+                                 ModListView.MLVText = "Trial Balance" & moddata.smFeed
+                                 ModListView.MLVColumns = New ArrayList From {"L30" & moddata.LB & "Description" & moddata.LB & "R13" & moddata.LB & "Amount"}
+                                 ModListView.MLV = New ArrayList From {"Insurance premium 2026" & moddata.cmChar & "12,000.00", "2" & moddata.cmfullRow & "Report Total" & moddata.cmChar & "23,400.00"}
+                                 ModCustomer.salPage = New ArrayList From {"Trial Balance", "Insurance premium 2026   12,000.00"}
+                             End Sub
+        fill()
+        moddata.bmFormReportViewCanPrint = True
+        Dim v As Form = ModRENLAVO.modTHRIFTYGetForm("REPORTVIEW")
+        Try
+            v.Show()
+            Application.DoEvents()
+            Dim rv As FormReportView = CType(v, FormReportView)
+            Assert.Equal(2, rv.ListView1.Items.Count)
+            Assert.Equal("Report Total", rv.ListView1.Items(1).Text)
+            Assert.Equal("23,400.00", rv.ListView1.Items(1).SubItems(1).Text)
+            Assert.True(rv.btnPrint.Visible)
+        Finally
+            v.Close()
+        End Try
+        fill()
+        Dim n As Form = ModRENLAVO.modTHRIFTYGetForm("REPORTVIEWNOPRINT")
+        Try
+            n.Show()
+            Application.DoEvents()
+            Dim nv As FormReportView = CType(n, FormReportView)
+            Assert.Equal(2, nv.ListView1.Items.Count)
+            Assert.False(nv.btnPrint.Visible)
+        Finally
+            n.Close()
+            moddata.bmFormReportViewCanPrint = True
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GraphOfTheMasterFileTotalsTheChosenAmountByField()
+        StartCompany()
+        moddata.almRecords = moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master file")
+        ModListView.alGraph = New ArrayList
+        ModListView.bmGraphWasCalledbyQuickTotals = True
+        Dim g As New FormGraphInput
+        Try
+            g.Show()
+            Application.DoEvents()
+            g.ListBoxFields.SelectedItem = "09 " & moddata.saFName(9)
+            g.ComboBoxAmount.SelectedItem = "04 " & moddata.saFName(4)
+            g.btnGraph.PerformClick()
+            Application.DoEvents()
+            ' Header, then one line a GL account in order: 6100, 6200, 6300.
+            Assert.Equal(4, ModListView.alGraph.Count)
+            Dim sa() As String = Split(CStr(ModListView.alGraph(1)), moddata.cmChar)
+            Assert.Equal("6100", sa(1))
+            Assert.Equal("1", sa(3))
+            Assert.Equal("12,000.00", sa(4))
+            Assert.Equal("9,000.00", Split(CStr(ModListView.alGraph(3)), moddata.cmChar)(4))
+            Assert.Equal(3, g.ListView2.Items.Count)
+            Assert.NotNull(g.PictureBox1.Image)
+        Finally
+            ModListView.bmGraphWasCalledbyQuickTotals = False
+            g.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FieldFiltersFollowTheReportOptionsRules()
+        StartCompany()
+        Dim f As New FormReport
+        Try
+            ' Alpha: ?contains, -excludes, plain equals without case.
+            Assert.True(f.pfunFieldMeetsFilter(15, "Acme Insurance", "?acme"))
+            Assert.False(f.pfunFieldMeetsFilter(15, "Sample Software", "?acme"))
+            Assert.False(f.pfunFieldMeetsFilter(15, "Sample Software", "-Sample"))
+            Assert.True(f.pfunFieldMeetsFilter(15, "Acme Insurance", "-Sample"))
+            Assert.True(f.pfunFieldMeetsFilter(13, "ins", "INS" & vbCrLf & "SW"))
+            Assert.False(f.pfunFieldMeetsFilter(13, "RENT", "INS" & vbCrLf & "SW"))
+            ' ?blank and ?value.
+            Assert.True(f.pfunFieldMeetsFilter(16, "", "?blank"))
+            Assert.False(f.pfunFieldMeetsFilter(16, "T-1", "?blank"))
+            Assert.True(f.pfunFieldMeetsFilter(16, "T-1", "?value"))
+            ' Numeric: whole values, both > and < must hold.
+            Assert.True(f.pfunFieldMeetsFilter(4, "9000.00", ">5000" & vbCrLf & "<10000"))
+            Assert.False(f.pfunFieldMeetsFilter(4, "12000.00", ">5000" & vbCrLf & "<10000"))
+            Assert.True(f.pfunFieldMeetsFilter(4, "12,000.00", "12000"))
+            Assert.False(f.pfunFieldMeetsFilter(4, "1000.00", "-1000"))
+            ' Partial values: #start.length, and #n the n-th hyphenated part of a GL number.
+            Assert.True(f.pfunFieldMeetsFilter(15, "Acme Insurance", "#1.4" & vbCrLf & "ACME"))
+            Assert.False(f.pfunFieldMeetsFilter(15, "Sample Software", "#1.4" & vbCrLf & "ACME"))
+            Assert.True(f.pfunFieldMeetsFilter(9, "123-45-6789", "#2" & vbCrLf & "45"))
+            Assert.True(f.pfunFieldMeetsFilter(9, "123 45 6789", "#2" & vbCrLf & "45"))
+            Assert.False(f.pfunFieldMeetsFilter(9, "123-46-6789", "#2" & vbCrLf & "45"))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+End Class
