@@ -179,10 +179,10 @@ Partial Public Class FormReport
                     Dim iHoldRVReportNumber As Integer = imRVWidthReportNumber
                     Select Case UCase(sZZ)
                         Case "VALREREL1520CODES"
-                            Call modReportingPRILETECSortWork(alWork, "09,10", "09,10", "VALREREL1520CODES", bIWasbmReportDetail, modfunThisPeriodFullName("ThisPeriod", amCF(2), amCF(1)), "Trial balance testing for VALREREL1520Codes")
+                            Call modReportingSortWork(alWork, "09,10", "09,10", "VALREREL1520CODES", bIWasbmReportDetail, modfunThisPeriodFullName("ThisPeriod", amCF(2), amCF(1)), "Trial balance testing for VALREREL1520Codes")
                             imRVWidthReportNumber = 39
                         Case "SMARTSHEET"
-                            Call modReportingPRILETECSortWork(alWork, "10,09,11", "10,09,11", "SMARTSHEET", bIWasbmReportDetail, modfunThisPeriodFullName("ThisPeriod", amCF(2), amCF(1)), tboxReportName.Text)
+                            Call modReportingSortWork(alWork, "10,09,11", "10,09,11", "SMARTSHEET", bIWasbmReportDetail, modfunThisPeriodFullName("ThisPeriod", amCF(2), amCF(1)), tboxReportName.Text)
                             imRVWidthReportNumber = 39
                             bmFormReportViewCanPrint = False
                             bmFormReportViewShowOkayToGraphMessage = True

@@ -63,20 +63,22 @@ Partial Public Class FormReport
 				Call psubUW031(iSection)
 			Case "UW035"
 				Call psubUW035(iSection)
+			' The client upload layouts below have no layout of their own in the program: they
+			' write the system upload layout.
 			Case "UW037"
-				Call psubUW037(iSection)
+				Call psubUWSYS(iSection)
 			Case "UW039"
-				Call psubUW039(iSection)
+				Call psubUWSYS(iSection)
 			Case "UW040"
-				Call psubUW040(iSection)
+				Call psubUWSYS(iSection)
 			Case "UWSIL"
-				Call psubUWSIL(iSection)
+				Call psubUWSYS(iSection)
 			Case "UWEXC", "UWEXC2"
 				If moddata.bmUpload = True Then Call psubUWEXC(iSection)
 			Case "UWITI"
-				Call psubUWITI(iSection)
+				Call psubUWSYS(iSection)
 			Case "UWMETABROW01"
-				Call psubUWMETABROW01(iSection)
+				Call psubUWSYS(iSection)
 			Case "EWSYS", "EW6DD"
 				Call psubEWSYS(iSection)
 			Case "EWMETABROW01"

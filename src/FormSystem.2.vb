@@ -787,6 +787,7 @@ Partial Public Class FormSystem
                             Loop Until k > 14
 
                         Case "ABQ", "PDQ"
+                            bFASBisforLoans = (smAPPU = "PDQ")
                             If smAPPU = "ABQ" Then
                                 ' The import file name embeds the company number. Company 3 gives
                                 ' "FASBabq3.txt".

@@ -493,7 +493,7 @@ Partial Public Class FormSystem
             Exit Sub
         End If
 
-        Dim Form5 As New FormJournalPaste
+        Dim Form5 As New FormVALREREL65
 
         Try
             Form5.ShowDialog(Me)
@@ -568,7 +568,7 @@ Partial Public Class FormSystem
         QSubLock("M")
         If imError Then Exit Sub
 
-        Dim Form5 As New FormU02Amortize
+        Dim Form5 As New FormVALREREL15
         Try
             Form5.ShowDialog(Me)
         Catch ex As Exception
@@ -597,7 +597,7 @@ Partial Public Class FormSystem
         QSubLock("M")
         If imError Then Exit Sub
 
-        Dim Form5 As New FormU04Daily
+        Dim Form5 As New FormVALREREL20New
         Try
             Form5.ShowDialog(Me)
         Catch ex As Exception

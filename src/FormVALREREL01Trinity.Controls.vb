@@ -40,4 +40,30 @@ Partial Class FormVALREREL01Trinity
     Private sLabelTermText As String = ""
     Private sLabelTermToolTipText As String = ""
 
+    Private ddaysinyear As Double = 360.0R
+    Private dEIR As Double = 0.0R
+    Private dEIRoverride As Double = 0.0R
+    Private dnoterate As Double = 0.0R
+    Private dpayment As Double = 0.0R
+    Private dpaymentsperyear As Double = 12.0R
+    Private sRTBLinks() As String
+
+    Friend WithEvents CB1 As System.Windows.Forms.CheckBox
+    Friend WithEvents CBJumpTo As CheckBox
+    Friend WithEvents LabelFiscal As Label
+    Private bDisplayTheirLoanID As Boolean
+    Private bLVwasCopied As Boolean = False
+
+
+    Private dCostBasis As Double
+    Private dDaysInMonth As Double
+    Private ddiscount As Double
+    Private dFeeExpense As Double = 0
+    Private dFeeIncome As Double = 0.0
+    Private dtotalpayments As Double = 0
+    Private dTrinityInterestOnlyAmounts As Double = 0
+    Private scontractdate As String = "", sfirstpaydate As String = "", sfinalpaydate As String = ""
+    Private sstartpaydate As String = ""
+    Private sType As String = "None"
+
 End Class

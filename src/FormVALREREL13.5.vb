@@ -533,7 +533,7 @@ Partial Public Class FormVALREREL13
 						imRVWidthReportNumber = 3
 					ElseIf bInterestAmoNETreport Then
 						imRVWidthReportNumber = 5
-						modReportingSortWork(alF6Records, "4132", "4132", "VALREREL12INTERESTAMONET", bIncludeDetail, ListView1.Columns.Item(3).Text, sExtraReportTitle)
+						modReportingSortWork(alF6Records, "41,32", "41,32", "VALREREL12INTERESTAMONET", bIncludeDetail, ListView1.Columns.Item(3).Text, sExtraReportTitle)
 					Else
 						modReportingSortWork(alF6Records, "3,9,10", "9,10", "USCBONDACCRUAL", bIncludeDetail, ListView1.Columns.Item(3).Text, sExtraReportTitle)
 						imRVWidthReportNumber = 4

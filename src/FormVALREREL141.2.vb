@@ -1297,7 +1297,7 @@ Partial Public Class FormVALREREL141
         psubModDocCreateRichTextBox(RTB2, True, sRTB2)
 
         Dim lbar As Integer
-        lbar = LBar2
+        lbar = CInt(Val(LBar2.Text))
 
         ' A second pass moved sCalcDate to the period end; this restores the picker date.
         sCalcDate = sPresentCalcDate  'This needs to hav the same date on it as the other loan type,

@@ -61,4 +61,9 @@ Partial Public Class FormVALREREL15NorraTra
     Dim sWorksheetName As String
     Dim sWorksheetRow As String
 
+    Dim bLVwasCopied As Boolean
+    Dim bTheFileWasImported As Boolean
+
+
+
 End Class

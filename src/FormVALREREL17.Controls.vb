@@ -47,4 +47,19 @@ Partial Public Class FormVALREREL17
     Dim sTDName As String
     Dim sWashAccountNumber As String
 
+    ' Key codes compared with smKeyDown in FormJournalPaste_KeyDown.
+    Const vbKeyEscape As Integer = Keys.Escape
+    Const vbKeyF1 As Integer = Keys.F1
+    Const vbKeyF2 As Integer = Keys.F2
+    Const vbKeyF3 As Integer = Keys.F3
+    Const vbKeyC As Integer = Keys.C
+    Const vbKeyF4 As Integer = Keys.F4
+    Const vbKeyF5 As Integer = Keys.F5
+    Const vbKeyF6 As Integer = Keys.F6
+    Const vbKeyV As Integer = Keys.V
+    Const vbKeyF7 As Integer = Keys.F7
+    Const vbKeyF8 As Integer = Keys.F8
+    Const vbKeyF9 As Integer = Keys.F9
+    Const vbKeyF11 As Integer = Keys.F11
+
 End Class

@@ -37,4 +37,7 @@ Partial Public Class FormVALREREL20New
     Dim irecordscount As Integer
     Dim sCodeColumnNames() As String
 
+    Dim bTheFileWasImported As Boolean
+
+
 End Class

@@ -421,7 +421,7 @@ Partial Public Class FormVALREREL41
 	End Sub
 
 
-    Private Sub FormVALREREL41_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL41_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Text = samCompanies(imCompanyNumber, 4) '04/26/10
         qsubSetFormSizes(Me)
         salPage = New ArrayList

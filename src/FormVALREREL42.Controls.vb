@@ -23,4 +23,12 @@ Partial Class FormVALREREL42
     Friend WithEvents PanelScreens As System.Windows.Forms.Panel
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
+    Friend WithEvents TboxNewCallDate As TextBox
+    Friend WithEvents TboxNewCallPrice As TextBox
+
+    Private bDisplayTheirLoanID As Boolean
+    Private bIWasCalledByImport As Boolean
+    Private bLVwasCopied As Boolean
+    Private dTerm As Double
+
 End Class

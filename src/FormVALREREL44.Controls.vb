@@ -19,4 +19,6 @@ Partial Public Class FormVALREREL44
     Dim sIncome As String
     Dim sRTBLinks() As String
 
+    Const DDQuote As String = """"
+
 End Class

@@ -170,7 +170,7 @@ Partial Public Class FormVALREREL49
         btnSecondPass_Click(button1, buttons1)
     End Sub
     'revised 5/14/10, above 
-    Private Sub RB1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RB1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB1.CheckedChanged
         If bIAmLoaded = False Then Exit Sub
         Dim sMessage As String
         sMessage = ModDocVALREREL.pfunModDocFASBDiscount()

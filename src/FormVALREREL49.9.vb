@@ -247,7 +247,7 @@ Partial Public Class FormVALREREL49
         End Select
     End Sub
 
-    Private Sub ContextMenu1_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ContextMenu1_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
 
         ' When no control opened the menu, or RTB1 was clicked, RTB1 is treated as the source
         ' control.
@@ -303,7 +303,7 @@ Partial Public Class FormVALREREL49
         qsubAreMenusIdentical(ContextMenu1, cm)
     End Sub
 
-    Private Sub ContextMenu2_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ContextMenu2_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContextMenu2.Popup
         ' When no control opened the menu, or RTB2 was clicked, RTB2 is treated as the source
         ' control.
         Dim MySourceControl As Control = ContextMenu2.SourceControl
@@ -346,7 +346,7 @@ Partial Public Class FormVALREREL49
         qsubAreMenusIdentical(ContextMenu2, cm)
     End Sub
 
-    Private Sub LabelF4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF4.MouseUp
         If e.Button = MouseButtons.Left Then : btnf4_Click(sender, New System.EventArgs)
         End If
     End Sub
@@ -367,7 +367,7 @@ Partial Public Class FormVALREREL49
         psubF7()
     End Sub
 
-    Private Sub LabelF7_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF7_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF7.MouseUp
         If e.Button = MouseButtons.Left Then
             btnf7_Click(sender, New System.EventArgs)
         End If
@@ -505,7 +505,7 @@ Partial Public Class FormVALREREL49
         End If
     End Sub
 
-    Private Sub LabelF5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF5.MouseUp
         If e.Button = MouseButtons.Left Then : btnf5_Click(sender, New System.EventArgs)
         End If
     End Sub
@@ -527,7 +527,7 @@ Partial Public Class FormVALREREL49
 
     End Sub
 
-    Private Sub LabelF6_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF6_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF6.MouseUp
         If e.Button = MouseButtons.Left Then : btnf6_Click(sender, New System.EventArgs)
         End If
     End Sub

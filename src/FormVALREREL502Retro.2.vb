@@ -191,13 +191,13 @@ Partial Public Class FormVALREREL502Retro
                 ModFASB.bmVALREREL10CreateMultipleRecordsForMultipleFees = False
                 ModDocVALREREL.imVALREREL10ImportMultipleFeesColumnNumber = 0
                 qsubPBar(-1, alPastedArray.Count, "Preparing Multiple Fees for amortization " & Format(alPastedArray.Count, "#,##0") & " rows")
-                modfunFASBLoanPaymentStream502(sCalcDate, True, alPastedArray, bUnpackedFromQuickRecord)
+                modfunFASBLoanPaymentStream501(sCalcDate, True, alPastedArray, bUnpackedFromQuickRecord)
                 ModFASB.bmVALREREL10CreateMultipleRecordsForMultipleFees = True
                 ModDocVALREREL.imVALREREL10ImportMultipleFeesColumnNumber = 4
                 ModFASB.alFASBErrors = New ArrayList()
             End If ' ModFASB.bmVALREREL10CreateMultipleRecordsForMultipleFees = True Then
             ' The returned list replaces alPastedArray for the rest of this method.
-            If bmCancelPBar = False Then alPastedArray = modfunFASBLoanPaymentStream502(sCalcDate, True, alPastedArray, bUnpackedFromQuickRecord)
+            If bmCancelPBar = False Then alPastedArray = modfunFASBLoanPaymentStream501(sCalcDate, True, alPastedArray, bUnpackedFromQuickRecord)
             If almPayments.Count > 0 Then
                 ' Payment-list entries are appended only while fewer than 200 errors are held.
                 If ModFASB.alFASBErrors.Count < 200 Then ModFASB.alFASBErrors.AddRange(almPayments)

@@ -22,7 +22,7 @@ Partial Public Class FormVALREREL502Retro
             ' With one row or none there is nothing after the cusip row, so an empty list, meaning
             ' no errors, is returned.
             If alin.Count <= 1 Then Return pfunCreatePaydownList
-            psubPBar(-1, alin.Count, "Creating Changes file " & Format(alin.Count, "#,##0") & " rows ....")
+            qsubPBar(-1, alin.Count, "Creating Changes file " & Format(alin.Count, "#,##0") & " rows ....")
             Dim dProgress As Double = 0
             Dim imLoopCount As Integer
             Dim imLoopCount2 As Integer

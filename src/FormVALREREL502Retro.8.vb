@@ -406,7 +406,7 @@ Partial Public Class FormVALREREL502Retro
                 ' same is done before opening the form.
                 Dim bSaveFASB315CreateMultiple As Boolean = bmVALREREL10CreateMultipleRecordsForMultipleFees
                 bmVALREREL10CreateMultipleRecordsForMultipleFees = False
-                alFASBArray = modfunFASBLoanPaymentStream502("12/31/2199", False, alFASBArray, 0)
+                alFASBArray = modfunFASBLoanPaymentStream501("12/31/2199", False, alFASBArray, 0)
                 bmVALREREL10CreateMultipleRecordsForMultipleFees = bSaveFASB315CreateMultiple
 
                 ' Fewer than two error entries lets Excel population start on a worker thread.

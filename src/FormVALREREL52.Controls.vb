@@ -18,4 +18,22 @@ Partial Class FormVALREREL52
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
+    Friend WithEvents TBoxConvertibleDate As TextBox
+    Friend WithEvents TBoxConvertibleRate As TextBox
+    Friend WithEvents TboxNewCallDate As TextBox
+    Friend WithEvents TboxNewCallPrice As TextBox
+    Private bDisplayTheirLoanID As Boolean
+    Private bIWasCalledByImport As Boolean
+    Private dnoterate As Double
+    Private dOurTerm As Double
+    Private dprincipal As Double
+    Private dtermballoon As Double = 0.0R
+    Private menuFileCopy As ToolStripMenuItem
+    Private menuFileOpen As ToolStripMenuItem
+    Private sOriginalPaymentsPerYear As String
+
+    Private bIShowedTwice As Boolean = False
+    Private dConstantRate As Double
+    Private dpayment As Double
+
 End Class

@@ -39,4 +39,28 @@ Partial Class FormVALREREL58
     Private sLabelTermText As String = ""
     Private sLabelTermToolTipText As String = ""
 
+    Private dadjustedprincipal As Double
+    Private ddaysinyear As Double
+    Private ddeferral As Double
+    Private dEIR As Double
+    Private dEIRoverride As Double
+    Private dexpense As Double
+    Private dincome As Double
+    Private dnoterate As Double
+    Private dpayment As Double
+    Private iMaxImportColumns As Integer
+    Private mMenuF2 As System.Windows.Forms.MenuItem
+    Private mMenuF3 As System.Windows.Forms.MenuItem
+
+    Friend WithEvents CB1 As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelFiscal As Label
+    Private bDoingPDF As Boolean
+    Private bIAmLoaded As Boolean
+    Private SalPageTwo As ArrayList
+
+    Private dOurTerm As Double
+    Private menuFileCopy As System.Windows.Forms.ToolStripMenuItem
+    Private menuFileOpen As System.Windows.Forms.ToolStripMenuItem
+    Private sOriginalPaymentsPerYear As String
+
 End Class

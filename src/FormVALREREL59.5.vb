@@ -554,7 +554,7 @@ Done:
 		Me.Cursor = System.Windows.Forms.Cursors.Default
 	End Sub
 	
-	Private Sub FormVALREREL59_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub FormVALREREL59_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Me.Text = ModCustomer.samCompanies(ModCustomer.imCompanyNumber, 4)
 		qsubSetFormSizes(Me)
 		

@@ -37,4 +37,43 @@ Partial Class FormVALREREL61
     Friend WithEvents PanelScreens As System.Windows.Forms.Panel
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
+    Private alKeepJV1 As ArrayList
+    Private alkeepJV2 As ArrayList
+    Private alSTarray As ArrayList
+    Private bBlankRowsWerePasted As Boolean
+    Private bFirstRowPastedOkay As Boolean
+    Private bThisIsSecondPass As Boolean
+    Private iAmImportErrorCount As Integer
+    Private iCodeColumns As Integer
+    Private irecordscount As Integer
+    Private mMenuF2 As MenuItem
+    Private mMenuF3 As MenuItem
+    Private mMenuF5 As MenuItem
+
+    Private bAlwaysDoTotalsOnly As Boolean
+    Private bCancellationsFileShouldExist As Boolean
+    Private bDoGraphs As Boolean
+    Private bExcludeF1enlarge As Boolean
+    Private bIShowedDemoMessage As Boolean
+    Private bRecordsAndSubTotals As Boolean
+    Private bShowFutureRecordsAsBlankIfCalculatingAPriorDate As Boolean
+    Private bTheyHaveTheTaxOption As Boolean
+    Private dSubtotalsOnlyThresholdCount As Integer
+    Private iLongTermMonths As Integer
+    Private sCancellationsFile As String
+    Private sPercentFile As String
+    Private sPercentSheetName As String
+
+    Private alCancellationRecords As ArrayList
+    Private bDoTheCancellationsLookup As Boolean
+    Private bLVwasCopied As Boolean
+    Private bTheFileWasImported As Boolean
+    Private iMaxImportColumns As Integer
+    Private sExcelReportFileNameOpened As String
+
+    Private alCancellationDates As ArrayList
+    Private bDemoCancellationMessageWasDisplayedAlready As Boolean
+    Private iCancellationFileErrors As Integer
+    Private sCancellationFileErrorMessages As String
+
 End Class

@@ -66,4 +66,18 @@ Partial Class FormVALREREL70
     Private iCurrentBox As TextBox
     Private mMenuF6 As MenuItem
 
+    Private dexpense As Double
+    Private dincome As Double
+    Private dpaymentsperyear As Double
+    Private mMenuF2 As MenuItem
+    Private mMenuF3 As MenuItem
+
+    Friend WithEvents RB361 As System.Windows.Forms.RadioButton
+    Private bIShowedTwice As Boolean = False
+    Private dadjustedprincipal As Double
+    Private ddeferral As Double
+    Private dpayment As Double
+    Private dprincipal As Double
+    Private dTerm As Double
+
 End Class

@@ -5,7 +5,7 @@ Imports System.Drawing.Printing
 Partial Public Class FormVALREREL71Bonds
     Inherits MasterForm
 
-    Private Sub FormVALREREL71Bonds_Load(sender As Object, e As EventArgs)
+    Private Sub FormVALREREL71Bonds_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = samCompanies(imCompanyNumber, 4)
         qsubSetFormSizes(Me)
         salPage = New ArrayList

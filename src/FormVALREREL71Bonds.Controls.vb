@@ -61,4 +61,15 @@ Partial Class FormVALREREL71Bonds
     Private menuFileOpen As System.Windows.Forms.ToolStripMenuItem
     Private sConvertibleValue As String = ""
 
+    Private iKeepMyFormHeight As Integer
+    Private mMenuF2 As MenuItem
+    Private mMenuF3 As MenuItem
+
+    Private alBoxes As ArrayList
+    Private bIamAfile As Boolean
+    Private mMenuRefresh As MenuItem
+    Private sQuarterFile As String
+
+    Private iCurrentBox As TextBox
+
 End Class

@@ -54,4 +54,32 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
     Private irowcelltoupdate As Integer
     Private sConvertibleValue As String = ""
 
+    Private Const IND13_sQuarterAddBack As Integer = 13
+    Private Const IND22_sDueDate As Integer = 22
+    Private Const IND29_sProcessingPrincipal As Integer = 29
+    Private Const IND2_dPrincipal As Integer = 2
+    Private Const IND30_sDeferredLoanFees As Integer = 30
+    Private Const IND31_sMaturityDate As Integer = 31
+    Private Const IND36_dYieldPercentage As Integer = 36
+    Private Const IND39_dEndingAccretion As Integer = 39
+    Private Const IND3_sOriginationDate As Integer = 3
+    Private Const IND43_sEarlyRedemptionDate As Integer = 43
+    Private Const IND44_dEarlyRedemptionPricePct As Integer = 44
+    Private Const IND45_dPurchasedInterest As Integer = 45
+    Private Const IND4_dPrincipalAvailable As Integer = 4
+    Private Const IND52_sRowNumber As Integer = 52
+    Private Const IND53_sRestatementtotheDate As Integer = 53
+    Private Const IND55_sLine72 As Integer = 55
+    Private Const IND56_sAccruedFrom As Integer = 56
+    Private Const IND57_dDeferralBeginningBalance As Integer = 57
+    Private Const IND59_sMonthEndMaturSellerCommentary As Integer = 59
+    Private Const IND5_dPrincipalDue As Integer = 5
+    Private Const IND60_sMonthEndMaturityDate As Integer = 60
+    Private Const IND64_sSAMMarkSweepOption As Integer = 64
+    Private Const IND70_SCallMaturityFromExcel As Integer = 70
+
+    Private bImportRecordisIssueCosts As Boolean = False
+    Private bImportRecordisOID As Boolean = False
+    Private iKeepMyFormHeight As Integer
+
 End Class

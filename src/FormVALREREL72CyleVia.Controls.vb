@@ -95,4 +95,38 @@ Partial Public Class FormVALREREL72CyleVia
     Dim sWorksheetName As String
     Dim sWorksheetRow As String
 
+    Dim bTheFileWasImported As Boolean
+    Dim dadjustedprincipal As Double
+    Dim ddeferral As Double
+    Dim dEIRoverride As Double
+    Dim dexpense As Double
+    Dim dincome As Double
+    Dim dnoterate As Double
+    Dim dpayment As Double
+    Dim dprincipal As Double
+    Dim dterm As Double
+
+    Dim bCashDueReport As Boolean
+    Dim bCouponStatusReport As Boolean
+    Dim bDoingRowHeaderReport As Boolean
+    Dim bFinalizedReport As Boolean
+    Dim bIncludeDetail As Boolean
+    Dim bIncludeTheJournal As Boolean
+    Dim bInterestAccrualActualReport As Boolean
+    Dim bInterestAccrualReport As Boolean
+    Dim bInterestAccrualReversal As Boolean
+    Dim bInterestAmoNETreport As Boolean
+    Dim bLVwasCopied As Boolean
+    Dim bNewRecordsReport As Boolean
+    Dim bParAmortizationReport As Boolean
+    Dim bTakeAllThisMonth As Boolean
+    Dim bUseReportView As Boolean
+    Dim iMaxImportColumns As Integer
+    Dim sAccrualJVisFor As String
+    Dim sExtraReportTitle As String
+
+
+
+
+
 End Class

@@ -60,4 +60,25 @@ Partial Public Class FormVALREREL72IssueCosts
     Dim sWorksheetName As String
     Dim sWorksheetRow As String
 
+
+    Dim bTheyWereRemindedAboutGoingBackInTime As Boolean
+    Dim bUseReportView As Boolean
+    Dim dadjustedprincipal As Double
+    Dim ddeferral As Double
+    Dim dEIRoverride As Double
+    Dim dexpense As Double
+    Dim dincome As Double
+    Dim dnoterate As Double
+    Dim dpayment As Double
+    Dim dprincipal As Double
+    Dim dterm As Double
+    Dim mMenuF5 As System.Windows.Forms.MenuItem
+    Dim mmenuF8 As MenuItem
+
+    Dim mMenuRefresh As MenuItem
+
+
+
+
+
 End Class

@@ -98,7 +98,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
     Dim dOIDthisperiod As Double
     Dim dRunningNcount As Double
     Dim dTotalPaydownsWhenTestingForPar As Double
-    Dim dtotals(3, 6) As Double
+    Dim dtotals(,) As Double
     Dim iAmImportErrorCount As Integer
     Dim iAmScheduleTotalLines As Integer
     Dim ibShortCountOkayToImport As Integer
@@ -128,5 +128,67 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
     Dim sWasDate As String
     Dim sWorksheetName As String
     Dim sWorksheetRow As String
+
+    Dim alMoveCursorArray As ArrayList
+    Dim bIAmLoaded As Boolean
+
+    Dim alIDNumbers As ArrayList
+    Dim bAppendRowNumber As Boolean
+    Dim bCashDueReport As Boolean
+    Dim bCostBasisInitialFileImportGenerateYTD As Boolean
+    Dim bCouponStatusReport As Boolean
+    Dim bDoingIssueCosts As Boolean
+    Dim bDoingRowHeaderReport As Boolean
+    Dim bExcelColumnHeaderError As Boolean
+    Dim bField45Active As Boolean
+    Dim bField46Active As Boolean
+    Dim bFinalizedReport As Boolean
+    Dim bFirstRowPastedOkay As Boolean
+    Dim bIncludeDetail As Boolean
+    Dim bIncludeTheJournal As Boolean
+    Dim bInterestAccrualActualReport As Boolean
+    Dim bInterestAccrualReport As Boolean
+    Dim bInterestAccrualReversal As Boolean
+    Dim bInterestAmoNETreport As Boolean
+    Dim bIShowedDemoMessage As Boolean
+    Dim bIToldThemAboutExcludedRecords As Boolean
+    Dim bListViewIsBigger As Boolean
+    Dim bLVwasCopied As Boolean
+    Dim bNewRecordsReport As Boolean
+    Dim bOkayToDisplayNetYTDMessage As Boolean
+    Dim bParAmortizationReport As Boolean
+    Dim bTakeAllThisMonth As Boolean
+    Dim bTheFileWasImported As Boolean
+    Dim bTheyPasted As Boolean
+    Dim bUseReportView As Boolean
+    Dim dGroupTotalExtensions(,) As Double
+    Dim iMaturedEarly As Integer
+    Dim iMaxImportColumns As Integer
+    Dim iTotalRecordsExcluded As Integer
+    Dim mmenuF11 As MenuItem
+    Dim mMenuF2 As MenuItem
+    Dim mMenuF3 As MenuItem
+    Dim mMenuF5 As System.Windows.Forms.MenuItem
+    Dim mmenuF8 As MenuItem
+    Dim mMenuFP As MenuItem
+    Dim mMenuNETReport As MenuItem
+    Dim mMenuNETReport2 As MenuItem
+    Dim sAccrualJVisFor As String
+    Dim sExcelReportFileName As String
+    Dim sExcelReportFileNameOpened As String
+    Dim sExtraReportTitle As String
+    Dim sLastYearQC As String
+    Dim sThisYearQC As String
+
+    Dim bOIDcolumnisIssueCosts As Boolean
+    Dim dadjustedprincipal As Double
+    Dim dexpense As Double
+    Dim dincome As Double
+    Dim dprincipal As Double
+    Dim mMenuRefresh As MenuItem
+
+
+
+
 
 End Class

@@ -79,4 +79,25 @@ Partial Class FormVALREREL76
     Private mMenuRefresh As MenuItem
     Private sQuarterFile As String
 
+    Private dexpense As Double
+    Private dincome As Double
+    Private mMenuF2 As MenuItem
+    Private mMenuF3 As MenuItem
+
+    Private bErrorOccurred As Boolean
+    Private dEIR As Double
+    Private dEIRoverride As Double
+    Private dTerm As Double
+
+    Private bLVwasCopied As Boolean
+    Private dadjustedprincipal As Double
+    Private dConstantRate As Double
+    Private ddeferral As Double
+
+    Private dnoterate As Double
+
+    Private bIShowedTwice As Boolean = False
+    Private dpayment As Double
+    Private dprincipal As Double
+
 End Class

@@ -95,7 +95,6 @@ Partial Public Class FormVALREREL78
     Dim ifield46Column As Integer
     Dim iField47CashBasisBondWasSoldinaPriorYear As Integer
     Dim ifield47Column As Integer
-    Dim ifld As Integer
     Dim iKeepMyFormHeight As Integer
     Dim sExcelFileName As String
     Dim sExpense As String
@@ -105,5 +104,42 @@ Partial Public Class FormVALREREL78
     Dim sSingleWorksheetName As String
     Dim sWorksheetName As String
     Dim sWorksheetRow As String
+
+    ' Positions in samRecord of the bond record fields this screen moves between while building the
+    ' journal voucher (same positions the sibling straight-line screens use by number), and the
+    ' posting-file column of samCompanies.
+    Friend Enum ifld
+        AmoDateXCEL = 1
+        AmoentryDate = 2
+        CostCenter = 3
+        CrLine = 4
+        OldAccum = 5
+        IntType = 6
+        Summary = 8
+        CompLine = 9
+        CostCenterComp = 10
+        DrSummary = 11
+        DrObject = 12
+        DrLine = 13
+        OrigMeth = 14
+        AmoOrigNam = 15
+        OldCarryVal = 17
+        SSU_JVFile = 17
+        BonusCost = 18
+        CapCosts = 19
+        StdCost = 20
+        OrigEndDt = 22
+        CurrentDollar = 24
+        FairAmort = 27
+        BooksCrPd = 28
+        DivXCEL = 29
+        ProcFee = 30
+        NextAmoDt = 31
+        BookValue = 33
+        AnnualRate = 36
+        OldAmount = 40
+        ConvReq = 42
+        BondsOn = 43
+    End Enum
 
 End Class

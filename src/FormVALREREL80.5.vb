@@ -840,7 +840,7 @@ Partial Public Class FormVALREREL80
                     AndAlso bmVALREREL80isVALREREL82 _
                     AndAlso bmCostBasisRateChangeOkay Then
                         '10/2/20 Hash this row out for group totals
-                        sReturn = modfunVALREREL80TestForPaydownHashRows(iActualRow, alPastedArray)
+                        sReturn = modfunFASBChangesIntoBondArray("P", iActualRow, alPastedArray)
                         If Trim(sReturn) <> "" Then
                             sErrorMessage &= sReturn
                         End If
@@ -851,7 +851,7 @@ Partial Public Class FormVALREREL80
                     AndAlso bmVALREREL80isVALREREL82 _
                     AndAlso bmCostBasisRateChangeOkay Then
                         sReturn = ""
-                        sReturn = modfunVALREREL80TestForRateChangeHashRows(iActualRow, alPastedArray)
+                        sReturn = modfunFASBChangesIntoBondArrayRates("R", iActualRow, alPastedArray)
                         If Trim(sReturn) <> "" Then
                             sErrorMessage &= sReturn
                         End If

@@ -15,7 +15,7 @@ Partial Public Class FormVALREREL81
     ''' Runs the whole layout before the cross-app block near the end, because that block fills the
     ''' list view from samRecord and needs the final captions and flags.
     ''' </summary>
-    Private Sub FormVALREREL81_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub FormVALREREL81_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         Text = samCompanies(imCompanyNumber, 4)
         qsubSetFormSizes(Me)

@@ -321,7 +321,7 @@ Partial Public Class FormVALREREL83
 
 #End Region
 
-    Private Sub FormVALREREL83_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL83_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = samCompanies(imCompanyNumber, 4)
 
         qsubSetFormSizes(Me)

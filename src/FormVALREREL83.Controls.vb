@@ -48,4 +48,9 @@ Partial Class FormVALREREL83
     Private dConstantRate As Double
     Private dprincipal As Double
 
+    Private dexpense As Double
+    Private dincome As Double
+    Private dpayment As Double
+    Private iKeepMyFormHeight As Integer
+
 End Class

@@ -303,9 +303,9 @@ Partial Public Class FormVALREREL84
                 sTotalsDescription = sTotalsDescription & "   Rates are $Weighted"
             End If
             Dim lvMainItem As New ListViewItem(sTotalsDescription)
-            lvMainItem.BackColor = ModColor.ModColorST1()
+            lvMainItem.BackColor = ModColor.ModColorST1
             If intTrend = 1 Or intTrend = 2 Then
-                lvMainItem.BackColor = ModColor.ModColorST1()
+                lvMainItem.BackColor = ModColor.ModColorST1
             End If
             With lvMainItem
                 .SubItems.Add(dInterestWeight)

@@ -712,7 +712,7 @@ Partial Public Class FormVALREREL84
                 ' Paydown rows are tested before rate change rows. The rate change test is skipped
                 ' when the paydown test already failed.
                 If sError = "" AndAlso bmVALREREL80isVALREREL82 AndAlso bmCostBasisRateChangeOkay Then 'Test if funds are available before purchasing
-                    sMidRows = modfunVALREREL80TestForPaydownHashRows(iActualRow, alPastedArray)
+                    sMidRows = modfunFASBChangesIntoBondArray("P", iActualRow, alPastedArray)
                     If Trim(sMidRows) <> "" Then
                         sError += sMidRows
                     End If
@@ -721,7 +721,7 @@ Partial Public Class FormVALREREL84
                 'update grid with rate change info
                 If sError = "" AndAlso bmVALREREL80isVALREREL82 AndAlso bmCostBasisRateChangeOkay Then
                     sMidRows = ""
-                    sMidRows = modfunVALREREL80TestForRateChangeHashRows(iActualRow, alPastedArray)
+                    sMidRows = modfunFASBChangesIntoBondArrayRates("R", iActualRow, alPastedArray)
                     If Trim(sMidRows) <> "" Then
                         sError += sMidRows
                     End If
@@ -864,7 +864,7 @@ Partial Public Class FormVALREREL84
 
                     'run the amortization engine
                     samRecord(31) = sD
-                    Dim alVALREREL84ArrayListForCalculatingDailyInterestScheduleForLoans As ArrayList = pfunModVALREREL84CalculateDailyInterestSchedule(bUseYield, sCalcDate, sD)
+                    Dim alVALREREL84ArrayListForCalculatingDailyInterestScheduleForLoans As ArrayList = ModFASBIndexedLoans.modfunFASBIndexedLoansPaymentStream(bUseYield, sCalcDate, sD)
 
                     If alVALREREL84ArrayListForCalculatingDailyInterestScheduleForLoans.Count > 0 Then
                         Dim du As Double = 0

@@ -343,7 +343,7 @@ Partial Public Class FormVALREREL84
         If RB1.Checked Then
             samRecord(3) = "T"
         Else
-            samRecord(3) = "T"
+            samRecord(3) = "F"
         End If
         If RB8.Checked Then
             samRecord(4) = "T"

@@ -1012,7 +1012,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 ' The paydown scan runs first. The rate-change scan runs only if
                                 ' the paydown scan returned nothing. Any returned text is a row
                                 ' error.
-                                sDollarPrincipalChangeNo = modfunVALREREL80TestForPaydownHashRows(iActualRow, alPastedArray)
+                                sDollarPrincipalChangeNo = modfunFASBChangesIntoBondArray("P", iActualRow, alPastedArray)
                                 If Not Trim(sDollarPrincipalChangeNo) = "" Then
                                     smNotes &= sDollarPrincipalChangeNo
                                 End If
@@ -1023,7 +1023,7 @@ Partial Public Class FormVALREREL84ELTALIO
                         If bmVALREREL80isVALREREL82 = True Then
                             If bmCostBasisRateChangeOkay = True Then
                                 sDollarPrincipalChangeNo = ""
-                                sDollarPrincipalChangeNo = modfunVALREREL80TestForRateChangeHashRows(iActualRow, alPastedArray)
+                                sDollarPrincipalChangeNo = modfunFASBChangesIntoBondArrayRates("R", iActualRow, alPastedArray)
                                 If Not Trim(sDollarPrincipalChangeNo) = "" Then
                                     smNotes &= sDollarPrincipalChangeNo
                                 End If
@@ -1235,7 +1235,7 @@ Partial Public Class FormVALREREL84ELTALIO
 
                         'update the on screen data before running the computations
                         'ticket #999
-                        Dim oParameterStringArrayListChanges As ArrayList = pfunModVALREREL84CalculateDailyInterestSchedule(bUseYield, sCalcDate, sDate)
+                        Dim oParameterStringArrayListChanges As ArrayList = ModFASBIndexedLoans.modfunFASBIndexedLoansPaymentStream(bUseYield, sCalcDate, sDate)
                         If oParameterStringArrayListChanges.Count > 0 Then
 
                             Dim dTotalStartOverForMonthOfCalc As Double = 0

@@ -196,9 +196,9 @@ Module ModAllocate
 
     ''' <summary>
     ''' A Journal Voucher of almJVArray on salPage (and MLV for the screen): one line a posting,
-    ''' debits and credits apart, with their totals.
+    ''' debits and credits apart, with their totals. True when the voucher holds a posting.
     ''' </summary>
-    Friend Sub modJVCreateALittleJournalVoucher(ByVal sExtraTitle As String)
+    Friend Function modJVCreateALittleJournalVoucher(ByVal sExtraTitle As String) As Boolean
         salPage = New ArrayList
         MLVColumns = New ArrayList
         MLV = New ArrayList
@@ -229,7 +229,8 @@ Module ModAllocate
         Dim sTotalCredits As String = modFieldRight(dCredits, 14)
         salPage.Add("L6" & LB & " " & LB & "L18" & LB & "Totals" & LB & "L23" & LB & " " & LB & "L25" & LB & " " & LB & "R14" & LB & sTotalDebits & LB & "R14" & LB & sTotalCredits)
         MLV.Add(" " & cmChar & "Totals" & cmChar & " " & cmChar & " " & cmChar & sTotalDebits & cmChar & sTotalCredits)
-    End Sub
+        Return iTx > 0
+    End Function
 
     ''' <summary>
     ''' Help for the Expand Allocation Records question of Future Projections (F), Trial Balance

@@ -67,6 +67,13 @@ Module ModDocPDQ
 #Region "B Major Categories"
 
     ''' <summary>
+    ''' Header of the PDQ topics outside processing: the application's own help header.
+    ''' </summary>
+    Private Function PERUNIT() As String
+        Return HApplication()
+    End Function
+
+    ''' <summary>
     ''' B family: processing, history, general ledger table, error codes and the exception report.
     ''' The header depends on the code, and some topics pull in others.
     ''' </summary>

@@ -2396,4 +2396,16 @@ Module ModFASB
 
         Return bOffense
     End Function
+
+    ''' <summary>
+    ''' Clears the report view state (columns, rows, notes, sort layout) before an upload file is
+    ''' made, so that it is not built on the columns of the report printed before it.
+    ''' </summary>
+    Friend Sub modListViewInitializePrint()
+        alMLVColumnNames = New ArrayList
+        MLVColumns = New ArrayList
+        MLV = New ArrayList
+        MLVText = ""
+        smFormReportViewSortStuff = ""
+    End Sub
 End Module

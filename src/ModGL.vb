@@ -1,4 +1,9 @@
 Module ModGL
+    ''' <summary>
+    ''' The offsetting posting FieldsGL's F4 leaves for the Record Listing (SetupEditGL) to post to
+    ''' the offset account: "offset account, date, -amount, description, check number, account".
+    ''' </summary>
+    Friend smLSBOFieldChangeBySystem As String = ""
 	'In visit folder we have what we want
 	Friend Sub psubModGLGetFieldNames()
         imMaxFields = 66

@@ -47,25 +47,23 @@ Partial Module ModLSBO
     ''' </summary>
     Friend Sub psubModLSBOzeroSam()
         Dim ix As Integer
-        With moddata
-            For ix = 1 To .imMaxFields
-                Select Case .saFType(ix)
+            For ix = 1 To moddata.imMaxFields
+                Select Case moddata.saFType(ix)
                     Case "A"
-                        .samRecord(ix) = ""
+                        moddata.samRecord(ix) = ""
                     Case "N"
-                        .samRecord(ix) = "0"
+                        moddata.samRecord(ix) = "0"
                     Case "D"
-                        .samRecord(ix) = ""
+                        moddata.samRecord(ix) = ""
                     Case "R"
-                        .samRecord(ix) = "0.00000"
+                        moddata.samRecord(ix) = "0.00000"
                     Case "M"
-                        .samRecord(ix) = "0.00"
+                        moddata.samRecord(ix) = "0.00"
                 End Select
             Next ix
             ' Field 30 is cleared whatever its type, since it holds the record ID shown in the
             ' report titles.
-            .samRecord(30) = ""
-        End With
+            moddata.samRecord(30) = ""
     End Sub
     '============================================================================================
     Friend Sub psubModLSBOCreateRecordView()
@@ -89,19 +87,17 @@ Partial Module ModLSBO
             RD(1) = "Value"
             salPage.Add(modfunListViewJoin("C"))
             Dim ix As Integer
-            With moddata
-                For ix = 1 To .imMaxFields
+                For ix = 1 To moddata.imMaxFields
                     ' Fields with zero length are left out of the view.
-                    If .iaFLen(ix) = 0 Then Continue For
-                    RD(0) = ix & ") " & .saFName(ix)
-                    If .saFType(ix) = "D" Then
-                        RD(1) = moddata.ShowAnyDate(.samRecord(ix))
+                    If moddata.iaFLen(ix) = 0 Then Continue For
+                    RD(0) = ix & ") " & moddata.saFName(ix)
+                    If moddata.saFType(ix) = "D" Then
+                        RD(1) = moddata.ShowAnyDate(moddata.samRecord(ix))
                     Else
-                        RD(1) = ModForm.qfunXApp(ix, .samRecord(ix))
+                        RD(1) = ModForm.qfunXApp(ix, moddata.samRecord(ix))
                     End If
                     salPage.Add(modfunListViewJoin("Y"))
                 Next
-            End With
 
         Catch
         End Try

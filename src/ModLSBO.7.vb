@@ -443,11 +443,10 @@ Partial Module ModLSBO
 
                 ' The With block only shortens the cmSplit and cmItalic references; other moddata
                 ' members below are still written in full.
-                With moddata
                     ' The copy/paste hint is added only when bmAdditionalReporting is set. Either
                     ' way, the line started above is ended with a feed.
                     If bmAdditionalReporting Then
-                        sPage += .cmSplit & .cmItalic & "(or copy/paste them from the Description file)" & moddata.smFeed
+                        sPage += moddata.cmSplit & moddata.cmItalic & "(or copy/paste them from the Description file)" & moddata.smFeed
 
                     Else
                         sPage += moddata.smFeed
@@ -456,7 +455,6 @@ Partial Module ModLSBO
                     sPage += "     MyValue1 (the first filter)" & moddata.smFeed
                     sPage += "     MyVlaue2 (a second filter)" & moddata.smFeed
                     sPage += moddata.smFeed
-                End With
 
                 sPage += "Tip:  For general ledger accounts:" & moddata.smFeed
                 sPage += "      If your chart of accounts has a base number plus branch/department/etc., keyin:" & moddata.smFeed

@@ -13,4 +13,11 @@ Module ModLSBO
     Friend alLSBOHistoryPH As ArrayList
     Friend smLSBODetailLoansFileName As String = "LSBODetailLoans"
     Friend smLSBOoffsetGLAccount As String = "OffsetGL"
+
+    ''' <summary>
+    ''' Screen line of the LS-BO record help: where the Record Listing is opened.
+    ''' </summary>
+    Friend Function SC() As String
+        Return cmItalic & cmFont08 & "Screen: System Menu, " & Trim(samCompanies(0, 2)) & " Record Listing" & smFeed
+    End Function
 End Module

@@ -57,7 +57,7 @@ Module ModRENLAVO
                 ' bFASBisforLoans must be set before this call, because it decides whether this
                 ' screen opens as the loan screen or the bond screen.
                 If bFASBisforLoans Then
-                    oform = New FormVALREREL10
+                    oform = New FormReportFASB
                 Else
                     oform = New FormReportFASBbond
                 End If
@@ -81,8 +81,6 @@ Module ModRENLAVO
                 oform = New FormViewClipboard
             Case "USCVIEW"
                 oform = New FormVALRERELMenu
-            Case "USCVIEWABOND"
-                oform = New FormVALREREL04
             Case "LSBOIMPORTDETAIL"
             ' The choices below compare smUSCchoice exactly, with no upper-casing or trimming, so
             ' " 71" or "71 " fall through every case and return the plain Form.
@@ -317,12 +315,6 @@ Module ModRENLAVO
                         End Select
                         bmMorePPQMethodsAreInUse = True
                         oform = New FormVALREREL18
-                    Case "181"
-                        If bShortFile Then
-                            ibShortCount = 25
-                        End If
-                        bmMorePPQMethodsAreInUse = True
-                        oform = New FormVALREREL18Schedule
                     Case "41"
                         If bShortFile Then
                             ibShortCount = 10
@@ -338,11 +330,6 @@ Module ModRENLAVO
                             ibShortCount = 10
                         End If
                         oform = New FormVALREREL48
-                    Case "51"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL51
                     Case "52"
                         If bShortFile Then
                             ibShortCount = 10
@@ -392,42 +379,13 @@ Module ModRENLAVO
                             ibShortCount = 10
                         End If
                         oform = New FormVALREREL59
-                    Case "4"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL12Calculator
-                    Case "57"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL57
-                    Case "5"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL04
-                    Case "55"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL55BondComparer
-                    Case "56"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL56
                     Case "6", "7", "8"
                         If bShortFile Then
                             ibShortCount = 25
                         End If
-                        ' Code "8" opens the extended screen only when no calling menu is set.
-                        ' Codes 6 and 7 always get the standard screen.
-                        If smUSCchoice = "8" And sUSCcallingMenu = "" Then
-                            oform = New FormVALREREL08More
-                        Else
-                            oform = New FormVALREREL08
-                        End If
+                        ' FormVALREREL08More holds the calculators of all three codes (6 SYD, 7 30-day
+                        ' straight line, 8 date to date).
+                        oform = New FormVALREREL08More
                     Case "584"
                         bmOkayToImportMultipleWorksheets = False
                         bmVALREREL10ImportMultipleFees = False
@@ -603,16 +561,6 @@ Module ModRENLAVO
                             ibShortCount = 25
                         End If
                         oform = New FormVALREREL20New
-                    Case "30", "31"
-                        If bShortFile Then
-                            ibShortCount = 5
-                        End If
-                        oform = New FormVALREREL30Allocate
-                    Case "60"
-                        If bShortFile Then
-                            ibShortCount = 10
-                        End If
-                        oform = New FormVALREREL60
                     Case "61"
                         If bShortFile Then
                             ibShortCount = 10

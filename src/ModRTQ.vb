@@ -4,6 +4,10 @@ Module ModRTQ
     ''' Not read or written anywhere in this module.
     ''' </summary>
     Friend RTQFiller As ListViewItem
+    ''' <summary>
+    ''' The Temp backup beside the GL's master file, set with sqFileMaster by modfunRTQGetMasterFileName.
+    ''' </summary>
+    Friend sqFileTemp As String = ""
   
     ''' <summary>
     ''' Filled by modsubRTQBreakOutPostings and cleared at the end of modfunRTQCreateDisplayRecord.
@@ -22,6 +26,14 @@ Module ModRTQ
     ''' account, description, offset account, offset description, RCFile and File#.
     ''' </summary>
     Friend smRTQGLStuff(5) As String
+    ''' <summary>
+    ''' Places in smRTQGLStuff, a row of the GL file: 0 GL Account, 1 Description, 2 Offset Account,
+    ''' 3 Offset Description, 4 RCFile (the GL number whose report code files this GL shares),
+    ''' 5 File#.
+    ''' </summary>
+    Friend Enum ENUMRTQGLSTUFF
+        iRTQGLNumberOfGLNumbers = 4
+    End Enum
     ''' <summary>
     ''' Counts every row in the GL file, including rows with a blank account that are never shown in
     ''' the list.
@@ -1391,6 +1403,82 @@ Module ModRTQ
         Return s
 
 
+    End Function
+
+    ''' <summary>
+    ''' Field names, short names, types and lengths of the RTQ reconciliation record as the field
+    ''' and posting help (modfunRTQFieldDescription, modfunRTQPostingDescription) describe them;
+    ''' field 30 is the ID. Fields 6 to 9 take the report code names of the GL chosen on the list
+    ''' (modsubRTQAssignGLStuff); fields no code names stay "Open" with length 0.
+    ''' </summary>
+    Friend Sub psubRTQ()
+        imMaxFields = 30
+        ReDim samRecord(0 To imMaxFields)
+        ReDim saShortFName(0 To imMaxFields)
+        ReDim saFName(0 To imMaxFields + 5)
+        ReDim saFType(0 To imMaxFields + 5)
+        ReDim iaFLen(0 To imMaxFields + 5)
+        saFType(0) = "A"
+        samRecord(0) = " "
+        For i As Integer = 1 To imMaxFields
+            psubRTQField(i, "Open", "Open", "A", 0)
+        Next
+        psubRTQField(1, "Description", "Desc", "A", 90)
+        psubRTQField(2, "Acquired Date", "Acquired", "D", 10)
+        psubRTQField(3, "Disposed Date", "Disposed", "D", 10)
+        psubRTQField(4, "General Ledger", "GL", "A", 20)
+        psubRTQField(5, "Warning Limit", "Limit", "M", 16)
+        psubRTQField(6, "ReportCodeA", "ReportCodeA", "A", 20)
+        psubRTQField(7, "ReportCodeB", "ReportCodeB", "A", 20)
+        psubRTQField(8, "ReportCodeC", "ReportCodeC", "A", 20)
+        psubRTQField(9, "Purpose Code", "Purpose Code", "A", 20)
+        psubRTQField(10, "Transaction Description", "TranDesc", "A", 40)
+        psubRTQField(12, "Review Date", "Review", "D", 10)
+        psubRTQField(13, "Review Reason", "Reason", "A", 40)
+        psubRTQField(14, "Posting Date", "PostDate", "D", 10)
+        psubRTQField(15, "Explanation", "Explain", "A", 40)
+        psubRTQField(17, "Upload Code", "Upload", "A", 20)
+        psubRTQField(18, "Offset Account", "Offset", "A", 20)
+        psubRTQField(20, "Notes", "Notes", "A", 0)
+        psubRTQField(21, "Balance", "Balance", "M", 16)
+        psubRTQField(22, "Over Limit", "OverLimit", "M", 16)
+        psubRTQField(23, "Available", "Available", "M", 16)
+        psubRTQField(30, "ID", "ID", "A", 12)
+        ModsFieldType = "9"
+        For i As Integer = 1 To imMaxFields
+            ModsFieldType = ModsFieldType & pfunRTQTypeDigit(saFType(i))
+        Next
+    End Sub
+
+    Private Sub psubRTQField(ByVal i As Integer, ByVal sName As String, ByVal sShortName As String, ByVal sType As String, ByVal iLength As Integer)
+        saFName(i) = sName
+        saShortFName(i) = sShortName
+        saFType(i) = sType
+        iaFLen(i) = iLength
+        Select Case sType
+            Case "M"
+                samRecord(i) = "0.00"
+            Case "N"
+                samRecord(i) = "0"
+            Case Else
+                samRecord(i) = ""
+        End Select
+    End Sub
+
+    ''' <summary>The ModsFieldType digit of a field type: 1 A, 2 D, 3 M, 5 N, 6 R.</summary>
+    Friend Function pfunRTQTypeDigit(ByVal sType As String) As String
+        Select Case sType
+            Case "D"
+                Return "2"
+            Case "M"
+                Return "3"
+            Case "N"
+                Return "5"
+            Case "R"
+                Return "6"
+            Case Else
+                Return "1"
+        End Select
     End Function
 
 End Module

@@ -160,6 +160,18 @@ Partial Module ModReporting
     End Sub
 
     ''' <summary>
+    ''' Clears all that a report run leaves behind: the sorted work, its page and list lines and the
+    ''' journal lines, so the next screen's report starts empty.
+    ''' </summary>
+    Friend Sub modReportingClearAll()
+        modReportingClear()
+        salPage = New ArrayList
+        MLV = New ArrayList
+        MLVColumns = New ArrayList
+        almJVArray = New ArrayList
+    End Sub
+
+    ''' <summary>
     ''' Adds the record totals of section 3 to every subtotal and the report total.
     ''' </summary>
     Private Sub psubaddtotals()

@@ -28,12 +28,15 @@ Partial Module ModReporting
 
         ' The match ignores case. A format that matches none of the cases builds nothing, but the
         ' reset below still runs.
+        ' Formats of one record layout share its report: the trial balances of the FASB layout
+        ' (574, 584, 04, CyleVia, 40) are USCFASBTB, the 61 codes the 15/20 codes listing, the 574
+        ' interest payable the cash due report and the 40 interest stream the cash projection.
         Select Case UCase(sFormat)
 
             Case "VALREREL574CASHOUTFLOWWREPORT"
                 psubVALREREL574CASHOUTFLOWREPORT(iSection)
             Case "VALREREL574TB"
-                psubVALREREL574TB(iSection)
+                psubUSCFASBTB(iSection)
             Case "VALREREL574INTERESTACCRUAL"
                 psubVALREREL574INTERESTACCRUAL(iSection)
             Case "VALREREL574INTERESTACCRUALREVERSAL"
@@ -45,9 +48,9 @@ Partial Module ModReporting
             Case "VALREREL574NETPROCEEDSSUMMARYREPORT"
                 psubVALREREL574NETPROCEEDSSUMMARYREPORT(iSection)
             Case "VALREREL574INTERESTPAYABLE"
-                PsubVALREREL574INTERESTPAYABLE(iSection)
+                psubVALREREL72CASHDUEREPORT(iSection)
             Case "VALREREL584TB"
-                psubVALREREL584TB(iSection)
+                psubUSCFASBTB(iSection)
             Case "VALREREL584TBHISTORIES"
                 psubVALREREL584TBHistories(iSection)
             Case "VALREREL72RECONCILIATIONREPORT"
@@ -59,11 +62,11 @@ Partial Module ModReporting
             Case "VALREREL80NEWERAINVESTORREPORT"
                 psubVALREREL80EltaLioInvestorReport(iSection)
             Case "VALREREL04TB"
-                psubVALREREL04TB(iSection)
+                psubUSCFASBTB(iSection)
             Case "USCFASBTB"
                 psubUSCFASBTB(iSection)
             Case "USCCYLEVIATB"
-                psubUSCCYLEVIATB(iSection)
+                psubUSCFASBTB(iSection)
             Case "VALREREL72CASHINTERESTAMONET"
                 psubVALREREL72CASHINTERESTAMONET(iSection)
             Case "VALREREL72TRIALBALANCE"
@@ -85,9 +88,9 @@ Partial Module ModReporting
             Case "VALREREL12INTERESTAMONETCOSTBASIS"
                 psubVALREREL12INTERESTAMONETcostbasis(iSection)
             Case "VALREREL40TRIALBALANCE"
-                psubVALREREL40TRIALBALANCE(iSection)
+                psubUSCFASBTB(iSection)
             Case "VALREREL40INTERESTSTREAM"
-                psubVALREREL40InterestStream(iSection)
+                psubVALREREL40OmnibusCashProjection(iSection)
             Case "USCOMNIBUSCASHFLOW"
                 psubVALREREL40OmnibusCashProjection(iSection)
             Case "VALREREL40PAYDOWNS"
@@ -97,7 +100,7 @@ Partial Module ModReporting
             Case "VALREREL1520CODES"
                 psubVALREREL1520CODES(iSection)
             Case "VALREREL61CODES"
-                psubVALREREL61CODES(iSection)
+                psubVALREREL1520CODES(iSection)
             Case "USCPARAMORTIZATION"
                 psubUSCPARAMORTIZATION(iSection)
         End Select

@@ -1,6 +1,9 @@
 Module ModSLQ
     ' SLQ FUNCTIONS *************************************************************************************************************
     Friend smSLQEnterPostingDate As String = ""
+    ' The line ends a pasted text box may already close with.
+    Private Const cmCR As String = vbCr
+    Private Const cmLF As String = vbLf
     ''' <summary>
     ''' Notes lines for the record being displayed. They are printed at the end of the record
     ''' summary.
@@ -2121,5 +2124,70 @@ Module ModSLQ
 
     End Function
 
+
+    ''' <summary>
+    ''' Field names, short names, types and lengths of the SLQ record as its field help
+    ''' (modfunSLQFieldDescription) and record display (modfunSLQCreateDisplayRecord) use them:
+    ''' fields 6 to 11 are the six Report Codes, named from the company's report code names file
+    ''' (six defaults written when it is missing), 21 to 25 the posted balances and 26 to 29 the
+    ''' "$" figures calculated from them; field 30 is the ID.
+    ''' </summary>
+    Friend Sub psubSLQ()
+        imMaxFields = 30
+        ReDim samRecord(0 To imMaxFields)
+        ReDim saShortFName(0 To imMaxFields)
+        ReDim saFName(0 To imMaxFields + 5)
+        ReDim saFType(0 To imMaxFields + 5)
+        ReDim iaFLen(0 To imMaxFields + 5)
+        saFType(0) = "A"
+        samRecord(0) = " "
+        psubSLQField(1, "Description", "Desc", "A", 90)
+        psubSLQField(2, "Acquired Date", "Acquired", "D", 10)
+        psubSLQField(3, "Disposed Date", "Disposed", "D", 10)
+        psubSLQField(4, "General Ledger", "GL", "A", 20)
+        psubSLQField(5, "Appraised Value", "Appraised", "M", 16)
+
+        smSLQReportCodeFileName = ModdataFunGetOurFolderPathAndFileName("SLQReportCodes") & imCompanyNumber & ".txt"
+        alSLQReportCodeNames = modDataFunReadAnyFile(smSLQReportCodeFileName, "Report Code Names")
+        If alSLQReportCodeNames.Count < 6 Then
+            For i As Integer = alSLQReportCodeNames.Count To 5
+                alSLQReportCodeNames.Add("ReportCode" & Chr(65 + i))
+            Next
+            modDatasubSaveAnyFile(smSLQReportCodeFileName, "Report Code Names", alSLQReportCodeNames, True)
+        End If
+        For i As Integer = 6 To 11
+            psubSLQField(i, Trim(CStr(alSLQReportCodeNames(i - 6))), Trim(CStr(alSLQReportCodeNames(i - 6))), "A", 20)
+        Next
+        ' Four review dates (12, 14, 16, 18), each followed by its reason.
+        For i As Integer = 1 To 4
+            psubSLQField(10 + i * 2, "Review Date " & i, "Review" & i, "D", 10)
+            psubSLQField(11 + i * 2, "Review Reason " & i, "Reason" & i, "A", 40)
+        Next
+        psubSLQField(20, "Notes", "Notes", "A", 0)
+        psubSLQField(21, "Asset", "Asset", "M", 16)
+        psubSLQField(22, "Liability", "Liability", "M", 16)
+        psubSLQField(23, "Reserve", "Reserve", "M", 16)
+        psubSLQField(24, "Income", "Income", "M", 16)
+        psubSLQField(25, "Expense", "Expense", "M", 16)
+        ' The sum of 26 and 27 is sModSLQNetBoth, "$NetBoth[A+R-L+E-I]"; the "Apprsl" in 28 and
+        ' 29 is replaced by the name of a second appraisal.
+        psubSLQField(26, "$Net[A+R-L]", "$Net[A+R-L]", "M", 16)
+        psubSLQField(27, "$Net[E-I]", "$Net[E-I]", "M", 16)
+        psubSLQField(28, "$Apprsl-Asset", "$Apprsl-Asset", "M", 16)
+        psubSLQField(29, "$Apprsl-Net[A+R-L]", "$Apprsl-Net[A+R-L]", "M", 16)
+        psubSLQField(30, "ID", "ID", "A", 12)
+        ModsFieldType = "9"
+        For i As Integer = 1 To imMaxFields
+            ModsFieldType = ModsFieldType & pfunRTQTypeDigit(saFType(i))
+        Next
+    End Sub
+
+    Private Sub psubSLQField(ByVal i As Integer, ByVal sName As String, ByVal sShortName As String, ByVal sType As String, ByVal iLength As Integer)
+        saFName(i) = sName
+        saShortFName(i) = sShortName
+        saFType(i) = sType
+        iaFLen(i) = iLength
+        If sType = "M" Then samRecord(i) = "0.00" Else samRecord(i) = ""
+    End Sub
 
 End Module

@@ -133,7 +133,7 @@ Module ModVALREREL141
                     If i > 0 Then    ' since beginning data has less cols
                         If b = True Then
                             Try
-                                sa(0) = Trim(pfunVALREREL310RemoveCharactersFromColumnA(sa(0)))   ' R or P or #'s with stuff after are treated as comments
+                                sa(0) = Trim(pfunVALREREL141RemoveCharactersFromColumnA(sa(0)))   ' R or P or #'s with stuff after are treated as comments
                                 ' Rows with a blank column A are dropped without an error.
                                 If Trim(sa(0)) <> "" Then
 
@@ -229,7 +229,7 @@ Module ModVALREREL141
 
         Dim sMessage As String = " File import Row " & irow & ", Record: " & sLoan & " "
 
-        modsubVALRERELUnpackFASBRecord141(sData, sMessage, True)
+        modsubVALRERELUnpackFASBRecord(sData, sMessage, True)
 
         ' If unpacking fails, the key is not registered, so the row is not checked for duplicates.
         If bUnpackedOkay = False Then

@@ -10,7 +10,7 @@ Imports System.Linq
 
 Partial Public Class SetupEditBELTERA
     Inherits RENLAVO.MasterForm
-    Private Sub MasterPPQ_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub MasterPPQ_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         ' CStr on a Keys value gives its number as text, so F1 becomes "112", and every case below
         ' compares against these strings.
         smKeyDown = CStr(e.KeyCode)

@@ -3,7 +3,7 @@ Imports RENLAVO.moddata
 Partial Public Class SetupEditGL
     Inherits MasterForm
 
-    Private Sub MasterPPQ_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub MasterPPQ_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
 
         ' Converting Keys to a String gives the numeric key code, so Enter becomes "13". Every
         ' case below compares these strings.

@@ -41,6 +41,7 @@ Partial Module ModDocVALREREL
     Friend sUSCcallingMenu As String = ""
     Friend bmVALREREL53IsActive As Boolean = False
     Friend bmVALREREL53ColumnsAthruGonlyIsActive As Boolean = False   '20240510
+    Friend bmVALREREL84IsActive As Boolean = False
     Friend smVALRERELFileDemoHiOrder As String = ""
     Friend smVALRERELExcelLayoutFile As String = "Layouts#.xls"
 

@@ -277,4 +277,118 @@ Public Class FasbTests
         Assert.Equal(1, ModFASB.alFASBErrors.Count)
     End Sub
 
+    ' A scratch copy of data/ started as company iCompany, with the test Print Work presets of
+    ' the FASB screens (subtotals of field 9 within field 6 for bonds, field 6 for loans).
+    Private Shared Function StartFasbCompany(ByVal iCompany As Integer) As String
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-fasbreports-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(DataFolder())
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        Dim sTestData As String = Path.Combine(Directory.GetParent(DataFolder()).FullName, "tests", "RENLAVO.Tests", "data")
+        For Each sName As String In {"Print.abq", "Print.pdq"}
+            File.Copy(Path.Combine(sTestData, sName), Path.Combine(sWork, sName), True)
+        Next
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
+        ModListView.alProgressBar = New ArrayList
+        ModCustomer.imCompanyNumber = iCompany
+        ModCustomer.psubmodCustomerInitialize()
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Return sWork
+    End Function
+
+    ' Runs the report tasks sTasks of a FASB Report Options screen for the month of sFrom to
+    ' sThru as a monthly posting (from the import file); every report view that opens is read
+    ' (its rows, cells joined by "|") and closed.
+    Private Shared Function RunFasbReport(ByVal tboxFrom As System.Windows.Forms.TextBox, ByVal tboxThru As System.Windows.Forms.TextBox, ByVal sTasks As String, ByVal sFrom As String, ByVal sThru As String, ByVal doReports As Action) As String
+        Dim alRows As New List(Of String)
+        ModCustomer.samReports(0, 1) = "Monthly Posting"
+        ModCustomer.samReports(0, 2) = sTasks
+        tboxFrom.Text = sFrom
+        tboxThru.Text = sThru
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each o As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
+                                   Dim v As FormReportView = TryCast(o, FormReportView)
+                                   If v IsNot Nothing AndAlso v.Visible Then
+                                       For Each item As System.Windows.Forms.ListViewItem In v.ListView1.Items
+                                           Dim s As String = ""
+                                           For Each c As System.Windows.Forms.ListViewItem.ListViewSubItem In item.SubItems
+                                               s &= c.Text & "|"
+                                           Next
+                                           alRows.Add(s)
+                                       Next
+                                       v.Close()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        ModCustomer.bEOM = True
+        Try
+            doReports()
+        Finally
+            ModCustomer.bEOM = False
+            t.Stop()
+            t.Dispose()
+        End Try
+        Return String.Join(vbLf, alRows)
+    End Function
+
+    ' B1 on the bond Report Options screen: the monthly posting of the import file prints the
+    ' trial balance, a row a bond with a general ledger subtotal and the report total, and writes
+    ' the upload file: the month's discount accretion debits 1410 and credits income 4410, the
+    ' premium amortization debits expense 5410 and credits 1420.
+    <Fact>
+    Public Sub BondReportOptionsPrintTheTrialBalanceAndWriteTheUploadFile()
+        Dim sWork As String = StartFasbCompany(10)
+        ModFASB.sFASBImportFileName = "FASBabq10.txt"
+        ModFASB.sFASBGLTableName = "GLTABLE.txt"
+        ModFASB.sFASBImportTableName = "BCOMMON"
+        bmUpload = True
+        Dim f As New FormReportFASBbond
+        Dim sAll As String
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            sAll = RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, "RE00 CW00 SW01 PW01 UN00", "11/01/2024", "11/30/2024", AddressOf f.psubDoReports)
+        Finally
+            f.Close()
+        End Try
+        Assert.Contains("B1001|", sAll)
+        Assert.Contains("B1002|", sAll)
+        Assert.Contains("Report Total|", sAll)
+        Assert.Contains("ST1:", sAll)
+        Dim sUpload As String = File.ReadAllText(Path.Combine(sWork, "Upload10.txt"))
+        Assert.Contains("A00001", sUpload)
+        For Each sGL As String In {"1410", "4410", "5410", "1420"}
+            Assert.Contains(sGL, sUpload)
+        Next
+    End Sub
+
+    ' B2 on the loan Report Options screen: the monthly posting of the PDQ import file prints
+    ' the loan trial balance, a row a loan and the report total.
+    <Fact>
+    Public Sub LoanReportOptionsPrintTheTrialBalanceOfTheImportFile()
+        StartFasbCompany(11)
+        ModFASB.sFASBImportFileName = "Unitpdq11.txt"
+        ModFASB.sFASBImportTableName = "STANDARD"
+        Dim f As New FormReportFASB
+        Dim sAll As String
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            sAll = RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, "RE00 CW00 SW01 PW01", "12/01/2024", "12/31/2024", AddressOf f.psubDoReports)
+        Finally
+            f.Close()
+        End Try
+        For Each sLoan As String In {"L2001|", "L2002|", "L2003|", "L2004|"}
+            Assert.Contains(sLoan, sAll)
+        Next
+        Assert.Contains("Report: ", sAll)
+    End Sub
+
 End Class

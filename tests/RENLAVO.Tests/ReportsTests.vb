@@ -275,4 +275,56 @@ Public Class ReportsTests
             f.Dispose()
         End Try
     End Sub
+
+    ' The par amortization report of the FASB calculators (USCPARAMORTIZATION through
+    ' modReportingSortWork): records sorted and subtotalled on their par GL accounts (fields 9
+    ' and 10), the par totals, and one journal line a subtotal, field 9's account credited and
+    ' field 10's debited with the period's par amortization.
+    <Fact>
+    Public Sub ParAmortizationReportTotalsAndJournalsEachParAccount()
+        moddata.imMaxFields = 63
+        ModDocVALREREL.smUSCchoice = "44"
+        ModAllocate.almJVArray = New ArrayList
+        moddata.bmCancelPBar = False
+        moddata.bmMoreReportsAreComing = False
+        Dim alRecords As New ArrayList
+        For Each sa As String() In {New String() {"B1", "01/15/2025", "100000.00", "1000.00", "3000.00", "97000.00"},
+                                    New String() {"B2", "03/01/2025", "50000.00", "500.00", "1500.00", "48500.00"}}
+            ReDim moddata.samRecord(moddata.imMaxFields)
+            For i As Integer = 0 To moddata.imMaxFields
+                moddata.samRecord(i) = ""
+            Next
+            moddata.samRecord(0) = " "
+            moddata.samRecord(30) = sa(0)
+            moddata.samRecord(3) = sa(1)
+            moddata.samRecord(12) = "12/31/2029"
+            moddata.samRecord(4) = sa(2)
+            moddata.samRecord(24) = sa(3)
+            moddata.samRecord(25) = sa(4)
+            moddata.samRecord(26) = sa(5)
+            moddata.samRecord(27) = "60"
+            moddata.samRecord(29) = "48"
+            moddata.samRecord(11) = "D"
+            moddata.samRecord(9) = "4000"
+            moddata.samRecord(10) = "1200"
+            alRecords.Add(moddata.modPack())
+        Next
+
+        ModReporting.modReportingSortWork(alRecords, "3,9,10", "9,10", "USCPARAMORTIZATION", True, "January 2026", "Par amortization")
+
+        Dim sPage As String = String.Join(vbLf, ModCustomer.salPage.Cast(Of Object).Select(Function(o) CStr(o)))
+        Assert.Contains("B1", sPage)
+        Assert.Contains("B2", sPage)
+        Assert.Contains("150,000.00", sPage)
+        Assert.Contains("145,500.00", sPage)
+        Assert.Equal(2, ModAllocate.almJVArray.Count)
+        ModAllocate.modsubAllocateUnpackJVArray(CStr(ModAllocate.almJVArray(0)))
+        Assert.Equal("4000", ModGlobals.smJVGLNumber)
+        Assert.Equal("C", ModAllocate.smJournalDorC)
+        Assert.Equal(1500D, ModAllocate.dmJournalAmount)
+        ModAllocate.modsubAllocateUnpackJVArray(CStr(ModAllocate.almJVArray(1)))
+        Assert.Equal("1200", ModGlobals.smJVGLNumber)
+        Assert.Equal("D", ModAllocate.smJournalDorC)
+        Assert.Equal(1500D, ModAllocate.dmJournalAmount)
+    End Sub
 End Class

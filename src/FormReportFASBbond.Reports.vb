@@ -1,0 +1,908 @@
+Option Strict Off
+Option Explicit On
+
+Partial Public Class FormReportFASBbond
+    Inherits MasterForm
+
+    ' Subtotal fields of the last Sort Work preset, for a Print Work preset that names none.
+    Private sSortSetPrintWork As String = ""
+
+    ''' <summary>
+    ''' Task CW: the work file, every imported (or history) record that passes the date ranges and
+    ''' the Field Filters of the Report Options screen; sList keeps each one's place in it. alIDs
+    ''' gets the numeric IDs (field 30) in ascending order for the report footnote.
+    ''' </summary>
+    Private Sub psubCreateWork(ByVal iPreset As Integer)
+        imError = 0
+        alWork = New ArrayList
+        sList = New ArrayList
+        alIDs = New ArrayList
+        iMin = 1
+        iMax = Math.Min(UBound(saFValues), imMaxFields)
+        Dim iCount As Integer = almRecords.Count
+        qsubPBar(-1, iCount, "Selecting records")
+        Dim i As Integer
+        For i = 0 To almRecords.Count - 1
+            modUnpack(almRecords(i))
+            If pfunRecordMeetsFilters() Then
+                alWork.Add(almRecords(i))
+                sList.Add(modFieldRight(alWork.Count - 1, 6))
+                Dim dID As Decimal
+                If Decimal.TryParse(Trim(samRecord(30)), dID) Then alIDs.Add(CLng(dID))
+            End If
+            If (i + 1) Mod qfunBumpPbar(iCount) = 0 Then
+                qsubPBar(i + 1, 0, "")
+                If bmCancelPBar Then Exit For
+            End If
+        Next
+        alIDs.Sort()
+        iWorkCount = alWork.Count
+    End Sub
+
+    ''' <summary>
+    ''' Date ranges of the FASB records: pair 2 Begin (field 3) and pair 3 Maturity (field 22);
+    ''' "Any Date" on both sides tests nothing. Then the Field Filters of every field that has one.
+    ''' </summary>
+    Private Function pfunRecordMeetsFilters() As Boolean
+        Dim iaDateFields() As Integer = {0, 0, 3, 22}
+        Dim iPair As Integer
+        For iPair = 2 To 3
+            If saDatesPrint(iPair, 1) = "Any Date" And saDatesPrint(iPair, 2) = "Any Date" Then Continue For
+            If saDates(iPair, 1) Is Nothing Or saDates(iPair, 2) Is Nothing Then Continue For
+            Dim sDate As String = modDateYYYY(samRecord(iaDateFields(iPair)))
+            If sDate < saDates(iPair, 1) Or sDate > saDates(iPair, 2) Then Return False
+        Next
+        Dim iFld As Integer
+        For iFld = iMin To iMax
+            If Trim(saFValues(iFld)) <> "" Then
+                If Not pfunFieldMeetsFilter(iFld, samRecord(iFld), saFValues(iFld)) Then Return False
+            End If
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' One field against its Filter values (one a line): a record passes when it matches one of
+    ''' the plain or ?contains values, every &gt; and &lt; value, and no -exclude value. A first line
+    ''' "#start.length" tests part of the value, "#n" the n-th hyphenated part.
+    ''' </summary>
+    Private Function pfunFieldMeetsFilter(ByVal iFld As Integer, ByVal sFieldValue As String, ByVal sFilter As String) As Boolean
+        Dim sValue As String = Trim(sFieldValue)
+        Dim bNumeric As Boolean = saFType(iFld) = "M" Or saFType(iFld) = "N" Or saFType(iFld) = "R"
+        Dim saLines() As String = Split(Replace(sFilter, vbLf, ""), vbCr)
+        Dim iFirst As Integer = 0
+        Do While iFirst <= UBound(saLines) AndAlso Trim(saLines(iFirst)) = ""
+            iFirst += 1
+        Loop
+        If iFirst > UBound(saLines) Then Return True
+        Dim sFirst As String = Trim(saLines(iFirst))
+        If sFirst.StartsWith("#") Then
+            Dim sa() As String = Split(sFirst.Substring(1), ".")
+            If UBound(sa) >= 1 Then
+                Dim iStart As Integer = CInt(Val(sa(0)))
+                Dim iLen As Integer = CInt(Val(sa(1)))
+                If iStart < 1 Or Len(sValue) < iStart Then
+                    sValue = ""
+                ElseIf iLen = 99 Or iStart - 1 + iLen > Len(sValue) Then
+                    sValue = sValue.Substring(iStart - 1)
+                Else
+                    sValue = sValue.Substring(iStart - 1, iLen)
+                End If
+            Else
+                Dim iPart As Integer = CInt(Val(sa(0)))
+                Dim sParts As String = sValue
+                If iFld >= 9 And iFld <= 11 Then sParts = sParts.Replace(" ", "-").Replace(".", "-")
+                Dim saParts() As String = Split(sParts, "-")
+                If iPart >= 1 And iPart - 1 <= UBound(saParts) Then sValue = saParts(iPart - 1) Else sValue = ""
+            End If
+            bNumeric = False
+            iFirst += 1
+        End If
+
+        Dim bAnyInclude As Boolean = False
+        Dim bIncluded As Boolean = False
+        Dim i As Integer
+        For i = iFirst To UBound(saLines)
+            Dim sCrit As String = Trim(saLines(i))
+            If sCrit = "" Then Continue For
+            Select Case sCrit.Substring(0, 1)
+                Case "-"
+                    If pfunFilterEquals(sValue, sCrit.Substring(1), bNumeric, Not bNumeric) Then Return False
+                Case ">"
+                    If Not pfunFilterCompare(sValue, sCrit.Substring(1), bNumeric, 1) Then Return False
+                Case "<"
+                    If Not pfunFilterCompare(sValue, sCrit.Substring(1), bNumeric, -1) Then Return False
+                Case "?"
+                    bAnyInclude = True
+                    Select Case UCase(sCrit)
+                        Case "?BLANK"
+                            If sValue = "" Then bIncluded = True
+                        Case "?VALUE"
+                            If sValue <> "" Then bIncluded = True
+                        Case Else
+                            If InStr(sValue, sCrit.Substring(1), CompareMethod.Text) > 0 Then bIncluded = True
+                    End Select
+                Case Else
+                    bAnyInclude = True
+                    If pfunFilterEquals(sValue, sCrit, bNumeric, False) Then bIncluded = True
+            End Select
+        Next
+        Return bIncluded Or Not bAnyInclude
+    End Function
+
+    Private Function pfunFilterEquals(ByVal sValue As String, ByVal sCrit As String, ByVal bNumeric As Boolean, ByVal bContains As Boolean) As Boolean
+        sCrit = Trim(sCrit)
+        If bNumeric AndAlso IsNumeric(sCrit) Then
+            Return IsNumeric(sValue) AndAlso CDec(sValue) = CDec(sCrit)
+        End If
+        If bContains Then Return InStr(sValue, sCrit, CompareMethod.Text) > 0
+        Return String.Compare(sValue, sCrit, True) = 0
+    End Function
+
+    Private Function pfunFilterCompare(ByVal sValue As String, ByVal sCrit As String, ByVal bNumeric As Boolean, ByVal iSign As Integer) As Boolean
+        sCrit = Trim(sCrit)
+        Dim iCompare As Integer
+        If bNumeric AndAlso IsNumeric(sCrit) Then
+            Dim dValue As Decimal = 0
+            If IsNumeric(sValue) Then dValue = CDec(sValue)
+            iCompare = Decimal.Compare(dValue, CDec(sCrit))
+        Else
+            iCompare = String.Compare(sValue, sCrit, True)
+        End If
+        Return Math.Sign(iCompare) = iSign
+    End Function
+
+    ''' <summary>
+    ''' The subtotal fields (two digits each, inner first) of Print Work preset iPreset, or "" when
+    ''' the preset line is missing or names none.
+    ''' </summary>
+    Private Function pfunPresetSubtotalFields(ByVal iPreset As Integer) As String
+        Dim sPreset As String
+        Try
+            sPreset = modDataGetPrintWorkPreset(iPreset)
+        Catch
+            Return ""
+        End Try
+        If Len(sPreset) <= 17 Then Return ""
+        Dim sFields As String = Split(sPreset.Substring(17) & " ", " ")(0)
+        If sFields = "00" Then Return ""
+        Return sFields
+    End Function
+
+    ''' <summary>
+    ''' Task SW: sorts the work file on the subtotal fields of preset iPreset, outer first, then on
+    ''' the ID (field 30). The field list is kept in sSortSetPrintWork for a Print Work preset that
+    ''' names none.
+    ''' </summary>
+    Private Sub psubSortWork(ByVal iPreset As Integer)
+        imError = 0
+        Dim sFields As String = pfunPresetSubtotalFields(iPreset)
+        sSortSetPrintWork = sFields
+        Dim alKeyFields As New ArrayList
+        Dim i As Integer
+        For i = Len(sFields) - 2 To 0 Step -2
+            If IsNumeric(sFields.Substring(i, 2)) Then alKeyFields.Add(CInt(sFields.Substring(i, 2)))
+        Next
+        alKeyFields.Add(30)
+        Dim saKeys(alWork.Count - 1) As String
+        Dim oaWork(alWork.Count - 1) As Object
+        For i = 0 To alWork.Count - 1
+            modUnpack(alWork(i))
+            Dim sKey As String = ""
+            For Each iFld As Integer In alKeyFields
+                If iFld > 0 And iFld <= UBound(samRecord) Then
+                    sKey &= pfunModSort(iFld, samRecord(iFld), saFType(iFld), iaFLen(iFld)) & cmChar
+                End If
+            Next
+            saKeys(i) = sKey & Format(i, "0000000000")
+            oaWork(i) = alWork(i)
+        Next
+        Array.Sort(saKeys, oaWork, StringComparer.Ordinal)
+        alWork = New ArrayList(oaWork)
+    End Sub
+
+    ''' <summary>
+    ''' Tasks PW (print), UW and EW: preset line iPreset of the Print Work Presets file (the format,
+    ''' a space, one print code a section 1 to 10 for sDo, a space, the subtotal fields as two
+    ''' digits inner first, a space and the name). The work file is run through psubDoFormat: 1 the
+    ''' title, 3 each record, 4 to 8 the subtotal breaks from inner to outer, 10 the report total;
+    ''' then PW prints it.
+    ''' </summary>
+    Private Sub psubPrintWork(ByVal iPreset As Integer, ByVal bPrint As Boolean)
+        imError = 0
+        Dim sPreset As String
+        Try
+            sPreset = modDataGetPrintWorkPreset(iPreset)
+        Catch ex As Exception
+            sPreset = ""
+        End Try
+        If Len(sPreset) < 16 Then
+            imError = 1
+            Exit Sub
+        End If
+        sReportFormat = Trim(sPreset.Substring(0, 5))
+        Dim i As Integer
+        For i = 1 To 10
+            sDo(i) = sPreset.Substring(5 + i, 1)
+        Next
+        Dim sFields As String = pfunPresetSubtotalFields(iPreset)
+        If Trim(sFields) = "" Then sFields = sSortSetPrintWork
+        Dim iLevels As Integer = 0
+        iSubs = New Integer(5) {}
+        For i = 0 To Len(sFields) - 2 Step 2
+            If iLevels < 5 AndAlso IsNumeric(sFields.Substring(i, 2)) AndAlso CInt(sFields.Substring(i, 2)) > 0 Then
+                iLevels += 1
+                iSubs(iLevels) = CInt(sFields.Substring(i, 2))
+            End If
+        Next
+        iSubsCount = iLevels
+
+        salPage = New ArrayList
+        salLines = New ArrayList
+        MLV = New ArrayList
+        MLVColumns = New ArrayList
+        MLVText = ""
+        daTotals = New Decimal(10, 16) {}
+        iaIDCount = New Integer(10) {}
+        daWorker = New Decimal(50) {}
+        sTotalBreak = New String(6) {}
+        iEIRRecalcCodes = New Integer(4) {}
+        iMaturityCount = New Integer(3) {}
+        iEffectiveRateChangeCount = 0
+        iNewLoanCount = 0
+        iActualReversalRecordCount = 0
+        bDoesTrialContainReversalRecords = False
+        iSubTotal = 0
+
+        qsubPBar(-1, alWork.Count, "Formatting " & sReportFormat)
+        psubDoFormat(1)
+        Dim L As Integer
+        Dim r As Integer
+        For r = 0 To alWork.Count - 1
+            modUnpack(alWork(r))
+            If r > 0 Then
+                Dim iBreak As Integer = 0
+                For L = iLevels To 1 Step -1
+                    If UCase(Trim(samRecord(iSubs(L)))) <> UCase(sTotalBreak(L)) Then
+                        iBreak = L
+                        Exit For
+                    End If
+                Next
+                If iBreak > 0 Then
+                    ' The subtotal lines name and total the group just ended, so its last record
+                    ' is current while they are built.
+                    modUnpack(alWork(r - 1))
+                    For L = 1 To iBreak
+                        iSubTotal = L
+                        psubDoFormat(3 + L)
+                    Next
+                    modUnpack(alWork(r))
+                End If
+            End If
+            For L = 1 To iLevels
+                sTotalBreak(L) = Trim(samRecord(iSubs(L)))
+            Next
+            iSubTotal = 0
+            psubDoFormat(3)
+            If (r + 1) Mod qfunBumpPbar(alWork.Count) = 0 Then
+                qsubPBar(r + 1, 0, "")
+                If bmCancelPBar Then Exit Sub
+            End If
+        Next
+        If alWork.Count > 0 Then
+            For L = 1 To iLevels
+                iSubTotal = L
+                psubDoFormat(3 + L)
+            Next
+        End If
+        iSubTotal = 0
+        psubDoFormat(10)
+        If bPrint And imError = 0 And Not bmCancelPBar Then psubPrintit()
+    End Sub
+
+    ''' <summary>
+    ''' Builds one section of the report in sReportFormat and moves its lines to salPage, then
+    ''' clears that section's record count and totals. The record's amounts are set in row 3
+    ''' before the format routine runs, and added to rows 4 to 10 after it, because the format
+    ''' routine itself sets the new record deferral (column 12) of a NEWRECORD record.
+    ''' </summary>
+    Private Sub psubDoFormat(ByVal idoFormat As Integer)
+        iSection = idoFormat
+        salLines = New ArrayList
+        If iSection = 3 Then psubAddTotals()
+
+        Select Case sReportFormat
+            Case "TBABQ"
+                psubTBABQCOMMON(iSection)
+            Case Else
+                If iSection = 10 Then
+                    Dim sMsg As String = smFeed & "Processing Error:" & smFeed
+                    sMsg &= "The requested print work option failed to execute." & smFeed & smFeed
+                    sMsg &= "Reason:  psubDoFormat could not find: " & sReportFormat
+                    qsubQuickError("", sMsg, "")
+                End If
+        End Select
+
+        If iSection = 3 Then
+            Dim iRow, iCol As Integer
+            For iRow = 4 To 10
+                For iCol = 1 To UBound(daTotals, 2)
+                    daTotals(iRow, iCol) += daTotals(3, iCol)
+                Next
+            Next
+        End If
+
+        If iSection = 1 Then imTitleLines = salLines.Count
+
+        If sDo(iSection) <> "0" AndAlso salLines.Count > 0 Then
+            salPage.AddRange(salLines)
+            salLines = New ArrayList
+            If iSection > 3 And iSection < 10 Then
+                If UCase(sDo(iSection)) <> "T" AndAlso Not (bIsOutputMatrix And iSubs(iSubTotal) = 30) Then
+                    salPage.Add("<STPIXELS>")
+                End If
+            ElseIf iSection = 3 Then
+                Select Case sDo(iSection)
+                    Case "1", "2", "3"
+                        For i As Integer = 1 To CInt(sDo(iSection))
+                            salPage.Add(" ")
+                        Next
+                End Select
+            End If
+        End If
+        If sDo(iSection) = "T" Or sDo(iSection) = "M" Then
+            If bmReportDetail Or sDo(iSection) = "M" Then
+                salPage.Add("<Top>")
+            Else
+                salPage.Add(" ")
+            End If
+        End If
+
+        iaIDCount(iSection) = 0
+        For iCol As Integer = 1 To UBound(daTotals, 2)
+            daTotals(iSection, iCol) = 0
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Row 3 of daTotals from the current bond record, in the columns the trial balance prints:
+    ''' 1 deferral (field 8), 2 par (2), 10 purchase amount (27), 5 this period (24),
+    ''' 6 accumulated (25), 7 balance (26), 16 carrying amount (29), 14 and 15 the month's interest
+    ''' on par and on the carrying amount (field 23, "par\carrying"). For the dollar weighted rates,
+    ''' which leave out a rate of zero: 3 rate (1) times par and 8 that par, 4 effective rate (16)
+    ''' times the purchase amount and 9 that amount. Every level counts the record.
+    ''' </summary>
+    Private Sub psubAddTotals()
+        For iCol As Integer = 1 To UBound(daTotals, 2)
+            daTotals(3, iCol) = 0
+        Next
+        Dim dPar As Decimal = modfunSamDec(2)
+        Dim dCost As Decimal = modfunSamDec(27)
+        Dim dRate As Decimal = modfunSamDec(1)
+        Dim dEIR As Decimal = modfunSamDec(16)
+        daTotals(3, 1) = modfunSamDec(8)
+        daTotals(3, 2) = dPar
+        daTotals(3, 10) = dCost
+        If dRate <> 0 Then
+            daTotals(3, 3) = dRate * dPar
+            daTotals(3, 8) = dPar
+        End If
+        If dEIR <> 0 Then
+            daTotals(3, 4) = dEIR * dCost
+            daTotals(3, 9) = dCost
+        End If
+        daTotals(3, 5) = modfunSamDec(24)
+        daTotals(3, 6) = modfunSamDec(25)
+        daTotals(3, 7) = modfunSamDec(26)
+        daTotals(3, 16) = modfunSamDec(29)
+        Dim saInterest() As String = Split(samRecord(23), "\")
+        If UBound(saInterest) >= 1 Then
+            If IsNumeric(saInterest(0)) Then daTotals(3, 14) = CDec(saInterest(0))
+            If IsNumeric(saInterest(1)) Then daTotals(3, 15) = CDec(saInterest(1))
+        End If
+        For iRow As Integer = 4 To 10
+            iaIDCount(iRow) += 1
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' sDollarRate and sDollarEIR of section iAmSection: the rate weighted by par and the
+    ''' effective rate weighted by the purchase amount, both leaving out a rate of zero; blank
+    ''' when nothing carries a rate.
+    ''' </summary>
+    Private Sub psubCalculateWeightedRates(ByVal iAmSection As Integer)
+        sDollarRate = ""
+        sDollarEIR = ""
+        If daTotals(iAmSection, 8) <> 0 Then sDollarRate = Format(daTotals(iAmSection, 3) / daTotals(iAmSection, 8), "0.00000")
+        If daTotals(iAmSection, 9) <> 0 Then sDollarEIR = Format(daTotals(iAmSection, 4) / daTotals(iAmSection, 9), "0.00000")
+    End Sub
+
+    ''' <summary>
+    ''' The EI code of the current record (field 6) with its marks: * when the effective rate
+    ''' changed (EIRCHANGE), n for a new record (NEWRECORD or NEWLOAN, whose deferral becomes the
+    ''' new record deferral, column 12), f when the system finalized it. The marks are taken out of
+    ''' the record's message (field 18), which is kept in sMSG (blank when finalized); the code is
+    ''' kept in sEICode. bCounted is True when the record was already counted, so that only the
+    ''' code is returned.
+    ''' </summary>
+    Private Function pfunEIcodeAdditions(ByVal bCounted As Boolean) As String
+        Dim sCode As String = samRecord(6)
+        Dim sMessage As String = samRecord(18)
+        If InStr(UCase(sMessage), "EIRCHANGE") > 0 Then
+            sMessage = sMessage.Replace("EIRCHANGE", "")
+            sCode &= "*"
+            If Not bCounted Then iEffectiveRateChangeCount += 1
+        End If
+        If InStr(UCase(sMessage), "NEWRECORD") > 0 Or InStr(UCase(sMessage), "NEWLOAN") > 0 Then
+            sMessage = sMessage.Replace("NEWRECORD", "").Replace("NEWLOAN", "")
+            sCode &= "n"
+            If Not bCounted Then iNewLoanCount += 1
+            daTotals(3, 12) = daTotals(3, 1)
+        End If
+        If InStr(UCase(sMessage), "FINALIZED") > 0 Then
+            sMessage = ""
+            sCode &= "f"
+            If Not bCounted Then
+                bFinalized = True
+                iFinalized += 1
+            End If
+        End If
+        If Len(sMessage) > 10 AndAlso UCase(sMessage.Substring(0, 8)) = "REVERSAL" Then
+            bDoesTrialContainReversalRecords = True
+        End If
+        sMSG = sMessage
+        sEICode = sCode
+        Return sCode
+    End Function
+
+    ''' <summary>
+    ''' One of the two printed rows of a title, record or total: the nine columns of sColumns
+    ''' (cmChar-delimited) with their layout codes. sFormat "T" prints them as given; "$" fills
+    ''' the amount columns from daTotals(iSection, n): row 1 par (2), deferral (1), this period (5),
+    ''' accumulated (6), balance (7); row 2 purchase amount (10), carrying amount (16), interest on
+    ''' par (14) and on the prior carrying amount (15).
+    ''' </summary>
+    Private Function pfunTBABQCOMMONFormat(ByVal sFormat As String, ByVal iRow As Integer, ByVal sColumns As String) As String
+        Dim sa() As String = Split(sColumns, cmChar)
+        ReDim Preserve sa(8)
+        For i As Integer = 0 To 8
+            If sa(i) Is Nothing Then sa(i) = ""
+        Next
+        If Len(sa(0)) > 50 Then sa(0) = sa(0).Substring(0, 50)
+        If sFormat = "$" Then
+            If iRow = 1 Then
+                sa(2) = Format(daTotals(iSection, 2), "#,##0.00")
+                sa(4) = Format(daTotals(iSection, 1), "#,##0.00")
+                sa(5) = Format(daTotals(iSection, 5), "#,##0.00")
+                sa(6) = Format(daTotals(iSection, 6), "#,##0.00")
+                sa(7) = Format(daTotals(iSection, 7), "#,##0.00")
+            Else
+                sa(2) = Format(daTotals(iSection, 10), "#,##0.00")
+                sa(5) = Format(daTotals(iSection, 16), "#,##0.00")
+                sa(6) = Format(daTotals(iSection, 14), "#,##0.00")
+                sa(7) = Format(daTotals(iSection, 15), "#,##0.00")
+            End If
+        End If
+        Return "L18" & LB & sa(0) & LB & "L4" & LB & sa(1) & LB & "R15" & LB & Trim(sa(2)) & LB & "R10" & LB & Trim(sa(3)) & LB &
+               "R15" & LB & Trim(sa(4)) & LB & "R14" & LB & Trim(sa(5)) & LB & "R14" & LB & Trim(sa(6)) & LB & "R15" & LB & Trim(sa(7)) & LB &
+               "R11" & LB & sa(8)
+    End Function
+
+    ''' <summary>
+    ''' The two rows of a subtotal or the report total, with the weighted rates, boxed by level.
+    ''' </summary>
+    Private Sub psubTBABQCOMMONTotals(ByVal sDescription As String)
+        sDescription &= ": " & iaIDCount(iSection) & modfunPlural(iaIDCount(iSection), " record", " records")
+        psubCalculateWeightedRates(iSection)
+        Dim sa(8) As String
+        sa(0) = sDescription
+        sa(3) = sDollarRate
+        Dim sRowOne As String = pfunTBABQCOMMONFormat("$", 1, Join(sa, cmChar))
+        sa(0) = ""
+        sa(3) = sDollarEIR
+        Dim sRowTwo As String = pfunTBABQCOMMONFormat("$", 2, Join(sa, cmChar))
+        ' Box depth shrinks by 3 a level: section 4 gives 5, 5 gives 2, from 6 on 0.
+        Dim iLength As Integer = Math.Max(0, 5 - ((iSection - 4) * 3))
+        If bIsOutputMatrix And iSubs(iSubTotal) = 30 Then
+            salLines.Add(sRowOne)
+            salLines.Add(sRowTwo)
+        Else
+            salLines.Add("3" & cmBox & sRowOne & cmBox & iLength)
+            salLines.Add("3" & cmBox & sRowTwo & cmBox & iLength)
+        End If
+        If iSection = 10 Then salLines.Add("  ")
+    End Sub
+
+    ''' <summary>
+    ''' The new record deferral of a total.
+    ''' </summary>
+    Private Function pfunNewLoanDeferralTotals(ByVal iAmSection As Integer) As String
+        Return "New record deferral: " & Format(daTotals(iAmSection, 12), "#,##0.00")
+    End Function
+
+    ''' <summary>
+    ''' The imported balance of a total (column 13), when any was imported.
+    ''' </summary>
+    Private Function pfunImportTotal(ByVal iAmSection As Integer) As String
+        If daTotals(iAmSection, 13) = 0 Then Return ""
+        Return "   Imported balance: " & Format(daTotals(iAmSection, 13), "#,##0.00")
+    End Function
+
+    ''' <summary>
+    ''' One row of a journal voucher: Tx#, account, name, description, debit and credit. Posting
+    ''' rows (sections 4 and 5) put the amount daTotals(iSection, 5) on the side sDebit names
+    ''' (D or C) and add it to the debit (daWorker(2)) or credit (daWorker(3)) total; other
+    ''' sections print those totals.
+    ''' </summary>
+    Private Function pfunJVCommonFormat(ByVal iFormat As String, ByVal sTx As String, ByVal sGLAccount As String, ByVal sGLName As String, ByVal sDescription As String, ByVal sDebit As String, ByVal sCredit As String) As String
+        sTx = modFormatLeft(sTx, 5)
+        sGLAccount = modFormatLeft(sGLAccount, 20)
+        If Len(sGLName) > 31 Then sGLName = sGLName.Substring(0, 31) Else sGLName = modFormatLeft(sGLName, 31)
+        sDescription = modFormatLeft(sDescription, 35)
+        If iFormat <> "$" Then
+            sDebit = modFormatRight(sDebit, 14)
+            sCredit = modFormatRight(sCredit, 14)
+        ElseIf iSection = 4 Or iSection = 5 Then
+            If sDebit = "D" Then
+                sDebit = modFieldRight(daTotals(iSection, 5), 14)
+                sCredit = modFormatRight(" ", 14)
+                daWorker(2) += daTotals(iSection, 5)
+            ElseIf sDebit = "C" Then
+                sCredit = modFieldRight(daTotals(iSection, 5), 14)
+                sDebit = modFormatRight(" ", 14)
+                daWorker(3) += daTotals(iSection, 5)
+            End If
+        Else
+            sDebit = modFieldRight(daWorker(2), 14)
+            sCredit = modFieldRight(daWorker(3), 14)
+        End If
+        If Len(sGLAccount) < 26 Then
+            Return "L9" & LB & sTx & " " & LB & "L25" & LB & sGLAccount & " " & LB & "L30" & LB & sGLName & " " & LB &
+                   "L30" & LB & sDescription & " " & LB & "R18" & LB & sDebit & LB & "R18" & LB & sCredit
+        End If
+        Return "L9" & LB & sTx & " " & LB & "L55" & LB & sGLAccount & " " & sGLName & " " & LB &
+               "L30" & LB & sDescription & " " & LB & "R18" & LB & sDebit & LB & "R18" & LB & sCredit
+    End Function
+
+    ''' <summary>
+    ''' Saves the upload lines of the page to the upload file samCompanies(0, 17).
+    ''' </summary>
+    Private Sub psubSaveUpLoadFile()
+        bmWasAnUploadFileCreated = False
+        ModInvokeChangeProgressBarText(FPBarForm, FPBarForm.GboxProgression, "Saving Upload file")
+        If salPage.Count = 0 Then salPage.Add("")
+        imError = 0
+        If salPage.Count >= 2 Then bmWasAnUploadFileCreated = True
+        modDatasubSaveAnyFile(samCompanies(0, 17), "Upload file", salPage, False)
+        salPage = New ArrayList
+    End Sub
+
+    ''' <summary>
+    ''' Sends the finished page lines to the printer, or to the screen: the report view when it
+    ''' has columns and the print preferences ask for it, the print preview otherwise.
+    ''' </summary>
+    Private Sub psubPrintit()
+        If bmReportPrinter Then
+            qsubPrintDocument(imTitleLines, sReportFormat, True)
+        Else
+            qsubDisplayReport(FPBarForm, sReportFormat)
+        End If
+        salPage = New ArrayList
+    End Sub
+
+    ''' <summary>
+    ''' The title lines: the report name with the page number, the reversal note, and for iDo
+    ''' 1 (calculated) or 2 (debits and credits) the period the figures cover.
+    ''' </summary>
+    Private Sub psubTitle(ByVal iDo As Integer)
+        smReportViewBigTitle = ""
+        Try
+            smReportViewBigTitle = Split(smReportTitle, ":", -1, CompareMethod.Text)(0)
+            If bEOM Then smReportViewBigTitle &= " - " & sShortReportName
+        Catch ex As Exception
+        End Try
+        salLines.Add(cmLineOne)
+        Dim sRepName As String = Trim((sShortReportName & " for " & smReportTitle).Replace("Listing for", ""))
+        If Len(sShortReportName) > 0 AndAlso Len(sShortReportName) < Len(smReportTitle) Then
+            If UCase(sShortReportName) = UCase(smReportTitle.Substring(0, Len(sShortReportName))) Then
+                sRepName = smReportTitle
+            End If
+        End If
+        MLVText &= (sRepName & smFeed)
+        If bmLandscape = False AndAlso Len(sRepName) > 112 Then sRepName = sRepName.Substring(0, 112)
+        salLines.Add(sRepName & cmPageNumber)
+        If bmReverseJournal Then
+            MLVText &= (modfunJVReversalMessage() & smFeed)
+            salLines.Add(modfunJVReversalMessage())
+        End If
+        If iDo > 0 Then
+            Dim sPeriodDescription As String = pfunGetThisPeriodDescription(iDo)
+            salLines.Add(sPeriodDescription)
+            MLVText &= sPeriodDescription & smFeed
+        End If
+    End Sub
+
+    Private Function pfunGetThisPeriodDescription(ByVal iam As Integer) As String
+        Dim sFrom As String = amCF(2)
+        If bFASBFuture Then sFrom = sFASBFutureFromDate
+        Dim sThru As String = amCF(1)
+        Dim sDateBegin As String = modFunGetAlphaFullMonth(sFrom) & ", " & sFrom.Substring(6, 4)
+        Dim sDateEnd As String = modFunGetAlphaFullMonth(sThru) & ", " & sThru.Substring(6, 4)
+        Dim sCalculated As String = "Calculated " & modAmoType & " is for "
+        If iam = 2 Then sCalculated = "Debits & Credits represent "
+        Dim lTotalAmoMonths As Long = modCalcTime(modGetDate(sFrom, True), modGetDate(sThru, True), 1) + 1
+        Dim sReturn As String = sCalculated & lTotalAmoMonths & modfunPlural(lTotalAmoMonths, " month", " months") & ": " & sDateBegin
+        If lTotalAmoMonths <> 1 Then sReturn &= "  through  " & sDateEnd
+        Return sReturn
+    End Function
+
+    ''' <summary>
+    ''' Title line of a reversing journal (Report Options "reverse posting").
+    ''' </summary>
+    Private Function modfunJVReversalMessage() As String
+        Return "Reversing entries: Debits and Credits are reversed."
+    End Function
+
+    ''' <summary>
+    ''' The closing notes of a trial balance: the counts of the marked records (*, n) and of the
+    ''' effective rate recalculation codes (M), then the filters and the report format.
+    ''' </summary>
+    Private Sub psubEndOfTrial()
+        If iEffectiveRateChangeCount > 0 Then
+            salLines.Add("(*) " & iEffectiveRateChangeCount & modfunPlural(iEffectiveRateChangeCount, " record had its", " records had their") & " Effective Interest Rate changed.")
+        End If
+        If iNewLoanCount > 0 Then
+            salLines.Add("(n) " & iNewLoanCount & modfunPlural(iNewLoanCount, " new record", " new records") & " this period.")
+        End If
+        Dim bHeading As Boolean = False
+        For iW As Integer = 0 To UBound(iEIRRecalcCodes)
+            If iEIRRecalcCodes(iW) > 0 Then
+                If Not bHeading Then
+                    salLines.Add(" ")
+                    salLines.Add("Records comprising this report use the following (M) effective rate codes:")
+                    bHeading = True
+                End If
+                Dim sCode As String = CStr(iW)
+                If iW = 0 Then sCode = "other"
+                salLines.Add("M=" & sCode & " count: " & iEIRRecalcCodes(iW))
+            End If
+        Next
+        psubOmitSearchFields(bEOM)
+        psubReportFormat()
+    End Sub
+
+    ''' <summary>
+    ''' The date ranges and Field Filters the records met, except on a monthly posting.
+    ''' </summary>
+    Private Sub psubOmitSearchFields(ByVal bTrueOrFalse As Boolean)
+        If bTrueOrFalse Then Exit Sub
+        salLines.Add(" ")
+        salLines.Add("Records comprising this report met the following date field tests:")
+        salLines.Add("Begin Date range: From " & tboxAcqFrom.Text & " Through " & tboxAcqThru.Text)
+        salLines.Add("Maturity Date range: From " & tboxReviewFrom.Text & " Through " & tboxReviewThru.Text)
+        If iFieldsToSearch = 0 Then Exit Sub
+        Dim bHeading As Boolean = False
+        For lSearch As Integer = iMin To iMax
+            If Trim(saFValues(lSearch)) = "" Then Continue For
+            If Not bHeading Then
+                salLines.Add(" ")
+                salLines.Add("Records comprising this report also met the following Field Filters: (# indicates partial field value test using #Start.Length)")
+                salLines.Add("Field equaled, was >greater than or <less than value.  ?Contained value.  -Excluded because: Alpha contained value, Numeric equaled value.")
+                bHeading = True
+            End If
+            salLines.Add("Field " & lSearch & " " & saFName(lSearch))
+            For Each sCriterion As String In Split(Replace(saFValues(lSearch), vbLf, ""), vbCr)
+                If Trim(sCriterion) <> "" Then salLines.Add(sCriterion)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The ID range and count of the records, the report format and the history file.
+    ''' </summary>
+    Private Sub psubReportFormat()
+        If alIDs.Count > 0 Then
+            salLines.Add(" ")
+            Try
+                salLines.Add("Records comprising this report represent:")
+                salLines.Add("ID Range: Lowest ID = " & CLng(alIDs(0)) & "   Highest ID = " & CLng(alIDs(alIDs.Count - 1)))
+            Catch
+            End Try
+            salLines.Add("ID Count = " & alIDs.Count)
+        End If
+        salLines.Add(" ")
+        salLines.Add("Report Format: " & sReportFormat)
+        If bEOM Then salLines.Add("Monthly Posting Report")
+        If Trim(sHistoryFileName) <> "" Then
+            salLines.Add("Comprised of History records supporting Monthly Posting for " & modFunGetAlphaFullMonth(tboxCalcFrom.Text.Substring(0, 2)) & ", " & tboxCalcFrom.Text.Substring(6, 4) & " in file:")
+            salLines.Add(sHistoryFileName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The note under the journal totals when negative amounts were posted to the other side.
+    ''' </summary>
+    Private Sub psubJournalNegativeThisPeriod()
+        If dJournalSwitches > 0 Then
+            salLines.Add("Negative amounts of " & Format(dJournalSwitches, "#,##0.00") & " were posted to the opposite side (Debits and Credits switched).")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The journal postings of the work file: each record's This Period recognition (field 24)
+    ''' debits field 9 and credits field 10; a negative amount switches the two sides.
+    ''' </summary>
+    Private Function pfunWorkJournal() As ArrayList
+        Dim alJV As New ArrayList
+        dJournalSwitches = 0
+        Dim sMonth As String = UCase(modFunGetAlphaMonth(amCF(1))) & " "
+        For Each sRecord As String In alWork
+            modUnpack(sRecord)
+            Dim dAmount As Decimal = modfunSamDec(24)
+            If dAmount = 0 Then Continue For
+            Dim sDebit As String = "D"
+            Dim sCredit As String = "C"
+            If dAmount < 0 Then
+                dAmount *= -1
+                dJournalSwitches += dAmount
+                sDebit = "C"
+                sCredit = "D"
+            End If
+            Dim sDescription As String = sMonth & samRecord(6) & " " & samRecord(30)
+            alJV.Add(modfunAllocatePackJVArray(Trim(samRecord(9)), "", sDescription, sDebit, dAmount, samRecord(30)))
+            alJV.Add(modfunAllocatePackJVArray(Trim(samRecord(10)), "", sDescription, sCredit, dAmount, samRecord(30)))
+        Next
+        Return alJV
+    End Function
+
+    ''' <summary>
+    ''' Task AQ: allocates the journal postings with the Allocation Methods and Recipients (of
+    ''' the history month) and prints the allocation audit trail when anything was allocated.
+    ''' </summary>
+    Private Sub psubALLOCATE()
+        salPage = New ArrayList
+        salLines = New ArrayList
+        smReportTitle = "Allocation Report"
+        If bEOM Then smReportTitle = "Monthly Posting - Allocation Report"
+        sShortReportName = "Audit trail for allocated Journal records"
+        psubTitle(0)
+        salPage.AddRange(salLines)
+        salPage.Add("    Tx#=Journal Voucher Transaction Numbers.  In=the first Journal.  Out=the second Journal, after Allocations.")
+        imTitleLines = salPage.Count
+        If almJVArray.Count = 0 Then almJVArray = pfunWorkJournal()
+        sReportError = ModFunGetCostCentersToUse(sHistoryMethodsFileName, sHistoryCostCenterFileName)
+        If imError = 0 Then
+            sReportError = ""
+            almJVArray = modfunAllocateAllocate(almJVArray, True, True)
+            If imError > 0 AndAlso almJVArray.Count > 0 Then sReportError = almJVArray(0)
+        End If
+        salLines = New ArrayList
+        If imError > 0 Or bmCancelPBar Then Exit Sub
+        sReportFormat = "ALLOCATE"
+        psubReportFormat()
+        psubAllocationTrail()
+        salPage.AddRange(salLines)
+        salLines = New ArrayList
+        If bmDidAnyAllocationsOccur Then
+            smPopulateExcelWithColorColumnFormats = "AAAAAN"
+            psubPrintit()
+            smPopulateExcelWithColorColumnFormats = ""
+        Else
+            salPage = New ArrayList
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The allocation Methods and Recipients to use into almMethods and almCostCenters. Returns
+    ''' the reason, with imError set, when either file has nothing.
+    ''' </summary>
+    Private Function ModFunGetCostCentersToUse(ByVal sMethodsFile As String, ByVal sCostCentersFile As String) As String
+        imError = 0
+        almMethods = modDataFunReadAnyFile(sMethodsFile, "Allocation Methods")
+        almCostCenters = modDataFunReadAnyFile(sCostCentersFile, "Allocation Recipients")
+        If almMethods.Count = 0 Or almCostCenters.Count = 0 Then
+            imError = 1
+            Return "Allocation Methods (" & sMethodsFile & ") and Recipients (" & sCostCentersFile & ") are both needed to allocate."
+        End If
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Names the Allocation Methods files the allocation used.
+    ''' </summary>
+    Private Sub psubAllocationTrail()
+        If Not bmAllocate Then Exit Sub
+        If sHistoryMethodsFileName <> smMasterMethodNames Then
+            salLines.Add("Comprised of Allocation Methods in History Files:")
+            salLines.Add(sHistoryMethodsFileName)
+            salLines.Add(sHistoryCostCenterFileName)
+        Else
+            salLines.Add("Comprised of Current Allocation Methods")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Task JA: the journal voucher of the postings after the allocation.
+    ''' </summary>
+    Private Sub psubJVPRINTARRAY()
+        salPage = New ArrayList
+        salLines = New ArrayList
+        daWorker(1) = 0
+        daWorker(2) = 0
+        daWorker(3) = 0
+        sShortReportName = "Expanded Journal Voucher"
+        smReportTitle = ""
+        If bEOM Then smReportTitle = "Monthly Posting - "
+        smReportTitle &= "After the Allocation process"
+        psubTitle(2)
+        salLines.Add("<Underline>")
+        iSection = 1
+        salLines.Add(pfunJVCommonFormat("Text", "Tx#", "GL Account", "GL Name", "Posting Description", "Debit", "Credit"))
+        imTitleLines = salLines.Count
+        iSection = 4
+        If almJVArray.Count > 0 Then
+            qsubPBar(-1, almJVArray.Count, "Creating Journal Voucher")
+            For iLine As Integer = 0 To almJVArray.Count - 1
+                daWorker(1) += 1
+                If CInt(daWorker(1)) Mod qfunBumpPbar(almJVArray.Count) = 0 Then
+                    qsubPBar(CInt(daWorker(1)), 0, "")
+                    If bmCancelPBar Then Exit Sub
+                End If
+                modsubAllocateUnpackJVArray(CStr(almJVArray(iLine)))
+                daTotals(iSection, 5) = dmJournalAmount
+                salLines.Add(pfunJVCommonFormat("$", CStr(daWorker(1)), smJVGLNumber, smJVGLName, smJournalDescription, smJournalDorC, " "))
+            Next
+            qsubPBar(almJVArray.Count + 1, 0, "")
+        End If
+        iSection = 10
+        Dim iSaveJVeLine As Integer = salLines.Count
+        If daWorker(1) > 0 Then
+            salLines.Add(" ")
+            salLines.Add(pfunJVCommonFormat("$", " ", " ", " ", "Journal Totals:", " ", " "))
+            iSaveJVeLine = salLines.Count
+            salLines.Add(" ")
+            psubJournalNegativeThisPeriod()
+            qsubFullFileName(samCompanies(0, 17))
+            If bEOM Then
+                salLines.Add("General Ledger posting records are in Upload File:")
+                salLines.Add(sqFullFileName)
+            End If
+        Else
+            salLines.Add("Nothing for Journal Voucher")
+        End If
+        psubOmitSearchFields(bEOM)
+        salLines.Add(" ")
+        sReportFormat = "JVPRINTARRAY"
+        psubReportFormat()
+        psubAllocationTrail()
+        For iLine As Integer = iSaveJVeLine To salLines.Count - 1
+            MLVText &= CStr(salLines(iLine)) & smFeed
+        Next
+        salPage.AddRange(salLines)
+        salLines = New ArrayList
+        smPopulateExcelWithColorColumnFormats = "A,GL,A,A,M,M"
+        psubPrintit()
+        smPopulateExcelWithColorColumnFormats = ""
+    End Sub
+
+    ''' <summary>
+    ''' Tasks UC (custom upload, in the layout smSSJournalCustomUploadCreate names) and UN
+    ''' (the fixed-width system layout SYS: A, posting number, account, D or C, the amount in
+    ''' cents, the date and the description): the journal postings of the work file (after any allocation),
+    ''' saved to the upload file samCompanies(0, 17).
+    ''' sFileID is the task's suffix.
+    ''' </summary>
+    Private Sub psubUCUNCustomUploadFile(ByVal sFileID As String, ByVal bCustom As Boolean)
+        imError = 0
+        If almJVArray.Count = 0 Then almJVArray = pfunWorkJournal()
+        If almJVArray.Count = 0 Then Exit Sub
+        If bCustom Then
+            salPage = modfunJVCreateUploadFile(smSSJournalCustomUploadCreate, almJVArray)
+        Else
+            salPage = modfunJVCreateUploadFile("SYS", almJVArray)
+        End If
+        If bmCancelPBar Then Exit Sub
+        psubSaveUpLoadFile()
+    End Sub
+
+End Class

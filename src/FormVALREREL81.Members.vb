@@ -1,0 +1,8 @@
+Partial Class FormVALREREL81
+
+
+
+
+
+
+End Class

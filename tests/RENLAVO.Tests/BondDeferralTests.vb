@@ -1,0 +1,357 @@
+' Bond portfolio and deferral-recognition calculators (issue 11): the import screens of the
+' "Amortization Schedules" menu, each run as the program runs it: the screen opened for its menu
+' code in the sample VALREREL company (18), the rows of a file handed to its import (F6, the path
+' F7 takes after reading a file), the amounts calculated as of a month, and the journal voucher's
+' posting file. The files are in tests/RENLAVO.Tests/data: Bonds.txt (a fixed-rate discount
+' bond, a callable premium bond, a zero-rate bond and one row whose begin date is no date),
+' Deferrals.txt and DateToDate.txt (SD/SC account rows, then contracts and one row with a mistake).
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports RENLAVO
+
+Public Class BondDeferralTests
+
+#Region "Set-up"
+
+    Private Shared Function CheckoutFolder(ByVal sFile As String) As String
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While d IsNot Nothing
+            If File.Exists(Path.Combine(d.FullName, sFile)) Then Return d.FullName
+            d = d.Parent
+        End While
+        Throw New FileNotFoundException(sFile)
+    End Function
+
+    ' A scratch copy of data/ started as the System Menu starts it, the VALREREL company (18)
+    ' current, and menu code sCode chosen as FormVALRERELMenu chooses it (working files set).
+    Private Shared Function StartScreen(ByVal sCode As String) As String
+        Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-bonds-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(Path.Combine(sRoot, "data"))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(My.MyApplication.pfunStartUp(sWork))
+        ModListView.alProgressBar = New ArrayList
+        ModCustomer.imCompanyNumber = 18
+        ModCustomer.psubmodCustomerInitialize()
+        ModDocVALREREL.smUSCchoice = sCode
+        ModDocVALREREL.modsetVALRERELWorkingFileNames(sCode)
+        Return sWork
+    End Function
+
+    Private Shared Function TestRows(ByVal sName As String) As ArrayList
+        Dim al As New ArrayList
+        For Each sLine As String In File.ReadAllLines(Path.Combine(CheckoutFolder(Path.Combine("tests", "RENLAVO.Tests", "data", sName)), "tests", "RENLAVO.Tests", "data", sName))
+            al.Add(sLine.Replace(vbTab, moddata.cmChar))
+        Next
+        Return al
+    End Function
+
+    Private Shared Function CallPrivate(o As Object, sName As String, ParamArray args() As Object) As Object
+        Return o.GetType().GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).Invoke(o, args)
+    End Function
+
+    Private Shared Sub SetPrivate(o As Object, sName As String, value As Object)
+        o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).SetValue(o, value)
+    End Sub
+
+    Private Shared Function GetPrivate(o As Object, sName As String) As Object
+        Return o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(o)
+    End Function
+
+    ' Windows Forms wants a single-threaded apartment; a step that hangs fails instead.
+    Private Shared Sub RunSta(body As Action)
+        Dim err As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    body()
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        If Not t.Join(TimeSpan.FromMinutes(3)) Then Throw New TimeoutException("a screen was left open")
+        If err IsNot Nothing Then Throw New Exception(err.ToString())
+    End Sub
+
+    ' Closes the report viewer and message boxes the journal voucher shows, as a user would.
+    Private Class ScreenCloser
+        Implements IDisposable
+        Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 200}
+        Private ReadOnly screen As Form
+
+        Sub New(ByVal fScreen As Form)
+            screen = fScreen
+            AddHandler tmr.Tick, AddressOf Tick
+            tmr.Start()
+        End Sub
+
+        Private Sub Tick(sender As Object, e As EventArgs)
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If f Is screen OrElse Not f.Visible OrElse f Is moddata.FPBarForm Then Continue For
+                If TypeOf f Is FormMessageBox Then
+                    moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                End If
+                f.Close()
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            tmr.Stop()
+            tmr.Dispose()
+        End Sub
+    End Class
+
+    ' The screen of menu code sCode, loaded, its calendar month set to December 2024, the rows of
+    ' sFile imported through its F6 (as after F7 read the file); returns the screen.
+    Private Shared Function ImportFile(f As Form, ByVal sFile As String) As Form
+        f.Show()
+        Application.DoEvents()
+        ' DP1 (the calendar month) is a WithEvents control, so it is reached through its property.
+        CType(f.GetType().GetProperty("DP1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = New Date(2024, 12, 31)
+        SetPrivate(f, "alPastedArray", TestRows(sFile))
+        SetPrivate(f, "bTheFileWasImported", True)
+        SetPrivate(f, "bTheyPasted", False)
+        For Each sList As String In New String() {"alReDoArray", "alPass1Interest", "alIDindex"}
+            Dim fi As FieldInfo = f.GetType().GetField(sList, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+            If fi IsNot Nothing AndAlso fi.GetValue(f) Is Nothing Then fi.SetValue(f, New ArrayList)
+        Next
+        CallPrivate(f, "psubF6")
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Shared Function Records() As List(Of String())
+        Dim l As New List(Of String())
+        For Each s As String In moddata.almRecords
+            l.Add(Split(s, moddata.cmChar))
+        Next
+        Return l
+    End Function
+
+    ' Each imported bond's premium or discount (field 8) is split between what was recognized up to
+    ' the month (25) and what is left (26); the bonds begun before the month recognized some.
+    Private Shared Sub AssertBondsAmortized(ByVal iExpected As Integer)
+        Dim l = Records()
+        Assert.Equal(iExpected, l.Count)
+        For Each sa In l
+            Dim dDeferral As Decimal = Math.Abs(CDec(sa(8)))
+            Dim dRecognized As Decimal = Math.Abs(CDec(sa(25)))
+            Dim dLeft As Decimal = Math.Abs(CDec(sa(26)))
+            Assert.True(Math.Abs(dDeferral - dRecognized - dLeft) <= 0.01D, sa(30) & ": " & dDeferral & " <> " & dRecognized & " + " & dLeft)
+            Assert.True(dRecognized > 0D, sa(30) & " recognized nothing")
+        Next
+    End Sub
+
+    ' The journal voucher of the month's recognition: the posting file is written with the
+    ' accounts of the records.
+    Private Shared Sub AssertPostingFileWritten(f As Form, ParamArray saAccounts() As String)
+        If File.Exists(ModDocVALREREL.smUSCcopyfile) Then File.Delete(ModDocVALREREL.smUSCcopyfile)
+        Using c As New ScreenCloser(f)
+            CallPrivate(f, "psubF8ThreadSub")
+            Application.DoEvents()
+        End Using
+        Assert.True(File.Exists(ModDocVALREREL.smUSCcopyfile), "no posting file")
+        Dim sPosting As String = File.ReadAllText(ModDocVALREREL.smUSCcopyfile)
+        For Each sAccount As String In saAccounts
+            Assert.Contains(sAccount, sPosting)
+        Next
+    End Sub
+
+#End Region
+
+#Region "Jobs"
+
+    ' V11: effective-interest bond portfolio (044): the three good bonds are imported and amortized
+    ' as of December 2024; the row whose begin date is no date is refused.
+    <Fact>
+    Public Sub EffectiveInterestBondPortfolioIsImportedAndAmortized()
+        StartScreen("44")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL44, "Bonds.txt")
+                   AssertBondsAmortized(3)
+                   Assert.Equal(1, CInt(GetPrivate(f, "iAmImportErrorCount")))
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V12: straight-line bond portfolio (012): the same file, straight line; the discount bond
+    ' of 80,000.00 bought at 96 has a 3,200.00 discount to recognize.
+    <Fact>
+    Public Sub StraightLineBondPortfolioIsImportedAndAmortized()
+        StartScreen("12")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL12, "Bonds.txt")
+                   AssertBondsAmortized(3)
+                   Dim sa() As String = Records().First(Function(r) r(30).Contains("discount") OrElse CDec(r(2)) = 80000D)
+                   Assert.Equal(3200D, Math.Abs(CDec(sa(8))))
+                   Assert.Equal(1, CInt(GetPrivate(f, "iAmImportErrorCount")))
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V13: deferred revenue, 30-day months (015): each contract's amount is recognized month by
+    ' month (recognized + balance = amount); the row whose amount is no number is an ERROR row;
+    ' the journal voucher writes the posting file with the SD and SC accounts.
+    <Fact>
+    Public Sub DeferredRevenueIsRecognizedAndPosted()
+        StartScreen("15")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL15, "Deferrals.txt")
+                   Dim l = Records().Where(Function(r) IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D AndAlso r(1) <> "ERROR").ToList()
+                   Assert.Equal(3, l.Count)
+                   For Each sa In l
+                       Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))) + Math.Abs(CDec(sa(26))))
+                   Next
+                   Assert.Contains(Records(), Function(r) r(1) = "ERROR")
+                   AssertPostingFileWritten(f, "2400", "4100")
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V14: deferred income with long-term to short-term transfers (017): the contracts are
+    ' imported and their recognition calculated as of the month.
+    <Fact>
+    Public Sub DeferredIncomeIsImportedWithItsRecognition()
+        StartScreen("17")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL17, "Deferrals.txt")
+                   Dim l = Records().Where(Function(r) r(1) <> "ERROR" AndAlso IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D).ToList()
+                   Assert.Equal(3, l.Count)
+                   Assert.True(l.All(Function(r) Math.Abs(CDec(r(25))) > 0D))
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V15: straight line, percentage and units recognition (018): straight-line rows recognize
+    ' their amount over the term as of the month.
+    <Fact>
+    Public Sub StraightLinePercentageUnitsRecognition()
+        StartScreen("18")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL18, "Deferrals.txt")
+                   Dim l = Records().Where(Function(r) r(1) <> "ERROR" AndAlso IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D).ToList()
+                   Assert.Equal(3, l.Count)
+                   For Each sa In l
+                       Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))) + Math.Abs(CDec(sa(26))))
+                   Next
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V16: date-to-date recognition (020): each row is recognized from its begin date up to its
+    ' calculate-to date; the row ending on 02/30/2024 is refused.
+    <Fact>
+    Public Sub DateToDateRecognition()
+        StartScreen("20")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt")
+                   Dim l = Records().Where(Function(r) r(1) <> "ERROR" AndAlso IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D).ToList()
+                   Assert.Equal(2, l.Count)
+                   ' Both ended before December 2024: recognized in full.
+                   For Each sa In l
+                       Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))))
+                   Next
+                   f.Close()
+               End Sub)
+    End Sub
+
+#End Region
+
+#Region "Rules"
+
+    ' The NET report's payment stream takes every month's full interest even while the interest
+    ' accrual mode (interest only from the AccrueFrom date in field 13) is on, and leaves that mode
+    ' as it found it.
+    <Fact>
+    Public Sub NetReportingStreamIgnoresTheAccrueFromDate()
+        StartScreen("13")
+        Dim sa(47) As String
+        For i As Integer = 0 To 47
+            sa(i) = ""
+        Next
+        sa(0) = " " : sa(1) = "5.00000" : sa(2) = "80,000.00" : sa(3) = "01/01/2024" : sa(8) = "5.00000"
+        sa(13) = "07/01/2024" : sa(21) = "360" : sa(22) = "01/01/2029" : sa(29) = "76,800.00" : sa(46) = "0"
+        moddata.samRecord = sa
+        ModFASBConvertibleCostBasis.bmCalculatingBondInterestAccrual = True
+        Dim alNet As ArrayList = ModVALRERELBondPortfolio.modfunFASBBondPaymentStreamForNETreporting(False, "12/31/2024", "")
+        Assert.True(ModFASBConvertibleCostBasis.bmCalculatingBondInterestAccrual)
+        Dim dMarch As Decimal = 0D
+        For Each s As String In alNet
+            Dim p() As String = Split(s, moddata.cmChar)
+            If moddata.modDateYYMM(p(0)) = moddata.modDateYYMM("03/01/2024") Then dMarch = CDec(p(2))
+        Next
+        Assert.True(dMarch <> 0D, "March (before AccrueFrom) has no interest in the NET stream")
+    End Sub
+
+    ' Date-to-date: the days run from the begin date up to, not including, the "Calculate TO" date.
+    <Fact>
+    Public Sub DateToDateDaysExcludeTheToDate()
+        StartScreen("20")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL20New
+                   f.Show()
+                   Application.DoEvents()
+                   f.DP1.Value = New Date(2024, 1, 10)
+                   f.DP2.Value = New Date(2024, 4, 10)
+                   Assert.Equal(91, CInt(CallPrivate(f, "pfunAssignDays")))
+                   Assert.Equal("91", f.TboxCalcDays.Text)
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' The cross-field checks of an imported deferral: Method 3 needs its Review date, not before
+    ' the begin date; Method 1 needs a term; a consistent record passes.
+    <Fact>
+    Public Sub DeferralCrossFieldChecks()
+        StartScreen("15")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL15
+                   Dim sa(30) As String
+                   For i As Integer = 0 To 30
+                       sa(i) = ""
+                   Next
+                   sa(0) = " " : sa(3) = "03/01/2024" : sa(4) = "1200.00" : sa(6) = "3" : sa(7) = "0" : sa(19) = "0.00"
+                   moddata.samRecord = sa
+                   Assert.NotEqual("", CStr(CallPrivate(f, "pfunTestFieldToField")))
+                   moddata.samRecord(12) = "02/01/2024"
+                   Assert.NotEqual("", CStr(CallPrivate(f, "pfunTestFieldToField")))
+                   moddata.samRecord(12) = "02/01/2025"
+                   Assert.Equal("", CStr(CallPrivate(f, "pfunTestFieldToField")))
+                   moddata.samRecord(6) = "1" : moddata.samRecord(7) = "0"
+                   Assert.NotEqual("", CStr(CallPrivate(f, "pfunTestFieldToField")))
+                   moddata.samRecord(7) = "12"
+                   Assert.Equal("", CStr(CallPrivate(f, "pfunTestFieldToField")))
+                   f.Dispose()
+               End Sub)
+    End Sub
+
+    ' Issue costs (574): a "C" row is a credit, its amounts are made negative before they are
+    ' added to the totals; a blank amount stays blank.
+    <Fact>
+    Public Sub IssueCostCreditRowsAreNegative()
+        StartScreen("574")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL72IssueCostsVALREREL574
+                   Dim sa(80) As String
+                   For i As Integer = 0 To 80
+                       sa(i) = ""
+                   Next
+                   sa(8) = "1,500.00" : sa(24) = "25.00" : sa(25) = "-300.00"
+                   moddata.samRecord = sa
+                   CallPrivate(f, "psubMakeSamCreditNegative")
+                   Assert.Equal(-1500D, CDec(moddata.samRecord(8)))
+                   Assert.Equal(-25D, CDec(moddata.samRecord(24)))
+                   Assert.Equal(-300D, CDec(moddata.samRecord(25)))
+                   Assert.Equal("", moddata.samRecord(26))
+                   f.Dispose()
+               End Sub)
+    End Sub
+
+#End Region
+
+End Class

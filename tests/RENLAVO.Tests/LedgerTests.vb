@@ -1,0 +1,330 @@
+' General ledger, rentals and leases, LSBO, RTQ and SLQ (issue 7): the GLQ Record Listing
+' (SetupEditGL) and its postings, the GL listing of FormReportGL (MTD, YTD, year ago), the FDS
+' Record Listing (SetupEditBELTERA), and the field layouts and rules of ModLSBO, ModRTQ and ModSLQ.
+' Each test works on a scratch copy of data/ with the sample company of its application: 5 GLQ,
+' 6 FDS, 7 LSQ, 8 RTQ, 9 SLQ.
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports RENLAVO
+
+Public Class LedgerTests
+
+#Region "Set-up"
+
+    Private Shared Function CheckoutFolder(ByVal sFile As String) As String
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While d IsNot Nothing
+            If File.Exists(Path.Combine(d.FullName, sFile)) Then Return d.FullName
+            d = d.Parent
+        End While
+        Throw New FileNotFoundException(sFile)
+    End Function
+
+    ' A scratch copy of data/ started as the System Menu starts it, then company iCompany made
+    ' current with its field names, as psubDisplayCompany does.
+    Private Shared Function StartCompany(ByVal iCompany As Integer) As String
+        Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-ledger-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(Path.Combine(sRoot, "data"))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(My.MyApplication.pfunStartUp(sWork))
+        ModListView.alProgressBar = New ArrayList
+        ModCustomer.imCompanyNumber = iCompany
+        ModCustomer.psubmodCustomerInitialize()
+        Select Case moddata.smAPPU
+            Case "GLQ"
+                ModGL.psubModGLGetFieldNames()
+            Case "FDS"
+                ModFDSSInew.psubModBELTERAGetFieldNames()
+            Case "LSQ"
+                ModLSBO.psubModLSBOGetFieldNames()
+            Case "RTQ"
+                ModRTQ.psubRTQ()
+            Case "SLQ"
+                ModSLQ.psubSLQ()
+        End Select
+        Return sWork
+    End Function
+
+    Private Shared Function CallPrivate(o As Object, sName As String, ParamArray args() As Object) As Object
+        Return o.GetType().GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
+    End Function
+
+    Private Shared Sub SetPrivate(o As Object, sName As String, value As Object)
+        o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(o, value)
+    End Sub
+
+    Private Shared Function GetPrivate(o As Object, sName As String) As Object
+        Return o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+    End Function
+
+    ' Windows Forms wants a single-threaded apartment; a step that hangs fails instead.
+    Private Shared Sub RunSta(body As Action)
+        Dim err As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    body()
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        If Not t.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("a screen was left open")
+        If err IsNot Nothing Then Throw New Exception(err.ToString())
+    End Sub
+
+    Private Shared Function RowOf(lv As ListView, sID As String) As Integer
+        For i As Integer = 0 To lv.Items.Count - 1
+            If Trim(lv.Items(i).SubItems(1).Text) = sID Then Return i
+        Next
+        Return -1
+    End Function
+
+#End Region
+
+#Region "G1 general-ledger records"
+
+    <Fact>
+    Public Sub GlListingDeletesAFlaggedAccountWhenF4UpdatesTheMasterFile()
+        Dim sWork As String = StartCompany(5)
+        RunSta(Sub()
+                   Dim f As New SetupEditGL
+                   f.Show()
+                   Application.DoEvents()
+                   Dim lv As ListView = f.ListView1
+                   ' Default and the three sample accounts.
+                   Assert.Equal(4, lv.Items.Count)
+                   SetPrivate(f, "iRow", RowOf(lv, "4010"))
+                   CallPrivate(f, "psubDeleteRecord")
+                   Assert.Equal("Delete", lv.Items(RowOf(lv, "4010")).SubItems(0).Text)
+                   CallPrivate(f, "psubF4")
+                   Application.DoEvents()
+               End Sub)
+        Dim sMaster As String = File.ReadAllText(Path.Combine(sWork, "Master5.glq"))
+        Assert.Contains("Cash in bank", sMaster)
+        Assert.Contains("Retained earnings", sMaster)
+        Assert.DoesNotContain("Sales", sMaster)
+    End Sub
+
+    <Fact>
+    Public Sub GlOffsetPostingGoesToTheOffsetAccountAndLeavesTheEditedRecord()
+        Dim sWork As String = StartCompany(5)
+        RunSta(Sub()
+                   Dim f As New SetupEditGL
+                   f.Show()
+                   Application.DoEvents()
+                   Dim lv As ListView = f.ListView1
+                   ' FieldsGL posted 250.00 to 1010 and left the offset for 2990.
+                   moddata.modUnpack(CStr(moddata.almRecords(RowOf(lv, "1010"))))
+                   ModGL.smLSBOFieldChangeBySystem = "2990" & vbTab & "02/20/2026" & vbTab & "-250.00" & vbTab & "Transfer" & vbTab & "103" & vbTab & "1010"
+                   CallPrivate(f, "psubPostOffset")
+                   Assert.Equal("1010", moddata.samRecord(30))
+                   Assert.Equal("", ModGL.smLSBOFieldChangeBySystem)
+                   Dim i As Integer = RowOf(lv, "2990")
+                   Assert.Equal("Edited", lv.Items(i).SubItems(0).Text)
+                   moddata.modUnpack(CStr(moddata.almRecords(i)))
+                   Assert.Equal("-10,250.00", moddata.samRecord(4))
+                   ' Leaves without the escape question; the history line is already on disk.
+                   SetPrivate(f, "bOkayToEnd", True)
+                   CallPrivate(f, "psubEscape")
+                   Application.DoEvents()
+               End Sub)
+        Dim saHistory() As String = File.ReadAllLines(Path.Combine(sWork, "GLHID2990.txt"))
+        Assert.Equal(2, saHistory.Length)
+        Assert.StartsWith("2990" & vbTab & "02/20/2026" & vbTab & "-250.00", saHistory(1))
+    End Sub
+
+#End Region
+
+#Region "G2 general-ledger reports"
+
+    <Fact>
+    Public Sub GlListingExportsBeginningMtdYtdBalanceAndYearAgoWithTotals()
+        Dim sWork As String = StartCompany(5)
+        RunSta(Sub()
+                   ModCustomer.imReportNumber = 1
+                   ModCustomer.bmReportPrinter = False
+                   ModCustomer.bEOM = False
+                   ModCustomer.samReports(0, 1) = "Trial Balance Listing"
+                   ModCustomer.samReports(0, 2) = "READ CW00 SW01 EW01"
+                   Dim f As New FormReportGL
+                   Try
+                       f.Show()
+                       Application.DoEvents()
+                       f.tboxCalcFrom.Text = "02/01/2026"
+                       f.tboxCalcThru.Text = "02/28/2026"
+                       f.psubDoReports()
+                   Finally
+                       f.Close()
+                   End Try
+               End Sub)
+        Dim saExport() As String = File.ReadAllLines(Path.Combine(sWork, ModCustomer.samCompanies(0, 15)))
+        ' February 2026: 1010 received 10,000.00 in January and 5,000.00 in February.
+        Assert.Contains("1010" & vbTab & "Cash in bank" & vbTab & "10,000.00" & vbTab & "5,000.00" & vbTab & "15,000.00" & vbTab & "15,000.00" & vbTab & "0.00", saExport)
+        ' Account 2990 carries its balance but no month or year activity.
+        Assert.Contains("2990" & vbTab & "Retained earnings" & vbTab & "-10,000.00" & vbTab & "0.00" & vbTab & "0.00" & vbTab & "-10,000.00" & vbTab & "0.00", saExport)
+        ' An income account (HiOrder 4) has its year to date in its balance.
+        Assert.Contains("4010" & vbTab & "Sales" & vbTab & "0.00" & vbTab & "-5,000.00" & vbTab & "-5,000.00" & vbTab & "-5,000.00" & vbTab & "0.00", saExport)
+        Assert.Contains("Total" & vbTab & "3 accounts" & vbTab & "0.00" & vbTab & "0.00" & vbTab & "10,000.00" & vbTab & "0.00" & vbTab & "0.00", saExport)
+    End Sub
+
+    <Fact>
+    Public Sub GlMonthBalancesCountOnlyPostingsThroughTheReportMonth()
+        StartCompany(5)
+        ModGL.psubmodGLSaveOneHistory("1010", "1010" & vbTab & "03/05/2026" & vbTab & "700.00" & vbTab & "Next month" & vbTab & "" & vbTab & "4010")
+        moddata.modUnpack(CStr(moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master File")(1)))
+        ModGL.psubModGLSetThreeYears("1010", "02/28/2026")
+        Assert.Equal("15,000.00", moddata.samRecord(66))
+        Assert.Equal("10,000.00", moddata.samRecord(65))
+        Assert.Equal("0.00", moddata.samRecord(64))
+        ModGL.psubModGLSetThreeYears("1010", "03/31/2026")
+        Assert.Equal("15,700.00", moddata.samRecord(66))
+        ' A year before March 2026 nothing had been posted.
+        Assert.Equal("0.00", moddata.samRecord(54))
+    End Sub
+
+    <Fact>
+    Public Sub GlMonthAndYearToDateFollowTheHiOrderAndAccount2990()
+        StartCompany(5)
+        For i As Integer = 31 To 66
+            moddata.samRecord(i) = "0.00"
+        Next
+        moddata.samRecord(54) = "300.00"
+        moddata.samRecord(63) = "1,000.00"
+        moddata.samRecord(65) = "1,500.00"
+        moddata.samRecord(66) = "1,800.00"
+        ' Balance sheet accounts: this month less last month; year to date less the month before
+        ' the year began (field 66 less the month number).
+        Assert.Equal(300.0, ModGL.pfunModGLgetMTD("1010", "1", "03/31/2026"))
+        Assert.Equal(800.0, ModGL.pfunModGLgetYTD("1010", "1", "03/31/2026"))
+        Assert.Equal(1500.0, ModGL.pfunModGLgetBOM("1010", "1", "03/31/2026"))
+        Assert.Equal(300.0, ModGL.pfunModGLgetYearAgoBalance("1010", "1", "03/31/2026"))
+        ' Retained earnings shows no activity and begins at its balance.
+        Assert.Equal(0.0, ModGL.pfunModGLgetMTD("2990", "2", "03/31/2026"))
+        Assert.Equal(0.0, ModGL.pfunModGLgetYTD("2990", "2", "03/31/2026"))
+        Assert.Equal(1800.0, ModGL.pfunModGLgetBOM("2990", "2", "03/31/2026"))
+        ' Income accounts: January's month to date is the whole balance, and nothing came before.
+        Assert.Equal(1800.0, ModGL.pfunModGLgetMTD("4010", "4", "01/31/2026"))
+        Assert.Equal(0.0, ModGL.pfunModGLgetBOM("4010", "4", "01/31/2026"))
+        Assert.Equal(300.0, ModGL.pfunModGLgetMTD("4010", "4", "03/31/2026"))
+        Assert.Equal(1800.0, ModGL.pfunModGLgetYTD("4010", "4", "03/31/2026"))
+    End Sub
+
+#End Region
+
+#Region "F1 rentals and leases records"
+
+    <Fact>
+    Public Sub FdsListingShowsTheClientsUnderTheirFieldNamesWithoutTheInvoiceLabels()
+        StartCompany(6)
+        RunSta(Sub()
+                   Dim f As New SetupEditBELTERA
+                   f.Show()
+                   Application.DoEvents()
+                   Dim lv As ListView = f.ListView1
+                   Assert.Equal(2, lv.Items.Count)
+                   Dim iName As Integer = -1
+                   For i As Integer = 0 To lv.Columns.Count - 1
+                       If lv.Columns(i).Text = "Name" Then iName = i
+                   Next
+                   Assert.True(iName > 1)
+                   Assert.Equal("Acme Rentals", lv.Items(RowOf(lv, "1")).SubItems(iName).Text)
+                   ' The invoice and maintenance layouts are not in this source.
+                   Assert.False(f.LabelF3.Visible)
+                   Assert.False(f.LabelMaintenance.Visible)
+                   CallPrivate(f, "psubEscape")
+                   Application.DoEvents()
+               End Sub)
+    End Sub
+
+#End Region
+
+#Region "L1 LSBO records"
+
+    <Fact>
+    Public Sub LsboLayoutZeroesEachFieldByTypeAndRenamesTheDetailLoanFields()
+        StartCompany(7)
+        Assert.Equal(66, moddata.imMaxFields)
+        Assert.Equal(67, Len(moddata.ModsFieldType))
+        ' Rates, money and counts start at their zero, the ID blank.
+        Assert.Equal("0.00000", moddata.samRecord(21))
+        Assert.Equal("0.00", moddata.samRecord(25))
+        Assert.Equal("0", moddata.samRecord(35))
+        Assert.Equal("", moddata.samRecord(30))
+        ' The type digit of field i sits at position i.
+        Assert.Equal("6", moddata.ModsFieldType.Substring(21, 1))
+        Assert.Equal("3", moddata.ModsFieldType.Substring(25, 1))
+        Assert.Equal("2", moddata.ModsFieldType.Substring(24, 1))
+        ' The Detail Loans help tells which fields change their names for Detail Loan reporting.
+        Assert.NotEqual(moddata.saFName(8), ModLSBO.saFNameDetail(8))
+        Assert.Equal(moddata.saFName(25), ModLSBO.saFNameDetail(25))
+        ' The sample master file's records fit the layout.
+        For Each sRecord As String In moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master File")
+            moddata.modUnpack(sRecord)
+            Assert.Equal(66, UBound(moddata.samRecord))
+        Next
+    End Sub
+
+#End Region
+
+#Region "R1 RTQ general ledgers"
+
+    <Fact>
+    Public Sub RtqGeneralLedgerRowNamesTheReportCodesAndTheMasterFile()
+        StartCompany(8)
+        ModRTQ.modsubRTQAssignGLStuff("1010" & vbTab & "Cash" & vbTab & "2990" & vbTab & "Equity" & vbTab & "" & vbTab & "7")
+        Assert.Equal(7, ModRTQ.imRTQGLNumber)
+        Assert.Equal("ReportCodeA", moddata.saFName(6))
+        Assert.Equal("Purpose Code", moddata.saFName(9))
+        Assert.EndsWith("Master8-7.rtq", ModCustomer.sqFileMaster)
+        Assert.EndsWith("TempMaster8-7.rtq", ModRTQ.sqFileTemp)
+        Assert.True(File.Exists(ModRTQ.smSLQReportCodeFileName))
+    End Sub
+
+    <Fact>
+    Public Sub RtqWarningAmountIsTheExcessOverALimitOfTheSameSign()
+        Assert.Equal("500.00", ModRTQ.modfunRTQGetWarningAmount("1,500.00", "1,000.00"))
+        Assert.Equal("500.00", ModRTQ.modfunRTQGetWarningAmount("-1,500.00", "-1,000.00"))
+        Assert.Equal("0.00", ModRTQ.modfunRTQGetWarningAmount("900.00", "1,000.00"))
+        Assert.Equal("0.00", ModRTQ.modfunRTQGetWarningAmount("1,500.00", "-1,000.00"))
+        Assert.Equal("0.00", ModRTQ.modfunRTQGetWarningAmount("1,500.00", "0.00"))
+    End Sub
+
+#End Region
+
+#Region "S1 SLQ records"
+
+    <Fact>
+    Public Sub SlqReportCodeNamesComeFromTheCompanyFileOrItsDefaults()
+        StartCompany(9)
+        ' No names file yet: six defaults are written and used.
+        Assert.True(File.Exists(ModSLQ.smSLQReportCodeFileName))
+        Assert.Equal("ReportCodeA", moddata.saFName(6))
+        Assert.Equal("ReportCodeF", moddata.saFName(11))
+        File.WriteAllLines(ModSLQ.smSLQReportCodeFileName, {"County", "Property", "Lender", "Zone", "Agent", "Tract"})
+        ModSLQ.psubSLQ()
+        Assert.Equal("County", moddata.saFName(6))
+        Assert.Equal("Tract", moddata.saFName(11))
+        ' The appraisal rows replace "Apprsl" with a second appraisal's name.
+        Assert.Contains("Apprsl", moddata.saFName(28))
+        Assert.Contains("Apprsl", moddata.saFName(29))
+    End Sub
+
+    <Fact>
+    Public Sub SlqAppraisalRatioAndOverdueDatesFollowTheirRules()
+        Assert.Equal("75.00%", ModSLQ.modfunSLQAppraisalRatio(200000D, 150000D))
+        Assert.Equal(">100.00%", ModSLQ.modfunSLQAppraisalRatio(100000D, 150000D))
+        Assert.Equal("", ModSLQ.modfunSLQAppraisalRatio(0D, 150000D))
+        Assert.True(ModSLQ.modfunSLQIsThisDateOverdue("01/31/2026", "01/31/2026"))
+        Assert.False(ModSLQ.modfunSLQIsThisDateOverdue("", "01/31/2026"))
+        Assert.False(ModSLQ.modfunSLQIsThisDateOverdue("02/01/2026", "01/31/2026"))
+    End Sub
+
+#End Region
+
+End Class
