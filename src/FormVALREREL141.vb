@@ -69,11 +69,13 @@ Partial Public Class FormVALREREL141
             mMenuF3.Enabled = False
             .Add(mMenuF3)
             .Add("-")
-            ' mMenuF5 is not created in this method. It must already be assigned before this runs,
-            ' or this line throws.
+            mMenuF5 = New MenuItem("Calculator - Enter a &loan to calculate", AddressOf CalculateOneLoan_Click)
             mMenuF5.Enabled = True
             .Add(mMenuF5)
 
+            .Add("-")
+            .Add(mMenuDisplayExpenseAsNegative)
+            .Add(mMenuDoNotDisplayExpenseAsNegative)
             .Add("-")
             .Add("E&xit", AddressOf btnEscape_Click)
             If bmMarketing Then
@@ -195,6 +197,9 @@ Partial Public Class FormVALREREL141
                                                        True,
                                                        "Set printer font style size",
                                                        AddressOf btnPrintPrefs_Click)
+            tsmi.DropDownItems.Add("-")
+            menuFileAppendA = qfunInitializeToolStripItem(tsmi, "menuFileAppendA", "With next import, &display expense as (negative)", "Settings", True, "Set the display option", AddressOf DisplayExpenseNegative_Click)
+            menuFileAppendB = qfunInitializeToolStripItem(tsmi, "menuFileAppendB", "With next import, d&o not display expense as (negative)", "Settings", True, "Set the display option", AddressOf DoNotDisplayExpenseNegative_Click)
             tsmi.DropDownItems.Add("-")
 
             menuFileCopy = qfunInitializeToolStripItem(tsmi, "menuFileCopy", "&Copy the list", "Copy",

@@ -660,7 +660,7 @@ Partial Public Class FormVALREREL17
 
     Private Function pfunGetOriginalOrCurrentParameters() As String
 
-        Return "" & ModDocVALREREL.PfunModVALRERELDocF("D10") & ModDocVALREREL.PfunModVALRERELDocF("D11")
+        Return "" & ModDocVALREREL.PfunModVALRERELDocD("D10") & ModDocVALREREL.PfunModVALRERELDocD("D11")
 
     End Function
 

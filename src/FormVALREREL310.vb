@@ -19,17 +19,17 @@ Partial Public Class FormVALREREL310
     Private menuFilePasteRecords As System.Windows.Forms.ToolStripMenuItem
     Private menuFilePrintPrefs As System.Windows.Forms.ToolStripMenuItem
     Private menuFileBondPrefs As System.Windows.Forms.ToolStripMenuItem
-    Private menuFileAppendA As System.Windows.Forms.ToolStripMenuItem
-    Private menuFileAppendB As System.Windows.Forms.ToolStripMenuItem
-    Private menuFileCopy As System.Windows.Forms.ToolStripMenuItem
+    Private menuFileAppendA As New System.Windows.Forms.ToolStripMenuItem
+    Private menuFileAppendB As New System.Windows.Forms.ToolStripMenuItem
+    Private menuFileCopy As New System.Windows.Forms.ToolStripMenuItem
     Private menuFileCalculator As System.Windows.Forms.ToolStripMenuItem
     Private menufileExit As System.Windows.Forms.ToolStripMenuItem
     Private menufileMarketingScreen As System.Windows.Forms.ToolStripMenuItem
     Private menufileFind As System.Windows.Forms.ToolStripMenuItem
     Private menuViewListViewPrefs As System.Windows.Forms.ToolStripMenuItem
     Private menuViewListViewFontSize As System.Windows.Forms.ToolStripMenuItem
-    Private menuReportsReportList As System.Windows.Forms.ToolStripMenuItem
-    Private menuReportsThisScreen As System.Windows.Forms.ToolStripMenuItem
+    Private menuReportsReportList As New System.Windows.Forms.ToolStripMenuItem
+    Private menuReportsThisScreen As New System.Windows.Forms.ToolStripMenuItem
     Private menuHelpTopics As System.Windows.Forms.ToolStripMenuItem
     Private menuHelpEnlarge As System.Windows.Forms.ToolStripMenuItem
     Private menuHelpAbout As System.Windows.Forms.ToolStripMenuItem
@@ -37,8 +37,8 @@ Partial Public Class FormVALREREL310
     Private menuHelpEmail As System.Windows.Forms.ToolStripMenuItem
     Private menuHelpCall As System.Windows.Forms.ToolStripMenuItem
     Private bDisplayExpenseAsNegative As Boolean    'when TRUE - parameter setting as of the date of import
-    Private mMenuDisplayExpenseAsNegative As MenuItem
-    Private mMenuDoNotDisplayExpenseAsNegative As MenuItem
+    Private mMenuDisplayExpenseAsNegative As New MenuItem("With next import, &display expense as (negative)", AddressOf DisplayExpenseNegative_Click)
+    Private mMenuDoNotDisplayExpenseAsNegative As New MenuItem("With next import, d&o not display expense as (negative)", AddressOf DoNotDisplayExpenseNegative_Click)
     Private sVALREREL310ParamFile As String
 
     Private bAlwaysDoTotalsOnly As Boolean
@@ -48,8 +48,8 @@ Partial Public Class FormVALREREL310
     Private mMenuF5 As MenuItem
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
-    Private mMenuF2 As MenuItem
-    Private mmenuF8 As MenuItem
+    Private mMenuF2 As New MenuItem
+    Private mmenuF8 As New MenuItem
     Private mMenuF3 As MenuItem
     Private mMenuRefresh As MenuItem
     Private sPrincipal As String

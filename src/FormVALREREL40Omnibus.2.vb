@@ -450,6 +450,7 @@ Partial Public Class FormVALREREL40Omnibus
                     End If
                     mMenuF2.Enabled = True
                     mMenuF3.Enabled = True
+                    mmenuF8.Enabled = True
                 End If
             Else
                 sRTB2 &= "Process was canceled." & smFeed

@@ -169,6 +169,7 @@ Partial Class FormVALREREL40Omnibus
         LabelF11.Visible = False
         mMenuF2.Enabled = False
         mMenuF3.Enabled = False
+        mmenuF8.Enabled = False
         RTB2.Text = pfunRTB2Text()
         psubSetLV1ColumnNames()
         If pfunPasteData() Then

@@ -2,8 +2,8 @@ Imports System.Math
 Partial Public Class FormVALREREL502Retro
     Inherits RENLAVO.MasterForm
 
-    Dim mMenuDisplayExpenseAsNegative As System.Windows.Forms.MenuItem
-    Dim mMenuDoNotDisplayExpenseAsNegative As System.Windows.Forms.MenuItem
+    Dim mMenuDisplayExpenseAsNegative As New System.Windows.Forms.MenuItem("With next import, &display expense as (negative)", AddressOf DisplayExpenseNegative_Click)
+    Dim mMenuDoNotDisplayExpenseAsNegative As New System.Windows.Forms.MenuItem("With next import, d&o not display expense as (negative)", AddressOf DoNotDisplayExpenseNegative_Click)
 
     'The 2nd pass and value for font size represents # of months selected
     Private bThisIsSecondPass As Boolean

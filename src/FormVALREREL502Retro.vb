@@ -19,7 +19,7 @@ Partial Public Class FormVALREREL502Retro
     Private menuFilePasteRecords As ToolStripMenuItem
     Private menuFilePrintPrefs As ToolStripMenuItem
     Private menuFileBondPrefs As ToolStripMenuItem
-    Private menuFileCopy As ToolStripMenuItem
+    Private menuFileCopy As New ToolStripMenuItem
     Private menufileExit As ToolStripMenuItem
     Private menufileMarketingScreen As ToolStripMenuItem
 
@@ -28,8 +28,8 @@ Partial Public Class FormVALREREL502Retro
     Private menuViewListViewFontSize As ToolStripMenuItem
     Private menuViewListViewPrefs As ToolStripMenuItem
 
-    Private menuReportsReportList As ToolStripMenuItem
-    Private menuReportsThisScreen As ToolStripMenuItem
+    Private menuReportsReportList As New ToolStripMenuItem
+    Private menuReportsThisScreen As New ToolStripMenuItem
 
     Private menuHelpTopics As ToolStripMenuItem
     Private menuHelpEnlarge As ToolStripMenuItem
@@ -50,8 +50,8 @@ Partial Public Class FormVALREREL502Retro
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
 
-    Private mMenuF2 As MenuItem
-    Private mmenuF8 As MenuItem
+    Private mMenuF2 As New MenuItem
+    Private mmenuF8 As New MenuItem
     Private mMenuF3 As MenuItem
     Private mMenuRefresh As MenuItem
 

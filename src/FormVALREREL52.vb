@@ -20,7 +20,8 @@ Partial Public Class FormVALREREL52
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
     Private mMenuRefresh As MenuItem
-    Private mMenuF2, mMenuF3, mmenuF6 As MenuItem
+    Private mMenuF2, mMenuF3 As MenuItem
+    Private mmenuF6 As New MenuItem("Assigned")
     Private dEIR, dpaymentsperyear, ddaysinyear, dincome, dexpense As Double
 
     Private Sub psubMyMainMenu()

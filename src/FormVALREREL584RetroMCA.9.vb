@@ -27,7 +27,7 @@ Imports RENLAVO.ModParse
 Partial Public Class FormVALREREL584RetroMCA
     Inherits RENLAVO.MasterForm
 
-    Private Sub FormVALREREL584RetroMCA_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL584RetroMCA_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Reset the shared flags first so values left by an earlier use of this screen do not
         ' carry over when the parameter file is absent or short.

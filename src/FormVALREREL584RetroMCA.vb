@@ -102,7 +102,7 @@ Partial Public Class FormVALREREL584RetroMCA
 	Private menuFileAppendA As System.Windows.Forms.ToolStripMenuItem
 	Private menuFileAppendB As System.Windows.Forms.ToolStripMenuItem
 	Private menuFileReports As System.Windows.Forms.ToolStripMenuItem
-	Private menuFileCopy As System.Windows.Forms.ToolStripMenuItem
+	Private menuFileCopy As New System.Windows.Forms.ToolStripMenuItem
 	Private menuFileCalculator As System.Windows.Forms.ToolStripMenuItem
 	Private menufileExit As System.Windows.Forms.ToolStripMenuItem
 	Private menufileMarketingScreen As System.Windows.Forms.ToolStripMenuItem
@@ -110,8 +110,8 @@ Partial Public Class FormVALREREL584RetroMCA
     Private menufileFind As System.Windows.Forms.ToolStripMenuItem
     Private menuViewListViewPrefs As System.Windows.Forms.ToolStripMenuItem
 	Private menuViewListViewFontSize As System.Windows.Forms.ToolStripMenuItem
-	Private menuReportsReportList As System.Windows.Forms.ToolStripMenuItem
-	Private menuReportsThisScreen As System.Windows.Forms.ToolStripMenuItem
+	Private menuReportsReportList As New System.Windows.Forms.ToolStripMenuItem
+	Private menuReportsThisScreen As New System.Windows.Forms.ToolStripMenuItem
 	Private menuHelpTopics As System.Windows.Forms.ToolStripMenuItem
 	Private menuHelpEnlarge As System.Windows.Forms.ToolStripMenuItem
 	Private menuHelpAbout As System.Windows.Forms.ToolStripMenuItem
@@ -139,8 +139,8 @@ Partial Public Class FormVALREREL584RetroMCA
     ''' These are MenuItem, not ToolStripMenuItem. They belong to a ContextMenu or MainMenu and
     ''' cannot be added to menustrip1.
     ''' </summary>
-    Private mMenuDisplayExpenseAsNegative As System.Windows.Forms.MenuItem
-    Private mMenuDoNotDisplayExpenseAsNegative As System.Windows.Forms.MenuItem
+    Private mMenuDisplayExpenseAsNegative As New System.Windows.Forms.MenuItem("With next import, &display expense as (negative)", AddressOf DisplayExpenseNegative_Click)
+    Private mMenuDoNotDisplayExpenseAsNegative As New System.Windows.Forms.MenuItem("With next import, d&o not display expense as (negative)", AddressOf DoNotDisplayExpenseNegative_Click)
     Private bDoingPDF As Boolean
     Private sLoanImportFolderAndFile As String
     Private dFourFeesTotal() As Double
@@ -229,8 +229,8 @@ Partial Public Class FormVALREREL584RetroMCA
     ''Under the Calculations menu, there was the option to view the data on this screen.
     ''I moved it over to the View Menu which was EMPTY. YIKES!!
     ''Why do that? Because that is a VIEW of the data on this screen - not a calculation
-    Private mMenuF2 As System.Windows.Forms.MenuItem
-	Private mmenuF8 As System.Windows.Forms.MenuItem
+    Private mMenuF2 As New System.Windows.Forms.MenuItem
+	Private mmenuF8 As New System.Windows.Forms.MenuItem
 	Private mMenuF3 As System.Windows.Forms.MenuItem
 	Private mMenuRefresh As System.Windows.Forms.MenuItem
 	Private mMenuOpenExcel As System.Windows.Forms.MenuItem

@@ -8,8 +8,8 @@ Partial Public Class FormVALREREL59
     Dim sRTBLinks() As String
     Dim bIAmLoaded As Boolean
 
-    Dim mmenuF8 As MenuItem
-    Dim mmenuF11 As MenuItem
+    Dim mmenuF8 As New MenuItem("Assigned")
+    Dim mmenuF11 As New MenuItem("Assigned")
 
     Friend WithEvents PanelScreens As System.Windows.Forms.Panel
     Friend WithEvents LabelF3 As System.Windows.Forms.Label

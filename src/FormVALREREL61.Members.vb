@@ -666,4 +666,55 @@ Partial Class FormVALREREL61
         imError = 0
     End Sub
 
+
+    Private Sub psubF8ThreadSub()
+        almJVLineAmounts = New ArrayList
+        almJVArray = New ArrayList
+        If alKeepJV1.Count > 0 Then
+            almJVLineAmounts.AddRange(alKeepJV1)
+            almJVArray.AddRange(alkeepJV2)
+        End If
+        almMethods = New ArrayList
+        almCostCenters = New ArrayList
+        imError = 0
+        salPage = New ArrayList
+        bmCancelPBar = False
+        If bmAllocate Then
+            modAllocateReadMasterMethods()
+            If imError = 0 Then modAllocateReadCostCenters()
+            If imError = 0 Then
+                bmDidAnyAllocationsOccur = False
+                smJVLineDebits = ""
+                almJVArray = modfunAllocateAllocate(almJVArray, False, True)
+            End If
+        End If
+        imError = 0
+        salPage = New ArrayList
+        If Not bmCancelPBar Then
+            modJVCreateALittleJournalVoucher("")
+            If Not bmCancelPBar Then
+                qfunOpenAForm(FPBarForm, "REPORTVIEW")
+                imRVWidthReportNumber = 1
+            End If
+        End If
+        salPage = New ArrayList
+        alMLVColumnNames = New ArrayList
+        MLVColumns = New ArrayList
+        MLV = New ArrayList
+        MLVText = ""
+        smFormReportViewSortStuff = ""
+        If Not bmCancelPBar Then
+            salPage = modfunJVCreateUploadFile(smSSJournalCustomUploadCreate, almJVArray)
+            If Not bmCancelPBar AndAlso salPage.Count > 0 Then
+                modDatasubSaveAnyFile(smUSCcopyfile, "Posting file", salPage, False)
+                Dim ta As New ArrayList
+                For i As Integer = 0 To salPage.Count - 1
+                    ta.Add(CStr(salPage(i)).Replace(smFeed, ""))
+                Next
+                qsubCopyToClipboard(ta, True, smUSCcopyfile)
+            End If
+        End If
+        salPage = New ArrayList
+    End Sub
+
 End Class

@@ -17,7 +17,7 @@ Partial Public Class FormVALREREL71Bonds
     Private bErrorOccurred As Boolean 'set to indicate new parameters should not be saved
     Private sRTBLinks() As String
     Private bIAmLoaded As Boolean
-    Private mmenuF6 As MenuItem
+    Private mmenuF6 As New MenuItem("Assigned")
     Private dEIR As Double
     Private dpaymentsperyear As Double
     Private ddaysinyear As Double

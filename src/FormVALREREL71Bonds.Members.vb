@@ -3,8 +3,10 @@ Partial Class FormVALREREL71Bonds
     '====================================================================================================
     Private Function psubQuarterlyTotals(bQuarterlyIsActive As Boolean, MyLV As ListView, bIsLVdone As Boolean,
                          iFiscalMonth As Integer, sThisMonth As String,
-                         DQ1 As Decimal, DQ2 As Decimal, DQ3 As Decimal, DQ4 As Decimal, DQ5 As Decimal,
-                         DA1 As Decimal, DA2 As Decimal, DA3 As Decimal, DA4 As Decimal, DA5 As Decimal) As Boolean
+                         DQ1 As Decimal, DQ2 As Decimal, DQ3 As Decimal, DQ4 As Decimal, DQ5 As Decimal, DQ6 As Decimal,
+                         DA1 As Decimal, DA2 As Decimal, DA3 As Decimal, DA4 As Decimal, DA5 As Decimal, DA6 As Decimal) As Boolean
+        ' DQ6/DA6 are the coupon (cash) payments of the period; they go under the payment column
+        ' (subitem 11) where the coupon rows show them.
 
         ' Stops early when no totals are wanted, the fiscal month is outside 1 to 12, or the first
         ' three quarter amounts are all zero.
@@ -86,6 +88,10 @@ Partial Class FormVALREREL71Bonds
                     dQuarterlyDeferralBalance = 0
                     dQuarterlyBookValue = 0
                 End If
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add(If(DQ6 = 0, "", Format(DQ6, "#,##0.00")))
             End With
             item1.SubItems(0).BackColor = ModColorST1
             item1.SubItems(1).BackColor = ModColorST1
@@ -148,6 +154,10 @@ Partial Class FormVALREREL71Bonds
                     dAnnualDeferralBalance = 0
                     dAnnualBookValue = 0
                 End If
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add(If(DA6 = 0, "", Format(DA6, "#,##0.00")))
             End With
             item1.SubItems(0).BackColor = ModColorST2
             item1.SubItems(1).BackColor = ModColorST2
@@ -1154,8 +1164,15 @@ Partial Class FormVALREREL71Bonds
         TBoxConvertibleRate.Text = ""
     End Sub
 
-    Private Sub psubPrintListView()
+    ''' <summary>
+    ''' bFirstPass True prints the amortization columns (0 to 7) with the input block; False is the
+    ''' second pass, printed when the bond has a payment code, with the payment columns (8 to 13)
+    ''' of the rows that carry them. In PDF mode each pass is added to SalPageTwo.
+    ''' </summary>
+    Private Sub psubPrintListView(ByVal bFirstPass As Boolean)
         Cursor = Cursors.WaitCursor
+        Dim aiCols() As Integer = {0, 1, 2, 3, 4, 5, 6, 7}
+        If Not bFirstPass Then aiCols = New Integer() {0, 8, 9, 10, 11, 12, 13}
         qsubDoing(True, "Preparing")
         ' The page starts with three heading lines, then three lines of input labels and values,
         ' then the column titles and one line per schedule row.
@@ -1177,7 +1194,7 @@ Partial Class FormVALREREL71Bonds
             For J As Integer = 0 To 7
                 RD(J) = ""
             Next
-            For J As Integer = 1 To 3
+            For J As Integer = 1 To If(bFirstPass, 3, 0)
                 Select Case J
                     Case 1
                         RD(0) = LabelPrincipal.Text & ":  " & TboxPrincipal.Text
@@ -1199,15 +1216,18 @@ Partial Class FormVALREREL71Bonds
             ModListView.RF(0) = "L14" : ModListView.RF(1) = "R17" : ModListView.RF(2) = "R17" : ModListView.RF(3) = "R16"
             ModListView.RF(4) = "R17" : ModListView.RF(5) = "R17" : ModListView.RF(6) = "R16" : ModListView.RF(7) = "R18"
             For J As Integer = 0 To 7
-                RD(J) = Trim(ListView1.Columns(J).Text)
+                RD(J) = ""
+                If J < aiCols.Length Then RD(J) = Trim(ListView1.Columns(aiCols(J)).Text)
             Next
             salPage.Add(modfunListViewJoin("N"))
             'now for each line of data
             For K As Integer = 0 To ListView1.Items.Count - 1
                 'build the data for a line
                 For J As Integer = 0 To 7
-                    ModListView.RD(J) = Trim(ListView1.Items(K).SubItems(J).Text)
+                    ModListView.RD(J) = ""
+                    If J < aiCols.Length AndAlso aiCols(J) < ListView1.Items(K).SubItems.Count Then ModListView.RD(J) = Trim(ListView1.Items(K).SubItems(aiCols(J)).Text)
                 Next
+                If Not bFirstPass AndAlso (ModListView.RD(1) & ModListView.RD(2) & ModListView.RD(3) & ModListView.RD(4) & ModListView.RD(5) & ModListView.RD(6)).Trim = "" Then Continue For
                 Try
                     ' A row with no amounts in columns 1 and 2 is written as a single text line
                     ' instead of a joined row.
@@ -1256,6 +1276,8 @@ Partial Class FormVALREREL71Bonds
             bmReportPrinter = False
             If bDoingPDF = False Then
                 qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            Else
+                SalPageTwo.AddRange(salPage)
             End If
 
             bmReportPrinter = bTemp

@@ -32,7 +32,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
     Private mMenuF2 As MenuItem
     Private mMenuF3 As MenuItem
     Private mMenuRefresh As MenuItem
-    Private mmenuF6 As MenuItem
+    Private mmenuF6 As New MenuItem("Assigned")
 
 #Region " Methods"
 

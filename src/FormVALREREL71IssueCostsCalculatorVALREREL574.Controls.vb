@@ -82,4 +82,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
     Private bImportRecordisOID As Boolean = False
     Private iKeepMyFormHeight As Integer
 
+    Private Const IND51_sActionDate As Integer = 51
+    Private Const IND73_sSetupDate As Integer = 73
+
 End Class

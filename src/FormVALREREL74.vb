@@ -16,8 +16,8 @@ Partial Public Class FormVALREREL74
     Dim mMenuNETReport2 As System.Windows.Forms.MenuItem
     Dim mMenuFP As System.Windows.Forms.MenuItem
     Dim mMenuF2 As System.Windows.Forms.MenuItem
-    Dim mmenuF8 As System.Windows.Forms.MenuItem
-    Dim mmenuF11 As System.Windows.Forms.MenuItem
+    Dim mmenuF8 As New System.Windows.Forms.MenuItem("Assigned")
+    Dim mmenuF11 As New System.Windows.Forms.MenuItem("Assigned")
     Dim mMenuF3 As System.Windows.Forms.MenuItem
     Dim mMenuRefresh As System.Windows.Forms.MenuItem
 

@@ -31,8 +31,8 @@ Partial Public Class FormVALREREL80
 
     Private mMenuFP As System.Windows.Forms.MenuItem
     Private mMenuF2 As System.Windows.Forms.MenuItem
-    Private mmenuF8 As System.Windows.Forms.MenuItem
-    Private mmenuF11 As System.Windows.Forms.MenuItem
+    Private mmenuF8 As New System.Windows.Forms.MenuItem
+    Private mmenuF11 As New System.Windows.Forms.MenuItem
     Private mMenuF3 As System.Windows.Forms.MenuItem
     Private mMenuRefresh As System.Windows.Forms.MenuItem
     Private mMenuEltaLioDetail As System.Windows.Forms.MenuItem

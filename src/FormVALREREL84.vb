@@ -19,16 +19,16 @@ Partial Public Class FormVALREREL84
     Private mMenuF5 As MenuItem
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
-    Private mMenuNETReport As System.Windows.Forms.MenuItem
-    Private mMenuNETReport2 As System.Windows.Forms.MenuItem
+    Private mMenuNETReport As New System.Windows.Forms.MenuItem
+    Private mMenuNETReport2 As New System.Windows.Forms.MenuItem
 
-    Private mMenuFP As System.Windows.Forms.MenuItem
-    Private mMenuF2 As System.Windows.Forms.MenuItem
-    Private mmenuF8 As System.Windows.Forms.MenuItem
-    Private mmenuF11 As System.Windows.Forms.MenuItem
-    Private mMenuF3 As System.Windows.Forms.MenuItem
+    Private mMenuFP As New System.Windows.Forms.MenuItem
+    Private mMenuF2 As New System.Windows.Forms.MenuItem
+    Private mmenuF8 As New System.Windows.Forms.MenuItem
+    Private mmenuF11 As New System.Windows.Forms.MenuItem
+    Private mMenuF3 As New System.Windows.Forms.MenuItem
     Private mMenuRefresh As System.Windows.Forms.MenuItem
-    Private mMenuEltaLioDetail, mMenuEltaLioTotalsOnly As System.Windows.Forms.MenuItem
+    Private mMenuEltaLioDetail, mMenuEltaLioTotalsOnly As New System.Windows.Forms.MenuItem
 
 
     Private Sub psubMyMainMenu()

@@ -25,16 +25,16 @@ Partial Public Class FormVALREREL84ELTALIO
     Private mMenuF5 As MenuItem
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
-    Private mMenuNETReport As MenuItem
-    Private mMenuNETReport2 As MenuItem
-    Private mMenuFP As MenuItem
-    Private mMenuF2 As MenuItem
-    Private mmenuF8 As MenuItem
-    Private mmenuF11 As MenuItem
-    Private mMenuF3 As MenuItem
+    Private mMenuNETReport As New MenuItem
+    Private mMenuNETReport2 As New MenuItem
+    Private mMenuFP As New MenuItem
+    Private mMenuF2 As New MenuItem
+    Private mmenuF8 As New MenuItem
+    Private mmenuF11 As New MenuItem
+    Private mMenuF3 As New MenuItem
     Private mMenuRefresh As MenuItem
-    Private mMenuEltaLioDetail As MenuItem
-    Private mMenuEltaLioTotalsOnly As MenuItem
+    Private mMenuEltaLioDetail As New MenuItem
+    Private mMenuEltaLioTotalsOnly As New MenuItem
     Private Sub psubMyMainMenu()
         Dim miMain As MainMenu = New MainMenu
         Dim mnuS As Menu.MenuItemCollection = miMain.MenuItems

@@ -1346,6 +1346,9 @@ Partial Public Class SetupEditGL
             .Left = 2
             .Top = 0
         End With
+        ' The menus exist before the blue fade moves the labels (a move changes their visibility): those handlers enable menu items.
+        psubGetSetupEditParams()
+        psubMyMainMenu()
         ModColor.psubModColorBlueFade(Me, PanelScreens)
         salPage = New ArrayList
         salPage.AddRange(Me.Controls)
@@ -1365,9 +1368,6 @@ Partial Public Class SetupEditGL
         ReDim iaChangeTotals(3)
         ' Nothing is pending until a record changes.
         bOkayToEnd = True
-        ' The menus exist before any label's visibility changes: those handlers enable menu items.
-        psubGetSetupEditParams()
-        psubMyMainMenu()
         sF4Text = Trim(LabelF4.Text)
         sF9Text = Trim(LabelF9.Text)
         sF5Text = Trim(LabelF5.Text)

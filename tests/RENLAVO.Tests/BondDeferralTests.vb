@@ -33,7 +33,7 @@ Public Class BondDeferralTests
             File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
         Next
         moddata.smPPQdemoMessageHasBeenDisplayed = True
-        Assert.True(My.MyApplication.pfunStartUp(sWork))
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
         ModListView.alProgressBar = New ArrayList
         ModCustomer.imCompanyNumber = 18
         ModCustomer.psubmodCustomerInitialize()

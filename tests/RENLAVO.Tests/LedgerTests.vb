@@ -31,7 +31,7 @@ Public Class LedgerTests
             File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
         Next
         moddata.smPPQdemoMessageHasBeenDisplayed = True
-        Assert.True(My.MyApplication.pfunStartUp(sWork))
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
         ModListView.alProgressBar = New ArrayList
         ModCustomer.imCompanyNumber = iCompany
         ModCustomer.psubmodCustomerInitialize()
@@ -283,7 +283,7 @@ Public Class LedgerTests
         Assert.Equal("Purpose Code", moddata.saFName(9))
         Assert.EndsWith("Master8-7.rtq", ModCustomer.sqFileMaster)
         Assert.EndsWith("TempMaster8-7.rtq", ModRTQ.sqFileTemp)
-        Assert.True(File.Exists(ModRTQ.smSLQReportCodeFileName))
+        Assert.True(File.Exists(ModSLQ.smSLQReportCodeFileName))
     End Sub
 
     <Fact>

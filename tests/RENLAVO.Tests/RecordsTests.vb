@@ -29,7 +29,7 @@ Public Class RecordsTests
         For Each sFile As String In Directory.GetFiles(FolderHolding(Path.Combine("data", "System.txt")))
             File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
         Next
-        For Each sFile As String In Directory.GetFiles(FolderHolding(Path.Combine("tests", "RENLAVO.Tests", "data", "ImportRecords.txt")))
+        For Each sFile As String In Directory.GetFiles(FolderHolding(Path.Combine("tests", "RENLAVO.Tests", "data", "ImportRecords.txt")), "ImportRecords.*")
             File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
         Next
         Directory.SetCurrentDirectory(sWork)
@@ -183,7 +183,7 @@ Public Class RecordsTests
                    PpqWorkFolder()
                    Dim source As String() = MasterLines()(2)
                    Using d As New ScreenDriver
-                       d.OnScreen(GetType(FieldsABC), Sub(f As Form) CallPrivate(f, "psubF4"))
+                       d.OnScreen(GetType(FieldsABC), Sub(screen As Form) CallPrivate(screen, "psubF4"))
                        Dim f As SetupEdit = OpenRecordListing()
                        SetPrivate(f, "iRow", 2)
                        CallPrivate(f, "psubCreateNewRecord", 1)
@@ -245,9 +245,9 @@ Public Class RecordsTests
                    Dim iBefore As Integer = MasterLines().Count
                    Dim bOpened As Boolean = False
                    Using d As New ScreenDriver
-                       d.OnScreen(GetType(FieldsABC), Sub(f As Form)
+                       d.OnScreen(GetType(FieldsABC), Sub(screen As Form)
                                                           bOpened = True
-                                                          CallPrivate(f, "psubF4")
+                                                          CallPrivate(screen, "psubF4")
                                                       End Sub)
                        Dim f As SetupEdit = OpenRecordListing()
                        moddata.ibShortCount = f.ListView1.Items.Count
@@ -380,9 +380,9 @@ Public Class RecordsTests
         RunSta(Sub()
                    Dim sWork As String = PpqWorkFolder()
                    Using d As New ScreenDriver
-                       d.OnScreen(GetType(FieldsMyReports), Sub(f As Form)
-                                                                CType(f, FieldsMyReports).TboxDescription.Text = "Balances by vendor"
-                                                                CallPrivate(f, "psubF4")
+                       d.OnScreen(GetType(FieldsMyReports), Sub(screen As Form)
+                                                                CType(screen, FieldsMyReports).TboxDescription.Text = "Balances by vendor"
+                                                                CallPrivate(screen, "psubF4")
                                                             End Sub)
                        Dim f As New SetupEditMyReports
                        f.Show()

@@ -28,7 +28,7 @@ Public Class ReportsTests
         Dim sTestData As String = Path.Combine(sRoot, "tests", "RENLAVO.Tests", "data")
         File.Copy(Path.Combine(sTestData, "Print.ppq"), Path.Combine(sWork, "Print.ppq"), True)
         moddata.smPPQdemoMessageHasBeenDisplayed = True
-        Assert.True(My.MyApplication.pfunStartUp(sWork))
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
         ModListView.alProgressBar = New ArrayList
         Return sWork
     End Function

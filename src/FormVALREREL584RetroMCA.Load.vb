@@ -1,0 +1,7 @@
+Partial Public Class FormVALREREL584RetroMCA
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class
