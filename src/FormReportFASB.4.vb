@@ -135,7 +135,8 @@ Partial Public Class FormReportFASB
 				' With the "$" format, the loan balance, payment and amount columns come from
 				' daTotals(3, n), so samRecord(2) is discarded. Only the description, date,
 				' journal, code, rates, account, check number and samRecord(3) are used as given.
-				sLine = pfunTBABQCOMMONFormat("$", sLoanNumber, ShowAnyDate(samRecord(22)), sEIRJournal, sMaturity, " ", samRecord(2), samRecord(1), samRecord(16), " ", " ", " ", " ", sAmAccountCode, sCheckNumber, " ", samRecord(3))
+				' AccFrom is the accrual month the loan streams put first in field 22 ("Dec'2024\interest\EIR interest").
+				sLine = pfunTBABQCOMMONFormat("$", sLoanNumber, Split(samRecord(22), "\")(0), sEIRJournal, sMaturity, " ", samRecord(2), samRecord(1), samRecord(16), " ", " ", " ", " ", sAmAccountCode, sCheckNumber, " ", samRecord(3))
 				salLines.Add(sLine)
 				If sDo(3) <> "0" Then
 					If Trim(sxAppCode) <> "" Then

@@ -4,7 +4,7 @@ Partial Public Class FormVALREREL01Trinity
     Private bDoingPDF As Boolean
     Private mMenuF5 As System.Windows.Forms.MenuItem
     Private bIAmLoaded As Boolean
-    Private mmenuF6 As System.Windows.Forms.MenuItem
+    Private mmenuF6 As New System.Windows.Forms.MenuItem("Assigned")
 
     Private Sub TboxPrincipal_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TBoxTermBalloon.textChanged, TBoxOverride.textChanged, TboxExpense.textChanged, TboxIncome.textChanged, TboxTerm.textChanged, TboxPayment.textChanged, TboxRate.textChanged, TBoxRepriceBy.TextChanged, TBoxRepriceAt.TextChanged
         If bIAmLoaded Then

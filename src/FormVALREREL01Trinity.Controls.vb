@@ -48,9 +48,6 @@ Partial Class FormVALREREL01Trinity
     Private dpaymentsperyear As Double = 12.0R
     Private sRTBLinks() As String
 
-    Friend WithEvents CB1 As System.Windows.Forms.CheckBox
-    Friend WithEvents CBJumpTo As CheckBox
-    Friend WithEvents LabelFiscal As Label
     Private bDisplayTheirLoanID As Boolean
     Private bLVwasCopied As Boolean = False
 

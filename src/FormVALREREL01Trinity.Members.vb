@@ -102,12 +102,6 @@ Partial Class FormVALREREL01Trinity
 
         Dim lArr As New ArrayList
         lArr.Add(modPack)
-        ' The second line of the presets file stores the jump-to setting as T or F.
-        If CBJumpTo.Checked Then
-            lArr.Add("T")
-        Else
-            lArr.Add("F")
-        End If
 
         Call modDatasubSaveAnyFileNew(smVALRERELPresets, "Input Data", lArr, True)
         ' Once the settings are saved, the F5 prompt and menu are turned off and Refresh is turned
@@ -325,15 +319,6 @@ Partial Class FormVALREREL01Trinity
                 stemp = stemp & "     366 = actual days.  366 in a leap year, otherwise 365." & smFeed
                 stemp = stemp & "     Note:  Annual results for 365 and 366 will typically agree.  However, if a rate change occurs during a leap year, the two will produce different results for the balance of the year due to the denominator remaining at 365 or 366 (even though February 29th has passed, the balance of a leap year is still calculated on a 366 day basis)." & smFeed
         End Select
-        stemp = stemp & smFeed
-        '11/24/2003
-        stemp = stemp & cmBold & CB1.Text & smFeed
-        stemp = stemp & "If checked, schedule provides Quarterly and Annual totals." & smFeed
-        stemp = stemp & smFeed
-        '11/24/2003
-        stemp = stemp & cmBold & Trim(LabelFiscal.Text) & smFeed
-        stemp = stemp & "The ending month of your fiscal year (applicable when displaying quarterly and annual totals)." & smFeed
-        stemp = stemp & "     For calendar year results, set to ""12""" & smFeed
         stemp = stemp & smFeed
         '11/6/2003
         stemp = stemp & cmBold & "Column F:  Interest at " & saFName(39) & smFeed '7/29/2009

@@ -13,7 +13,7 @@ Partial Public Class FormVALREREL12
 	Dim mmenuF8 As System.Windows.Forms.MenuItem
 	Dim mmenuF11 As System.Windows.Forms.MenuItem
 	Dim mMenuF3 As System.Windows.Forms.MenuItem
-	Dim mMenuRefresh As System.Windows.Forms.MenuItem
+	Dim mMenuRefresh As New MenuItem("Assigned")
 
 	Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
 	Friend WithEvents ListView1 As System.Windows.Forms.ListView

@@ -5,10 +5,10 @@ Partial Public Class FormVALREREL13
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
     Private mMenuF2 As MenuItem
-    Private mmenuF8 As MenuItem
-    Private mmenuF11 As MenuItem
+    Private mmenuF8 As New MenuItem("Assigned")
+    Private mmenuF11 As New MenuItem("Assigned")
     Private mMenuF3 As MenuItem
-    Private mMenuRefresh As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
 
     Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView

@@ -36,7 +36,7 @@ Partial Public Class FormVALREREL15
     Private bTheyPasted As Boolean
     Private sCalcDate As String
 
-    Dim mMenuRefresh As MenuItem
+    Dim mMenuRefresh As New MenuItem("Assigned")
 
     Dim mMenuF6 As MenuItem
 

@@ -23,8 +23,8 @@ Partial Public Class FormVALREREL15NorraTra
     Private alMoveCursorArray As ArrayList
 
     Private bIAmLoaded As Boolean
-    Private mMenuRefresh As MenuItem
-    Private mMenuF6 As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
+    Private mMenuF6 As New MenuItem("Assigned")
 
     Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView

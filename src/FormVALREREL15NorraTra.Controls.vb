@@ -49,7 +49,7 @@ Partial Public Class FormVALREREL15NorraTra
     Dim iMissingColumnHValue As Integer
     Dim irecordscount As Integer
     Dim iRecordsWereSwitched As Integer
-    Dim mMenuF2 As System.Windows.Forms.MenuItem
+    Dim mMenuF2 As New MenuItem("Assigned")
     Dim mMenuF3 As System.Windows.Forms.MenuItem
     Dim mMenuF5 As System.Windows.Forms.MenuItem
     Dim sCellTitle As String

@@ -10,7 +10,7 @@ Partial Public Class FormVALREREL17
     Dim sCalcDate As String
     Dim bIAmLoaded As Boolean
 
-    Dim mMenuRefresh As System.Windows.Forms.MenuItem
+    Dim mMenuRefresh As New MenuItem("Assigned")
 
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
 

@@ -34,7 +34,7 @@ Partial Public Class FormVALREREL18
     Private bIAmLoaded As Boolean
     Private mMenuF2 As System.Windows.Forms.MenuItem
     Private mMenuF3 As System.Windows.Forms.MenuItem
-    Private mMenuRefresh As System.Windows.Forms.MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
     Private mMenuF6 As System.Windows.Forms.MenuItem
     Private Sub psubMyMainMenu()
 

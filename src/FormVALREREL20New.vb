@@ -22,7 +22,7 @@ Partial Public Class FormVALREREL20New
 
 
 
-  Private mMenuRefresh As System.Windows.Forms.MenuItem
+  Private mMenuRefresh As New MenuItem("Assigned")
   Private mMenuF6 As System.Windows.Forms.MenuItem
 
   Private Sub psubMyMainMenu()

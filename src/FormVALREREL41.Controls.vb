@@ -16,8 +16,6 @@ Partial Class FormVALREREL41
     Friend WithEvents LBAR8 As System.Windows.Forms.Label
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
 
-    Friend WithEvents TboxNewCallDate As TextBox
-    Friend WithEvents TboxNewCallPrice As TextBox
     Private bIWasCalledByImport As Boolean
     Private dOurTerm As Double
     Private dtermballoon As Double = 0.0R

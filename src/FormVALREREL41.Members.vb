@@ -6,8 +6,6 @@ Partial Class FormVALREREL41
         TBoxDesiredPriceDollars.Text = ""
         TBoxDesiredPricePercent.Text = ""
         TBoxDesiredDiscount.Text = ""
-        TboxNewCallDate.Text = ""
-        TboxNewCallPrice.Text = ""
         TBoxConvertibleDate.Text = ""
         TBoxConvertibleRate.Text = ""
     End Sub

@@ -132,8 +132,6 @@ Partial Class FormVALREREL42
         TBoxDesiredPriceDollars.Text = ""
         TBoxDesiredPricePercent.Text = ""
         TBoxDesiredDiscount.Text = ""
-        TboxNewCallDate.Text = ""
-        TboxNewCallPrice.Text = ""
         TBoxConvertibleDate.Text = ""
         TBoxConvertibleRate.Text = ""
     End Sub

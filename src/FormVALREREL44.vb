@@ -14,10 +14,10 @@ Partial Public Class FormVALREREL44
     Private mMenuNETReport2 As MenuItem
     Private mMenuFP As MenuItem
     Private mMenuF2 As MenuItem
-    Private mmenuF8 As MenuItem
-    Private mmenuF11 As MenuItem
+    Private mmenuF8 As New MenuItem("Assigned")
+    Private mmenuF11 As New MenuItem("Assigned")
     Private mMenuF3 As MenuItem
-    Private mMenuRefresh As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
     Private sPrincipal As String
     Private sPurchase As String
     Private sMature As String

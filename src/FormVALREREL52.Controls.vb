@@ -18,10 +18,6 @@ Partial Class FormVALREREL52
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
-    Friend WithEvents TBoxConvertibleDate As TextBox
-    Friend WithEvents TBoxConvertibleRate As TextBox
-    Friend WithEvents TboxNewCallDate As TextBox
-    Friend WithEvents TboxNewCallPrice As TextBox
     Private bDisplayTheirLoanID As Boolean
     Private bIWasCalledByImport As Boolean
     Private dnoterate As Double

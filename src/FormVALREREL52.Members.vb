@@ -99,10 +99,6 @@ Partial Class FormVALREREL52
         TBoxDesiredPriceDollars.Text = ""
         TBoxDesiredPricePercent.Text = ""
         TBoxDesiredDiscount.Text = ""
-        TboxNewCallDate.Text = ""
-        TboxNewCallPrice.Text = ""
-        TBoxConvertibleDate.Text = ""
-        TBoxConvertibleRate.Text = ""
     End Sub
 
     Private Sub psubdisplayerror(ByVal serror As String)
@@ -568,15 +564,6 @@ Partial Class FormVALREREL52
             End Try
         End If
 
-
-        '2/15/2011
-        Dim stemp2 As String
-        If pfuntesttextboxes = "" Then 'boxes 8,9
-            ' The New Rate Date and New Rate are tested together against the coupon rate in
-            ' samRecord(1). Any text returned is an error line.
-            stemp2 = ModfunFASBConvertibleBondsTestField3738(Trim(TBoxConvertibleDate.Text), Trim(TBoxConvertibleRate.Text), samRecord(1))
-            If stemp2 <> "" Then pfuntesttextboxes = pfuntesttextboxes & stemp2
-        End If
 
         If pfuntesttextboxes = "" Then
             'if we have made it this far, we know that the dropdowns were clicked much of the data has already been placed into the samRecord

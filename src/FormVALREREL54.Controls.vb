@@ -21,8 +21,6 @@ Partial Class FormVALREREL54
     Friend WithEvents PanelScreens As System.Windows.Forms.Panel
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
-    Friend WithEvents TboxNewCallDate As TextBox
-    Friend WithEvents TboxNewCallPrice As TextBox
 
     Private bDisplayTheirLoanID As Boolean
     Private bIWasCalledByImport As Boolean

@@ -12,8 +12,6 @@ Partial Class FormVALREREL54
         TBoxDesiredPriceDollars.Text = ""
         TBoxDesiredPricePercent.Text = ""
         TBoxDesiredDiscount.Text = ""
-        TboxNewCallDate.Text = ""
-        TboxNewCallPrice.Text = ""
         TBoxConvertibleDate.Text = ""
         TBoxConvertibleRate.Text = ""
     End Sub

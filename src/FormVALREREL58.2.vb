@@ -38,6 +38,9 @@ Partial Public Class FormVALREREL58
             mMenuF3 = New MenuItem("&Copy schedule", New System.EventHandler(AddressOf btnf3_Click))
             mMenuF3.Enabled = False
             iFileOption.Add(mMenuF3)
+            mMenuF5 = New MenuItem("&Save Input data", New System.EventHandler(AddressOf btnf5_Click))
+            mMenuF5.Enabled = False
+            iFileOption.Add(mMenuF5)
             iFileOption.Add("-")
             mMenuRefresh = New MenuItem("Refresh &Input data", New System.EventHandler(AddressOf InputRefresh_Click))
             mMenuRefresh.Enabled = False

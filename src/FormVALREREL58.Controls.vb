@@ -52,8 +52,6 @@ Partial Class FormVALREREL58
     Private mMenuF2 As System.Windows.Forms.MenuItem
     Private mMenuF3 As System.Windows.Forms.MenuItem
 
-    Friend WithEvents CB1 As System.Windows.Forms.CheckBox
-    Friend WithEvents LabelFiscal As Label
     Private bDoingPDF As Boolean
     Private bIAmLoaded As Boolean
     Private SalPageTwo As ArrayList

@@ -94,15 +94,6 @@ Partial Class FormVALREREL58
                 stemp = stemp & "     Note:  Annual results for 365 and 366 will typically agree.  However, if a rate change occurs during a leap year, the two will produce different results for the balance of the year due to the denominator remaining at 365 or 366 (even though February 29th has passed, the balance of a leap year is still calculated on a 366 day basis)." & smFeed
         End Select
         stemp = stemp & smFeed
-        '11/24/2003
-        stemp = stemp & cmBold & CB1.Text & smFeed
-        stemp = stemp & "If checked, schedule provides Quarterly and Annual totals." & smFeed
-        stemp = stemp & smFeed
-        '11/24/2003
-        stemp = stemp & cmBold & Trim(LabelFiscal.Text) & smFeed
-        stemp = stemp & "The ending month of your fiscal year (applicable when displaying quarterly and annual totals)." & smFeed
-        stemp = stemp & "     For calendar year results, set to ""12""" & smFeed
-        stemp = stemp & smFeed
         '11/6/2003
         stemp = stemp & cmBold & "Column F:  Interest at " & saFName(39) & smFeed '7/29/2009
         stemp = stemp & "If there is no " & saFName(38) & ", then " & saFName(39) & " is the Coupon rate." & smFeed '7/29/2009
@@ -263,14 +254,11 @@ Partial Class FormVALREREL58
     End Sub
 
     Private Sub btnf8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If LabelF8.Visible Then
-            ' One entry per column, all marked editable, so a paste from the clipboard can change
-            ' any column.
-            Dim sAllowEdit As String = "A,M,M,M,M,M,M,M" 'allow edit of all columns, for paste from clipboard
-            ' Cleared so the export uses standard formatting rather than column colors.
-            smPopulateExcelWithColorColumnFormats = ""  ' performs standard formatting otherwise
-            Dim sCheckReturnCode As String = modLVfunPopulateExcel(Me, samCompanies(0, 15), ListView1, True, 0, 0, sAllowEdit, lblDark)
-        End If
+        psubF8()
+    End Sub
+
+    Private Sub btnf5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        psubSaveInputData()
     End Sub
 
     Private Sub btnPrintPrefs_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -305,22 +293,7 @@ Partial Class FormVALREREL58
     End Sub
 
     Private Sub btnf9_Click(sender As Object, e As EventArgs)
-        'PDF
-        'assume landscape do graphs have to be portrait
-        Try
-            SalPageTwo = New ArrayList
-            ' bDoingPDF is set while the print routine runs so its output is collected in
-            ' SalPageTwo for the PDF.
-            bDoingPDF = True
-            psubPrintListView()
-            ModFormPDF(Me, SalPageTwo)
-        Catch
-        End Try
-        ' These resets sit outside the Try, so they run even if the PDF fails, and later prints go
-        ' back to normal.
-        bDoingPDF = False
-        SalPageTwo = New ArrayList
-
+        psubF9()
     End Sub
 
     Private Sub btnf1_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -1102,5 +1075,12 @@ Partial Class FormVALREREL58
     End Sub
 
 
+
+    Private Sub TboxPrincipal_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TboxPrincipal.TextChanged, TBoxTermBalloon.TextChanged, TBoxOverride.TextChanged, TboxExpense.TextChanged, TboxIncome.TextChanged, TboxTerm.TextChanged, TboxPayment.TextChanged, TboxRate.TextChanged, TBoxRepriceBy.TextChanged, TBoxRepriceAt.TextChanged
+        If bIAmLoaded Then
+            LabelF5.Visible = True
+            mMenuF5.Enabled = True
+        End If
+    End Sub
 
 End Class

@@ -546,6 +546,9 @@ Partial Public Class FormVALREREL61
             'F5 Save input
             mMenuF5 = New System.Windows.Forms.MenuItem("&Save Input data", AddressOf btnf5_Click)
             mMenuF5.Enabled = False
+            mMenuRefresh = New System.Windows.Forms.MenuItem("Refresh &Input data", AddressOf InputRefresh_Click)
+            .Add(mMenuRefresh)
+            .Add("-")
             .Add("E&xit", AddressOf btnEscape_Click)
 
             If ModCustomer.bmMarketing = True Then

@@ -55,6 +55,8 @@ Partial Public Class FormVALREREL61
             .SetToolTip(DP1, " Click dropdown to set the month to calculate. ")
         End With
 
+        ' The journal posting level chosen on this screen is kept per company beside the presets.
+        sJVFileName = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "-" & imCompanyNumber & "JVChoice.txt"
         psubMyMainMenu()
         psubInitialize()
 

@@ -338,11 +338,21 @@ Partial Class FormVALREREL61
         psubCopyListView()
     End Sub
 
+    Private Sub InputRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        psubRefreshInput()
+    End Sub
+
     Private Sub SetJVChoice_Click(sender As Object, e As EventArgs)
         psubAskJVOption()
     End Sub
 
     Private Sub btnf5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' The copy row is the saved input, read back by psubRefreshInput.
+        samRecord(2) = TboxCopyRow.Text
+        Dim alSave As New System.Collections.ArrayList
+        alSave.Add(modPack)
+        modDatasubSaveAnyFileNew(smVALRERELPresets, "Input Data", alSave, True)
+        mMenuRefresh.Enabled = True
     End Sub
 
     Private Sub btnEscape_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -72,7 +72,6 @@ Partial Class FormVALREREL70
     Private mMenuF2 As MenuItem
     Private mMenuF3 As MenuItem
 
-    Friend WithEvents RB361 As System.Windows.Forms.RadioButton
     Private bIShowedTwice As Boolean = False
     Private dadjustedprincipal As Double
     Private ddeferral As Double

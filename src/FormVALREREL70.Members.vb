@@ -46,12 +46,6 @@ Partial Class FormVALREREL70
         Else
             ddaysinyear = 366
         End If
-        ' This check runs last, so RB361 overrides whichever of the other choices is checked.
-        If RB361.Checked = True Then
-            ddaysinyear = 361
-
-        End If
-
     End Sub
 
     Private Sub psubsetRB3text()

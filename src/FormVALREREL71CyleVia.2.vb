@@ -24,7 +24,7 @@ Partial Public Class FormVALREREL71CyleVia
     Private mMenuF2 As MenuItem
     Private mMenuF3 As MenuItem
     Private mMenuRefresh As MenuItem 'Refresh Input Data 
-    Private mmenuF6 As MenuItem
+    Private mmenuF6 As New MenuItem("Assigned")
     Private dpaymentsperyear As Double
     Private ddaysinyear As Double
 

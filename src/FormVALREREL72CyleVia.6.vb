@@ -12,7 +12,7 @@ Partial Public Class FormVALREREL72CyleVia
 
     'DECLARE THE MENU ITEMS
 
-    Private mMemuCouponAccrual As MenuItem
+    Private mMemuCouponAccrual As New MenuItem("Assigned")
 
     Private dEIR As Double
 

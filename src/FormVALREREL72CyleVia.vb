@@ -12,10 +12,10 @@ Partial Public Class FormVALREREL72CyleVia
 
 
 
-    Private mmenuF8 As MenuItem
-    Private mmenuF11 As MenuItem
+    Private mmenuF8 As New MenuItem("Assigned")
+    Private mmenuF11 As New MenuItem("Assigned")
 
-    Private mMenuRefresh As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
 
     Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView

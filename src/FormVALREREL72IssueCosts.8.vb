@@ -9,13 +9,13 @@ Partial Public Class FormVALREREL72IssueCosts
     Private sLastYearQC As String
 
     Private bIAmLoaded As Boolean
-    Private mMenuNETReport As MenuItem
-    Private mMenuNETReport2 As MenuItem
-    Private mMenuFP As MenuItem
-    Private mMenuF2 As MenuItem
-    Private mmenuF11 As MenuItem
-    Private mMenuF3 As MenuItem
-    Private mMemuCouponAccrual As MenuItem
+    Private mMenuNETReport As New MenuItem("Assigned")
+    Private mMenuNETReport2 As New MenuItem("Assigned")
+    Private mMenuFP As New MenuItem("Assigned")
+    Private mMenuF2 As New MenuItem("Assigned")
+    Private mmenuF11 As New MenuItem("Assigned")
+    Private mMenuF3 As New MenuItem("Assigned")
+    Private mMemuCouponAccrual As New MenuItem("Assigned")
     ''' <summary>
     ''' Maps the quick pick index to a start month, a year and a column count for CBFontSize.
     ''' Indexes 1-4 and 6-9 are quarters (3 columns) and 5 and 10 are full years (12 columns), with

@@ -75,7 +75,7 @@ Partial Public Class FormVALREREL72IssueCosts
     Dim mMenuF5 As System.Windows.Forms.MenuItem
     Dim mmenuF8 As MenuItem
 
-    Dim mMenuRefresh As MenuItem
+    Dim mMenuRefresh As New MenuItem("Assigned")
 
 
 

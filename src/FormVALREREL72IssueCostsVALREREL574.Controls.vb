@@ -185,7 +185,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
     Dim dexpense As Double
     Dim dincome As Double
     Dim dprincipal As Double
-    Dim mMenuRefresh As MenuItem
+    Dim mMenuRefresh As New MenuItem("Assigned")
 
 
 

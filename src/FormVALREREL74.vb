@@ -19,7 +19,7 @@ Partial Public Class FormVALREREL74
     Dim mmenuF8 As New System.Windows.Forms.MenuItem("Assigned")
     Dim mmenuF11 As New System.Windows.Forms.MenuItem("Assigned")
     Dim mMenuF3 As System.Windows.Forms.MenuItem
-    Dim mMenuRefresh As System.Windows.Forms.MenuItem
+    Dim mMenuRefresh As New MenuItem("Assigned")
 
     Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView

@@ -19,7 +19,7 @@ Partial Public Class FormVALREREL78
 	Private mMenuFP As MenuItem
 	Private mMenuF2 As MenuItem
 	Private mMenuF3 As System.Windows.Forms.MenuItem
-	Private mMenuRefresh As MenuItem
+	Private mMenuRefresh As New MenuItem("Assigned")
 	Private sThisYearQC As String
 	Private sLastYearQC As String
 	Private sPrincipal As String
@@ -27,8 +27,8 @@ Partial Public Class FormVALREREL78
 	Private sMature As String
 	Private sPD As String
 
-	Private mmenuF8 As MenuItem
-	Private mmenuF11 As MenuItem
+	Private mmenuF8 As New MenuItem("Assigned")
+	Private mmenuF11 As New MenuItem("Assigned")
 
 #Region "Windows Form Designer generated code "
 	Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox

@@ -32,7 +32,7 @@ Partial Public Class FormVALREREL83
     Dim alMoveCursorArray As ArrayList
     Dim bIAmLoaded As Boolean
     Private mMenuRefresh As MenuItem
-    Private mmenuF6 As MenuItem
+    Private mmenuF6 As New MenuItem("Assigned")
     Dim dpaymentsperyear As Double
     Dim ddaysinyear As Double
 

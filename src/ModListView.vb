@@ -4,7 +4,7 @@ Partial Module ModListView
     Friend bmSetOneCellToAColorInFormReportView As Boolean
     Friend bmAllowPBarToCancel As Boolean
 
-    Friend alProgressBar As ArrayList
+    Friend alProgressBar As New ArrayList
     Friend smFormReportViewSortStuff As String
     Friend smFormReportViewTotals As String
     Friend MLVText As String

@@ -1267,7 +1267,8 @@ Partial Public Class SetupEditGL
 	
 	Private Sub LabelTrialBalance_VisibleChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles LabelTrialBalance.VisibleChanged
         ' Copying the list is offered only with additional reporting and only while the trial
-        ' balance label is visible.
+        ' balance label is visible. The designer hides the label before the menus exist.
+        If menuCopyList Is Nothing Then Exit Sub
         If bmAdditionalReporting Then
             menuCopyList.Enabled = LabelTrialBalance.Visible
         Else

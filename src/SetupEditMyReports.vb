@@ -896,7 +896,7 @@ Public Class SetupEditMyReports
          qsubRTBHelp(.Left, .Top + .Height + 2, .Width, iMyFormHeight - (.Top + .Height + 2), "M02", "FALSE")
       End With
 
-      If smProgram <> "THRIFTYP" And smProgram <> "RENLAVO" Then
+      If smProgram <> "THRIFTYP" And UCase(IO.Path.GetFileNameWithoutExtension(smProgram)) <> "RENLAVO" Then
 
 
          If smProgram.Substring(7, 1) = "Q" Then

@@ -16,14 +16,33 @@ Public Class CalculatorsTests
         Return o.GetType().GetField(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.IgnoreCase).GetValue(o)
     End Function
 
-    ' An empty record of the width the calculators use (their fields run past 30).
+    Private Shared Function CheckoutFolder(ByVal sFile As String) As String
+        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While d IsNot Nothing
+            If File.Exists(Path.Combine(d.FullName, sFile)) Then Return d.FullName
+            d = d.Parent
+        End While
+        Throw New FileNotFoundException(sFile)
+    End Function
+
+    ' A scratch copy of data/ started as the System Menu starts it, the sample VALREREL company
+    ' (18) current, and an empty record with the loan calculator's (code 001) field names and
+    ' types, as the Amortization Schedules menu sets it up before opening the screen.
     Private Shared Sub NewRecord()
-        moddata.imMaxFields = 75
-        ReDim moddata.samRecord(moddata.imMaxFields)
-        For i As Integer = 0 To moddata.imMaxFields
-            moddata.samRecord(i) = ""
+        Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-calc-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(Path.Combine(sRoot, "data"))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
         Next
-        moddata.samRecord(0) = " "
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
+        ModListView.alProgressBar = New ArrayList
+        ModCustomer.imCompanyNumber = 18
+        ModCustomer.psubmodCustomerInitialize()
+        ModDocVALREREL.smUSCchoice = "1"
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("1")
+        ModDocVALREREL.modsubUSCsetSamRecord("1")
     End Sub
 
     ' The accounting calculators: codes 6 (SYD), 7 (30-day straight line) and 8 (date to date)

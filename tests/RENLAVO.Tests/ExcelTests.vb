@@ -37,8 +37,9 @@ Public Class ExcelTests
         If err IsNot Nothing Then Throw New Exception(err.Message, err)
     End Sub
 
-    ' Answers the program's message boxes (such as the one saying the saved workbook could not be
-    ' opened, since no program opens it here), on whichever thread shows them.
+    ' Answers the program's message boxes, and OKs its error window (qsubQuickError's FormError,
+    ' saying the saved workbook could not be opened, since no program opens it here), on whichever
+    ' thread shows them.
     Private Class MessageAnswerer
         Implements IDisposable
         Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 100}
@@ -58,6 +59,10 @@ Public Class ExcelTests
                                       moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "K", 1)
                                       f.GetType().GetMethod("psubclose", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
                                   End Sub)
+                ElseIf f.Visible AndAlso TypeOf f Is FormError AndAlso Not Equals(f.Tag, "answered") Then
+                    f.Tag = "answered"
+                    Messages.Add(moddata.smHelpDescription)
+                    f.BeginInvoke(Sub() CType(f, FormError).btnOK.PerformClick())
                 End If
             Next
         End Sub
@@ -122,11 +127,21 @@ Public Class ExcelTests
 #Region "Populate Excel"
 
     ' The distribution list of screens 141 and 310: the header row, the amounts as numbers in their
-    ' money and rate formats, the coloured and boxed header rows kept in view.
+    ' money and rate formats, the coloured and boxed header rows kept in view; the saved workbook is
+    ' then handed to Excel. No Excel program is installed here, and a failed opening on the worker
+    ' thread ends the program (qsubQuickError), so a program named Excel, put first on the PATH,
+    ' notes the file it is asked to open.
     <Fact>
     Public Sub PopulateExcelWritesTheRowsWithTheirFormats()
         Dim sName As String = "PopulateExcelTest-" & Guid.NewGuid().ToString("N") & ".xlsx"
         Dim sFile As String = moddata.modfungetVALRERELUserFolderpath() & sName
+        Dim sBin As String = Path.Combine(Path.GetTempPath(), "renlavo-excel-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sBin)
+        Dim sOpened As String = Path.Combine(sBin, "opened.txt")
+        File.WriteAllText(Path.Combine(sBin, "Excel"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & sOpened & ".part' && mv '" & sOpened & ".part' '" & sOpened & "'" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(sBin, "Excel")).WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sBin & Path.PathSeparator & sPath)
         Dim alin As New ArrayList From {
             "Loan" & vbTab & "Balance" & vbTab & "Payment" & vbTab & "Rate",
             "L1" & vbTab & "1,000.00" & vbTab & "50.00" & vbTab & "0.05000",
@@ -141,8 +156,14 @@ Public Class ExcelTests
                        If moddata.oThread IsNot Nothing Then moddata.oThread.Join(TimeSpan.FromMinutes(2))
                    End Using
                End Sub)
+        Environment.SetEnvironmentVariable("PATH", sPath)
         Assert.Equal("", sError)
         Try
+            For i As Integer = 1 To 100
+                If File.Exists(sOpened) Then Exit For
+                Thread.Sleep(100)
+            Next
+            Assert.Equal(sFile, File.ReadAllText(sOpened))
             Using wb As New XLWorkbook(sFile)
                 Dim ws As IXLWorksheet = wb.Worksheet(1)
                 Assert.Equal({"Loan", "Balance", "Payment", "Rate"}, Enumerable.Range(1, 4).Select(Function(c) ws.Cell(1, c).GetText()))
@@ -162,6 +183,7 @@ Public Class ExcelTests
             End Using
         Finally
             File.Delete(sFile)
+            Directory.Delete(sBin, True)
         End Try
     End Sub
 

@@ -294,6 +294,10 @@ Public Class FasbTests
         ModListView.alProgressBar = New ArrayList
         ModCustomer.imCompanyNumber = iCompany
         ModCustomer.psubmodCustomerInitialize()
+        ' The company's field names, as the System Menu's psubDisplayCompany sets them; no
+        ' calculator screen is open there (the VALREREL menu clears its choice on closing).
+        ModDocVALREREL.smUSCchoice = ""
+        If moddata.smAPPU = "ABQ" Then ModABQ.psubABQ() Else ModCustomer.psubModCustomerPPQ()
         ModCustomer.bmReportDetail = True
         ModCustomer.bmReportPrinter = False
         bmUseReportView = True

@@ -35,10 +35,12 @@ Public Class LoanPortfolioTests
         ModFASBClients.alFASBLoanRateChangeRates = New ArrayList
     End Sub
 
+    ' The calculated records, keyed by ID (field 30); a record holds fields 1 on, so element n is
+    ' field n once a blank field 0 is put before it.
     Private Shared Function RecordsById() As Dictionary(Of String, String())
         Dim d As New Dictionary(Of String, String())
         For Each sRecord As String In moddata.almRecords
-            Dim sa() As String = Split(sRecord, moddata.cmChar)
+            Dim sa() As String = Split(" " & moddata.cmChar & sRecord, moddata.cmChar)
             d(Trim(sa(30))) = sa
         Next
         Return d
@@ -51,7 +53,9 @@ Public Class LoanPortfolioTests
     ' the loan whose rate is not a number is refused with its row's error and the others go on.
     <Fact>
     Public Sub Retro501PortfolioIsAmortizedAsOfTheMonth()
-        ModDocVALREREL.modsubUSCsetSamRecord("501")
+        ' The menu opens 501 as screen 10 with the retrospective flag set (FormVALRERELMenu).
+        ModDocVALREREL.smUSCchoice = "10"
+        ModDocVALREREL.modsubUSCsetSamRecord("10")
         moddata.bmVALREREL501Retro = True
         ModFASBClients.bAllowFASBLoanPaydown = True
         moddata.alExcelFileNamesAndSheets = New ArrayList
@@ -217,6 +221,7 @@ Public Class LoanPortfolioTests
     ' balance it had, the pools still there are not.
     <Fact>
     Public Sub PoolsAreAmortizedAndLastMonthsMissingPoolsListed()
+        ModDocVALREREL.smUSCchoice = "141"
         ModDocVALREREL.modsubUSCsetSamRecord("141")
         ModFASBClients.bAllowFASBLoanPaydown = True
         moddata.alExcelFileNamesAndSheets = New ArrayList

@@ -229,10 +229,12 @@ Public Class MasterFormTests
         End Using
     End Sub
 
-    ' A list sorted by a column of amounts sorts them as numbers (9 before 10 before 100).
+    ' A list sorted by a column of amounts sorts them as numbers (9 before 10 before 100). The list
+    ' is created, as on a screen: a list view without its window is not sorted.
     <Fact>
     Public Sub ColumnSortComparesAmountsAsNumbers()
         Dim lv As New ListView
+        lv.CreateControl()
         For Each s As String In {"100", "9", "10"}
             lv.Items.Add(New ListViewItem({"row " & s, s}))
         Next

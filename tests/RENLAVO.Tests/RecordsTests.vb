@@ -36,6 +36,8 @@ Public Class RecordsTests
         ModCustomer.psubModCustomerReadSystem()
         ModCustomer.psubModCustomerPPQ()
         moddata.almRecords = moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master File")
+        ' The System Menu names the description files' value columns after the company's fields.
+        ModRENLAVO.smXAPPFileNames(1) = "General Ledger Number" & moddata.cmChar & moddata.iaFLen(9) & moddata.cmChar & "S80"
         Return sWork
     End Function
 
@@ -93,7 +95,8 @@ Public Class RecordsTests
             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                 If Not f.Visible Then Continue For
                 If TypeOf f Is FormMessageBox Then
-                    Messages.Add(moddata.smHelpDescription)
+                    ' The box clears smHelpDescription as it loads: its text is read from the box.
+                    Messages.Add(CType(f, FormMessageBox).RTB1.Text)
                     Dim s As String = Answer
                     If s = "" Then s = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
                     moddata.smMsgBox(1) = s
@@ -298,7 +301,8 @@ Public Class RecordsTests
                    Dim l As List(Of String()) = MasterLines()
                    Assert.Equal(iBefore + 2, l.Count)
                    Assert.Equal("Office lease deposit", l(iBefore)(1))
-                   Assert.Equal("1200.00", l(iBefore)(4))
+                   ' The import stores amounts with the thousands separator ("1,200.00").
+                   Assert.Equal(1200D, CDec(l(iBefore)(4)))
                    Assert.Equal("6300", l(iBefore)(9))
                    Assert.Equal("Trade show booth", l(iBefore + 1)(1))
                    Assert.NotEqual(l(iBefore)(30), l(iBefore + 1)(30))

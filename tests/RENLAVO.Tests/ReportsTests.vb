@@ -30,6 +30,10 @@ Public Class ReportsTests
         moddata.smPPQdemoMessageHasBeenDisplayed = True
         Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
         ModListView.alProgressBar = New ArrayList
+        ' Company 1 made current with its field names, as the System Menu's psubDisplayCompany does.
+        ModCustomer.imCompanyNumber = 1
+        ModCustomer.psubmodCustomerInitialize()
+        ModCustomer.psubModCustomerPPQ()
         Return sWork
     End Function
 
@@ -38,14 +42,47 @@ Public Class ReportsTests
         Return Path.Combine(sRoot, "tests", "RENLAVO.Tests", "data", "EOM2026File1", "202601Master1.ppq")
     End Function
 
-    ' Runs the report tasks sTasks for January 2026 on the Report Options screen; every report
-    ' view that opens is read (its rows, cells joined by "|") and closed.
-    Private Shared Function RunReport(ByVal f As FormReport, ByVal sTitle As String, ByVal sTasks As String) As List(Of String)
-        Dim alRows As New List(Of String)
+    ' Answers the program's modal message boxes (FormMessageBox with its default answer, FormError
+    ' with OK) while a job runs; their texts go to alMessages.
+    Private Shared Function AnswerDialogs(ByVal alMessages As List(Of String)) As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each o As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                   If Not o.Visible Then Continue For
+                                   If TypeOf o Is FormMessageBox Then
+                                       alMessages.Add(o.Text & ": " & String.Join(" ", o.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                                       moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                                       o.GetType().GetMethod("psubclose", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, Nothing)
+                                   ElseIf TypeOf o Is FormError Then
+                                       alMessages.Add(moddata.smHelpDescription)
+                                       o.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ' Opens the Report Options screen as the System Menu does (row 0 of samReports holds the
+    ' report's title and tasks; the screen is modal) and, once it shows, runs the report for
+    ' January 2026 with "Go" (its checks, then psubDoReports on the report thread). Every report
+    ' view that opens is read (its rows, cells joined by "|") and closed; message boxes are
+    ' answered into alMessages.
+    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String)) As List(Of String)
         ModCustomer.samReports(0, 1) = sTitle
         ModCustomer.samReports(0, 2) = sTasks
-        f.tboxCalcFrom.Text = "01/31/2026"
-        f.tboxCalcThru.Text = "01/31/2026"
+        Dim alRows As New List(Of String)
+        Dim f As New FormReport
+        Dim tGo As New Timer With {.Interval = 100}
+        AddHandler tGo.Tick, Sub()
+                                 If Not f.Visible Then Exit Sub
+                                 tGo.Stop()
+                                 f.tboxCalcFrom.Text = "01/31/2026"
+                                 f.tboxCalcThru.Text = "01/31/2026"
+                                 f.RB1.Checked = True
+                                 f.GetType().GetMethod("psubF4", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+                                 If f.Visible Then f.Close()
+                             End Sub
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each o As Form In Application.OpenForms
@@ -63,12 +100,18 @@ Public Class ReportsTests
                                    End If
                                Next
                            End Sub
+        Dim tDialogs As Timer = AnswerDialogs(alMessages)
+        tGo.Start()
         t.Start()
         Try
-            f.psubDoReports()
+            f.ShowDialog()
         Finally
+            tGo.Dispose()
             t.Stop()
             t.Dispose()
+            tDialogs.Stop()
+            tDialogs.Dispose()
+            f.Dispose()
         End Try
         Return alRows
     End Function
@@ -80,21 +123,16 @@ Public Class ReportsTests
         ModCustomer.bmReportDetail = True
         ModCustomer.bmReportPrinter = False
         bmUseReportView = True
-        Dim f As New FormReport
-        Try
-            f.Show()
-            Application.DoEvents()
-            Dim alRows As List(Of String) = RunReport(f, "Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01")
-            Dim sAll As String = String.Join(vbLf, alRows)
-            Assert.Contains("Insurance premium 2026", sAll)
-            Assert.Contains("Software maintenance", sAll)
-            Assert.Contains("Rent paid in advance", sAll)
-            ' January 2026: only the premium has begun, 12,000.00 over 12 months.
-            Assert.Contains("1,000.00", sAll)
-            Assert.Contains("23,400.00", sAll)
-        Finally
-            f.Close()
-        End Try
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages)
+        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
+        Dim sAll As String = String.Join(vbLf, alRows)
+        Assert.Contains("Insurance premium 2026", sAll)
+        Assert.Contains("Software maintenance", sAll)
+        Assert.Contains("Rent paid in advance", sAll)
+        ' January 2026: only the premium has begun, 12,000.00 over 12 months.
+        Assert.Contains("1,000.00", sAll)
+        Assert.Contains("23,400.00", sAll)
     End Sub
 
     <Fact>
@@ -106,17 +144,13 @@ Public Class ReportsTests
         bmUseReportView = True
         bmCreateHistory = True
         bmUpload = True
-        Dim f As New FormReport
+        Dim alMessages As New List(Of String)
         Try
-            f.Show()
-            Application.DoEvents()
-            ModCustomer.bEOM = True
-            f.RB1.Checked = True
-            RunReport(f, "Monthly Posting: History and Upload files [EOMCRT", "READ CW00 SW01 PW01 UW03 SA00")
+            RunReport("Monthly Posting: History and Upload files [EOMCRT", "READ CW00 SW01 PW01 UW03 SA00", alMessages)
         Finally
             ModCustomer.bEOM = False
-            f.Close()
         End Try
+        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
         Dim sHistory As String = Path.Combine(sWork, "EOM2026File1", "202601Master1.ppq")
         Assert.True(File.Exists(sHistory))
         Assert.Equal(4, File.ReadAllLines(sHistory).Length)
@@ -153,8 +187,18 @@ Public Class ReportsTests
         moddata.bmPDFmessageWasDisplayed = True
         Dim alLines As New ArrayList From {"Demo Company - Prepaid Expenses", "Trial Balance Subsidiary Listing", "Insurance premium 2026   12,000.00   1,000.00", "Report Total   23,400.00"}
         moddata.imTitleLines = 2
-        Dim sError As String = moddata.ModForm.pfunCreatePDF(alLines)
+        ' The program opens the PDF it saved; this machine has no viewer, so that one error is answered.
+        Dim alMessages As New List(Of String)
+        Dim tDialogs As Timer = AnswerDialogs(alMessages)
+        Dim sError As String
+        Try
+            sError = moddata.ModForm.pfunCreatePDF(alLines)
+        Finally
+            tDialogs.Stop()
+            tDialogs.Dispose()
+        End Try
         Assert.Equal("", sError)
+        Assert.True(alMessages.All(Function(m) m.StartsWith("An error occurred trying to open:")), String.Join(vbLf, alMessages))
         Dim sPdf As String = moddata.modfungetVALRERELUserFolderpath() & moddata.smPDFfilename
         Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf.Replace("\", Path.DirectorySeparatorChar.ToString()), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
         Dim sb As New System.Text.StringBuilder
