@@ -535,6 +535,12 @@ Public Class FormMessageBox
                 .Height = Me.Height - 110
                 .Refresh()
             End With
+            ' The buttons keep their designed distance to the bottom (their anchor), which Mono does
+            ' not keep for controls still hidden when qfunMsgBox sizes the form before showing it.
+            For Each c As Control In New Control() {btnYes, btnNo, btnCancel}
+                c.Top = ClientSize.Height - 43
+            Next
+            LabelPressLetter.Top = ClientSize.Height - 17
 
         Catch
             'no routine here because error is no machine can not keep up.

@@ -111,9 +111,12 @@ Partial Public Class FormVALREREL15
             ' Each entry is a file name and a sheet name joined by cmChar. The file line is
             ' written only for the first entry unless importing multiple files is allowed.
             ' sSingleWorksheetName ends as the last sheet listed.
+            ' The two sheet columns exist only when multiple worksheets may be imported.
             If moddata.alExcelFileNamesAndSheets.Count > 0 Then
-                ListView1.Columns(12).Text = "Sheet Name" 'v2022.5
-                ListView1.Columns(13).Text = "Sheet Row"
+                If moddata.bmOkayToImportMultipleWorksheets Then
+                    ListView1.Columns(12).Text = "Sheet Name" 'v2022.5
+                    ListView1.Columns(13).Text = "Sheet Row"
+                End If
 
                 Dim c As Integer = 0
                 For c = 0 To moddata.alExcelFileNamesAndSheets.Count - 1
@@ -128,7 +131,7 @@ Partial Public Class FormVALREREL15
                     Catch ex As Exception
                     End Try
                 Next
-            Else
+            ElseIf moddata.bmOkayToImportMultipleWorksheets Then
                 ListView1.Columns(12).Text = "" 'v2022.5
                 ListView1.Columns(13).Text = ""
             End If

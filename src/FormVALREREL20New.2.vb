@@ -74,9 +74,12 @@ Partial Public Class FormVALREREL20New
             End If
             sSingleWorksheetName = ""
             sRTB2 = "Imported Rows count: " & Format(alPastedArray.Count, "#,##0") & smFeed
+            ' The two sheet columns exist only when multiple worksheets may be imported.
             If alExcelFileNamesAndSheets.Count > 0 Then
-                ListView1.Columns(12).Text = "Sheet Name"
-                ListView1.Columns(13).Text = "Sheet Row"
+                If bmOkayToImportMultipleWorksheets Then
+                    ListView1.Columns(12).Text = "Sheet Name"
+                    ListView1.Columns(13).Text = "Sheet Row"
+                End If
                 Dim iSheet As Integer = 0
                 For iSheet = 0 To alExcelFileNamesAndSheets.Count - 1
                     Try
@@ -94,7 +97,7 @@ Partial Public Class FormVALREREL20New
                     Catch
                     End Try
                 Next
-            Else
+            ElseIf bmOkayToImportMultipleWorksheets Then
                 ListView1.Columns(12).Text = ""
                 ListView1.Columns(13).Text = ""
             End If

@@ -3,9 +3,9 @@ Partial Class FormVALREREL58
     Private Function pfunRTB1Text() As String
         '11/6/2003
         Dim stemp As String = cmBold & cmGreen & "Calculator screen for " & modfunUSCname(smUSCchoice) & smFeed
-        ' The demo note matches Par being read-only in the short file, as set at the end of Load.
+        ' The demo note matches Principal being read-only in the short file, as set at the end of Load.
         If bShortFile Then
-            stemp = stemp & "Note:  The demo allows all input values to be changed except par." & smFeed
+            stemp = stemp & "Note:  The demo allows all input values to be changed except " & LabelPrincipal.Text & "." & smFeed
             stemp = stemp & smFeed
         End If
         ' Load clears bmUSCcrossapp after reading cross-app data, so from then on the help shows
@@ -21,97 +21,53 @@ Partial Class FormVALREREL58
             stemp = stemp & "Enter data under the Input column as positive values." & smFeed
         End If
         stemp = stemp & smFeed
+        stemp = stemp & cmBold & Trim(LabelClick.Text) & smFeed
+        stemp = stemp & "     " & BtnPrincipal.Text & ", " & BtnRate.Text & ", " & BtnPayment.Text & " or " & BtnTerm.Text & smFeed
+        stemp = stemp & "Enter three of " & LabelPrincipal.Text & ", Rate, Payment and Term, then click the button beside the fourth to have it calculated in the Calculated column." & smFeed
+        stemp = stemp & smFeed
         '11/6/2003
         stemp = stemp & cmBold & Trim(BtnDisplay.Text) & smFeed
         stemp = stemp & "Click button or press F7 to update the amortization schedule.  View, print and copy the schedule elsewhere, such as to Excel." & smFeed
         stemp = stemp & smFeed
+        stemp = stemp & cmBold & Trim(LabelF8.Text) & smFeed
+        stemp = stemp & "Browse for a worksheet of rate changes and paydowns and open it, or import it directly." & smFeed
+        stemp = stemp & smFeed
+        stemp = stemp & cmBold & Trim(LabelF9.Text) & smFeed
+        stemp = stemp & "Once the worksheet's rate change and paydown rows are highlighted and copied, paste them to this screen.  The schedule is then updated with them, and """ & Trim(LabelRateChanges.Text) & """ shows their counts and totals." & smFeed
+        stemp = stemp & "     " & CBJumpTo.Text & ": if checked, the schedule is shown at the current month after pasting." & smFeed
+        stemp = stemp & smFeed
         '11/6/2003
         stemp = stemp & cmBold & Label2.Text & smFeed
-        stemp = stemp & "Calculated by the software using Input column values." & smFeed
-        stemp = stemp & "     Scroll down for more information on how the Effective Rate and Constant Rate are calculated." & smFeed
+        stemp = stemp & "Calculated by the software using Input column values, when " & BtnEIR.Text & " or " & Trim(BtnDisplay.Text) & " is clicked." & smFeed
+        stemp = stemp & "     Scroll down for more information on how the Effective Rate is calculated." & smFeed
         stemp = stemp & smFeed
         '11/6/2003
         stemp = stemp & cmBold & Label4.Text & smFeed
         stemp = stemp & "Normally blank.  Entering an Override effective interest rate (perhaps calculated by another system) will generate a schedule using the Override rate." & smFeed
         stemp = stemp & smFeed
         stemp = stemp & cmBold & "Input values" & smFeed
-        stemp = stemp & "Par" & smFeed
-        stemp = stemp & "Face value of instrument in dollars and cents." & smFeed
+        stemp = stemp & LabelPrincipal.Text & smFeed
+        stemp = stemp & "     The amount of the loan in dollars and cents." & smFeed
+        stemp = stemp & LabelRate.Text & smFeed
+        stemp = stemp & "     The annual note interest rate at the start of the loan.  Example: Enter six and one eighth percent as 6.125" & smFeed
+        stemp = stemp & LabelPayment.Text & smFeed
+        stemp = stemp & "     The regular payment of principal and interest." & smFeed
+        stemp = stemp & LabelTerm.Text & smFeed
+        stemp = stemp & "     The number of months over which the loan is paid; for " & RB1.Text & " payments, the number of payments." & smFeed
+        stemp = stemp & LabelIncome.Text & smFeed
+        stemp = stemp & "     Loan fees received, amortized as income over the term using the Effective Rate." & smFeed
+        stemp = stemp & LabelExpense.Text & smFeed
+        stemp = stemp & "     Loan costs paid, amortized against the fees over the term using the Effective Rate." & smFeed
+        stemp = stemp & LabelTermBalloon.Text & smFeed
+        stemp = stemp & "     Normally blank.  The month (or payment) at which the remaining balance is paid in full." & smFeed
+        stemp = stemp & LabelRepriceAt.Text & ", " & LabelRepriceBy.Text & smFeed
+        stemp = stemp & "     Normally blank.  After the month (or payment) given, the rate is changed by the amount given; a negative amount decreases the rate." & smFeed
         stemp = stemp & smFeed
-        '11/6/2003
-        stemp = stemp & "Coupon rate" & smFeed
-        stemp = stemp & "The interest rate as of the Begin Date." & smFeed
-        stemp = stemp & "     Example: Enter six and three eighths percent as 6.375" & smFeed
-        stemp = stemp & "     Coupon rate can be zero." & smFeed
-        stemp = stemp & smFeed
-        '11/6/2003
-        stemp = stemp & "Costs" & smFeed
-        stemp = stemp & "     Issuers: Enter issuance cost as negative dollars and cents, such as -123.45.  Par will be reduced by Cost and Cost will be amortized as a discount." & smFeed
-        stemp = stemp & "     Purchasers: Enter acquisition cost as positive, such as 123.45.  Cost will be added to Par and Cost will be amortized as a premium." & smFeed
-        stemp = stemp & smFeed
-        '11/6/2003
-        stemp = stemp & "Begin Date" & smFeed
-        stemp = stemp & "     The date amortization is to commence.  Amortization includes this day.  Often, Begin Date is the settlement date." & smFeed
-        stemp = stemp & pfunModDocUSCYY()
-        stemp = stemp & smFeed
-        stemp = stemp & "Maturity Date" & smFeed
-        stemp = stemp & "     Interest and Effective Rate are calculated TO, not through, this date." & smFeed
-        stemp = stemp & "     A Maturity Date of the 1st causes deferral recognition to finish as of the previous month." & smFeed
-        stemp = stemp & "A Called/Sale Date will override Maturity Date." & smFeed
-        stemp = stemp & "     Any remaining premium or discount balance as of the Called/Sale Date will be recognized in full." & smFeed
-        stemp = stemp & pfunModDocUSCYY()
-        stemp = stemp & smFeed
-        stemp = stemp & saFName(37) & smFeed
-        stemp = stemp & "Normally contains a blank value." & smFeed
-        stemp = stemp & "If a " & saFName(37) & " exists, the schedule will switch from the Coupon Rate to the " & saFName(38) & " as of this " & saFName(37) & "." & smFeed
-        stemp = stemp & pfunModDocUSCYY()
-        stemp = stemp & smFeed
-        stemp = stemp & saFName(38) & smFeed
-        stemp = stemp & "Normally contains a blank value." & smFeed
-        stemp = stemp & "A " & saFName(38) & " requires a " & saFName(37) & "." & smFeed
-        stemp = stemp & "If a " & saFName(38) & " exists, the schedule will switch from the Coupon Rate to the " & saFName(38) & " as of the " & saFName(37) & "." & smFeed
-        stemp = stemp & "     Note:  When using a " & saFName(38) & ", see ""Effective Rate"" (below) in order to understand how the system determines Column F, " & saFName(39) & "." & smFeed '7/29/2009
-        stemp = stemp & smFeed
-        stemp = stemp & "Called/Sale Date" & smFeed
-        stemp = stemp & "Normally contains a blank value." & smFeed
-        stemp = stemp & "Otherwise, enter a date to cease amortization and recognize the deferred premium or discount balance in full prior to the Maturity date." & smFeed
-        stemp = stemp & "     Typically used to evidence the bond was called early, sold or otherwise disposed and remaining balance needs to be recognized that month." & smFeed
-        stemp = stemp & "If you want the premium or discount to be evenly amortized to a Call date as opposed to having the remaining balance recognized as of the Call date, set the Maturity date to be the Call date." & smFeed
-        stemp = stemp & pfunModDocUSCYY()
-        stemp = stemp & smFeed
-        '11/6/2003
-        stemp = stemp & cmBold & "Basis" & smFeed
-        stemp = stemp & "     360 = every month has 30 days." & smFeed
-        stemp = stemp & "          Maturity of the 30th = 29 days." & smFeed
-        stemp = stemp & "          Maturity on the 31st = 29 days." & smFeed
-        ' Only choice "4" labels the basis Actual. Every other choice describes both 365 and 366.
-        Select Case smUSCchoice 'special case of the Actual button for Excel Yield
-            Case "4"
-                stemp = stemp & "     Actual = 365 or 366 actual year days." & smFeed
-            Case Else
-                stemp = stemp & "     365 = all years have 365 days, no leap day." & smFeed
-                stemp = stemp & "     366 = actual days.  366 in a leap year, otherwise 365." & smFeed
-                stemp = stemp & "     Note:  Annual results for 365 and 366 will typically agree.  However, if a rate change occurs during a leap year, the two will produce different results for the balance of the year due to the denominator remaining at 365 or 366 (even though February 29th has passed, the balance of a leap year is still calculated on a 366 day basis)." & smFeed
-        End Select
-        stemp = stemp & smFeed
-        '11/6/2003
-        stemp = stemp & cmBold & "Column F:  Interest at " & saFName(39) & smFeed '7/29/2009
-        stemp = stemp & "If there is no " & saFName(38) & ", then " & saFName(39) & " is the Coupon rate." & smFeed '7/29/2009
-        stemp = stemp & "     When " & saFName(38) & " is present, the system calculates a " & saFName(39) & ".  For more about how this rate is calculated, see the next section on Effective Rate." & smFeed
+        stemp = stemp & cmBold & GroupBox1.Text & smFeed
+        stemp = stemp & "     " & RB2.Text & ", " & RB1.Text & ", " & RB3.Text & ", " & RB4.Text & " or " & RB5.Text & "." & smFeed
         stemp = stemp & smFeed
         stemp = stemp & cmBold & "Effective Rate" & smFeed
-        stemp = stemp & "     Uses Par, Premium or Discount and Column F " & saFName(39) & " over term" & smFeed
-        Select Case smUSCchoice
-            Case "4"
-                stemp = stemp & "Calculated using Excel's YIELD formula.  The system establishes a connection to Excel, fills appropriate cells and returns the formula result." & smFeed
-            Case Else
-                stemp = stemp & PfunModVALRERELDocF("F02")
-        End Select
-        stemp = stemp & smFeed
-
-        stemp = stemp & cmBold & "Notes:" & smFeed '8/30/2018
-        stemp = stemp & "Schedule column D" & smFeed '8/30/2018
-        stemp = stemp & "     Final recognition amount is the remaining premium or discount deferral balance, which is not necessarily the difference between columns C and E, explaining why C, D and E totals may not foot." & smFeed '8/30/2018
+        stemp = stemp & PfunModVALRERELDocF("F02")
         stemp = stemp & smFeed
 
         pfunRTB1Text = stemp

@@ -1396,4 +1396,8 @@ Partial Class FormVALREREL59
 
     End Sub
 
+    Private Sub InputRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        psubRefreshInput()
+    End Sub
+
 End Class

@@ -56,6 +56,9 @@ Partial Public Class FormVALREREL59
             mMenuF3 = New MenuItem("&Copy Schedule", New EventHandler(AddressOf Me.btnf3_Click))
             mMenuF3.Enabled = False
             .Add(mMenuF3)
+            mMenuRefresh = New MenuItem("Refresh &Input data", New EventHandler(AddressOf Me.InputRefresh_Click))
+            mMenuRefresh.Enabled = False
+            .Add(mMenuRefresh)
             .Add("E&xit", New EventHandler(AddressOf Me.btnEscape_Click))
             If bmMarketing Then
                 .Add("-")

@@ -96,6 +96,19 @@ Public Class FormVALREREL65
                     .Add("-")
                     mMenuF2 = New MenuItem("Past&e records", AddressOf btnf2_Click)
                     .Add(mMenuF2)
+                    .Add("-")
+                    .Add("&Import a file", AddressOf btnBrowse_Click)
+                    .Add("Import a file, &all worksheets", AddressOf btnBrowseMultiple_Click)
+                    ' Previously imported files: one worksheet, or all worksheets through the clones.
+                    mFilesOpened = New MenuItem("Import &previous file")
+                    Dim mAllSheets As New MenuItem("Import previous file, all &worksheets")
+                    For i = 1 To UBound(moddata.qFileMenuFiles)
+                        mFilesOpened.MenuItems.Add(moddata.qFileMenuFiles(i))
+                        mAllSheets.MenuItems.Add(menuclone(i))
+                    Next
+                    mFilesOpened.Enabled = moddata.qFileMenuFiles(1).Visible
+                    .Add(mFilesOpened)
+                    .Add(mAllSheets)
 
                     .Add("-")
                     ' The menu item reuses the label caption without its "F7" key text.

@@ -142,6 +142,7 @@ Private Sub InitializeComponent()
       Me.GroupBox2 = New System.Windows.Forms.GroupBox
       Me.RB6 = New System.Windows.Forms.RadioButton
       Me.RB7 = New System.Windows.Forms.RadioButton
+      Me.RB361 = New System.Windows.Forms.RadioButton
       Me.Label5 = New System.Windows.Forms.Label
       Me.Label6 = New System.Windows.Forms.Label
       Me.DP1 = New System.Windows.Forms.DateTimePicker
@@ -667,9 +668,10 @@ Private Sub InitializeComponent()
       Me.GroupBox2.Controls.Add(Me.RB6)
       Me.GroupBox2.Controls.Add(Me.RB1)
       Me.GroupBox2.Controls.Add(Me.RB7)
+      Me.GroupBox2.Controls.Add(Me.RB361)
       Me.GroupBox2.Location = New System.Drawing.Point(444, 92)
       Me.GroupBox2.Name = "GroupBox2"
-      Me.GroupBox2.Size = New System.Drawing.Size(116, 88)
+      Me.GroupBox2.Size = New System.Drawing.Size(116, 108)
       Me.GroupBox2.TabIndex = 10
       Me.GroupBox2.TabStop = False
       Me.GroupBox2.Text = "Basis"
@@ -687,6 +689,12 @@ Private Sub InitializeComponent()
       Me.RB7.Size = New System.Drawing.Size(92, 18)
       Me.RB7.TabIndex = 133
       Me.RB7.Text = "366 Day"
+      'RB361
+      Me.RB361.Location = New System.Drawing.Point(8, 82)
+      Me.RB361.Name = "RB361"
+      Me.RB361.Size = New System.Drawing.Size(96, 18)
+      Me.RB361.TabIndex = 134
+      Me.RB361.Text = "Actual/360"
       'Label5
       Me.Label5.Location = New System.Drawing.Point(208, 84)
       Me.Label5.Name = "Label5"
@@ -1109,12 +1117,6 @@ Private Sub InitializeComponent()
 
   End Sub
 
-    Friend WithEvents CBPaymentsPerYear As ComboBox
-    Friend WithEvents LabelAnyDueDate As Label
-    Friend WithEvents LabelPaymentsPerYear As Label
-    Friend WithEvents LabelPurchasedInterest As Label
-    Friend WithEvents TBoxAnyDueDate As TextBox
-    Friend WithEvents TBoxPurchasedInterest As TextBox
     Private bDoingAConvertibleBond As Boolean = False
     Private bDueDateIsTheFirst As Boolean = False
     Private bIShowedColumnFNarrowWidthMessage As Boolean = False

@@ -6,7 +6,7 @@ Partial Module moddata
 	
     Public msPasteFile As String
     Public msTempFile As String
-	Public almRecords As System.Collections.ArrayList
+	Public almRecords As New System.Collections.ArrayList
     Public balClipboardArray As System.Collections.ArrayList
     Public msExportFileName As String
     Public saFName() As String

@@ -24,7 +24,8 @@ Public Class BondDeferralTests
     End Function
 
     ' A scratch copy of data/ started as the System Menu starts it, the VALREREL company (18)
-    ' current, and menu code sCode chosen as FormVALRERELMenu chooses it (working files set).
+    ' current, and menu code sCode chosen as FormVALRERELMenu chooses it (working files, field
+    ' names and record set).
     Private Shared Function StartScreen(ByVal sCode As String) As String
         Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
         Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-bonds-" & Guid.NewGuid().ToString("N"))
@@ -37,8 +38,10 @@ Public Class BondDeferralTests
         ModListView.alProgressBar = New ArrayList
         ModCustomer.imCompanyNumber = 18
         ModCustomer.psubmodCustomerInitialize()
+        ModDocVALREREL.bmUSCcrossapp = False
         ModDocVALREREL.smUSCchoice = sCode
         ModDocVALREREL.modsetVALRERELWorkingFileNames(sCode)
+        ModDocVALREREL.modsubUSCsetSamRecord(sCode)
         Return sWork
     End Function
 
@@ -264,9 +267,9 @@ Public Class BondDeferralTests
 
 #Region "Rules"
 
-    ' The NET report's payment stream takes every month's full interest even while the interest
-    ' accrual mode (interest only from the AccrueFrom date in field 13) is on, and leaves that mode
-    ' as it found it.
+    ' The NET report's payment stream takes every month's full interest accrual (column 17) even
+    ' while the interest accrual mode (interest only from the AccrueFrom date in field 13) is on,
+    ' and leaves that mode as it found it.
     <Fact>
     Public Sub NetReportingStreamIgnoresTheAccrueFromDate()
         StartScreen("13")
@@ -274,8 +277,12 @@ Public Class BondDeferralTests
         For i As Integer = 0 To 47
             sa(i) = ""
         Next
-        sa(0) = " " : sa(1) = "5.00000" : sa(2) = "80,000.00" : sa(3) = "01/01/2024" : sa(8) = "5.00000"
-        sa(13) = "07/01/2024" : sa(21) = "360" : sa(22) = "01/01/2029" : sa(29) = "76,800.00" : sa(46) = "0"
+        ' A 5% bond of 80,000.00 bought at 76,800.00: a discount (4, 6 "D") of 3,200.00 to defer (8).
+        sa(0) = " " : sa(1) = "5.00000" : sa(2) = "80,000.00" : sa(3) = "01/01/2024" : sa(4) = "3,200.00" : sa(5) = "0.00"
+        sa(6) = "D" : sa(8) = "3,200.00" : sa(13) = "07/01/2024" : sa(20) = "2" : sa(21) = "360" : sa(22) = "01/01/2029"
+        sa(29) = "76,800.00" : sa(36) = "0.00" : sa(38) = "0.00000" : sa(39) = "0.00000" : sa(46) = "0"
+        ' Field 40 is the starting coupon the stream puts back into field 1 before each run.
+        sa(40) = "5.00000"
         moddata.samRecord = sa
         ModFASBConvertibleCostBasis.bmCalculatingBondInterestAccrual = True
         Dim alNet As ArrayList = ModVALRERELBondPortfolio.modfunFASBBondPaymentStreamForNETreporting(False, "12/31/2024", "")
@@ -283,7 +290,7 @@ Public Class BondDeferralTests
         Dim dMarch As Decimal = 0D
         For Each s As String In alNet
             Dim p() As String = Split(s, moddata.cmChar)
-            If moddata.modDateYYMM(p(0)) = moddata.modDateYYMM("03/01/2024") Then dMarch = CDec(p(2))
+            If moddata.modDateYYMM(p(0)) = moddata.modDateYYMM("03/01/2024") Then dMarch = CDec(p(17))
         Next
         Assert.True(dMarch <> 0D, "March (before AccrueFrom) has no interest in the NET stream")
     End Sub

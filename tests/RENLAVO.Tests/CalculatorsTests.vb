@@ -78,7 +78,8 @@ Public Class CalculatorsTests
         End Using
     End Sub
 
-    ' 10,000 at 6% for 12 monthly payments of 860.66 with no fees: the schedule has a row a month,
+    ' 100,000 at 6% for 12 monthly payments of 8,606.64 with no fees (the sample company is a demo,
+    ' whose principal can not be below 100,000.00): the schedule has a row a month,
     ' the principal is paid off, and the effective rate equals the note rate.
     <Fact>
     Public Sub LoanCalculatorComputesTheScheduleFromTypedTerms()
@@ -87,9 +88,9 @@ Public Class CalculatorsTests
         ModDocVALREREL.smUSCchoice = "1"
         ModDocVALREREL.bmUSCcrossapp = False
         Using f As New FormVALREREL01
-            f.TboxPrincipal.Text = "10000.00"
+            f.TboxPrincipal.Text = "100000.00"
             f.TboxRate.Text = "6.00000"
-            f.TboxPayment.Text = "860.66"
+            f.TboxPayment.Text = "8606.64"
             f.TboxTerm.Text = "12"
             f.TboxIncome.Text = ""
             f.TboxExpense.Text = ""

@@ -289,6 +289,8 @@ Public Class ExcelTests
         Dim sDir As String = FolderHolding(Path.Combine("tests", "RENLAVO.Tests", "data", "excel-import.txt"))
         Dim alText As ArrayList = Nothing, alSheet As ArrayList = Nothing, alNames As ArrayList = Nothing
         RunSta(Sub()
+                   ' The shared progress bar form belongs to the screens' thread, here this one.
+                   moddata.FPBarForm = New FormProgressBar
                    Dim o As New ClassOpenAFile()
                    alText = o.ClassOpenAFileReadAFile(Nothing, Path.Combine(sDir, "excel-import.txt"), "", "", False, False)
                    Assert.Equal(0, moddata.imError)

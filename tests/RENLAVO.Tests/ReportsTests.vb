@@ -1,7 +1,7 @@
 ' Reports (issue 6): the Report Options screen (FormReport) and its task stream, the report view,
 ' monthly posting (history and upload files), the audit comparison, the PDF of a report and the
-' graph of the master file. The sample company is company 1 (PPQ) of data/; the Print Work
-' presets and a January 2026 history file come from tests/RENLAVO.Tests/data/.
+' graph of the master file. The sample company is company 1 (PPQ) of data/, with its own Print
+' Work presets; a January 2026 history file comes from tests/RENLAVO.Tests/data/.
 Imports System.Windows.Forms
 Imports RENLAVO
 
@@ -17,7 +17,7 @@ Public Class ReportsTests
         Throw New FileNotFoundException(sFile)
     End Function
 
-    ' A scratch copy of data/ with the test presets and history, started as company 1.
+    ' A scratch copy of data/, started as company 1.
     Private Shared Function StartCompany() As String
         Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
         Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-reports-" & Guid.NewGuid().ToString("N"))
@@ -25,8 +25,6 @@ Public Class ReportsTests
         For Each sFile As String In Directory.GetFiles(Path.Combine(sRoot, "data"))
             File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
         Next
-        Dim sTestData As String = Path.Combine(sRoot, "tests", "RENLAVO.Tests", "data")
-        File.Copy(Path.Combine(sTestData, "Print.ppq"), Path.Combine(sWork, "Print.ppq"), True)
         moddata.smPPQdemoMessageHasBeenDisplayed = True
         Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
         ModListView.alProgressBar = New ArrayList
@@ -138,19 +136,25 @@ Public Class ReportsTests
     <Fact>
     Public Sub MonthlyPostingWritesTheHistoryFileAndTheUploadFile()
         Dim sWork As String = StartCompany()
-        ModCustomer.imReportNumber = 2
+        ' Report 1 of the company's Reports file, as the System Menu lists it.
+        Dim saReport() As String = Split(CStr(moddata.modDataFunReadAnyFile(ModCustomer.samCompanies(0, 14), "Reports")(0)), vbTab)
+        ModCustomer.imReportNumber = 1
         ModCustomer.bmReportDetail = True
         ModCustomer.bmReportPrinter = False
         bmUseReportView = True
-        bmCreateHistory = True
-        bmUpload = True
         Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String)
         Try
-            RunReport("Monthly Posting: History and Upload files [EOMCRT", "READ CW00 SW01 PW01 UW03 SA00", alMessages)
+            alRows = RunReport(saReport(0), saReport(1), alMessages)
         Finally
             ModCustomer.bEOM = False
         End Try
-        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
+        ' Only the demo copy's note about the Monthly Posting report stream is shown.
+        Assert.True(alMessages.Count = 1 AndAlso alMessages(0).StartsWith("Viewing a report stream"), String.Join(vbLf, alMessages))
+        ' The trial balance and the journal voucher: 1,000.00 debited to 6100, credited to 1400.
+        Dim sAll As String = String.Join(vbLf, alRows)
+        Assert.Contains("Insurance premium 2026", sAll)
+        Assert.Contains("Journal Totals:", sAll)
         Dim sHistory As String = Path.Combine(sWork, "EOM2026File1", "202601Master1.ppq")
         Assert.True(File.Exists(sHistory))
         Assert.Equal(4, File.ReadAllLines(sHistory).Length)
