@@ -98,7 +98,7 @@ Partial Public Class MasterForm
 
         If bqFullFileNameOkay = True Then
 
-            Dim qFind As String = "\" & qProgramName
+            Dim qFind As String = System.IO.Path.DirectorySeparatorChar & qProgramName
             Dim qResults As Integer
 
             ' The search is case-insensitive and takes the first match. For example, "THRIFTY.exe"
