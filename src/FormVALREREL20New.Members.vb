@@ -435,11 +435,15 @@ Partial Public Class FormVALREREL20New
 
     ''' <summary>
     ''' The days calculated: from the DP1 date up to (not including) the "Calculate TO" date DP2, shown in
-    ''' TboxCalcDays and returned.
+    ''' TboxCalcDays and returned. The same window is put in amCF as modCalculate counts actual days:
+    ''' amCF(2) the first day, amCF(1) the last day included (the day before DP2).
     ''' </summary>
     Private Function pfunAssignDays() As Integer
         Dim iDays As Integer = CInt((DP2.Value.Date - DP1.Value.Date).TotalDays)
         TboxCalcDays.Text = CStr(iDays)
+        ReDim Preserve amCF(14)
+        amCF(2) = ChangeDateToMDY(DP1.Value.Date)
+        amCF(1) = ChangeDateToMDY(DP2.Value.Date.AddDays(-1))
         Return iDays
     End Function
 

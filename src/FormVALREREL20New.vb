@@ -460,6 +460,7 @@ Partial Public Class FormVALREREL20New
     Dim iYear2 As String = Format(CInt(sd2.Substring(3, 2)), "#0")
     Dim sbeg As String = iMonth1 + "/" + iYear1 + "/" + sd1.Substring(8, 2)
     Dim send As String = iMonth2 + "/" + iYear2 + "/" + sd2.Substring(8, 2)
+    pfunAssignDays()
 
     bFASBZERORATEOKAY = False
     With ListView1

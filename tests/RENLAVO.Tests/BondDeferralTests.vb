@@ -81,7 +81,8 @@ Public Class BondDeferralTests
         If err IsNot Nothing Then Throw New Exception(err.ToString())
     End Sub
 
-    ' Closes the report viewer and message boxes the journal voucher shows, as a user would.
+    ' Closes the report viewer and message boxes the import and the journal voucher show, as a
+    ' user would.
     Private Class ScreenCloser
         Implements IDisposable
         Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 200}
@@ -123,15 +124,19 @@ Public Class BondDeferralTests
             Dim fi As FieldInfo = f.GetType().GetField(sList, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             If fi IsNot Nothing AndAlso fi.GetValue(f) Is Nothing Then fi.SetValue(f, New ArrayList)
         Next
-        CallPrivate(f, "psubF6")
-        Application.DoEvents()
+        ' The import ends with a note of what was done (a message box), answered as a user would.
+        Using c As New ScreenCloser(f)
+            CallPrivate(f, "psubF6")
+            Application.DoEvents()
+        End Using
         Return f
     End Function
 
+    ' The imported records, each split as modUnpack splits it: index n is samRecord(n).
     Private Shared Function Records() As List(Of String())
         Dim l As New List(Of String())
         For Each s As String In moddata.almRecords
-            l.Add(Split(s, moddata.cmChar))
+            l.Add(Split(" " & moddata.cmChar & s, moddata.cmChar))
         Next
         Return l
     End Function
