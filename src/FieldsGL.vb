@@ -929,6 +929,11 @@ Public Class FieldsGL
                 sText = sText & "  Delete existing record"
                 lblBasicInfo.Text = " Deleting "
         End Select
+        ' Postings and their history are kept for general-ledger accounts only.
+        If smAPPU <> "GLQ" Then
+            PanelPost.Visible = False
+            LabelF8.Visible = False
+        End If
         lblBasicInfo.Text = lblBasicInfo.Text & samRecord(30)
         slblBasicInfo = lblBasicInfo.Text
         With lblBasicInfo

@@ -566,10 +566,11 @@ Public Class FormExport
         If Me.Visible Then
             ' if initializing, don't change anything
             If bInitializing Then Exit Sub
-            ' Typing only marks a change. samCompanies(0, 16) is not updated from TBox1 here.
+            ' Typing marks a change, and the typed list is the one saved and exported.
             If TBox1.Text <> ModCustomer.samCompanies(0, 16) Then
                 LabelF2.Visible = True
             End If
+            ModCustomer.samCompanies(0, 16) = TBox1.Text
             bInitializing = True
             psubPopulatelblExportName(TBox1.Text)
             bInitializing = False

@@ -535,7 +535,7 @@ Partial Public Class FormReport
                     CompNum = imCompanyNumber
                     For iCurrentLine = 0 To i
                         Dim saLine() As String
-                        saLine = Split(HistoriesFound(iCurrentLine), "\", -1, CompareMethod.Text)
+                        saLine = Split(HistoriesFound(iCurrentLine), Path.DirectorySeparatorChar, -1, CompareMethod.Text)
                         If UBound(saLine) > 0 Then
                             Dim sTrimmedName As String
                             sTrimmedName = saLine(UBound(saLine))

@@ -409,7 +409,14 @@ Partial Public Class FormReport
         ' Export and future-projection clicks share this handler, so all three always run the
         ' detail report to the screen. The outer loop repeats only for the ALVONIA intercompany
         ' case. The inner loop repeats while a pass ends with bmIamRerunningaReport still set.
+        ' Export first opens the Export Options screen; its Esc returns to this screen.
         If e.Button = MouseButtons.Left Then
+            If imReportNumber = 99 Then
+                Dim fExport As New FormExport
+                Dim rExport As DialogResult = fExport.ShowDialog(Me)
+                fExport.Dispose()
+                If rExport <> DialogResult.OK Then Exit Sub
+            End If
             Dim bRerun As Boolean = True
             ' The edit and rerun flags are cleared before each outer pass and again after the
             ' inner loop. This way no pass starts with, or leaves behind, an edit or rerun state

@@ -1636,38 +1636,6 @@ Partial Public Class FormReportFASB
 
     End Sub
 
-    ''' <summary>
-    ''' sDate is YYYYMM: the year is characters 0-3 and the month is characters 4-5. Month 12 bumped
-    ''' up becomes month 01 of the next year, and month 01 bumped down becomes month 12 of the prior
-    ''' year. A result year outside 1900-2199 returns the input unchanged.
-    ''' </summary>
-    Private Function pfunBumpCalcDates(ByVal sDate As String, ByVal bUp As Boolean) As String
-
-        Dim iMM As Integer = CType(sDate.Substring(4, 2), Integer)
-        Dim iYY As Integer = CType(sDate.Substring(0, 4), Integer)
-
-        If bUp Then
-            iMM = iMM + 1
-            If iMM > 12 Then
-                iMM = 1
-                iYY = iYY + 1
-            End If
-        Else
-            iMM = iMM - 1
-            If iMM < 1 Then
-                iMM = 12
-                iYY = iYY - 1
-            End If
-        End If
-        If iYY < 1900 Or iYY > 2199 Then
-            Return sDate
-        Else
-            sDate = modZeroFill(iYY, 4) & modZeroFill(iMM, 2)
-            Return sDate
-        End If
-
-    End Function
-
 
 	
 	

@@ -186,7 +186,7 @@ Partial Class FormVALREREL01
             ' The report printer flag is off only for this print, and the old value is restored
             ' after a normal return.
             bmReportPrinter = False
-            qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            If bDoingPDF = False Then qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
             bmReportPrinter = bOld
 
         Catch ex As Exception
@@ -195,7 +195,8 @@ Partial Class FormVALREREL01
             qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
 
-        salPage = New System.Collections.ArrayList
+        ' When building a PDF, nothing is printed and salPage is kept for the PDF step.
+        If bDoingPDF = False Then salPage = New System.Collections.ArrayList
 
         Call qsubDoing(False, "")
         ModForm.qsubMoveCursor(alMoveCursorArray)
@@ -755,6 +756,7 @@ Partial Class FormVALREREL01
 
 
         psubMyMainMenu()
+        psubInitialize() ' boxes, help keys and the saved input (Presets file), as the sibling calculators do
         ' The client code is kept only for cross-application calls. Closed restores it from
         ' sIWasFASBClientCode.
         If Not bmUSCcrossapp Then

@@ -80,7 +80,7 @@ Partial Class FormVALREREL01Trinity
             ' The report printer flag is off only for this print, and the old value is restored
             ' after a normal return.
             bmReportPrinter = False
-            qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            If bDoingPDF = False Then qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
             bmReportPrinter = bOld
 
         Catch ex As Exception
@@ -89,7 +89,8 @@ Partial Class FormVALREREL01Trinity
             qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
 
-        salPage = New System.Collections.ArrayList
+        ' When building a PDF, nothing is printed and salPage is kept for the PDF step.
+        If bDoingPDF = False Then salPage = New System.Collections.ArrayList
 
         Call qsubDoing(False, "")
         ModForm.qsubMoveCursor(alMoveCursorArray)

@@ -888,14 +888,19 @@ Partial Public Class FormVALREREL10
             sRTB2 = "Canceled" & smFeed
         End If
 
-        ' The recap is written on every path, including cancel and no records.
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ' The recap is written on every path, including cancel and no records, on the screen's
+        ' thread when the import runs on the progress bar's worker.
+        If RTB2.InvokeRequired Then
+            RTB2.Invoke(New MethodInvoker(Sub() ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)))
+        Else
+            ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        End If
         ' The second pass overwrote sCalcDate with the period end date, so the saved report
         ' date is put back for later callers.
         sCalcDate = sSaveCalcDate
 
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
-        ListView1.Refresh()
+        If ListView1.InvokeRequired Then ListView1.Invoke(New MethodInvoker(AddressOf ListView1.Refresh)) Else ListView1.Refresh()
 
     End Sub
 

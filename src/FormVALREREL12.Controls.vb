@@ -67,13 +67,9 @@ Partial Public Class FormVALREREL12
 
 
 
-    Dim dEIRoverride As Double
     Dim dnoterate As Double
     Dim dterm As Double
     Dim dpayment As Double
-    Dim dincome As Double
-    Dim dexpense As Double
-    Dim ddeferral As Double
     Dim bColumnFisIssueCosts As Boolean
 
 End Class

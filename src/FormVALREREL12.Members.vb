@@ -5,6 +5,12 @@ Partial Public Class FormVALREREL12
 
     Public Sub New()
         MyBase.New()
+        ' The bond captions, as FormVALREREL72Bonds sets them: sPD holds the premium code first,
+        ' the discount code second.
+        sExpense = "Premium"
+        sIncome = "Discount"
+        sPrincipal = "Par"
+        sPD = "PD"
         InitializeComponent()
     End Sub
 
@@ -515,10 +521,6 @@ Partial Public Class FormVALREREL12
     Private Function pfuntesttextboxes() As String
         pfuntesttextboxes = ""
 
-        ' Cleared on every check so an override from an earlier entry does not survive into this
-        ' one.
-        dEIRoverride = 0
-
         Dim iError As Integer
 
         Try
@@ -531,7 +533,8 @@ Partial Public Class FormVALREREL12
                 TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
             End If
 
-            samRecord(2) = Format(dprincipal, "#,##0.00")
+            ' The straight-line record keeps par in field 14 (set from dLVPar after the check).
+            dLVPar = dprincipal
 
             ' These limits match the 76,000 through 84,000 par range promised in the demo help
             ' text.
@@ -558,9 +561,10 @@ Partial Public Class FormVALREREL12
                 TboxRate.Text = Format(dnoterate, "#0.00000")
             End If
 
-            ' The rate is kept as text with five decimals in both record slots.
-            samRecord(1) = Format(dnoterate, "#0.00000")
-            samRecord(40) = samRecord(1)
+            ' The coupon goes to field 15 (from dLVCouponRate) and to 40, the rate the NET
+            ' interest stream starts from.
+            dLVCouponRate = dnoterate
+            samRecord(40) = Format(dnoterate, "#0.00000")
         Catch
             dnoterate = 0
             pfuntesttextboxes = pfuntesttextboxes & "Invalid Rate: " & TboxRate.Text & smFeed
@@ -578,24 +582,24 @@ Partial Public Class FormVALREREL12
             samRecord(3) = ChangeToMDY(samRecord(3))
         End If
 
-        samRecord(22) = ModDataTestImportDate(TboxIncome.Text)
+        samRecord(12) = ModDataTestImportDate(TboxIncome.Text)
         iError = imError
         If imError <> 0 Then
             imError = 0
             pfuntesttextboxes = pfuntesttextboxes & "Invalid Maturity date: " & TboxIncome.Text & smFeed & _
                 "   " & modErrorMessage(iError) & smFeed
         Else
-            samRecord(22) = ChangeToMDY(samRecord(22))
+            samRecord(12) = ChangeToMDY(samRecord(12))
         End If
 
         ' The date order is only compared when both dates converted. dterm is set only on this
         ' path, so after an error it keeps its earlier value.
         If pfuntesttextboxes = "" Then
-            If modDateYYYY(samRecord(3)) > modDateYYYY(samRecord(22)) Then
+            If modDateYYYY(samRecord(3)) > modDateYYYY(samRecord(12)) Then
                 pfuntesttextboxes = pfuntesttextboxes & "Maturity date must be greater than Begin date." & smFeed
                 pfuntesttextboxes = pfuntesttextboxes & "   " & TboxTerm.Text & " TO " & TboxIncome.Text & smFeed
             Else
-                dterm = modCalcTime(modGetDate(samRecord(3), True), modGetDate(samRecord(22), True), 1)
+                dterm = modCalcTime(modGetDate(samRecord(3), True), modGetDate(samRecord(12), True), 1)
                 dterm += 1
             End If
         End If
@@ -616,39 +620,12 @@ Partial Public Class FormVALREREL12
                 If bColumnFisIssueCosts = True Then
 
                     ' Here the box holds issue cost, so the price is par less that cost. For
-                    ' example, 80,000 par with 1,200 cost gives 78,800 and 98.50000 percent. A
-                    ' negative cost is not flipped at 356, so it lifts the price above par and
-                    ' books a premium.
+                    ' example, 80,000 par with 1,200 cost gives 78,800.
                     dpayment = dprincipal - dpayment
 
-                    samRecord(28) = Format((dpayment / dprincipal) * 100, "#0.00000")
-
                 ElseIf dpayment < 200 Then
-                    samRecord(28) = Format(dpayment, "#0.00000")
+                    ' Below 200 the price is a percent of par: 96 on 80,000 is 76,800.
                     dpayment = dprincipal * (dpayment / 100)
-                Else
-                    Try
-                        samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
-                    Catch
-                        pfuntesttextboxes = pfuntesttextboxes & "Invalid Purchase Price " & TboxPayment.Text & smFeed
-                        pfuntesttextboxes = pfuntesttextboxes & "   Can not determine a %" & smFeed
-                    End Try
-                End If
-
-                samRecord(27) = Format(dpayment, "#,##0.00")
-
-                ' Both amounts are reset first, so a previous entry's discount or premium cannot
-                ' remain beside the new one.
-                samRecord(4) = "0.00"
-                samRecord(5) = "0.00"
-
-                If dprincipal > dpayment Then
-                    samRecord(4) = Format(dprincipal - dpayment, "#,##0.00") 'discount
-                    samRecord(6) = "D"
-                End If
-                If dpayment > dprincipal Then
-                    samRecord(5) = Format(dpayment - dprincipal, "#,##0.00") 'premium
-                    samRecord(6) = "P"
                 End If
             End If
 
@@ -661,29 +638,15 @@ Partial Public Class FormVALREREL12
             End If
         End Try
 
-        ' Runs only when every check passed, so the record fields below are never filled from a
-        ' partly invalid entry.
+        ' Runs only when every check passed: the price paid is the carrying balance, and the
+        ' discount or premium (its difference from par) is the amount to amortize (field 4).
         If pfuntesttextboxes = "" Then
-            samRecord(14) = "1"
-
-            ' The discount is read back as income and the premium as expense, from the formatted
-            ' text just stored.
-            dincome = samRecord(4)
-            dexpense = samRecord(5)
-
-            ' Par less discount plus premium gives back the price paid. For example, 80,000 par
-            ' bought at 78,800 has a 1,200 discount, leaving 78,800 adjusted and 1,200 deferred.
-            dadjustedprincipal = dprincipal - dincome + dexpense
-            samRecord(29) = Format(dadjustedprincipal, "#,##0.00")
-
-            ' Only one of discount or premium is nonzero, so the deferral is that amount without
-            ' its sign. A 1,000 premium gives -1,000 here and is stored as 1,000.
-            ddeferral = dincome - dexpense
-            If ddeferral < 0 Then
-                ddeferral = ddeferral * -1
-            End If
-
-            samRecord(8) = Format(ddeferral, "#,##0.00")
+            dLVCarryingBalance = dpayment
+            dLVDiscount = 0
+            dLVPremium = 0
+            If dprincipal > dpayment Then dLVDiscount = Format(dprincipal - dpayment, "#,##0.00")
+            If dpayment > dprincipal Then dLVPremium = Format(dpayment - dprincipal, "#,##0.00")
+            samRecord(4) = Format(dLVDiscount + dLVPremium, "#,##0.00")
         End If
 
     End Function

@@ -5,6 +5,14 @@ Partial Public Class FormVALREREL13
 
     Public Sub New()
         MyBase.New()
+        ' The bond captions, as FormVALREREL72Bonds sets them: sPD holds the premium code first,
+        ' the discount code second.
+        sExpense = "Premium"
+        sIncome = "Discount"
+        sPrincipal = "Par"
+        sPurchase = "Begin"
+        sMature = "Mature"
+        sPD = "PD"
         InitializeComponent()
         ' The screen's own event handlers (they carry no Handles clause).
         AddHandler DP1.CloseUp, AddressOf DP1_CloseUp

@@ -4,19 +4,19 @@ Partial Public Class FormVALREREL141
     'Adapter types: Note BOOK Balance is adjusted fror our purposes by CPR.  
     'We like to show the Principal on the SAME DAY EFIE.  NOT BOOK necessarily.
 
-    Private dFourFeesBookValue() As Double    'Put these in an array because computed in FAS91 with index and 
-    Private dFourFeesTotal() As Double        ' multiple fees are added and these option apply across multiple passes.
+    Private dFourFeesBookValue(4) As Double    'Put these in an array because computed in FAS91 with index and 
+    Private dFourFeesTotal(3) As Double        ' multiple fees are added and these option apply across multiple passes.
     Private sFourFeesID As String
     '               dFourFeesBookValue(0) = income
     '               dFourFeesBookValue(1) = expense
     '               dFourFeesBookValue(2) = sum     {Accumulation}
 
-    Private dGroupTotalExtensions(,) As Double '= Columns   row=terms and groups
+    Private dGroupTotalExtensions(3, 3) As Double '= Columns   row=terms and groups
     ''' <summary>
     ''' Columns per row: 1 is the income rate numerator, 2 the expense rate numerator, 3 the balance
     ''' both are divided by.
     ''' </summary>
-    Private dWorksheetTotalExtensions(,) As Double
+    Private dWorksheetTotalExtensions(3, 3) As Double
     ''' <summary>
     ''' Holds one entry for every row added to ListView1. Each modLVAdd in this file is paired with
     ''' an Add here, keeping the two in the same length and order.
@@ -39,8 +39,8 @@ Partial Public Class FormVALREREL141
     '4- Total Principle
     '5- Total Interest
     '6-total fees
-    Private dGroupTotals(,) As Double
-    Private dWorksheetTotals(,) As Double
+    Private dGroupTotals(3, 6) As Double
+    Private dWorksheetTotals(3, 6) As Double
     ''' <summary>
     ''' When True the per-fee recap row is not added, but the running fee totals are still reset.
     ''' </summary>

@@ -493,9 +493,8 @@ Partial Public Class FormVALREREL141
                 alFASBErrors.Add("Error with reading prior month Master file:")
                 ' The loan file name must begin with the year and month as YYYYMM, so
                 ' "202403Loans" gives "03/01/2024". A shorter name throws, and the outer handler
-                ' reports it and sets bmCancelPBar. This local hides the form field of the same
-                ' name, so the field is not set here.
-                Dim sFileImportDate As String = sLoanFileNameOnly.Substring(4, 2) & "/01/" & sLoanFileNameOnly.Substring(0, 4)
+                ' reports it and sets bmCancelPBar.
+                sFileImportDate = sLoanFileNameOnly.Substring(4, 2) & "/01/" & sLoanFileNameOnly.Substring(0, 4)
                 Dim PRmessage As String = ""
                 Dim sPriorMonthMasterFileName As String = qfunGetWorkingFolder(smProgram) & "\" & smVALREREL310ExcelMasterFilesFolder & "\" & "Master" & sLoanFileNameOnly & ".txt"
                 If File.Exists(sPriorMonthMasterFileName) = True Then

@@ -112,7 +112,7 @@ Partial Public Class FormVALREREL141
 
         ' The column captions psubSetLV1ColumnNames writes.
         Select Case smUSCchoice
-            Case "9", "10", "11"
+            Case "9", "10", "11", "141"
                 sExpense = "Expense"
                 sIncome = "Income"
                 sPrincipal = "Principal"

@@ -266,6 +266,8 @@ Partial Class FormVALREREL141
             sLabelFileNameText = System.IO.Path.GetFileName(sFileName)
             alPastedArray = alRows
             psubImportAFileStartThread()
+            ' The verified pools, with last month's history read, are then calculated as of the month.
+            If Not bmCancelPBar AndAlso alFASBErrors.Count < 2 Then psubF6()
         End If
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = System.Windows.Forms.Cursors.Default

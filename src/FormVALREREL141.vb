@@ -27,7 +27,7 @@ Partial Public Class FormVALREREL141
     Private bAlwaysDoTotalsOnly As Boolean
     Private dSubtotalsOnlyThresholdCount As Integer
     Private sJVChoice As String
-    Private sJVFileName As String
+    Private sJVFileName As String = "JVFileChoices141-" & ModCustomer.imCompanyNumber & ".txt"
     Private mMenuF5 As System.Windows.Forms.MenuItem
     Private alMoveCursorArray As System.Collections.ArrayList
     Private bIAmLoaded As Boolean
@@ -35,7 +35,7 @@ Partial Public Class FormVALREREL141
     Private mmenuF8 As System.Windows.Forms.MenuItem
     Private mmenucash As System.Windows.Forms.MenuItem
     Private mMenuF3 As System.Windows.Forms.MenuItem
-    Private mMenuRefresh As System.Windows.Forms.MenuItem
+    Private mMenuRefresh As New System.Windows.Forms.MenuItem("Assigned")
     Private sPrincipal As String
     Private sPurchase As String
     Private sMature As String

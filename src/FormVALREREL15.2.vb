@@ -9,7 +9,7 @@ Partial Public Class FormVALREREL15
     ''' Holds "1" to "4" as text and is saved to the data file together with bAlwaysDoTotalsOnly.
     ''' </summary>
     Private sJVChoice As String                         '  selected by user and, possibly stored in data file. Not altered by Preparers panel.
-    Private sJVFileName As String
+    Private sJVFileName As String = "JVFileChoices15-" & ModCustomer.imCompanyNumber & ".txt"
 
     Private mMenuF5 As MenuItem                             '   New MenuItem: F5 - Calculate one time period and schedule
 

@@ -8,7 +8,7 @@ Partial Public Class FormVALREREL15NorraTra
     Private bAlwaysDoTotalsOnly As Boolean
     Private iMaxImportColumns As Integer
     Private sJVChoice As String
-    Private sJVFileName As String
+    Private sJVFileName As String = "JVFileChoices15NorraTra-" & ModCustomer.imCompanyNumber & ".txt"
 
     Private alPass1Interest As ArrayList
     Private iSecondPeriodMonths As Integer

@@ -2,7 +2,7 @@ Partial Public Class FormVALREREL17
     Inherits MasterForm
 
     Dim bCancellationsFileShouldExist As Boolean
-    Dim alCancellationRecords As ArrayList
+    Dim alCancellationRecords As New ArrayList
     Dim bCanceled As Boolean
     Dim bCanceledThisMonth As Boolean
     Private dCancellationPriorAmountSubroutine As Double

@@ -35,7 +35,7 @@ Partial Public Class FormVALREREL17
     Dim iOriginalLTDefinition As Integer
     Dim sExcelFileName As String
     Dim sJVChoice As String
-    Dim sJVFileName As String
+    Dim sJVFileName As String = "JVFileChoices17-" & ModCustomer.imCompanyNumber & ".txt"
     Dim sLDAccount As String
     Dim sLDName As String
     Dim sParametersChanged As String

@@ -14,7 +14,7 @@ Partial Public Class FormVALREREL18
 
     Private bAlwaysDoTotalsOnly As Boolean
     Private sJVChoice As String
-    Private sJVFileName As String
+    Private sJVFileName As String = "JVFileChoices18-" & ModCustomer.imCompanyNumber & ".txt"
 
     Private alPass1Interest As ArrayList
     Private iSecondPeriodMonths As Integer

@@ -9,7 +9,7 @@ Partial Public Class FormVALREREL20New
   Friend WithEvents DP1 As System.Windows.Forms.DateTimePicker
   Friend WithEvents DP2 As System.Windows.Forms.DateTimePicker
   Dim sJVChoice As String
-  Dim sJVFileName As String
+  Dim sJVFileName As String = "JVFileChoices20-" & ModCustomer.imCompanyNumber & ".txt"
 
 
 

@@ -11,7 +11,7 @@ Partial Public Class FormVALREREL310
     Private alReDoArray As ArrayList
     Dim bTheyPasted As Boolean
 
-    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs) Handles ListView1.DoubleClick
 
         If ListView1.Items.Count = 0 Then
             Exit Sub
@@ -266,7 +266,7 @@ Partial Public Class FormVALREREL310
 
     End Sub
 
-    Private Sub DP1_CloseUp(sender As Object, e As EventArgs)
+    Private Sub DP1_CloseUp(sender As Object, e As EventArgs) Handles DP1.CloseUp
 
         ' A recalculation needs both an earlier picker date and a list saved from a previous full
         ' calculation.
@@ -450,7 +450,7 @@ Partial Public Class FormVALREREL310
 
     End Sub
 
-    Private Sub LabelF3_VisibleChanged(sender As Object, e As EventArgs)
+    Private Sub LabelF3_VisibleChanged(sender As Object, e As EventArgs) Handles LabelF3.VisibleChanged
         ' LabelF5 and LabelF11 are shown and hidden together with LabelF3.
         LabelF5.Visible = LabelF3.Visible
         LabelF11.Visible = LabelF3.Visible

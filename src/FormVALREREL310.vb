@@ -51,7 +51,7 @@ Partial Public Class FormVALREREL310
     Private mMenuF2 As New MenuItem
     Private mmenuF8 As New MenuItem
     Private mMenuF3 As MenuItem
-    Private mMenuRefresh As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
     Private sPrincipal As String
     Private sPurchase As String
     Private sMature As String

@@ -16,7 +16,7 @@ Partial Class FormVALREREL41
 
     Dim iEndingFiscalMonth As Integer
     Dim bShowQuarterlyTotals As Boolean
-    Dim sQuarterFile As String
+    Dim sQuarterFile As String = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "More-" & imCompanyNumber & "Presets.txt" ' as FormVALREREL71 names it
     Dim bIWasCalledByReports As Boolean
 
     Dim bIamAfile As Boolean

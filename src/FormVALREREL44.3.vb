@@ -416,6 +416,8 @@ Partial Public Class FormVALREREL44
                         smsg &= "Effective interest rate could not be calculated" & smFeed
                     Else
                         samRecord(16) = Format(dEIR, "#0.00000")
+                        ' The payment stream takes its yield from the original EIR (34).
+                        samRecord(34) = samRecord(16)
                     End If
                 End If
 

@@ -22,7 +22,7 @@ Partial Public Class FormVALREREL500RetroLoans
   Dim sExcelReportFileNameOpened As String
   Dim alPastedArray As ArrayList
   Dim sWasDate As String
-  Dim bTheyPasted As Boolean
+  Dim bTheyPasted As Boolean = True
   ''' <summary>
   ''' Runs one import: resets per-import state, scans the pasted rows, asks about amortizing issue
   ''' costs if needed, starts the import thread, then reports the outcome. Row 0 of alPastedArray is

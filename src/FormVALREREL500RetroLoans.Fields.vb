@@ -25,8 +25,8 @@ Partial Class FormVALREREL500RetroLoans
     Private ifield46Column As Integer
     Private ifield47Column As Integer
     Private sColumnHeaderError As String
-    Private sPD As String
-    Private sPrincipal As String
+    Private sPD As String = "PD" ' the premium code, then the discount code, as on the bond screens
+    Private sPrincipal As String = "Par"
     Private sScheduleTotalLines As String
     Private sSingleWorksheetName As String
     ' Column F (price or costs) and the deferral, as the entry checks read them.

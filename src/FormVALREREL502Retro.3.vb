@@ -6,17 +6,17 @@ Imports Microsoft.Win32
 Partial Public Class FormVALREREL502Retro
     Inherits MasterForm
 
-    Private dFourFeesBookValue() As Double
-    Private dFourFeesTotal() As Double
+    Private dFourFeesBookValue(4) As Double
+    Private dFourFeesTotal(3) As Double
     Private sFourFeesID As String
     '==============================================================================
 
-    Private dGroupTotalExtensions(,) As Double
-    Private dWorksheetTotalExtensions(,) As Double
+    Private dGroupTotalExtensions(3, 3) As Double
+    Private dWorksheetTotalExtensions(3, 3) As Double
     Private alindex As ArrayList '-10/09/19
 
-    Private dGroupTotals(,) As Double
-    Private dWorksheetTotals(,) As Double
+    Private dGroupTotals(3, 6) As Double
+    Private dWorksheetTotals(3, 6) As Double
     Private bDoTotalsOnly As Boolean
     '==============================================================================
 

@@ -130,7 +130,7 @@ Partial Public Class FormVALREREL502Retro
         psubF9LoadSetupEditPMethods()
 
     End Sub
-    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF2.MouseUp
 
         ' Only a left click runs the key's action.
         If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -168,7 +168,7 @@ Partial Public Class FormVALREREL502Retro
         End If
     End Sub
 
-    Private Sub LabelF5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF5.MouseUp
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim ee As New EventArgs
@@ -191,7 +191,7 @@ Partial Public Class FormVALREREL502Retro
         End If
     End Sub
 
-    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
 
 
         If e.Button = MouseButtons.Left Then

@@ -6,7 +6,7 @@ Partial Public Class FormVALREREL502Retro
     ''' </summary>
     Private sCalcDateRetain As String
 
-    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs) Handles ListView1.DoubleClick
 
         ' These shared values are read by the schedule builder. They are reset here and again at
         ' the end, so a previous run cannot leak its cutoff into this one.

@@ -45,7 +45,7 @@ Partial Public Class FormVALREREL502Retro
         End If
     End Sub
 
-    Private Sub DP1_CloseUp(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DP1_CloseUp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DP1.CloseUp
         Me.Refresh()
         ' Recalculate only when a previous date exists, there are records to redo, and the month
         ' (not just the day) changed.

@@ -213,6 +213,8 @@ Partial Class FormVALREREL502Retro
             sLabelFileNameText = System.IO.Path.GetFileName(sFileName)
             alPastedArray = alRows
             bTheyPasted = False
+            ' A new loan file names its fee columns, as a paste does.
+            psubGetMultipleFeeColumns()
             psubF6()
             bTheyPasted = True
         End If

@@ -45,7 +45,7 @@ Partial Public Class FormVALREREL502Retro
     Private bAlwaysDoTotalsOnly As Boolean
     Private dSubtotalsOnlyThresholdCount As Integer
     Private sJVChoice As String
-    Private sJVFileName As String
+    Private sJVFileName As String = "JVFileChoices502-" & ModCustomer.imCompanyNumber & ".txt"
 
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
@@ -53,7 +53,7 @@ Partial Public Class FormVALREREL502Retro
     Private mMenuF2 As New MenuItem
     Private mmenuF8 As New MenuItem
     Private mMenuF3 As MenuItem
-    Private mMenuRefresh As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
 
     Private Sub psubMyMainMenu()
         Dim mMainMenu As New MainMenu

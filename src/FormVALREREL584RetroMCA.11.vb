@@ -77,7 +77,7 @@ Partial Public Class FormVALREREL584RetroMCA
 
     End Sub
 
-    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button = MouseButtons.Left Then
             Dim EmptyE As New EventArgs
             btnf2_Click(sender, EmptyE)
@@ -146,7 +146,7 @@ Partial Public Class FormVALREREL584RetroMCA
 
     End Sub
 
-    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = MouseButtons.Left Then
             Dim EmptyE As New EventArgs
             btnf3_Click(sender, EmptyE)

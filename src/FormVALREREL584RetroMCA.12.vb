@@ -1,7 +1,7 @@
 Partial Public Class FormVALREREL584RetroMCA
     Inherits MasterForm
 
-    Private Sub ListView1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListView1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
 
         iRetroViewWhichSchedule = 0
         iRetroViewScheduleShowMaxPaydownsRow = 99999

@@ -135,6 +135,11 @@ Partial Class FormVALREREL584RetroMCA
             bImportFileIsLoanFile = True
             sLabelFileNameText = System.IO.Path.GetFileName(sFileName)
             sLoanFileNameOnly = Split(sLabelFileNameText, ".")(0)
+            ' History mode compares the deals with last month's: the deals file's name starts YYYYMM.
+            If bmVALREREL584UseHistoryFiles Then
+                modsubVALREREL584SetHistoryFileNames(sFileName, sLoanFileNameOnly)
+                modfunVALREREL584ReadPriorMonthHistory()
+            End If
             alPastedArray = alRows
             bTheyPasted = False
             psubF6()

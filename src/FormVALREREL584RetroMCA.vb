@@ -121,11 +121,7 @@ Partial Public Class FormVALREREL584RetroMCA
     Private sWhichRecordsWereImported As String
     Private sFileCalculationMonth As String
     Private sFileMonthForSchedule As String
-    ''' <summary>
-    ''' An unsized array is Nothing until ReDim runs, and indexing it before then throws
-    ''' NullReferenceException.
-    ''' </summary>
-    Private dFourFeesBookValue() As Double
+    Private dFourFeesBookValue(4) As Double
     Private iAmIndividualLoansCount As Integer
     Private sBeginDatesPathandFileName As String
     Private sParOrPrincipal As String
@@ -143,12 +139,12 @@ Partial Public Class FormVALREREL584RetroMCA
     Private mMenuDoNotDisplayExpenseAsNegative As New System.Windows.Forms.MenuItem("With next import, d&o not display expense as (negative)", AddressOf DoNotDisplayExpenseNegative_Click)
     Private bDoingPDF As Boolean
     Private sLoanImportFolderAndFile As String
-    Private dFourFeesTotal() As Double
+    Private dFourFeesTotal(3) As Double
     Private sFourFeesID As String
     ''This is for multi page reports
-    Dim dGroupTotalExtensions(,) As Double
-    Dim dWorksheetTotalExtensions(,) As Double
-    Dim dFileTotalExtensions(,) As Double
+    Dim dGroupTotalExtensions(3, 3) As Double
+    Dim dWorksheetTotalExtensions(3, 3) As Double
+    Dim dFileTotalExtensions(3, 3) As Double
     ''for excel bond import
     Private bImportFileIsLoanFile As Boolean
     Private sLabelFileNameText As String
@@ -158,8 +154,8 @@ Partial Public Class FormVALREREL584RetroMCA
     Private sVALREREL310ParamFile As String
     Private bWeHaveaPriorMonthMasterFile As Boolean
     Private alindex As ArrayList
-    Dim dGroupTotals(,) As Double
-    Dim dWorksheetTotals(,) As Double
+    Dim dGroupTotals(3, 6) As Double
+    Dim dWorksheetTotals(3, 6) As Double
     Dim bAlwaysDoTotalsOnly As Boolean
     Dim bDoTotalsOnly As Boolean
     Dim iActualImportedRecords As Integer
@@ -171,7 +167,7 @@ Partial Public Class FormVALREREL584RetroMCA
     Dim dSubtotalsOnlyThresholdCount As Integer
     ''for GL Export
     Private sJVChoice As String
-    Private sJVFileName As String
+    Private sJVFileName As String = "JVFileChoices584-" & ModCustomer.imCompanyNumber & ".txt"
     Private bThereWereErrors As Boolean
     Private iMaxImportColumns As Integer
     Private bTheFileWasImported As Boolean
@@ -232,7 +228,7 @@ Partial Public Class FormVALREREL584RetroMCA
     Private mMenuF2 As New System.Windows.Forms.MenuItem
 	Private mmenuF8 As New System.Windows.Forms.MenuItem
 	Private mMenuF3 As System.Windows.Forms.MenuItem
-	Private mMenuRefresh As System.Windows.Forms.MenuItem
+	Private mMenuRefresh As New System.Windows.Forms.MenuItem("Assigned")
 	Private mMenuOpenExcel As System.Windows.Forms.MenuItem
 	Private mMenuKen As System.Windows.Forms.MenuItem
     ''' <summary>

@@ -11,7 +11,7 @@ Partial Public Class FormVALREREL59
     'THIS CODE WRITTEN 6/17/2001
     Private iEndingFiscalMonth As Integer
     Private bShowQuarterlyTotals As Boolean
-    Private sQuarterFile As String
+    Private sQuarterFile As String = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "More-" & imCompanyNumber & "Presets.txt" ' as FormVALREREL71 names it
     Private iSkipRows As Integer
     Private bCanTheyCopytoNextMonthExcel As Boolean
 

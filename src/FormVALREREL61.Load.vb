@@ -55,8 +55,9 @@ Partial Public Class FormVALREREL61
             .SetToolTip(DP1, " Click dropdown to set the month to calculate. ")
         End With
 
-        ' The journal posting level chosen on this screen is kept per company beside the presets.
-        sJVFileName = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "-" & imCompanyNumber & "JVChoice.txt"
+        ' The journal posting level chosen on this screen is kept per company, named as
+        ' FormVALREREL141 names its JV choice file.
+        sJVFileName = "JVFileChoices61-" & imCompanyNumber & ".txt"
         psubMyMainMenu()
         psubInitialize()
 

@@ -73,6 +73,7 @@ Partial Public Class FormVALREREL71Bonds
             End If
 
             samRecord(1) = Format(dnoterate, "#0.00000") 'nrate 8
+            samRecord(40) = samRecord(1) ' the payment stream takes the coupon rate from field 40
         Catch
             dnoterate = 0
             serror += "Invalid Rate: " & TboxRate.Text & smFeed

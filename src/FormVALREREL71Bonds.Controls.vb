@@ -68,7 +68,7 @@ Partial Class FormVALREREL71Bonds
     Private alBoxes As ArrayList
     Private bIamAfile As Boolean
     Private mMenuRefresh As MenuItem
-    Private sQuarterFile As String
+    Private sQuarterFile As String = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "More-" & imCompanyNumber & "Presets.txt" ' as FormVALREREL71 names it
 
     Private iCurrentBox As TextBox
 

@@ -1010,11 +1010,66 @@ Partial Class FormVALREREL71Bonds
                 .Add(WBarAbout)
             End With
 
+        End With
+
+        ' As its twin FormVALREREL71IssueCostsCalculatorVALREREL574 does: with the 2019 menu strip
+        ' and no thread alive, a MenuStrip replaces MainMenu1 (the Load and the schedule routines
+        ' use menustrip1, menuFileOpen and menuFileCopy); otherwise the menu above is merged.
+        If bmUse2019MenuStrip = True And ModForm.qfunIsEitherThreadAlive() = False Then
+            Try
+                Me.MainMenu1.Dispose()
+                Me.PanelHelp.Dispose()
+            Catch exc As Exception
+            End Try
+            menustrip1 = qfunInitializeMenuStrip("FEVH")
+            Dim tsItem As ToolStripMenuItem = CType(menustrip1.Items.Item("File"), ToolStripMenuItem)
+            menuFileOpen = qfunInitializeToolStripItem(tsItem, "MenuFileOpen", "&Print preview", "printer", False, "Send schedule to printer", AddressOf Me.btnf2_Click)
+            qfunInitializeToolStripItem(tsItem, "menuFilePrintPrefs", "P&rinter Settings", "PrintPrefs", True, "Set printer font style size", AddressOf Me.btnPrintPrefs_Click)
+            menuFileCopy = qfunInitializeToolStripItem(tsItem, "menuFileCopy", "&Copy schedule", "Copy", False, "Copy the schedule and paste elsewhere", AddressOf Me.btnf3_Click)
+            If bmMarketing = True Then
+                qfunInitializeToolStripItem(tsItem, "menufileMarketingscreen", "&Marketing Screen", "", True, "Open Marketing text box", AddressOf psubShowMarketing_click)
+            End If
+            qfunInitializeToolStripItem(tsItem, "menuFileexit", "E&xit", "Exit", True, "Close this screen", AddressOf Me.btnEscape_Click)
+
+            tsItem = CType(menustrip1.Items.Item("Edit"), ToolStripMenuItem)
+            tsItem.DropDownItems.AddRange(New ToolStripItem() {menuEditUndo, menuEditCut, menuEditCopy, menuEditPaste, menuEditDelete, menuEditSelectAll})
+            qsubEBarDisable()
+
+            tsItem = CType(menustrip1.Items.Item("View"), ToolStripMenuItem)
+            qfunInitializeToolStripItem(tsItem, "menuViewListViewPrefs", "&Font: Set schedule display style and size", "Settings", True, "Change the look of the list", AddressOf qsubmenuLVFontFamily_Click)
+            Dim tsSize As ToolStripMenuItem = qfunInitializeToolStripItem(tsItem, "menuViewListViewPrefs", "Font: &Size only", "Settings", True, "Change font size only", Nothing)
+            menuViewlistview6 = qfunInitializeToolStripItem(tsSize, "menuViewTemp6", msize6.Text, "", True, "", AddressOf ModColorFontSize6_Click)
+            menuViewlistview7 = qfunInitializeToolStripItem(tsSize, "menuViewTemp7", msize7.Text, "", True, "", AddressOf ModColorFontSize7_Click)
+            menuViewlistview8 = qfunInitializeToolStripItem(tsSize, "menuViewTemp8", msize8.Text, "", True, "", AddressOf ModColorFontSize8_Click)
+            menuViewlistview9 = qfunInitializeToolStripItem(tsSize, "menuViewTemp9", msize9.Text, "", True, "", AddressOf ModColorFontSize9_Click)
+            menuViewlistview10 = qfunInitializeToolStripItem(tsSize, "menuViewTemp10", msize10.Text, "", True, "", AddressOf ModColorFontSize10_Click)
+
+            tsItem = CType(menustrip1.Items.Item("Help"), ToolStripMenuItem)
+            qfunInitializeToolStripItem(tsItem, "menuhelptopics", "&Help Topics", "Help", True, "View Help screens", AddressOf WBarHelpFiles_Click)
+            qfunInitializeToolStripItem(tsItem, "menuhelpenlarge", "&Enlarge this screen's Help section", "Tips", True, "View Help section in a larger viewing area", AddressOf btnf1_Click)
+            If Trim(smPricePageLink) <> "" Then
+                tsItem.DropDownItems.Add("-")
+                qfunInitializeToolStripItem(tsItem, "menuhelpprices", "&Prices", "prices", True, "View price page", AddressOf qsubAboutHelp_Click)
+                qfunInitializeToolStripItem(tsItem, "menuhelpemail", "E&mail a question", "email", True, "How to send an email", AddressOf qsubAboutHelp_Click)
+                qfunInitializeToolStripItem(tsItem, "menuhelpecall", "&Call us", "phone", True, "How to call us", AddressOf qsubAboutHelp_Click)
+                tsItem.DropDownItems.Add("-")
+            End If
+            qfunInitializeToolStripItem(tsItem, "menuhelpabout", "&About the software", "beltera", True, "Information about this software", AddressOf qsubAboutHelp_Click)
+
+            Me.Controls.Add(menustrip1)
+            menustrip1.Top = 0
+            menustrip1.Visible = True
+            menustrip1.BringToFront()
+            With PanelScreens
+                .Top = menustrip1.Height + 1
+                .Left = 0
+            End With
+            psubModColorBlueFade(Me, PanelScreens)
+        Else
             ' The rebuilt menu replaces the form's items completely. It does not add to them.
             MainMenu1.MenuItems.Clear()
             MainMenu1.MergeMenu(nwTtry)
-
-        End With
+        End If
     End Sub
 
     Private Sub psubInitialize()

@@ -1063,6 +1063,7 @@ Partial Class FormVALREREL71CyleVia
             End If
 
             samRecord(1) = Format(dnoterate, "#0.00000")
+            samRecord(40) = samRecord(1) ' the payment stream takes the coupon rate from field 40
 
         Catch
             dnoterate = 0

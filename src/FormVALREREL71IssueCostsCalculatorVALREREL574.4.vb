@@ -26,7 +26,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
     Private alBoxes As ArrayList
     Private iEndingFiscalMonth As Integer
     Private bShowQuarterlyTotals As Boolean
-    Private sQuarterFile As String
+    Private sQuarterFile As String = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "More-" & imCompanyNumber & "Presets.txt" ' as FormVALREREL71 names it
     Private mMenuF5 As MenuItem
     Private alMoveCursorArray As ArrayList
     Private mMenuF2 As MenuItem

@@ -411,6 +411,9 @@ Partial Public Class FormVALREREL72CyleVia
 
     Public Sub New()
         MyBase.New()
+        ' The bond captions, as FormVALREREL72Bonds sets them: sPD holds the premium code first,
+        ' the discount code second.
+        sPD = "PD"
         InitializeComponent()
         ' The screen's own event handlers (they carry no Handles clause).
         AddHandler Label1.VisibleChanged, AddressOf Label1_VisibleChanged

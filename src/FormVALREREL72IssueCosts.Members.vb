@@ -7,6 +7,10 @@ Partial Public Class FormVALREREL72IssueCosts
 
     Public Sub New()
         MyBase.New()
+        ' The bond captions, as FormVALREREL72Bonds sets them: sPD holds the premium code first,
+        ' the discount code second.
+        sPrincipal = "Par"
+        sPD = "PD"
         InitializeComponent()
     End Sub
 

@@ -26,17 +26,17 @@ Partial Public Class FormVALREREL80
     Private alMoveCursorArray As ArrayList
     Private bIAmLoaded As Boolean
 
-    Private mMenuNETReport As System.Windows.Forms.MenuItem
-    Private mMenuNETReport2 As System.Windows.Forms.MenuItem
+    Private mMenuNETReport As New System.Windows.Forms.MenuItem
+    Private mMenuNETReport2 As New System.Windows.Forms.MenuItem
 
-    Private mMenuFP As System.Windows.Forms.MenuItem
-    Private mMenuF2 As System.Windows.Forms.MenuItem
+    Private mMenuFP As New System.Windows.Forms.MenuItem
+    Private mMenuF2 As New System.Windows.Forms.MenuItem
     Private mmenuF8 As New System.Windows.Forms.MenuItem
     Private mmenuF11 As New System.Windows.Forms.MenuItem
-    Private mMenuF3 As System.Windows.Forms.MenuItem
-    Private mMenuRefresh As System.Windows.Forms.MenuItem
-    Private mMenuEltaLioDetail As System.Windows.Forms.MenuItem
-    Private mMenuEltaLioTotalsOnly As System.Windows.Forms.MenuItem
+    Private mMenuF3 As New System.Windows.Forms.MenuItem
+    Private mMenuRefresh As New System.Windows.Forms.MenuItem("Assigned")
+    Private mMenuEltaLioDetail As New System.Windows.Forms.MenuItem
+    Private mMenuEltaLioTotalsOnly As New System.Windows.Forms.MenuItem
 
     Private Sub psubMyMainMenu()
         Dim mMainMenuCustomized As New System.Windows.Forms.MainMenu()

@@ -2,13 +2,13 @@ Partial Public Class FormVALREREL80
 	Inherits MasterForm
 
 	Dim bGroupTotalsShowedMultipleIDsTotals As Boolean
-	Dim dFourFeesTotal() As Double
+	Dim dFourFeesTotal(3) As Double
 	Dim sFourFeesID As String
 	Dim dGroupTotalExtensions(,) As Double
-	Dim dWorksheetTotalExtensions(,) As Double
+	Dim dWorksheetTotalExtensions(3, 3) As Double
 	Dim dGroupTotals(,) As Double
-	Dim dWorksheetTotals(,) As Double
-	Dim binnermonthsOkayToDisplayListView As Boolean
+	Dim dWorksheetTotals(3, 6) As Double
+	Dim binnermonthsOkayToDisplayListView As Boolean = True
 	Dim Group() As Double
 	Dim alIDindex As ArrayList
 	Dim alPass1Interest As ArrayList

@@ -9,7 +9,7 @@ Partial Public Class FormVALREREL80
     Private iCalculatingInnerMonthNumber As Integer
     Private alinnermonths As ArrayList
     Private bThisIsSecondPass As Boolean
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
     Private sRTBLinks() As String
 
     Friend WithEvents PanelScreens As System.Windows.Forms.Panel
@@ -18,7 +18,7 @@ Partial Public Class FormVALREREL80
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents LabelF4 As System.Windows.Forms.Label
 
-    Private Sub FormVALREREL80_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub FormVALREREL80_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Closing is cancelled when the list view was copied and qfunShouldClipboardbeCleared
         ' returns False.
         If bLVwasCopied = True Then
@@ -30,7 +30,7 @@ Partial Public Class FormVALREREL80
         End If
     End Sub
 
-    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Closed
         ' Column widths are saved from ListView1 before it is disposed at the end. The module
         ' lists are reset so the next screen opened starts with empty data.
         imRVWidthReportNumber = 1
@@ -53,7 +53,7 @@ Partial Public Class FormVALREREL80
         ListView1.Dispose()
     End Sub
 
-    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             'this unselects a row in the listview when the rtb is clicked.
@@ -68,7 +68,7 @@ Partial Public Class FormVALREREL80
         End If
     End Sub
 
-    Private Sub FormVALREREL80_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL80_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Dim iSpaceIsWider As Integer
         iSpaceIsWider = modColorfunHowWideAmI(Me)
         Dim aCtl As Control
@@ -155,13 +155,13 @@ Partial Public Class FormVALREREL80
         psubF9LoadSetupEditPMethods()
     End Sub
 
-    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         Dim eee As New System.EventArgs
         btnf2_Click(sender, eee)
     End Sub
 
-    Private Sub LabelF5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF5_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF5.MouseUp
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         Dim eee As New System.EventArgs
         btnf5_Click(sender, eee)
@@ -206,7 +206,7 @@ Partial Public Class FormVALREREL80
         btnf8_Click(sender, eee)
     End Sub
 
-    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         Dim eee As New System.EventArgs
         btnf3_Click(sender, eee)
@@ -220,7 +220,7 @@ Partial Public Class FormVALREREL80
 
     End Sub
 
-    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
 
         qsubGetListViewIndex(ListView1)
         Dim iRow As Integer = qIndex
@@ -321,7 +321,7 @@ Partial Public Class FormVALREREL80
         bmUSCcrossapp = False
     End Sub
 
-    Private Sub DP1_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DP1_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles DP1.CloseUp
 
         Dim sNewCalendarDate As String
         Me.Refresh()
@@ -482,7 +482,7 @@ Partial Public Class FormVALREREL80
         btnSecondPass_Click(New Button, New EventArgs)
     End Sub
 
-    Private Sub RB1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RB1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RB1.CheckedChanged
         If bIAmLoaded = False Then Exit Sub
     End Sub
 
@@ -623,7 +623,7 @@ Partial Public Class FormVALREREL80
         bmUSCcrossapp = False
     End Sub
 
-    Private Sub Label1_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Label1_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label1.VisibleChanged
         ' These menu items are enabled only while Label1 is visible.
         mMenuF2.Enabled = Label1.Visible
         mmenuF11.Enabled = Label1.Visible
@@ -635,7 +635,7 @@ Partial Public Class FormVALREREL80
         mMenuEltaLioTotalsOnly.Enabled = Label1.Visible
     End Sub
 
-    Private Sub FormVALREREL80_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub FormVALREREL80_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         alFASBOtherKey = New ArrayList
         alFASBOtherData = New ArrayList
     End Sub

@@ -79,6 +79,8 @@ Partial Class FormVALREREL80
     ''' the calculation thread.
     ''' </summary>
     Private Sub psubF6()
+        alIDindex = New ArrayList
+        alIDNumbers = New ArrayList
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
         sImportHeader = ""

@@ -68,7 +68,7 @@ Partial Class FormVALREREL81
     Private bLVwasCopied As Boolean
     Private iCurrentBox As TextBox
     Private iKeepMyFormHeight As Integer
-    Private sQuarterFile As String
+    Private sQuarterFile As String = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "More-" & imCompanyNumber & "Presets.txt" ' as FormVALREREL71 names it
     Private sRTBLinks() As String
 
   ' The screen is laid out as its twin FormVALREREL76 is (the same boxes, buttons, panels and

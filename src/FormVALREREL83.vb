@@ -26,7 +26,7 @@ Partial Public Class FormVALREREL83
     Dim iCurrentBox As TextBox
     Dim iEndingFiscalMonth As Integer
     Dim bShowQuarterlyTotals As Boolean
-    Dim sQuarterFile As String
+    Dim sQuarterFile As String = smVALRERELFilePath & "VALREREL-" & smUSCchoice & "More-" & imCompanyNumber & "Presets.txt" ' as FormVALREREL71 names it
     Dim bIWasCalledByReports As Boolean
 
     Dim alMoveCursorArray As ArrayList

@@ -14,7 +14,7 @@ Partial Public Class FormVALREREL84
     ''' Opens the detail form for the double-clicked row, using the record index that alIDindex
     ''' holds for that row.
     ''' </summary>
-    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs) Handles ListView1.DoubleClick
         Dim iaa As Integer
         qsubGetListViewIndex(ListView1)
         iaa = qIndex
@@ -264,7 +264,7 @@ Partial Public Class FormVALREREL84
         e2 = New System.EventArgs
         btnSecondPass_Click(New Button, e2)
     End Sub
-    Private Sub RB1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RB1_CheckedChanged(sender As Object, e As EventArgs) Handles RB1.CheckedChanged
         If bIAmLoaded = True Then
         Else
             Exit Sub
@@ -411,7 +411,7 @@ Partial Public Class FormVALREREL84
         mMenuEltaLioDetail.Enabled = Me.Label1.Visible
         mMenuEltaLioTotalsOnly.Enabled = Me.Label1.Visible
     End Sub
-    Private Sub FormVALREREL84_FormClosed(sender As Object, e As FormClosedEventArgs)
+    Private Sub FormVALREREL84_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The FASB lists are cleared so the next form does not start with this form's data.
         alFASBOtherKey = New ArrayList
         alFASBOtherData = New ArrayList

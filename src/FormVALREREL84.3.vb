@@ -13,13 +13,13 @@ Partial Public Class FormVALREREL84
     ''' second time while the flag stays set.
     ''' </summary>
     Private bGroupTotalsShowedMultipleIDsTotals As Boolean
-    Private dFourFeesTotal() As Double
+    Private dFourFeesTotal(3) As Double
     Private sFourFeesID As String
     Private dGroupTotalExtensions(,) As Double
-    Private dWorksheetTotalExtensions(,) As Double
+    Private dWorksheetTotalExtensions(3, 3) As Double
     Private dGroupTotals(,) As Double
-    Private dWorksheetTotals(,) As Double
-    Private binnermonthsOkayToDisplayListView As Boolean
+    Private dWorksheetTotals(3, 6) As Double
+    Private binnermonthsOkayToDisplayListView As Boolean = True
     Private Group() As Double
     Private alIDindex As ArrayList
     Private alPass1Interest As ArrayList

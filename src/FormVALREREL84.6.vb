@@ -21,7 +21,7 @@ Partial Public Class FormVALREREL84
     Private sRTB2 As String
     Private bFirstRowPastedOkay As Boolean
     Private alPastedArray As ArrayList
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
 
     ''' <summary>
     ''' Background worker for the bond paste. It reads index rates, optionally splits each bond row

@@ -27,7 +27,7 @@ Partial Public Class FormVALREREL84
     Private mmenuF8 As New System.Windows.Forms.MenuItem
     Private mmenuF11 As New System.Windows.Forms.MenuItem
     Private mMenuF3 As New System.Windows.Forms.MenuItem
-    Private mMenuRefresh As System.Windows.Forms.MenuItem
+    Private mMenuRefresh As New System.Windows.Forms.MenuItem("Assigned")
     Private mMenuEltaLioDetail, mMenuEltaLioTotalsOnly As New System.Windows.Forms.MenuItem
 
 

@@ -32,7 +32,7 @@ Partial Public Class FormVALREREL84ELTALIO
     Private mmenuF8 As New MenuItem
     Private mmenuF11 As New MenuItem
     Private mMenuF3 As New MenuItem
-    Private mMenuRefresh As MenuItem
+    Private mMenuRefresh As New MenuItem("Assigned")
     Private mMenuEltaLioDetail As New MenuItem
     Private mMenuEltaLioTotalsOnly As New MenuItem
     Private Sub psubMyMainMenu()

@@ -21,7 +21,7 @@ Partial Public Class FormVALREREL84ELTALIO
   Private sRTB2 As String
   Private bFirstRowPastedOkay As Boolean
   Private alPastedArray As ArrayList
-  Private bTheyPasted As Boolean
+  Private bTheyPasted As Boolean = True
 
   ''' <summary>
   ''' Runs as a background task between qsubPBarBeginoThread and qsubPBarEndoThread. It rebuilds the

@@ -108,6 +108,8 @@ Partial Class FormVALREREL84ELTALIO
     ''' the calculation thread.
     ''' </summary>
     Private Sub psubF6()
+        alIDindex = New ArrayList
+        alIDNumbers = New ArrayList
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
         sImportHeader = ""
@@ -498,7 +500,8 @@ Partial Class FormVALREREL84ELTALIO
     ''' dBook (the proceeds) to the face value dFace at the note rate of field 1, as the indexed
     ''' loan stream solves it again at a renewal. Below -9999 when no rate fits; the reason is left
     ''' in smRecalculatingCostBasisEIRerrormessage when bReportError, cleared otherwise.
-    ''' dImpactOfFirstAccrual is the interest of the first month already in dBook.
+    ''' dImpactOfFirstAccrual is the interest of the first month already in dBook. The rate found
+    ''' is the record's effective rate (16, and 34 that the stream reads).
     ''' </summary>
     Private Function pfunModVALREREL84CalculateARate(ByVal sBegin As String, ByVal sMaturity As String, ByVal dFace As Double, ByVal dBook As Double, ByVal bReportError As Boolean, ByVal dImpactOfFirstAccrual As Double) As Double
         Dim sHoldMaturity As String = samRecord(22)
@@ -511,6 +514,7 @@ Partial Class FormVALREREL84ELTALIO
         End Try
         Dim dRate As Double = ModFASBConvertibleCostBasis.modfunFASBConvertibleBondPaymentStreamCostBasisRecalculateEIR("", sBegin, dNoteRate, dFace, dBook, dImpactOfFirstAccrual)
         samRecord(22) = sHoldMaturity
+        If dRate > -9999 Then samRecord(16) = Format(dRate, "#0.00000") : samRecord(34) = samRecord(16)
         If Not bReportError Then ModFASBConvertibleCostBasis.smRecalculatingCostBasisEIRerrormessage = ""
         Return dRate
     End Function

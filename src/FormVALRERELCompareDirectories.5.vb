@@ -16,7 +16,7 @@ Partial Public Class FormVALRERELCompareDirectories
 
 
 
-    Dim bTheyPasted As Boolean
+    Dim bTheyPasted As Boolean = True
     Dim bLVwasCopied As Boolean
 
 

@@ -656,7 +656,7 @@ Partial Public Class MasterForm
             Return New ArrayList
         End If
         For Each sRow As String In alRows
-            If UBound(Split(sRow, cmChar)) + 1 > iMaxColumns Then
+            If iMaxColumns > 0 AndAlso UBound(Split(sRow, cmChar)) + 1 > iMaxColumns Then
                 qsubOK("The file has rows of more than " & iMaxColumns & " columns, more than this screen can import.", "Too many columns")
                 Return New ArrayList
             End If

@@ -132,6 +132,8 @@ Partial Module ModDocVALREREL
         smAPPU = myAppu
 
         imMaxFields = iHoldValue
+        ' psubModCustomerPPQ sized the record for its 30 fields: give it back the bond fields.
+        ReDim Preserve samRecord(imMaxFields)
 
     End Sub
 

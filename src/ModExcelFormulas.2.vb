@@ -891,7 +891,7 @@ Partial Module ModExcelFormulas
                     ' final content.
                     smxlWorkSheet.Columns.AutoFit()
 
-                    Dim missing As Object = Missing.Value
+                    Dim missing As Object = System.Reflection.Missing.Value
 
                     ' Any earlier export at this path is removed before SaveAs writes a new one.
                     moddata.modDataFunDeleteAFileNew(sRetroViewWhichScheduleFullYears)

@@ -2408,4 +2408,148 @@ Module ModFASB
         MLVText = ""
         smFormReportViewSortStuff = ""
     End Sub
+
+    ' Shared by the Report Options screens (FormReport, FormReportU04, and FormReportFASB for loans,
+    ' FormReportFASBbond for bonds): the Field Filters, the subtotal fields of a Print Work preset and the month steps.
+
+    ''' <summary>
+    ''' One field against its Filter values (one a line): a record passes when it matches one of
+    ''' the plain or ?contains values, every &gt; and &lt; value, and no -exclude value. A first line
+    ''' "#start.length" tests part of the value, "#n" the n-th hyphenated (for GL numbers also space or dot) part.
+    ''' </summary>
+    Friend Function pfunFieldMeetsFilter(ByVal iFld As Integer, ByVal sFieldValue As String, ByVal sFilter As String) As Boolean
+        Dim sValue As String = Trim(sFieldValue)
+        Dim bNumeric As Boolean = saFType(iFld) = "M" Or saFType(iFld) = "N" Or saFType(iFld) = "R"
+        Dim saLines() As String = Split(Replace(sFilter, vbLf, ""), vbCr)
+        Dim iFirst As Integer = 0
+        Do While iFirst <= UBound(saLines) AndAlso Trim(saLines(iFirst)) = ""
+            iFirst += 1
+        Loop
+        If iFirst > UBound(saLines) Then Return True
+        Dim sFirst As String = Trim(saLines(iFirst))
+        If sFirst.StartsWith("#") Then
+            Dim sa() As String = Split(sFirst.Substring(1), ".")
+            If UBound(sa) >= 1 Then
+                Dim iStart As Integer = CInt(Val(sa(0)))
+                Dim iLen As Integer = CInt(Val(sa(1)))
+                If iStart < 1 Or Len(sValue) < iStart Then
+                    sValue = ""
+                ElseIf iLen = 99 Or iStart - 1 + iLen > Len(sValue) Then
+                    sValue = sValue.Substring(iStart - 1)
+                Else
+                    sValue = sValue.Substring(iStart - 1, iLen)
+                End If
+            Else
+                Dim iPart As Integer = CInt(Val(sa(0)))
+                Dim sParts As String = sValue
+                If iFld >= 9 And iFld <= 11 Then sParts = sParts.Replace(" ", "-").Replace(".", "-")
+                Dim saParts() As String = Split(sParts, "-")
+                If iPart >= 1 And iPart - 1 <= UBound(saParts) Then sValue = saParts(iPart - 1) Else sValue = ""
+            End If
+            bNumeric = False
+            iFirst += 1
+        End If
+
+        Dim bAnyInclude As Boolean = False
+        Dim bIncluded As Boolean = False
+        Dim i As Integer
+        For i = iFirst To UBound(saLines)
+            Dim sCrit As String = Trim(saLines(i))
+            If sCrit = "" Then Continue For
+            Select Case sCrit.Substring(0, 1)
+                Case "-"
+                    If pfunFilterEquals(sValue, sCrit.Substring(1), bNumeric, Not bNumeric) Then Return False
+                Case ">"
+                    If Not pfunFilterCompare(sValue, sCrit.Substring(1), bNumeric, 1) Then Return False
+                Case "<"
+                    If Not pfunFilterCompare(sValue, sCrit.Substring(1), bNumeric, -1) Then Return False
+                Case "?"
+                    bAnyInclude = True
+                    Select Case UCase(sCrit)
+                        Case "?BLANK"
+                            If sValue = "" Then bIncluded = True
+                        Case "?VALUE"
+                            If sValue <> "" Then bIncluded = True
+                        Case Else
+                            If InStr(sValue, sCrit.Substring(1), CompareMethod.Text) > 0 Then bIncluded = True
+                    End Select
+                Case Else
+                    bAnyInclude = True
+                    If pfunFilterEquals(sValue, sCrit, bNumeric, False) Then bIncluded = True
+            End Select
+        Next
+        Return bIncluded Or Not bAnyInclude
+    End Function
+
+    Friend Function pfunFilterEquals(ByVal sValue As String, ByVal sCrit As String, ByVal bNumeric As Boolean, ByVal bContains As Boolean) As Boolean
+        sCrit = Trim(sCrit)
+        If bNumeric AndAlso IsNumeric(sCrit) Then
+            Return IsNumeric(sValue) AndAlso CDec(sValue) = CDec(sCrit)
+        End If
+        If bContains Then Return InStr(sValue, sCrit, CompareMethod.Text) > 0
+        Return String.Compare(sValue, sCrit, True) = 0
+    End Function
+
+    Friend Function pfunFilterCompare(ByVal sValue As String, ByVal sCrit As String, ByVal bNumeric As Boolean, ByVal iSign As Integer) As Boolean
+        sCrit = Trim(sCrit)
+        Dim iCompare As Integer
+        If bNumeric AndAlso IsNumeric(sCrit) Then
+            Dim dValue As Decimal = 0
+            If IsNumeric(sValue) Then dValue = CDec(sValue)
+            iCompare = Decimal.Compare(dValue, CDec(sCrit))
+        Else
+            iCompare = String.Compare(sValue, sCrit, True)
+        End If
+        Return Math.Sign(iCompare) = iSign
+    End Function
+
+    ''' <summary>
+    ''' The subtotal fields (two digits each, inner first) of Print Work preset iPreset, or "" when
+    ''' the preset line is missing or names none.
+    ''' </summary>
+    Friend Function pfunPresetSubtotalFields(ByVal iPreset As Integer) As String
+        Dim sPreset As String
+        Try
+            sPreset = modDataGetPrintWorkPreset(iPreset)
+        Catch
+            Return ""
+        End Try
+        If Len(sPreset) <= 17 Then Return ""
+        Dim sFields As String = Split(sPreset.Substring(17) & " ", " ")(0)
+        If sFields = "00" Then Return ""
+        Return sFields
+    End Function
+
+    ''' <summary>
+    ''' sDate is YYYYMM: the year is characters 0-3 and the month is characters 4-5. Month 12 bumped
+    ''' up becomes month 01 of the next year, and month 01 bumped down becomes month 12 of the prior
+    ''' year. A result year outside 1900-2199 returns the input unchanged.
+    ''' </summary>
+    Friend Function pfunBumpCalcDates(ByVal sDate As String, ByVal bUp As Boolean) As String
+
+        Dim iMM As Integer = CType(sDate.Substring(4, 2), Integer)
+        Dim iYY As Integer = CType(sDate.Substring(0, 4), Integer)
+
+        If bUp Then
+            iMM = iMM + 1
+            If iMM > 12 Then
+                iMM = 1
+                iYY = iYY + 1
+            End If
+        Else
+            iMM = iMM - 1
+            If iMM < 1 Then
+                iMM = 12
+                iYY = iYY - 1
+            End If
+        End If
+        If iYY < 1900 Or iYY > 2199 Then
+            Return sDate
+        Else
+            sDate = modZeroFill(iYY, 4) & modZeroFill(iMM, 2)
+            Return sDate
+        End If
+
+    End Function
+
 End Module

@@ -214,18 +214,13 @@ Module ModFASBClients
         Return sMsg
     End Function
 
-    ' Client check of an import row of the DORNETEC table. Column J holds the balloon term in months
-    ' (after "SL" handling it is "0"); a row whose column J is not blank or a whole number of months
-    ' is refused with its error, as the import's own balloon-term checks do.
+    ' Client check of an import row of the DORNETEC table, given column J as the loan import leaves
+    ' it (an "SL" row arrives as "0"). Column J is the balloon term, blank or a number of months as
+    ' the import reads it; a row whose column J is neither is refused with the import's message.
     Friend Function modfunFASBClientsDORNETEC(ByVal sbad As String, ByVal sColumnJ As String) As Boolean
-        If Trim(sColumnJ) = "" Then Return True
-        Dim dMonths As Double
-        If Not Double.TryParse(Trim(sColumnJ), Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, dMonths) _
-            OrElse dMonths < 0 OrElse dMonths <> Math.Floor(dMonths) Then
-            alFASBErrors.Add(sbad & "Invalid Balloon Term: " & sColumnJ)
-            Return False
-        End If
-        Return True
+        If Trim(sColumnJ) = "" OrElse IsNumeric(Trim(sColumnJ)) Then Return True
+        alFASBErrors.Add(sbad & "Invalid Balloon Term: " & sColumnJ)
+        Return False
     End Function
 
 End Module

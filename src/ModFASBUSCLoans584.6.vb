@@ -33,4 +33,24 @@ Partial Module ModFASBUSCLoans584
     Private bmusc584ProspectiveOnly As Boolean = False
     Private alusc584FeesID As New ArrayList
     Private alusc584FeeAmounts As New ArrayList
+    ''' <summary>
+    ''' Reads last month's history file (smVALREREL584PriorHistoryMonthFileName in the master files
+    ''' folder) as the stream writes it, a line a deal: its key (YYYYMM and deal ID), "\", then the
+    ''' amounts saved, into alHistoryIDPriorMonth and alHistoryAmountPriorMonth. False when there is
+    ''' no such file.
+    ''' </summary>
+    Friend Function modfunVALREREL584ReadPriorMonthHistory() As Boolean
+        alHistoryIDPriorMonth = New ArrayList
+        alHistoryAmountPriorMonth = New ArrayList
+        Dim sFile As String = ModForm.qfunGetWorkingFolder(ModRENLAVO.smProgram) & "\" & smVALREREL310ExcelMasterFilesFolder & "\" & smVALREREL584PriorHistoryMonthFileName
+        If Trim(smVALREREL584PriorHistoryMonthFileName) = "" OrElse Not IO.File.Exists(sFile) Then Return False
+        For Each sLine As String In modDataFunReadAnyFile(sFile, "Reading Histories")
+            Dim i As Integer = InStr(sLine, "\")
+            If i > 1 Then
+                alHistoryIDPriorMonth.Add(sLine.Substring(0, i - 1))
+                alHistoryAmountPriorMonth.Add(sLine.Substring(i))
+            End If
+        Next
+        Return True
+    End Function
 End Module

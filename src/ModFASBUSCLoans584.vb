@@ -718,17 +718,17 @@ Partial Module ModFASBUSCLoans584
                         Dim dCurrentFaceValue As Double = CDbl(samRecord(19))
                         '
                         If bmReadPaymentsList = True AndAlso bmVALREREL584UseHistoryFiles = True Then
-                            If alHistoryIDPriorMonthCommon.Count > 0 Then
+                            If alHistoryIDPriorMonth.Count > 0 Then
                                 sPriorActualDate = samRecord(3)
                                 Dim dtStartDate As DateTime = modGetDate(sPriorActualDate, True)
                                 Dim sKey As String = smVALREREL584PriorHistoryMonthFileName.Substring(6, 6) & sPureSam30
                                 '
                                 Try
                                     '
-                                    Dim i As Integer = alHistoryIDPriorMonthCommon.IndexOf(sKey)
+                                    Dim i As Integer = alHistoryIDPriorMonth.IndexOf(sKey)
                                     If i >= 0 Then
                                         '
-                                        Dim sTAmount As String = alHistoryAmountPriorMonthCommon(i)
+                                        Dim sTAmount As String = alHistoryAmountPriorMonth(i)
                                         If InStr(sTAmount, "\") > 0 Then
                                             Dim sTSplit() As String = Split(sTAmount, "\", , CompareMethod.Text)
                                             If UBound(sTSplit) > 1 Then
@@ -2168,9 +2168,9 @@ Partial Module ModFASBUSCLoans584
                                             Dim sHistoryKey As String = modDateYYMM(sAccrualMonthDate) & sPureSam30
                                             If alHistoryIDPriorMonth.Count > 0 Then
                                                 Try
-                                                    Dim iHistoryIndex As Integer = alHistoryIDPriorMonthCommon.IndexOf(sHistoryKey)
+                                                    Dim iHistoryIndex As Integer = alHistoryIDPriorMonth.IndexOf(sHistoryKey)
                                                     If iHistoryIndex >= 0 Then
-                                                        Dim sHistoryAmount As String = alHistoryAmountPriorMonthCommon(iHistoryIndex)
+                                                        Dim sHistoryAmount As String = alHistoryAmountPriorMonth(iHistoryIndex)
                                                         If InStr(sHistoryAmount, "\", CompareMethod.Binary) > 0 Then
                                                             Dim asHistoryAmounts() As String = Split(sHistoryAmount, "\", , CompareMethod.Text)
                                                             dHistoryBalance = CDbl(asHistoryAmounts(0))

@@ -15,32 +15,10 @@ Module ModVALREREL141
 
         alVALREREL72ReportViewBondKeys = New ArrayList
         alVALREREL72ReportViewBondSamRecords = New ArrayList
+        ' The file's IDs, for its duplicate check.
+        al310ServiceBureauLoansKeys = New ArrayList
 
-        ' Any failure deriving the history file names is ignored, and names not yet assigned keep
-        ' their old values.
-        Try
-            Dim saFName() As String = Split(sFileName, "\", -1, CompareMethod.Text)
-            Dim sFN As String
-            sFN = saFName(UBound(saFName))
-
-            saFName = Split(Trim(sFN), ".", -1, CompareMethod.Text)
-            Dim sT As String = "Master"
-            Dim s As String = "1"
-            If imVALREREL584FeeToImport > 0 Then
-                s = imVALREREL584FeeToImport.ToString
-            End If
-            ' For "C:\data\202403ABC.csv" with no fee set, this gives "Master202403ABC1.txt".
-            smVALREREL584CurrentHistoryMonthFileName = sT & saFName(0) & s & ".txt"
-            ' sFileNameOnly must start with a four-digit year and a two-digit month, or Substring
-            ' throws and the prior-month name is left unset.
-            Dim dThisMonth As String = ChangeDateToMDY(modAddTime(modGetDate(sFileNameOnly.Substring(4, 2) & "/01/" & sFileNameOnly.Substring(0, 4), True), -1, 1))
-            ' Reads the year from position 6 and the month from position 0 of the converted date.
-            ' Also drops the first six characters of the base name.
-            smVALREREL584PriorHistoryMonthFileName = sT & dThisMonth.Substring(6, 4) & dThisMonth.Substring(0, 2) & saFName(0).Substring(6) & s & ".txt"
-
-            moddatasubCreateASubfolder(ModForm.qfunGetWorkingFolder(smProgram) & "\" & smVALREREL310ExcelMasterFilesFolder)
-        Catch ex As Exception
-        End Try
+        modsubVALREREL584SetHistoryFileNames(sFileName, sFileNameOnly)
 
         ' Resets to nine empty header names.
         ReDim smVALREREL10GeneralLedgerColumnHeaderNames(8)
@@ -183,6 +161,38 @@ Module ModVALREREL141
         Return alUpdate
 
     End Function
+    ''' <summary>
+    ''' The history file names of a month's import file, whose name starts with the year and month
+    ''' (YYYYMM): this month's, which the stream writes, and last month's, against which it compares.
+    ''' </summary>
+    Friend Sub modsubVALREREL584SetHistoryFileNames(ByVal sFileName As String, ByVal sFileNameOnly As String)
+        ' Any failure deriving the history file names is ignored, and names not yet assigned keep
+        ' their old values.
+        Try
+            Dim saFName() As String = Split(sFileName, "\", -1, CompareMethod.Text)
+            Dim sFN As String
+            sFN = saFName(UBound(saFName))
+
+            saFName = Split(Trim(sFN), ".", -1, CompareMethod.Text)
+            Dim sT As String = "Master"
+            Dim s As String = "1"
+            If imVALREREL584FeeToImport > 0 Then
+                s = imVALREREL584FeeToImport.ToString
+            End If
+            ' For "C:\data\202403ABC.csv" with no fee set, this gives "Master202403ABC1.txt".
+            smVALREREL584CurrentHistoryMonthFileName = sT & saFName(0) & s & ".txt"
+            ' sFileNameOnly must start with a four-digit year and a two-digit month, or Substring
+            ' throws and the prior-month name is left unset.
+            Dim dThisMonth As String = ChangeDateToMDY(modAddTime(modGetDate(sFileNameOnly.Substring(4, 2) & "/01/" & sFileNameOnly.Substring(0, 4), True), -1, 1))
+            ' Reads the year from position 6 and the month from position 0 of the converted date.
+            ' Also drops the first six characters of the base name.
+            smVALREREL584PriorHistoryMonthFileName = sT & dThisMonth.Substring(6, 4) & dThisMonth.Substring(0, 2) & saFName(0).Substring(6) & s & ".txt"
+
+            moddatasubCreateASubfolder(ModForm.qfunGetWorkingFolder(smProgram) & "\" & smVALREREL310ExcelMasterFilesFolder)
+        Catch ex As Exception
+        End Try
+
+    End Sub
     ''' <summary>
     ''' Marks comment rows (R, P, a leading "#", or text starting GROUP or CHANGES) by returning "|"
     ''' plus the trimmed original. " group a" gives "|group a". Other values come back trimmed and

@@ -9,7 +9,7 @@ Imports System.Security.Cryptography
 Imports System.Linq
 
 Partial Public Class SetupEditBELTERA
-    Inherits RENLAVO.MasterForm
+    Inherits RENLAVO.SetupEditListing
     Private Sub MasterPPQ_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         ' CStr on a Keys value gives its number as text, so F1 becomes "112", and every case below
         ' compares against these strings.

@@ -8,7 +8,7 @@ Imports VB = Microsoft.VisualBasic
 
 
 Partial Public Class SetupEditBELTERA
-    Inherits RENLAVO.MasterForm
+    Inherits RENLAVO.SetupEditListing
 
 #Region " Windows Form Designer generated code "
 

@@ -1,7 +1,7 @@
 Imports RENLAVO.moddata
 
 Partial Public Class SetupEditGL
-    Inherits MasterForm
+    Inherits SetupEditListing
 
     Private Sub MasterPPQ_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
 

@@ -302,6 +302,7 @@ Partial Module ModFASBUSCLoans
         samRecord(27) = samRecord(19)
         samRecord(17) = "0"
         samRecord(20) = "12"
+        samRecord(44) = samRecord(20)
         samRecord(31) = "0"
         samRecord(32) = "0.00000"
         samRecord(33) = "0.00000"

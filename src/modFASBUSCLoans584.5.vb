@@ -22,10 +22,6 @@ Partial Module ModFASBUSCLoans584
 
     Friend smVALREREL584PriorHistoryMonthFileName As String 'ie usinc671602 or usinc671603
 
-    Friend alHistoryIDPriorMonthCommon As ArrayList
-
-    Friend alHistoryAmountPriorMonthCommon As ArrayList
-
 
     ''' <summary>
     ''' Holds one day-by-day entry per row, each ending in smdot, written during a first pass that
@@ -360,7 +356,7 @@ Partial Module ModFASBUSCLoans584
 
             If bmVALREREL584UseHistoryFiles = True And iPriorMonthsDone = 0 Then
                 Try
-                    If alHistoryAmountPriorMonthCommon.Count <= 0 Then
+                    If alHistoryAmountPriorMonth.Count <= 0 Then
                     Else
 
                         ' The key is six characters of the file name from index 6 plus sPureSam30.
@@ -370,11 +366,11 @@ Partial Module ModFASBUSCLoans584
 
 
                         'Look for the data in the month file so we can procces the stream
-                        ihistoryitem = alHistoryIDPriorMonthCommon.IndexOf(saddrecord)
+                        ihistoryitem = alHistoryIDPriorMonth.IndexOf(saddrecord)
 
                         If ihistoryitem >= 0 Then
 
-                            Dim sAllFields() = Split(CStr(alHistoryAmountPriorMonthCommon.Item(ihistoryitem)), "\", -1, CompareMethod.Text)
+                            Dim sAllFields() = Split(CStr(alHistoryAmountPriorMonth.Item(ihistoryitem)), "\", -1, CompareMethod.Text)
 
                             If UBound(sAllFields) > 0 Then
 
@@ -404,7 +400,7 @@ Partial Module ModFASBUSCLoans584
 
                         End If 'ihistoryitem >= 0
 
-                    End If 'alHistoryAmountPriorMonthCommon.Count <= 0
+                    End If 'alHistoryAmountPriorMonth.Count <= 0
 
 
                     ' A non-MCA deal with samRecord(66) set ignores the stored stream.

@@ -4,7 +4,8 @@
 ' F7 takes after reading a file), the amounts calculated as of a month, and the journal voucher's
 ' posting file. The files are in tests/RENLAVO.Tests/data: Bonds.txt (a fixed-rate discount
 ' bond, a callable premium bond, a zero-rate bond and one row whose begin date is no date),
-' Deferrals.txt and DateToDate.txt (SD/SC account rows, then contracts and one row with a mistake).
+' Deferrals.txt and DateToDate.txt (contracts, one row with a mistake, then the SD and SC rows
+' that total the rows above them under their accounts).
 Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
@@ -61,10 +62,6 @@ Public Class BondDeferralTests
         o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).SetValue(o, value)
     End Sub
 
-    Private Shared Function GetPrivate(o As Object, sName As String) As Object
-        Return o.GetType().GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(o)
-    End Function
-
     ' Windows Forms wants a single-threaded apartment; a step that hangs fails instead.
     Private Shared Sub RunSta(body As Action)
         Dim err As Exception = Nothing
@@ -117,6 +114,10 @@ Public Class BondDeferralTests
         Application.DoEvents()
         ' DP1 (the calendar month) is a WithEvents control, so it is reached through its property.
         CType(f.GetType().GetProperty("DP1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = New Date(2024, 12, 31)
+        ' Under Mono a text box scrolled from the import's worker thread waits forever for an X
+        ' event that the screen's own thread takes: the results box is made tall enough that its
+        ' note needs no scrolling.
+        CType(f.GetType().GetProperty("RTB2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), RichTextBox).Height = 3000
         SetPrivate(f, "alPastedArray", TestRows(sFile))
         SetPrivate(f, "bTheFileWasImported", True)
         SetPrivate(f, "bTheyPasted", False)
@@ -141,19 +142,30 @@ Public Class BondDeferralTests
         Return l
     End Function
 
-    ' Each imported bond's premium or discount (field 8) is split between what was recognized up to
-    ' the month (25) and what is left (26); the bonds begun before the month recognized some.
-    Private Shared Sub AssertBondsAmortized(ByVal iExpected As Integer)
+    ' The imported contracts: the records less the refused (ERROR), SKIP and subtotal rows.
+    Private Shared Function ContractRecords() As List(Of String())
+        Return Records().Where(Function(r) Not {"ERROR", "SKIP", "SC", "SD", "ST", "GT"}.Contains(UCase(r(1)))).ToList()
+    End Function
+
+    ' Each imported bond's premium or discount (field iDeferral: 8 in the effective-interest
+    ' record, 4 in the straight-line one) is split between what was recognized up to the month
+    ' (25) and what is left (26); the bonds begun before the month recognized some.
+    Private Shared Sub AssertBondsAmortized(ByVal iExpected As Integer, ByVal iDeferral As Integer)
         Dim l = Records()
         Assert.Equal(iExpected, l.Count)
         For Each sa In l
-            Dim dDeferral As Decimal = Math.Abs(CDec(sa(8)))
+            Dim dDeferral As Decimal = Math.Abs(CDec(sa(iDeferral)))
             Dim dRecognized As Decimal = Math.Abs(CDec(sa(25)))
             Dim dLeft As Decimal = Math.Abs(CDec(sa(26)))
             Assert.True(Math.Abs(dDeferral - dRecognized - dLeft) <= 0.01D, sa(30) & ": " & dDeferral & " <> " & dRecognized & " + " & dLeft)
             Assert.True(dRecognized > 0D, sa(30) & " recognized nothing")
         Next
     End Sub
+
+    ' The import's note of its refused rows (the results box; the count itself is reset once shown).
+    Private Shared Function ImportErrorRows(f As Form) As String
+        Return CType(f.GetType().GetProperty("RTB2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), RichTextBox).Text
+    End Function
 
     ' The journal voucher of the month's recognition: the posting file is written with the
     ' accounts of the records.
@@ -181,8 +193,8 @@ Public Class BondDeferralTests
         StartScreen("44")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL44, "Bonds.txt")
-                   AssertBondsAmortized(3)
-                   Assert.Equal(1, CInt(GetPrivate(f, "iAmImportErrorCount")))
+                   AssertBondsAmortized(3, 8)
+                   Assert.Contains("Error rows count: 1", ImportErrorRows(f))
                    f.Close()
                End Sub)
     End Sub
@@ -194,10 +206,10 @@ Public Class BondDeferralTests
         StartScreen("12")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL12, "Bonds.txt")
-                   AssertBondsAmortized(3)
-                   Dim sa() As String = Records().First(Function(r) r(30).Contains("discount") OrElse CDec(r(2)) = 80000D)
-                   Assert.Equal(3200D, Math.Abs(CDec(sa(8))))
-                   Assert.Equal(1, CInt(GetPrivate(f, "iAmImportErrorCount")))
+                   AssertBondsAmortized(3, 4)
+                   Dim sa() As String = Records().First(Function(r) r(30).Contains("discount"))
+                   Assert.Equal(3200D, CDec(sa(4)))
+                   Assert.Contains("Error rows count: 1", ImportErrorRows(f))
                    f.Close()
                End Sub)
     End Sub
@@ -210,7 +222,7 @@ Public Class BondDeferralTests
         StartScreen("15")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL15, "Deferrals.txt")
-                   Dim l = Records().Where(Function(r) IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D AndAlso r(1) <> "ERROR").ToList()
+                   Dim l = ContractRecords()
                    Assert.Equal(3, l.Count)
                    For Each sa In l
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))) + Math.Abs(CDec(sa(26))))
@@ -228,7 +240,7 @@ Public Class BondDeferralTests
         StartScreen("17")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL17, "Deferrals.txt")
-                   Dim l = Records().Where(Function(r) r(1) <> "ERROR" AndAlso IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D).ToList()
+                   Dim l = ContractRecords()
                    Assert.Equal(3, l.Count)
                    Assert.True(l.All(Function(r) Math.Abs(CDec(r(25))) > 0D))
                    f.Close()
@@ -242,7 +254,7 @@ Public Class BondDeferralTests
         StartScreen("18")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL18, "Deferrals.txt")
-                   Dim l = Records().Where(Function(r) r(1) <> "ERROR" AndAlso IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D).ToList()
+                   Dim l = ContractRecords()
                    Assert.Equal(3, l.Count)
                    For Each sa In l
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))) + Math.Abs(CDec(sa(26))))
@@ -258,7 +270,7 @@ Public Class BondDeferralTests
         StartScreen("20")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt")
-                   Dim l = Records().Where(Function(r) r(1) <> "ERROR" AndAlso IsNumeric(r(4)) AndAlso CDec(r(4)) > 0D).ToList()
+                   Dim l = ContractRecords()
                    Assert.Equal(2, l.Count)
                    ' Both ended before December 2024: recognized in full.
                    For Each sa In l

@@ -1,7 +1,8 @@
 ' The Amortization Schedules menu and the one-loan / one-bond calculators (issue 9): the dispatch
 ' that opens a calculator for a menu code (ModRENLAVO.modTHRIFTYGetForm), the loan calculator
 ' (code 001, FormVALREREL01) computing a schedule from typed terms and catching a mistyped box,
-' and the GL posting file's journal consolidation (code 065, FormVALREREL65).
+' the GL posting file's journal consolidation (code 065, FormVALREREL65), and the calculators'
+' common actions (print, copy, save input, graph, "Populate Adobe") on the loan and bond screens.
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports RENLAVO
@@ -138,6 +139,282 @@ Public Class CalculatorsTests
             Assert.Equal("C", ModAllocate.smJournalDorC)
             Assert.Equal(10D, ModAllocate.dmJournalAmount)
         End Using
+    End Sub
+
+    ' ---- The calculators' common actions: print, copy schedule, save input, graph and "Populate
+    ' Adobe", each through the screen's own handler on the loan calculator (code 001,
+    ' FormVALREREL01) and on the bond calculator (code 471, FormVALREREL71Bonds).
+
+    ' Answers what an action opens while it runs: a message box gets its default answer (its text
+    ' kept in Messages), the error window is OKed, and any other modal screen (print preview,
+    ' graph) is handed to OnScreen, then closed.
+    Private Class ActionAnswerer
+        Implements IDisposable
+        Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 100}
+        Friend ReadOnly Messages As New List(Of String)
+        Friend ReadOnly Screens As New List(Of String)
+        Friend OnScreen As Action(Of Form)
+
+        Sub New()
+            AddHandler tmr.Tick, AddressOf Tick
+            tmr.Start()
+        End Sub
+
+        Private Sub Tick(sender As Object, e As EventArgs)
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If Not f.Visible OrElse Equals(f.Tag, "answered") Then Continue For
+                If TypeOf f Is FormMessageBox Then
+                    f.Tag = "answered"
+                    Messages.Add(CType(f, FormMessageBox).RTB1.Text)
+                    moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                    CallPrivate(f, "psubclose")
+                ElseIf TypeOf f Is FormError Then
+                    f.Tag = "answered"
+                    Messages.Add(moddata.smHelpDescription)
+                    f.Close()
+                ElseIf f.Modal Then
+                    f.Tag = "answered"
+                    Screens.Add(f.GetType().Name)
+                    Try
+                        If OnScreen IsNot Nothing Then OnScreen(f)
+                    Finally
+                        f.Close()
+                    End Try
+                End If
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            tmr.Stop()
+            tmr.Dispose()
+        End Sub
+    End Class
+
+    ' The loan calculator as the menu opens it for code 001, shown, with 100,000 at 6% for 12
+    ' monthly payments of 8,606.64 typed and its schedule displayed.
+    Private Shared Function ShownLoanCalculator() As FormVALREREL01
+        NewRecord()
+        moddata.smDate = "01/15/2030"
+        ModCustomer.smSSJournalCustomUploadCreate = ""
+        Dim f As FormVALREREL01 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL01)
+        f.Show()
+        Application.DoEvents()
+        f.TboxPrincipal.Text = "100000.00"
+        f.TboxRate.Text = "6.00000"
+        f.TboxPayment.Text = "8606.64"
+        f.TboxTerm.Text = "12"
+        f.TboxIncome.Text = "1000.00"
+        f.TboxExpense.Text = ""
+        f.TBoxOverride.Text = ""
+        CallPrivate(f, "BtnDisplay_Click", f, EventArgs.Empty)
+        Assert.True(f.ListView1.Items.Count >= 12)
+        Return f
+    End Function
+
+    ' The bond calculator as the bond portfolio screens open it for one bond (code 471): par
+    ' 100,000 at 5% bought for 98,000 on 01/01/2030, maturing 12/31/2031, schedule displayed.
+    Private Shared Function ShownBondCalculator() As FormVALREREL71Bonds
+        NewRecord()
+        moddata.smDate = "01/15/2030"
+        ModDocVALREREL.smUSCchoice = "471"
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("71")
+        ModDocVALREREL.modsubUSCsetSamRecord("71")
+        Dim f As FormVALREREL71Bonds = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL71Bonds)
+        f.Show()
+        Application.DoEvents()
+        f.TboxPrincipal.Text = "100,000.00"
+        f.TboxRate.Text = "5.00000"
+        f.TboxPayment.Text = "98,000.00"
+        f.TboxTerm.Text = "01/01/2030"
+        f.TboxIncome.Text = "12/31/2031"
+        CallPrivate(f, "BtnDisplay_Click", f, EventArgs.Empty)
+        Assert.True(f.ListView1.Items.Count >= 24)
+        Return f
+    End Function
+
+    ' The bond calculators' payment streams take the coupon from the record's field 40: the typed
+    ' 5% must reach it, so January's 31 days accrue 424.66 of coupon interest on 100,000 (365-day
+    ' year), on the bond screen (code 471) and on the compound interest screen (client CYLEVIA).
+    <Fact>
+    Public Sub BondCalculatorsAccrueTheTypedCoupon()
+        Using f As FormVALREREL71Bonds = ShownBondCalculator()
+            Assert.Contains("|424.66|", RowText(f.ListView1, "Jan'2030"))
+            f.Close()
+        End Using
+        NewRecord()
+        moddata.smDate = "01/15/2030"
+        ModDocVALREREL.smUSCchoice = "71"
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("71")
+        ModDocVALREREL.modsubUSCsetSamRecord("71")
+        ModFASBClients.sFASBClientCode = "CYLEVIA"
+        modDocVALREREL.bmBondsAreCompoundInterest = True
+        Try
+            Using f As FormVALREREL71CyleVia = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL71CyleVia)
+                f.Show()
+                Application.DoEvents()
+                f.TboxPrincipal.Text = "100,000.00"
+                f.TboxRate.Text = "5.00000"
+                f.TboxPayment.Text = "98,000.00"
+                f.TboxTerm.Text = "01/01/2030"
+                f.TboxIncome.Text = "12/31/2031"
+                CallPrivate(f, "BtnDisplay_Click", f, EventArgs.Empty)
+                Assert.Contains("|424.66|", RowText(f.ListView1, "Jan'2030"))
+                f.Close()
+            End Using
+        Finally
+            ModFASBClients.sFASBClientCode = ""
+            modDocVALREREL.bmBondsAreCompoundInterest = False
+        End Try
+    End Sub
+
+    ' The cells of the first schedule row whose label holds sMonth, joined by "|".
+    Private Shared Function RowText(lv As ListView, sMonth As String) As String
+        For Each lvi As ListViewItem In lv.Items
+            If lvi.Text.Contains(sMonth) Then Return "|" & String.Join("|", lvi.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text)) & "|"
+        Next
+        Return ""
+    End Function
+
+    Private Shared Function ListViewOf(f As Form) As ListView
+        Return CType(f.GetType().GetProperty("ListView1", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), ListView)
+    End Function
+
+    Private Shared Function Calculators() As Func(Of Form)()
+        Return {Function() ShownLoanCalculator(), Function() ShownBondCalculator()}
+    End Function
+
+    ' Print (F2): the schedule's rows, with the screen's title lines, go to the print preview.
+    <Fact>
+    Public Sub PrintSendsTheScheduleToThePreview()
+        For Each open As Func(Of Form) In Calculators()
+            Dim f As Form = open()
+            Dim lv As ListView = ListViewOf(f)
+            Dim sRow As String = lv.Items(lv.Items.Count \ 2).SubItems(1).Text
+            Dim sPage As String = ""
+            Using a As New ActionAnswerer
+                a.OnScreen = Sub(d As Form) sPage = String.Join(vbLf, ModCustomer.salPage.ToArray())
+                Try
+                    CallPrivate(f, "btnf2_Click", f, EventArgs.Empty)
+                Finally
+                    f.Close()
+                End Try
+                Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
+                Assert.Contains("PrintPreviewDialog", a.Screens)
+            End Using
+            Assert.Contains(sRow, sPage)
+        Next
+    End Sub
+
+    ' Copy schedule (F3): the rows as shown go to the copy file (and the clipboard from it).
+    <Fact>
+    Public Sub CopyScheduleWritesTheRowsToTheCopyFile()
+        For Each open As Func(Of Form) In Calculators()
+            Dim f As Form = open()
+            Dim lv As ListView = ListViewOf(f)
+            Dim sRow As String = lv.Items(lv.Items.Count - 1).SubItems(1).Text
+            Dim iRows As Integer = lv.Items.Count
+            Using a As New ActionAnswerer
+                Try
+                    CallPrivate(f, "btnf3_Click", f, EventArgs.Empty)
+                Finally
+                    f.Close()
+                End Try
+                Assert.Equal(2, a.Messages.Count)
+                Assert.Contains("copied to the Clipboard", a.Messages(1))
+            End Using
+            Dim sCopy As String = moddata.ModdataFunGetOurFolderPathAndFileName(ModDocVALREREL.smUSCcopyfile).Replace("\", Path.DirectorySeparatorChar)
+            Assert.Contains(sRow, File.ReadAllText(sCopy))
+            Assert.True(File.ReadAllLines(sCopy).Length >= iRows)
+        Next
+    End Sub
+
+    ' Save Input data (F5): the typed terms are saved in the Presets file, and the screen opened
+    ' next for the same code starts from them.
+    <Fact>
+    Public Sub SavedInputIsWhatTheScreenOpensWithNextTime()
+        Using f As FormVALREREL01 = ShownLoanCalculator()
+            f.TboxRate.Text = "6.50000"
+            CallPrivate(f, "btnf5_Click", f, EventArgs.Empty)
+            f.Close()
+        End Using
+        Using g As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+            g.Show()
+            Application.DoEvents()
+            Assert.Equal("6.50000", CType(g, FormVALREREL01).TboxRate.Text)
+            g.Close()
+        End Using
+        Using f As FormVALREREL71Bonds = ShownBondCalculator()
+            f.TboxRate.Text = "4.25000"
+            CallPrivate(f, "btnf5_Click", f, EventArgs.Empty)
+            f.Close()
+        End Using
+        ModDocVALREREL.smUSCchoice = "471"
+        Using g As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+            g.Show()
+            Application.DoEvents()
+            Assert.Equal("4.25000", CType(g, FormVALREREL71Bonds).TboxRate.Text)
+            g.Close()
+        End Using
+    End Sub
+
+    ' Graph (F6): the graph screen opens on the schedule's lines, a bar a period.
+    <Fact>
+    Public Sub GraphOpensOnTheScheduleLines()
+        For Each open As Func(Of Form) In Calculators()
+            Dim f As Form = open()
+            Dim iBars As Integer = 0
+            Using a As New ActionAnswerer
+                a.OnScreen = Sub(d As Form) iBars = CType(d, FormGraphInput).ListView2.Items.Count
+                Try
+                    CallPrivate(f, "btnf6_Click", f, EventArgs.Empty)
+                Finally
+                    f.Close()
+                End Try
+                Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
+                Assert.Contains("FormGraphInput", a.Screens)
+            End Using
+            Assert.True(iBars >= 12, f.GetType().Name & " bars: " & iBars)
+        Next
+    End Sub
+
+    ' Populate Adobe (F9): the schedule's rows are written into the PDF the program opens.
+    <Fact>
+    Public Sub PopulateAdobeWritesTheScheduleIntoThePdf()
+        For Each open As Func(Of Form) In Calculators()
+            Dim f As Form = open()
+            moddata.bmPDFmessageWasDisplayed = True
+            Dim sPdf As String = (moddata.modfungetVALRERELUserFolderpath() & moddata.smPDFfilename).Replace("\", Path.DirectorySeparatorChar)
+            If File.Exists(sPdf) Then File.Delete(sPdf)
+            Dim lv As ListView = ListViewOf(f)
+            Dim sRow As String = lv.Items(lv.Items.Count \ 2).SubItems(1).Text
+            Using a As New ActionAnswerer
+                Try
+                    CallPrivate(f, "pdf_Click", f, EventArgs.Empty)
+                Finally
+                    f.Close()
+                End Try
+                ' This machine has no PDF viewer: the one error of opening the file is answered.
+                Assert.True(a.Messages.All(Function(m) m.StartsWith("An error occurred trying to open:")), String.Join(vbLf, a.Messages))
+            End Using
+            Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+            Dim sb As New System.Text.StringBuilder
+            For Each page As PdfSharp.Pdf.PdfPage In doc.Pages
+                PdfText(PdfSharp.Pdf.Content.ContentReader.ReadContent(page), sb)
+            Next
+            Assert.Contains(sRow, sb.ToString())
+        Next
+    End Sub
+
+    Private Shared Sub PdfText(ByVal o As PdfSharp.Pdf.Content.Objects.CObject, ByVal sb As System.Text.StringBuilder)
+        If TypeOf o Is PdfSharp.Pdf.Content.Objects.CString Then
+            sb.Append(CType(o, PdfSharp.Pdf.Content.Objects.CString).Value)
+        ElseIf TypeOf o Is PdfSharp.Pdf.Content.Objects.COperator Then
+            PdfText(CType(o, PdfSharp.Pdf.Content.Objects.COperator).Operands, sb)
+        ElseIf TypeOf o Is PdfSharp.Pdf.Content.Objects.CSequence Then
+            For Each c As PdfSharp.Pdf.Content.Objects.CObject In CType(o, PdfSharp.Pdf.Content.Objects.CSequence)
+                PdfText(c, sb)
+            Next
+        End If
     End Sub
 
 End Class

@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 Imports ClosedXML.Excel
 Imports RENLAVO
 
-Public Class ExcelTests
+Partial Public Class ExcelTests
 
 #Region "Set-up"
 
@@ -44,6 +44,8 @@ Public Class ExcelTests
         Implements IDisposable
         Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 100}
         Friend ReadOnly Messages As New List(Of String)
+        ' The row an option box gets picked (none when below 0).
+        Friend OptionRow As Integer = -1
 
         Sub New()
             AddHandler tmr.Tick, AddressOf Tick
@@ -54,7 +56,7 @@ Public Class ExcelTests
             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                 If f.Visible AndAlso TypeOf f Is FormMessageBox AndAlso Not Equals(f.Tag, "answered") Then
                     f.Tag = "answered"
-                    Messages.Add(moddata.smHelpDescription)
+                    Messages.Add(CType(f, FormMessageBox).RTB1.Text)
                     f.BeginInvoke(Sub()
                                       moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "K", 1)
                                       f.GetType().GetMethod("psubclose", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
@@ -63,6 +65,14 @@ Public Class ExcelTests
                     f.Tag = "answered"
                     Messages.Add(moddata.smHelpDescription)
                     f.BeginInvoke(Sub() CType(f, FormError).btnOK.PerformClick())
+                ElseIf f.Visible AndAlso TypeOf f Is FormOptionBox AndAlso Not Equals(f.Tag, "answered") AndAlso OptionRow >= 0 Then
+                    f.Tag = "answered"
+                    Dim lv As ListView = CType(f, FormOptionBox).ListView1
+                    Dim iRow As Integer = OptionRow
+                    f.BeginInvoke(Sub()
+                                      lv.Items(iRow).Selected = True
+                                      f.GetType().GetMethod("ListView1_DoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {lv, EventArgs.Empty})
+                                  End Sub)
                 End If
             Next
         End Sub
@@ -128,42 +138,32 @@ Public Class ExcelTests
 
     ' The distribution list of screens 141 and 310: the header row, the amounts as numbers in their
     ' money and rate formats, the coloured and boxed header rows kept in view; the saved workbook is
-    ' then handed to Excel. No Excel program is installed here, and a failed opening on the worker
-    ' thread ends the program (qsubQuickError), so a program named Excel, put first on the PATH,
-    ' notes the file it is asked to open.
+    ' then handed to Excel (the stand-in for the Excel program, which notes the file).
     <Fact>
     Public Sub PopulateExcelWritesTheRowsWithTheirFormats()
         Dim sName As String = "PopulateExcelTest-" & Guid.NewGuid().ToString("N") & ".xlsx"
         Dim sFile As String = moddata.modfungetVALRERELUserFolderpath() & sName
-        Dim sBin As String = Path.Combine(Path.GetTempPath(), "renlavo-excel-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(sBin)
-        Dim sOpened As String = Path.Combine(sBin, "opened.txt")
-        File.WriteAllText(Path.Combine(sBin, "Excel"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & sOpened & ".part' && mv '" & sOpened & ".part' '" & sOpened & "'" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(sBin, "Excel")).WaitForExit()
-        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", sBin & Path.PathSeparator & sPath)
         Dim alin As New ArrayList From {
             "Loan" & vbTab & "Balance" & vbTab & "Payment" & vbTab & "Rate",
             "L1" & vbTab & "1,000.00" & vbTab & "50.00" & vbTab & "0.05000",
             "L2" & vbTab & "2,500.50" & vbTab & "(75.25)" & vbTab & "0.04250",
             "TOTALS:" & vbTab & "3,500.50" & vbTab & "-25.25" & vbTab & ""}
         Dim sError As String = Nothing
-        RunSta(Sub()
-                   moddata.bmPDFmessageWasDisplayed = True
-                   ModFormatExcel.smAlternateExcelPopulateName = sName
-                   Using f As New Form, answerer As New MessageAnswerer
-                       sError = ModFormatExcel.modFormatExcelCreateListviewFromArray(f, alin)
-                       If moddata.oThread IsNot Nothing Then moddata.oThread.Join(TimeSpan.FromMinutes(2))
-                   End Using
-               End Sub)
-        Environment.SetEnvironmentVariable("PATH", sPath)
+        Dim sOpened() As String
+        Using excel As New ExcelProgramOnPath
+            RunSta(Sub()
+                       moddata.bmPDFmessageWasDisplayed = True
+                       ModFormatExcel.smAlternateExcelPopulateName = sName
+                       Using f As New Form, answerer As New MessageAnswerer
+                           sError = ModFormatExcel.modFormatExcelCreateListviewFromArray(f, alin)
+                           If moddata.oThread IsNot Nothing Then moddata.oThread.Join(TimeSpan.FromMinutes(2))
+                       End Using
+                   End Sub)
+            sOpened = excel.Opened(1)
+        End Using
         Assert.Equal("", sError)
         Try
-            For i As Integer = 1 To 100
-                If File.Exists(sOpened) Then Exit For
-                Thread.Sleep(100)
-            Next
-            Assert.Equal(sFile, File.ReadAllText(sOpened))
+            Assert.Equal({sFile}, sOpened)
             Using wb As New XLWorkbook(sFile)
                 Dim ws As IXLWorksheet = wb.Worksheet(1)
                 Assert.Equal({"Loan", "Balance", "Payment", "Rate"}, Enumerable.Range(1, 4).Select(Function(c) ws.Cell(1, c).GetText()))
@@ -183,7 +183,6 @@ Public Class ExcelTests
             End Using
         Finally
             File.Delete(sFile)
-            Directory.Delete(sBin, True)
         End Try
     End Sub
 
@@ -253,18 +252,24 @@ Public Class ExcelTests
         Next
     End Sub
 
-    ' Shown, the same sheet is saved as a workbook holding the formulas, their values and formats.
+    ' Shown, the same sheet is saved as a workbook holding the formulas, their values and formats,
+    ' and handed to Excel.
     <Fact>
     Public Sub Retro500WorkbookHoldsTheFormulasAndFormats()
         Dim sFile As String = moddata.modfungetVALRERELUserFolderpath() & "BELTERA-PopulateExcel.xlsx"
         If File.Exists(sFile) Then File.Delete(sFile)
         Dim al As ArrayList = Nothing
-        RunSta(Sub()
-                   Using answerer As New MessageAnswerer
-                       al = ModExcelFormulas.modExcelVALREREL500(Retro500Lines(), True, "01/01/2019", "12/31/2019")
-                   End Using
-               End Sub)
+        Dim sOpened() As String
+        Using excel As New ExcelProgramOnPath
+            RunSta(Sub()
+                       Using answerer As New MessageAnswerer
+                           al = ModExcelFormulas.modExcelVALREREL500(Retro500Lines(), True, "01/01/2019", "12/31/2019")
+                       End Using
+                   End Sub)
+            sOpened = excel.Opened(1)
+        End Using
         Assert.Equal("OK", CStr(al(0)))
+        Assert.Equal({sFile}, sOpened)
         Using wb As New XLWorkbook(sFile)
             Dim ws As IXLWorksheet = wb.Worksheet(1)
             Assert.Equal("NPV($B$8,D15:D18)", ws.Cell(14, 10).FormulaA1)

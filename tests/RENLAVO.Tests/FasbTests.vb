@@ -342,35 +342,63 @@ Public Class FasbTests
         Return String.Join(vbLf, alRows)
     End Function
 
-    ' B1 on the bond Report Options screen: the monthly posting of the import file prints the
-    ' trial balance, a row a bond with a general ledger subtotal and the report total, and writes
-    ' the upload file: the month's discount accretion debits 1410 and credits income 4410, the
-    ' premium amortization debits expense 5410 and credits 1420.
-    <Fact>
-    Public Sub BondReportOptionsPrintTheTrialBalanceAndWriteTheUploadFile()
-        Dim sWork As String = StartFasbCompany(10)
+    ' The bond Report Options screen of company 10 (ABQ) run on the tasks sTasks for November 2024
+    ' as a monthly posting of the import file; returns the report views' rows.
+    Private Shared Function RunBondReportOptions(ByVal sTasks As String) As String
         ModFASB.sFASBImportFileName = "FASBabq10.txt"
         ModFASB.sFASBGLTableName = "GLTABLE.txt"
         ModFASB.sFASBImportTableName = "BCOMMON"
         bmUpload = True
         Dim f As New FormReportFASBbond
-        Dim sAll As String
         Try
             f.Show()
             System.Windows.Forms.Application.DoEvents()
-            sAll = RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, "RE00 CW00 SW01 PW01 UN00", "11/01/2024", "11/30/2024", AddressOf f.psubDoReports)
+            Return RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, sTasks, "11/01/2024", "11/30/2024", AddressOf f.psubDoReports)
         Finally
             f.Close()
         End Try
+    End Function
+
+    ' B1 on the bond Report Options screen: the monthly posting of the import file prints the
+    ' trial balance, a row a bond with a general ledger subtotal and the report total, writes
+    ' the month's history file (EOM<year>File<company>\<yyyymm><master file>) with every bond, and
+    ' the upload file: the month's discount accretion debits 1410 and credits income 4410, the
+    ' premium amortization debits expense 5410 and credits 1420.
+    <Fact>
+    Public Sub BondReportOptionsPrintTheTrialBalanceAndWriteTheUploadFile()
+        Dim sWork As String = StartFasbCompany(10)
+        Dim sAll As String = RunBondReportOptions("RE00 CW00 SW01 PW01 UN00")
         Assert.Contains("B1001|", sAll)
         Assert.Contains("B1002|", sAll)
         Assert.Contains("Report Total|", sAll)
         Assert.Contains("ST1:", sAll)
+        Dim sHistory As String = Path.Combine(sWork, "EOM2024File10", "202411" & ModCustomer.sqFileMaster)
+        Assert.True(File.Exists(sHistory), sHistory)
+        Dim alHistory As String() = File.ReadAllLines(sHistory)
+        For Each sBond As String In {"B1001", "B1002"}
+            Assert.Contains(alHistory, Function(s) s.Contains(sBond))
+        Next
         Dim sUpload As String = File.ReadAllText(Path.Combine(sWork, "Upload10.txt"))
         Assert.Contains("A00001", sUpload)
         For Each sGL As String In {"1410", "4410", "5410", "1420"}
             Assert.Contains(sGL, sUpload)
         Next
+    End Sub
+
+    ' A month after the system date is not posted: its history file is not written.
+    <Fact>
+    Public Sub BondHistoryIsNotSavedForAMonthAfterTheSystemDate()
+        Dim sWork As String = StartFasbCompany(10)
+        Dim sWasDate As String = moddata.smDate
+        moddata.smDate = "10/15/2024"
+        Dim sAll As String
+        Try
+            sAll = RunBondReportOptions("RE00 CW00 SW01 PW01")
+        Finally
+            moddata.smDate = sWasDate
+        End Try
+        Assert.Contains("B1001|", sAll)
+        Assert.False(Directory.Exists(Path.Combine(sWork, "EOM2024File10")) AndAlso File.Exists(Path.Combine(sWork, "EOM2024File10", "202411" & ModCustomer.sqFileMaster)))
     End Sub
 
     ' B2 on the loan Report Options screen: the monthly posting of the PDQ import file prints
@@ -393,6 +421,101 @@ Public Class FasbTests
             Assert.Contains(sLoan, sAll)
         Next
         Assert.Contains("Report: ", sAll)
+    End Sub
+
+    ' Answers every message box of the program with its default button while it runs; the
+    ' boxes' texts are kept.
+    Private Shared Function AnswerMessageBoxes(ByVal alTexts As List(Of String)) As System.Windows.Forms.Timer
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each o As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+                                   Dim m As FormMessageBox = TryCast(o, FormMessageBox)
+                                   If m IsNot Nothing AndAlso m.Visible Then
+                                       alTexts.Add(m.RTB1.Text)
+                                       moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                                       GetType(FormMessageBox).GetMethod("psubclose", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m, Nothing)
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ' B2 on the calculator's loan fee screen (menu code 10 → FormVALREREL10): opened as the menu
+    ' opens it, its File menu's "Import a file" reads the chosen loan file, lists every loan and
+    ' the file total, the copy item follows the list, and a loan's row opens its schedule (the
+    ' rows end at column H: no column I, so monthly payments, as the import reads them).
+    <Fact>
+    Public Sub LoanFeeScreenImportsAFileFromItsFileMenu()
+        Dim sWork As String = StartFasbCompany(1)
+        ModDocVALREREL.smUSCchoice = "10"
+        moddata.bmVALREREL501Retro = False
+        moddata.bmVALREREL502Retro = False
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("10")
+        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        Dim f As System.Windows.Forms.Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+        Assert.IsType(Of FormVALREREL10)(f)
+        Dim alTexts As New List(Of String)
+        Dim t As System.Windows.Forms.Timer = AnswerMessageBoxes(alTexts)
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Dim f10 As FormVALREREL10 = CType(f, FormVALREREL10)
+            Dim ms As System.Windows.Forms.MenuStrip = f.Controls.OfType(Of System.Windows.Forms.MenuStrip)().First()
+            Dim mFile As System.Windows.Forms.ToolStripMenuItem = CType(ms.Items("File"), System.Windows.Forms.ToolStripMenuItem)
+            Dim mCopy As System.Windows.Forms.ToolStripItem = mFile.DropDownItems("menuFileCopy")
+            Assert.False(mCopy.Enabled)
+            Assert.Contains("Calendar Date", f10.RTB1.Text)
+
+            ' The file the user picks in the browse box: the PDQ loans under a row of column names.
+            Dim sFile As String = Path.Combine(sWork, "Loans10.txt")
+            File.WriteAllLines(sFile, {"ID" & vbTab & "Payment Date" & vbTab & "Term" & vbTab & "Fee Income" & vbTab & "Fee Expense" & vbTab & "Principal" & vbTab & "Rate" & vbTab & "Payment"}.Concat(File.ReadAllLines(Path.Combine(sWork, "Unitpdq11.txt"))))
+            f10.DP1.Value = New Date(2024, 12, 31)
+            GetType(MasterForm).GetField("bqAskFileImportOpenQuestion", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, False)
+            f10.OpenFileDialog1.FileName = sFile
+            mFile.DropDownItems("MenuFileOpen").PerformClick()
+
+            Dim sRows As New List(Of String)
+            For Each item As System.Windows.Forms.ListViewItem In f10.ListView1.Items
+                sRows.Add(item.Text)
+            Next
+            For Each sLoan As String In {"L2001", "L2002", "L2003", "L2004"}
+                Assert.Contains(sLoan, sRows)
+            Next
+            Assert.Contains("Rows imported count: 5", f10.RTB2.Text)
+            Assert.True(mCopy.Enabled)
+            ' The loan with a 1,200.00 fee: recognized to date plus still deferred is the fee.
+            Dim l2 As String() = RecordsById(False)("L2002")
+            Assert.Equal(1200D, CDec(l2(25)) + CDec(l2(26)))
+
+            ' Double-clicking the loan opens its schedule on the one-loan calculator: a row a
+            ' payment of its 60; the screen's own choice is back after.
+            Dim iScheduleRows As Integer = -1
+            Dim tSchedule As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler tSchedule.Tick, Sub()
+                                           For Each o As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+                                               Dim c As FormVALREREL01 = TryCast(o, FormVALREREL01)
+                                               If c IsNot Nothing AndAlso c.Visible Then
+                                                   iScheduleRows = c.ListView1.Items.Count
+                                                   c.Close()
+                                               End If
+                                           Next
+                                       End Sub
+            tSchedule.Start()
+            Try
+                f10.ListView1.Items(sRows.IndexOf("L2002")).Selected = True
+                GetType(FormVALREREL10).GetMethod("ListView1_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f10, {f10.ListView1, EventArgs.Empty})
+            Finally
+                tSchedule.Stop()
+                tSchedule.Dispose()
+            End Try
+            Assert.True(iScheduleRows >= 60, "schedule rows: " & iScheduleRows & " " & String.Join(" // ", alTexts))
+            Assert.Equal("10", ModDocVALREREL.smUSCchoice)
+        Finally
+            t.Stop()
+            t.Dispose()
+            f.Close()
+        End Try
     End Sub
 
 End Class

@@ -85,6 +85,26 @@ Public Class LedgerTests
         Return -1
     End Function
 
+    ' A timer on the test's thread: a modal screen named sForm gets onScreen at each tick while it
+    ' shows (a Close during its Load is not taken), and any message box takes its default answer
+    ' (or N).
+    Private Shared Function WhenShown(sForm As String, onScreen As Action(Of Form)) As System.Windows.Forms.Timer
+        Dim tmr As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 For Each o As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                     If Not o.Visible Then Continue For
+                                     If TypeOf o Is FormMessageBox Then
+                                         moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "N", 1)
+                                         CallPrivate(o, "psubclose")
+                                     ElseIf o.GetType().Name = sForm Then
+                                         onScreen(o)
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Return tmr
+    End Function
+
 #End Region
 
 #Region "G1 general-ledger records"
@@ -111,32 +131,41 @@ Public Class LedgerTests
         Assert.DoesNotContain("Sales", sMaster)
     End Sub
 
+    ' F7 on account 1010: FieldsGL posts 250.00 to it with offset 2990; the listing posts the
+    ' offset to 2990's balance and history and flags both accounts Edited.
     <Fact>
-    Public Sub GlOffsetPostingGoesToTheOffsetAccountAndLeavesTheEditedRecord()
+    Public Sub GlPostingOnTheFieldScreenPostsItsOffsetToTheOffsetAccount()
         Dim sWork As String = StartCompany(5)
         RunSta(Sub()
                    Dim f As New SetupEditGL
                    f.Show()
                    Application.DoEvents()
                    Dim lv As ListView = f.ListView1
-                   ' FieldsGL posted 250.00 to 1010 and left the offset for 2990.
-                   moddata.modUnpack(CStr(moddata.almRecords(RowOf(lv, "1010"))))
-                   ModGL.smLSBOFieldChangeBySystem = "2990" & vbTab & "02/20/2026" & vbTab & "-250.00" & vbTab & "Transfer" & vbTab & "103" & vbTab & "1010"
-                   CallPrivate(f, "psubPostOffset")
-                   Assert.Equal("1010", moddata.samRecord(30))
+                   SetPrivate(f, "iRow", RowOf(lv, "1010"))
+                   Using tmr As System.Windows.Forms.Timer = WhenShown("FieldsGL", Sub(o As Form)
+                                                                                      Dim fields As FieldsGL = CType(o, FieldsGL)
+                                                                                      fields.TB1.Text = "02/20/2026"
+                                                                                      fields.TB2.Text = "250.00"
+                                                                                      fields.TB3.Text = "Transfer"
+                                                                                      fields.TB5.Text = "2990"
+                                                                                      CallPrivate(o, "psubF4")
+                                                                                  End Sub)
+                       CallPrivate(f, "psubEditSelectedRecord", 1)
+                   End Using
                    Assert.Equal("", ModGL.smLSBOFieldChangeBySystem)
+                   Assert.Equal("Edited", lv.Items(RowOf(lv, "1010")).SubItems(0).Text)
                    Dim i As Integer = RowOf(lv, "2990")
                    Assert.Equal("Edited", lv.Items(i).SubItems(0).Text)
                    moddata.modUnpack(CStr(moddata.almRecords(i)))
                    Assert.Equal("-10,250.00", moddata.samRecord(4))
-                   ' Leaves without the escape question; the history line is already on disk.
-                   SetPrivate(f, "bOkayToEnd", True)
-                   CallPrivate(f, "psubEscape")
+                   CallPrivate(f, "psubF4")
                    Application.DoEvents()
                End Sub)
+        Dim sCash As String = File.ReadAllLines(Path.Combine(sWork, "Master5.glq")).Single(Function(l) l.Contains("Cash in bank"))
+        Assert.Equal("15,250.00", sCash.Split(ControlChars.Tab)(3))
         Dim saHistory() As String = File.ReadAllLines(Path.Combine(sWork, "GLHID2990.txt"))
         Assert.Equal(2, saHistory.Length)
-        Assert.StartsWith("2990" & vbTab & "02/20/2026" & vbTab & "-250.00", saHistory(1))
+        Assert.StartsWith("2990" & vbTab & "02/20/2026" & vbTab & "-250.00" & vbTab & "Transfer", saHistory(1))
     End Sub
 
 #End Region
@@ -242,6 +271,33 @@ Public Class LedgerTests
                End Sub)
     End Sub
 
+    ' F7 edits a client on the SetUp Edit records screen, which has no posting for these records;
+    ' F4 there and on the listing writes the Master File.
+    <Fact>
+    Public Sub FdsClientEditedOnTheFieldScreenIsSavedByF4()
+        Dim sWork As String = StartCompany(6)
+        RunSta(Sub()
+                   Dim f As New SetupEditBELTERA
+                   f.Show()
+                   Application.DoEvents()
+                   SetPrivate(f, "iRow", RowOf(f.ListView1, "1"))
+                   Dim bPostingShown As Boolean = True
+                   Using tmr As System.Windows.Forms.Timer = WhenShown("FieldsGL", Sub(o As Form)
+                                                                                      bPostingShown = CType(o, FieldsGL).PanelPost.Visible
+                                                                                      CType(CType(GetPrivate(o, "alBoxes"), ArrayList)(3), TextBox).Text = "Chris Poe"
+                                                                                      CallPrivate(o, "psubF4")
+                                                                                  End Sub)
+                       CallPrivate(f, "psubEditSelectedRecord", 1)
+                   End Using
+                   Assert.False(bPostingShown)
+                   Assert.Equal("Edited", f.ListView1.Items(RowOf(f.ListView1, "1")).SubItems(0).Text)
+                   CallPrivate(f, "psubF4")
+                   Application.DoEvents()
+               End Sub)
+        Dim sAcme As String = File.ReadAllLines(Path.Combine(sWork, "Master6.fds")).Single(Function(l) l.Contains("Acme Rentals"))
+        Assert.Equal("Chris Poe", sAcme.Split(ControlChars.Tab)(2))
+    End Sub
+
 #End Region
 
 #Region "L1 LSBO records"
@@ -274,10 +330,31 @@ Public Class LedgerTests
 
 #Region "R1 RTQ general ledgers"
 
+    ' The System Menu on the RTQ company lists its general ledgers (GL, description, offset,
+    ' offset description, RCFile, File#); clicking one makes it current with its report code
+    ' names and master file.
     <Fact>
-    Public Sub RtqGeneralLedgerRowNamesTheReportCodesAndTheMasterFile()
-        StartCompany(8)
-        ModRTQ.modsubRTQAssignGLStuff("1010" & vbTab & "Cash" & vbTab & "2990" & vbTab & "Equity" & vbTab & "" & vbTab & "7")
+    Public Sub RtqGeneralLedgerPickedOnTheSystemMenuNamesTheReportCodesAndTheMasterFile()
+        Dim sWork As String = StartCompany(1)
+        File.WriteAllLines(Path.Combine(sWork, "GLNames8.rtq"), {"1010" & vbTab & "Cash" & vbTab & "2990" & vbTab & "Equity" & vbTab & "" & vbTab & "1",
+                                                                 "1200" & vbTab & "Receivables" & vbTab & "2990" & vbTab & "Equity" & vbTab & "" & vbTab & "7"})
+        RunSta(Sub()
+                   Dim f As New FormSystem
+                   Try
+                       f.Show()
+                       Application.DoEvents()
+                       f.ListView1.Items(7).Selected = True
+                       Application.DoEvents()
+                       Dim lv As ListView = f.PanelScreens.Controls.OfType(Of ListView)().Single()
+                       Assert.Equal(2, lv.Items.Count)
+                       Assert.Equal(1, ModRTQ.imRTQGLNumber)
+                       lv.Items(1).Selected = True
+                       CallPrivate(f, "LVNew_MouseUp", lv, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                   Finally
+                       f.Close()
+                       f.Dispose()
+                   End Try
+               End Sub)
         Assert.Equal(7, ModRTQ.imRTQGLNumber)
         Assert.Equal("ReportCodeA", moddata.saFName(6))
         Assert.Equal("Purpose Code", moddata.saFName(9))
@@ -323,6 +400,48 @@ Public Class LedgerTests
         Assert.True(ModSLQ.modfunSLQIsThisDateOverdue("01/31/2026", "01/31/2026"))
         Assert.False(ModSLQ.modfunSLQIsThisDateOverdue("", "01/31/2026"))
         Assert.False(ModSLQ.modfunSLQIsThisDateOverdue("02/01/2026", "01/31/2026"))
+    End Sub
+
+#End Region
+
+#Region "U01 to U07 utilities"
+
+    ' The System Menu on the utility's sample company: its label opens the utility's screen
+    ' (psubUstuff → psubGoto("24")), which the test closes, answering any message box.
+    <Theory>
+    <InlineData(12, "Allocate spreadsheet data", "FormU01Allocate", "")>
+    <InlineData(13, "Future Projections", "FormVALREREL15", "")>
+    <InlineData(14, "Date to Date Processing", "FormVALREREL20New", "")>
+    <InlineData(15, "General Ledger Postings", "FormU05Upload", "")>
+    <InlineData(16, "Calculate Effective Rate", "FormU06EffectiveRate", "1")>
+    <InlineData(17, "Calculate Sum of Years Digits", "FormU07SYD", "6")>
+    Public Sub UtilityLabelOnTheSystemMenuOpensItsScreen(iCompany As Integer, sLabel As String, sForm As String, sChoice As String)
+        Dim sWork As String = StartCompany(1)
+        Dim sOpened As String = ""
+        Dim sOpenedChoice As String = ""
+        RunSta(Sub()
+                   Dim f As New FormSystem
+                   Dim tmr As System.Windows.Forms.Timer = Nothing
+                   Try
+                       f.Show()
+                       Application.DoEvents()
+                       f.ListView1.Items(iCompany - 1).Selected = True
+                       Application.DoEvents()
+                       Dim lbl As Control = f.PanelScreens.Controls.Cast(Of Control)().First(Function(c) c.Text.Contains(sLabel))
+                       tmr = WhenShown(sForm, Sub(o As Form)
+                                                  sOpened = sForm
+                                                  sOpenedChoice = ModDocVALREREL.smUSCchoice
+                                                  o.Close()
+                                              End Sub)
+                       CallPrivate(f, "LabelU_MouseUp", lbl, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                   Finally
+                       If tmr IsNot Nothing Then tmr.Dispose()
+                       f.Close()
+                       f.Dispose()
+                   End Try
+               End Sub)
+        Assert.Equal(sForm, sOpened)
+        If sChoice <> "" Then Assert.Equal(sChoice, sOpenedChoice)
     End Sub
 
 #End Region

@@ -2,12 +2,13 @@
 ' chooses it (ModRENLAVO.modTHRIFTYGetForm "VALREREL"), opens set up: its Load has run, its
 ' menus are built (what is behind them can be reached) and its help box is filled.
 Imports System.Reflection
+Imports System.Threading
 Imports System.Windows.Forms
 Imports RENLAVO
 
 Public Class LoanPortfolioScreensTests
 
-    Private Shared Function FolderHolding(sRelative As String) As String
+    Friend Shared Function FolderHolding(sRelative As String) As String
         Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         While d IsNot Nothing
             If File.Exists(Path.Combine(d.FullName, sRelative)) Then Return Path.GetDirectoryName(Path.Combine(d.FullName, sRelative))
@@ -76,5 +77,220 @@ Public Class LoanPortfolioScreensTests
             moddata.bmVALREREL501Retro = bHold501
         End Try
     End Sub
+
+#Region "Jobs: a portfolio file through the screen's import"
+
+    ' A scratch copy of data/ started as the System Menu starts it, the VALREREL company (18)
+    ' current and menu code sCode chosen as FormVALRERELMenu chooses it: its working files, and the
+    ' sample record of sSampleCode (the menu loads screen 44's for 80 and 84).
+    Friend Shared Sub StartVALREREL(sCode As String, sSampleCode As String)
+        Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-loanjobs-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sWork)
+        For Each sFile As String In Directory.GetFiles(FolderHolding(Path.Combine("data", "System.txt")))
+            File.Copy(sFile, Path.Combine(sWork, Path.GetFileName(sFile)))
+        Next
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
+        ModListView.alProgressBar = New ArrayList
+        ModCustomer.imCompanyNumber = 18
+        ModCustomer.psubmodCustomerInitialize()
+        ModDocVALREREL.bmUSCcrossapp = False
+        ModDocVALREREL.smUSCchoice = sCode
+        ModDocVALREREL.modsetVALRERELWorkingFileNames(sCode)
+        ModDocVALREREL.modsubUSCsetSamRecord(sSampleCode)
+        moddata.alExcelFileNamesAndSheets = New ArrayList
+    End Sub
+
+    Friend Shared Function CallPrivate(o As Object, sName As String, ParamArray args() As Object) As Object
+        Return o.GetType().GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).Invoke(o, args)
+    End Function
+
+    ' Windows Forms wants a single-threaded apartment; a step that hangs fails instead.
+    Friend Shared Sub RunSta(body As Action)
+        Dim err As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    body()
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        If Not t.Join(TimeSpan.FromMinutes(3)) Then Throw New TimeoutException("a screen was left open")
+        If err IsNot Nothing Then Throw New Exception(err.ToString())
+    End Sub
+
+    ' Answers the message boxes and closes the report views the import and the journal voucher
+    ' show, as a user would; the texts shown are kept.
+    Friend Class ScreenCloser
+        Implements IDisposable
+        Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 200}
+        Private ReadOnly screen As Form
+        Friend ReadOnly Messages As New List(Of String)
+        ' The row picked in the report selection (option box); closed unanswered when below 0.
+        Friend OptionRow As Integer = -1
+
+        Sub New(ByVal fScreen As Form)
+            screen = fScreen
+            AddHandler tmr.Tick, AddressOf Tick
+            tmr.Start()
+        End Sub
+
+        ' Each screen is answered on its own thread (BeginInvoke): the calculation threads open
+        ' theirs, and Mono's X11 back end is not safe across threads.
+        Private Sub Tick(sender As Object, e As EventArgs)
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If f Is screen OrElse Not f.Visible OrElse f Is moddata.FPBarForm OrElse Equals(f.Tag, "answered") Then Continue For
+                f.Tag = "answered"
+                If TypeOf f Is FormOptionBox AndAlso OptionRow >= 0 Then
+                    Dim lv As ListView = CType(f, FormOptionBox).ListView1
+                    Dim iRow As Integer = OptionRow
+                    OptionRow = -1
+                    f.BeginInvoke(Sub()
+                                      lv.Items(iRow).Selected = True
+                                      CallPrivate(f, "ListView1_DoubleClick", lv, EventArgs.Empty)
+                                  End Sub)
+                    Continue For
+                End If
+                If TypeOf f Is FormMessageBox Then Messages.Add(CType(f, FormMessageBox).RTB1.Text)
+                If TypeOf f Is FormError Then Messages.Add(moddata.smHelpDescription)
+                f.BeginInvoke(Sub()
+                                  If TypeOf f Is FormMessageBox Then moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                                  f.Close()
+                              End Sub)
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            tmr.Stop()
+            tmr.Dispose()
+        End Sub
+    End Class
+
+    ' The screen shown, its calendar month set, and the portfolio file sFile (tests data) imported
+    ' by its own F7: the file named in its import dialog is read (ClassOpenAFile) and calculated.
+    Friend Shared Sub ImportThroughF7(f As Form, dp As DateTimePicker, ofd As OpenFileDialog, sFile As String, dMonth As Date)
+        f.Show()
+        Application.DoEvents()
+        dp.Value = dMonth
+        ' The results box is filled by the calculation thread; under Mono a text box that paints
+        ' or scrolls while another thread fills it breaks (its lines change under the painter, the
+        ' scroll waits on the display for ever), so it is hidden and tall while the import runs.
+        Dim rtb2 As RichTextBox = CType(f.GetType().GetProperty("RTB2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), RichTextBox)
+        Dim iHeight As Integer = rtb2.Height
+        rtb2.Visible = False
+        rtb2.Height = 10000
+        ofd.FileName = Path.Combine(FolderHolding(Path.Combine("tests", "RENLAVO.Tests", "data", sFile)), sFile)
+        ' The dialog is not shown: the file named in it is taken, as after the user picked it.
+        GetType(MasterForm).GetField("bqAskFileImportOpenQuestion", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, False)
+        f.GetType().GetField("sExcelReportFileNameOpened", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, ofd.FileName)
+        Using c As New ScreenCloser(f)
+            CallPrivate(f, "psubF7")
+            Application.DoEvents()
+            rtb2.Height = iHeight
+            rtb2.Visible = True
+        End Using
+    End Sub
+
+    ' The calculated records, each split as modUnpack splits it: index n is samRecord(n).
+    Friend Shared Function Records() As List(Of String())
+        Dim l As New List(Of String())
+        For Each s As String In moddata.almRecords
+            l.Add(Split(" " & moddata.cmChar & s, moddata.cmChar))
+        Next
+        Return l
+    End Function
+
+    ' The journal voucher of the month (F8): the posting file samCompanies(0, 17) is written.
+    Friend Shared Function PostingFile(f As Form, sRoutine As String, iOptionRow As Integer) As String
+        Dim sPosting As String = ModCustomer.samCompanies(0, 17)
+        If File.Exists(sPosting) Then File.Delete(sPosting)
+        Dim sShown As String
+        Using c As New ScreenCloser(f) With {.OptionRow = iOptionRow}
+            CallPrivate(f, sRoutine)
+            Application.DoEvents()
+            sShown = String.Join(" / ", c.Messages)
+        End Using
+        Assert.True(File.Exists(sPosting), "no posting file " & sPosting & ": " & sShown)
+        Return File.ReadAllText(sPosting)
+    End Function
+
+
+    ' Each loan of the file is a record whose discount (8) is its face value (2) less its
+    ' proceeds (27), split between what is recognized up to the month (25) and what is left (26),
+    ' some of it recognized; returns the month's recognition (24) of them all.
+    Friend Shared Function AssertDiscountsAmortized(iExpected As Integer) As Decimal
+        Dim l = Records()
+        Assert.Equal(iExpected, l.Count)
+        Dim dMonth As Decimal = 0
+        For Each sa In l
+            Assert.Equal(CDec(sa(2)) - CDec(sa(27)), CDec(sa(8)))
+            Assert.Equal(CDec(sa(8)), CDec(sa(25)) + CDec(sa(26)))
+            Assert.True(CDec(sa(25)) > 0D, sa(30) & " recognized nothing")
+            dMonth += CDec(sa(24))
+        Next
+        Return dMonth
+    End Function
+
+    ' V4 (080): the discounted-proceeds portfolio Loans80.txt imported by F7 as of December 2024:
+    ' the three loans are amortized, the row whose maturity is no date is reported and left out;
+    ' the trial balance's journal voucher (report 2) writes the month's recognition to the posting
+    ' file.
+    <Fact>
+    Public Sub DiscountedProceedsPortfolioIsImportedAndPosted()
+        StartVALREREL("80", "44")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL80
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
+                   Dim dMonth As Decimal = AssertDiscountsAmortized(3)
+                   Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
+                   Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
+                   Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V4 (084): the indexed-rate screen solves each loan's effective rate from its proceeds: the
+    ' same portfolio is amortized and posted as on screen 080.
+    <Fact>
+    Public Sub IndexedRatePortfolioIsImportedAndPosted()
+        StartVALREREL("84", "44")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL84
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
+                   Dim dMonth As Decimal = AssertDiscountsAmortized(3)
+                   Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
+                   Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
+                   Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
+    ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted.
+    <Fact>
+    Public Sub EltaLioPortfolioIsTakenAtTheShareOwned()
+        Dim sHold As String = ModFASBClients.sFASBClientCode
+        StartVALREREL("84", "44")
+        ModFASBClients.sFASBClientCode = "ELTALIO"
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL84ELTALIO
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans84ELTALIO.txt", New Date(2024, 12, 31))
+                       Dim dMonth As Decimal = AssertDiscountsAmortized(3)
+                       Dim sa() As String = Records().First(Function(r) r(30) = "E84-2")
+                       Assert.Equal(80000D, CDec(sa(2)))
+                       Assert.Equal(77600D, CDec(sa(27)))
+                       Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
+                       Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASBClients.sFASBClientCode = sHold
+        End Try
+    End Sub
+
+#End Region
 
 End Class

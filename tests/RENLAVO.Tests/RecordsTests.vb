@@ -34,8 +34,12 @@ Public Class RecordsTests
         Next
         Directory.SetCurrentDirectory(sWork)
         ModCustomer.psubModCustomerReadSystem()
+        ' The start reads the user preferences next (the printer fonts among them).
+        ModCustomer.modCustomerGetUserPrefs()
         ModCustomer.psubModCustomerPPQ()
         moddata.almRecords = moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master File")
+        ' The System Menu's Load sizes the calculation fields.
+        ReDim moddata.amCF(14)
         ' The System Menu names the description files' value columns after the company's fields.
         ModRENLAVO.smXAPPFileNames(1) = "General Ledger Number" & moddata.cmChar & moddata.iaFLen(9) & moddata.cmChar & "S80"
         Return sWork
@@ -79,6 +83,7 @@ Public Class RecordsTests
         Implements IDisposable
         Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 100}
         Private ReadOnly actions As New Dictionary(Of Type, Action(Of Form))
+        Private ReadOnly everyActions As New Dictionary(Of Type, Action(Of Form))
         Friend ReadOnly Messages As New List(Of String)
         Friend Answer As String = ""
 
@@ -91,6 +96,11 @@ Public Class RecordsTests
             actions(t) = a
         End Sub
 
+        ' The action is taken for every screen of that type that opens.
+        Sub OnEveryScreen(t As Type, a As Action(Of Form))
+            everyActions(t) = a
+        End Sub
+
         Private Sub Tick(sender As Object, e As EventArgs)
             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                 If Not f.Visible Then Continue For
@@ -101,10 +111,15 @@ Public Class RecordsTests
                     If s = "" Then s = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
                     moddata.smMsgBox(1) = s
                     CallPrivate(f, "psubclose")
+                ElseIf TypeOf f Is FormError Then
+                    Messages.Add(moddata.smHelpDescription)
+                    f.Close()
                 ElseIf actions.ContainsKey(f.GetType()) Then
                     Dim a As Action(Of Form) = actions(f.GetType())
                     actions.Remove(f.GetType())
                     a(f)
+                ElseIf everyActions.ContainsKey(f.GetType()) Then
+                    everyActions(f.GetType())(f)
                 End If
             Next
         End Sub
@@ -487,6 +502,145 @@ Public Class RecordsTests
     Private Shared Sub ListViewStateReset()
         ModListView.MLV = New ArrayList
         ModListView.MLVColumns = New ArrayList
+    End Sub
+
+#End Region
+
+#Region "M4, M13, M15"
+
+    ' The rows of a report view (cells joined by "|"), and the view closed.
+    Private Shared Function ReadReportView(rows As List(Of String)) As Action(Of Form)
+        Return Sub(v As Form)
+                   For Each item As ListViewItem In CType(v, FormReportView).ListView1.Items
+                       rows.Add(String.Join("|", item.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text)))
+                   Next
+                   v.Close()
+               End Sub
+    End Function
+
+    ' On the Report Options screen (modal, as the System Menu opens it): "Continue Export F4" is
+    ' clicked, then the action given (if any) is taken. Posted, so that the screens it opens are
+    ' answered by the driver.
+    Private Shared Function ContinueExport(after As Action(Of Form)) As Action(Of Form)
+        Return Sub(f As Form)
+                   f.BeginInvoke(New Action(Sub()
+                                                CallPrivate(f, "LabelCRTRecords_MouseUp", CType(f, FormReport).LabelExportGo, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                If after IsNot Nothing Then after(f)
+                                            End Sub))
+               End Sub
+    End Function
+
+    ' M4: Continue Export on the Report Options screen opens the Export Options screen; the
+    ' fields typed there (ID, Description, Amount), saved with F2, are the columns of the export
+    ' file.
+    <Fact>
+    Public Sub ExportWritesTheFieldsTypedOnTheExportOptionsScreen()
+        RunSta(Sub()
+                   Dim sWork As String = PpqWorkFolder()
+                   ModCustomer.imReportNumber = 99
+                   ModCustomer.samReports(0, 1) = "Export records"
+                   ModCustomer.samReports(0, 2) = "READ CW00 SW01 EW04"
+                   ModCustomer.bmReportPrinter = False
+                   ' The summary goes to the report view (the print preference), not the print preview.
+                   bmUseReportView = True
+                   Using d As New ScreenDriver
+                       d.OnEveryScreen(GetType(FormReportView), Sub(v As Form) v.Close())
+                       d.OnScreen(GetType(FormExport), Sub(screen As Form)
+                                                           CType(screen, FormExport).TBox1.Text = "30,1,4"
+                                                           CallPrivate(screen, "psubSave")
+                                                           CallPrivate(screen, "psubclose")
+                                                       End Sub)
+                       d.OnEveryScreen(GetType(PrintPreviewDialog), Sub(v As Form) v.Close())
+                       d.OnEveryScreen(GetType(FormViewClipboard), Sub(v As Form) v.Close())
+                       d.OnScreen(GetType(FormReport), ContinueExport(Nothing))
+                       Using f As New FormReport
+                           f.ShowDialog()
+                       End Using
+                   End Using
+                   bmUseReportView = False
+                   Dim saExport As String() = File.ReadAllLines(Directory.GetFiles(sWork, ModCustomer.samCompanies(0, 15), SearchOption.AllDirectories).Single())
+                   Assert.Contains("000000000001" & vbTab & "Insurance premium 2026" & vbTab & "12000.00", saExport)
+                   Assert.Equal(3, saExport.Count(Function(s) s.Split(CChar(vbTab)).Length = 3))
+               End Sub)
+    End Sub
+
+    ' Esc on the Export Options screen returns to the Report Options screen: nothing is exported.
+    <Fact>
+    Public Sub EscapeFromTheExportOptionsExportsNothing()
+        RunSta(Sub()
+                   Dim sWork As String = PpqWorkFolder()
+                   ModCustomer.imReportNumber = 99
+                   ModCustomer.samReports(0, 1) = "Export records"
+                   ModCustomer.samReports(0, 2) = "READ CW00 SW01 EW04"
+                   Dim bStillOpen As Boolean = False
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FormExport), Sub(screen As Form) CallPrivate(screen, "psubEscape"))
+                       d.OnScreen(GetType(FormReport), ContinueExport(Sub(f As Form)
+                                                                          bStillOpen = f.Visible
+                                                                          f.Close()
+                                                                      End Sub))
+                       Using f As New FormReport
+                           f.ShowDialog()
+                       End Using
+                   End Using
+                   Assert.True(bStillOpen)
+                   Assert.Empty(Directory.GetFiles(sWork, ModCustomer.samCompanies(0, 15), SearchOption.AllDirectories))
+               End Sub)
+    End Sub
+
+    ' M13: pasted journal rows (A account, B amount, C description) are allocated by the Method
+    ' in the account and written to the upload file.
+    <Fact>
+    Public Sub PastedJournalIsAllocatedAndWrittenToTheUploadFile()
+        RunSta(Sub()
+                   Dim sWork As String = PpqWorkFolder()
+                   ModAllocate.almMethods = New ArrayList
+                   ModAllocate.almCostCenters = New ArrayList
+                   File.WriteAllLines(ModAllocate.smMasterMethodNames, {"EMP" & vbTab & "By employees"})
+                   File.WriteAllLines(ModAllocate.smMasterCostCenters, {"EMP" & vbTab & "01" & vbTab & "Sales" & vbTab & "3", "EMP" & vbTab & "02" & vbTab & "Service" & vbTab & "1"})
+                   Clipboard.SetText(Join({"Account" & vbTab & "Amount" & vbTab & "Description",
+                                           "6100EMP" & vbTab & "400.00" & vbTab & "Rent",
+                                           "1400" & vbTab & "-400.00" & vbTab & "Prepaid rent"}, vbCrLf))
+                   Using d As New ScreenDriver
+                       d.OnEveryScreen(GetType(FormReportView), Sub(v As Form) v.Close())
+                       d.OnEveryScreen(GetType(FormViewClipboard), Sub(v As Form) v.Close())
+                       Dim f As New FormVALREREL65
+                       f.Show()
+                       Application.DoEvents()
+                       CallPrivate(f, "btnf2_Click", f, EventArgs.Empty)
+                       Assert.Equal(3, f.ListView1.Items.Count)
+                       f.TboxJV.Text = "JV7"
+                       f.TBoxDescription.Text = "Monthly rent"
+                       CallPrivate(f, "btnf7_Click", f, EventArgs.Empty)
+                       f.Close()
+                   End Using
+                   Dim sUpload As String = File.ReadAllText(Directory.GetFiles(sWork, ModCustomer.samCompanies(0, 17), SearchOption.AllDirectories).Single())
+                   Assert.Contains("610001" & vbTab & "Sales" & vbTab & "Rent" & vbTab & "300.00", sUpload)
+                   Assert.Contains("610002" & vbTab & "Service" & vbTab & "Rent" & vbTab & "100.00", sUpload)
+                   Assert.Contains("1400" & vbTab & vbTab & "Prepaid rent" & vbTab & vbTab & "400.00", sUpload)
+               End Sub)
+    End Sub
+
+    ' M15: a record chosen on the View a record screen is shown with its fields and its
+    ' amortization month by month until nothing is left.
+    <Fact>
+    Public Sub ViewARecordShowsItsFieldsAndItsSchedule()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim rows As New List(Of String)
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FormReportView), ReadReportView(rows))
+                       Dim f As New FormViewPPQ
+                       f.Show()
+                       Application.DoEvents()
+                       f.ListView1.Items(0).Selected = True
+                       CallPrivate(f, "psubOkayToView")
+                       f.Close()
+                   End Using
+                   Assert.Contains(rows, Function(s) s.Contains("Insurance premium 2026"))
+                   Assert.Contains(rows, Function(s) s.StartsWith("01/2026|1,000.00|1,000.00|11,000.00|11"))
+                   Assert.StartsWith("12/2026|1,000.00|12,000.00|0.00|0", rows(rows.Count - 1))
+               End Sub)
     End Sub
 
 #End Region

@@ -63,24 +63,36 @@ Public Class ReportsTests
 
     ' Opens the Report Options screen as the System Menu does (row 0 of samReports holds the
     ' report's title and tasks; the screen is modal) and, once it shows, runs the report for
-    ' January 2026 with "Go" (its checks, then psubDoReports on the report thread). Every report
-    ' view that opens is read (its rows, cells joined by "|") and closed; message boxes are
-    ' answered into alMessages.
-    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String)) As List(Of String)
+    ' January 2026 (through sThru) with "Go" (its checks, then psubDoReports on the report
+    ' thread). Every report view that opens is read (its rows, cells joined by "|") and closed,
+    ' and so is every print preview (the page lines it shows, salPage); message boxes are
+    ' answered into alMessages. With sPrintFile, the screen's printer prints to that file; with
+    ' bMonthButtons the months are picked with the screen's Prior / Next buttons.
+    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False) As List(Of String)
         ModCustomer.samReports(0, 1) = sTitle
         ModCustomer.samReports(0, 2) = sTasks
         Dim alRows As New List(Of String)
         Dim f As New FormReport
+        If sPrintFile <> "" Then
+            f.PrintDocument1.PrinterSettings.PrintToFile = True
+            f.PrintDocument1.PrinterSettings.PrintFileName = sPrintFile
+        End If
         Dim tGo As New Timer With {.Interval = 100}
         AddHandler tGo.Tick, Sub()
                                  If Not f.Visible Then Exit Sub
                                  tGo.Stop()
-                                 f.tboxCalcFrom.Text = "01/31/2026"
-                                 f.tboxCalcThru.Text = "01/31/2026"
-                                 f.RB1.Checked = True
+                                 If bMonthButtons Then
+                                     ClickToMonth(f.lblCalcDate1, #1/1/2026#, f.btnCalcFromPrior, f.btnCalcFromNext)
+                                     ClickToMonth(f.lblCalcDate2, CDate(sThru), f.btnCalcThruPrior, f.btnCalcThruNext)
+                                 Else
+                                     f.tboxCalcFrom.Text = "01/31/2026"
+                                     f.tboxCalcThru.Text = sThru
+                                     f.RB1.Checked = True
+                                 End If
                                  f.GetType().GetMethod("psubF4", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
                                  If f.Visible Then f.Close()
                              End Sub
+        Dim alPreviews As New List(Of Form)
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each o As Form In Application.OpenForms
@@ -94,6 +106,19 @@ Public Class ReportsTests
                                            alRows.Add(s)
                                        Next
                                        v.Close()
+                                       Exit For
+                                   End If
+                                   If TypeOf o Is FormViewClipboard AndAlso o.Visible Then
+                                       o.Close()
+                                       Exit For
+                                   End If
+                                   Dim pv As PrintPreviewDialog = TryCast(o, PrintPreviewDialog)
+                                   If pv IsNot Nothing AndAlso pv.Visible AndAlso Not alPreviews.Contains(pv) Then
+                                       alPreviews.Add(pv)
+                                       For Each sLine As Object In ModCustomer.salPage
+                                           alRows.Add(CStr(sLine))
+                                       Next
+                                       pv.Close()
                                        Exit For
                                    End If
                                Next
@@ -114,6 +139,15 @@ Public Class ReportsTests
         Return alRows
     End Function
 
+    ' Steps the screen's month (label "Jan 2026") with its Prior / Next buttons to dMonth's month.
+    Private Shared Sub ClickToMonth(ByVal lbl As Label, ByVal dMonth As Date, ByVal btnPrior As Button, ByVal btnNext As Button)
+        For i As Integer = 1 To 240
+            Dim dShown As Date = Date.ParseExact(lbl.Text, "MMM yyyy", Globalization.CultureInfo.InvariantCulture)
+            If dShown.Year = dMonth.Year AndAlso dShown.Month = dMonth.Month Then Exit Sub
+            If dShown > dMonth Then btnPrior.PerformClick() Else btnNext.PerformClick()
+        Next
+    End Sub
+
     <Fact>
     Public Sub TrialBalanceShowsEachSampleRecordAndTheTotalOnTheReportView()
         StartCompany()
@@ -132,6 +166,59 @@ Public Class ReportsTests
         Assert.Contains("1,000.00", sAll)
         Assert.Contains("23,400.00", sAll)
     End Sub
+
+    ' Printing: the Trial Balance sent to the printer (report printer chosen, print preferences set
+    ' to go straight to the default printer). Under Mono the PrintDocument goes to CUPS (the
+    ' machine's default printer is a CUPS PDF printer); the screen's document also prints to a
+    ' PostScript file here, whose pages hold the lines PrintPage drew.
+    <Fact>
+    Public Sub PrintingTheTrialBalanceDrawsItsLinesOnThePrintedPages()
+        RequirePrinter()
+        Dim sWork As String = StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = True
+        moddata.bmAlwaysUseDefaultPrinter = True
+        Dim sPrintFile As String = Path.Combine(sWork, "Printed.ps")
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String)
+        Try
+            alRows = RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, sPrintFile:=sPrintFile)
+        Finally
+            ModCustomer.bmReportPrinter = False
+            moddata.bmAlwaysUseDefaultPrinter = False
+        End Try
+        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
+        Assert.Empty(alRows)
+        Dim sPrinted As String = File.ReadAllText(sPrintFile)
+        ' The preset breaks the page after each debit account's subtotal: three pages of one
+        ' record each, then the credit account, group and grand totals.
+        Assert.Contains("%%Pages: 4" & vbLf, sPrinted)
+        Dim sText As String = PostScriptText(sPrinted)
+        Assert.Contains("Insurance premium 2026", sText)
+        Assert.Contains("Rent paid in advance", sText)
+        Assert.Contains("GrandTotal: 3 records for this Report", sText)
+        Assert.Contains("23,400.00", sText)
+    End Sub
+
+    ' Printing and the print preview need a printer: without one the report thread's error ends
+    ' the program (and the test run) through qsubFileError.
+    Private Shared Sub RequirePrinter()
+        Assert.True(System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0, "No printer: printing needs CUPS with its PDF printer (.ci/run).")
+    End Sub
+
+    ' The text shown on the pages of a PostScript file (cairo's "(text) Tj" and "[(te)5(xt)] TJ").
+    Private Shared Function PostScriptText(ByVal sPs As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(sPs, "\[((?:\\.|\([^)\\]*(?:\\.[^)\\]*)*\)|[^\]])*)\]\s*TJ|(\((?:\\.|[^)\\])*\))\s*Tj")
+            Dim sPart As String = If(m.Groups(1).Success, m.Groups(1).Value, m.Groups(2).Value)
+            For Each t As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(sPart, "\(((?:\\.|[^)\\])*)\)")
+                sb.Append(System.Text.RegularExpressions.Regex.Replace(t.Groups(1).Value, "\\([()\\])", "$1"))
+            Next
+            sb.Append(vbLf)
+        Next
+        Return sb.ToString()
+    End Function
 
     <Fact>
     Public Sub MonthlyPostingWritesTheHistoryFileAndTheUploadFile()
@@ -164,6 +251,63 @@ Public Class ReportsTests
         Assert.Contains("6100", sUpload)
         Assert.Contains("1400", sUpload)
         Assert.Contains("00000100000", sUpload)
+    End Sub
+
+    ' Future Projections (System Menu "Future Projections": report 97 and its own task stream)
+    ' for January through December 2026: the summary page on the print preview, one row a month,
+    ' and the same rows saved to the export file.
+    <Fact>
+    Public Sub FutureProjectionsShowEachMonthAndSaveTheExportFile()
+        RequirePrinter()
+        StartCompany()
+        ModCustomer.imReportNumber = 97
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("Future Projections Report", "READ CW00 FP00 SW01 PW97 FE00", alMessages, "12/31/2026")
+        ' Only the screen's own question after a projection: run another report.
+        Assert.True(alMessages.Count = 1 AndAlso alMessages(0).StartsWith("Run another report?"), String.Join(vbLf, alMessages))
+        Dim sAll As String = String.Join(vbLf, alRows)
+        Assert.Contains("Projection period of 12 months: January 2026 Through December 2026", sAll)
+        ' October: the premium (1,000.00 a month), the software (200.00 from July) and the rent
+        ' (1,500.00 from October); December: the premium's term ends.
+        Assert.Matches("2026 Oct +23,400\.00 +2,700\.00 +12,300\.00 +11,100\.00", sAll)
+        Assert.Matches("2026 Dec +23,400\.00 +2,700\.00 +17,700\.00 +5,700\.00 +0\.00 +12,000\.00", sAll)
+        Dim sExport As String = moddata.modDataFunGetUserFolder(ModCustomer.samCompanies(0, 15), True)
+        Dim saExport() As String = File.ReadAllLines(sExport.Replace("\", Path.DirectorySeparatorChar.ToString()))
+        Assert.Equal(14, saExport.Length)
+        Assert.Equal("2026 Oct" & vbTab & "Totals for Report Summary" & vbTab & vbTab & vbTab & "23400.00" & vbTab & "2700.00" & vbTab & "12300.00" & vbTab & "11100.00" & vbTab & "0.00" & vbTab & "0.00", saExport(11))
+    End Sub
+
+    ' The History Audit report run from the Report Options screen (months picked with its own
+    ' buttons, so that it finds the history file of January 2026 from the test data): changes of
+    ' the January history against the current master (on the print preview), then the trial
+    ' balance of the net change (on the report view).
+    <Fact>
+    Public Sub HistoryAuditReportListsTheChangesSinceTheJanuaryHistory()
+        RequirePrinter()
+        Dim sWork As String = StartCompany()
+        Directory.CreateDirectory(Path.Combine(sWork, "EOM2026File1"))
+        File.Copy(HistoryFile(), Path.Combine(sWork, "EOM2026File1", "202601Master1.ppq"))
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("History Audit Report: Changes", "AR01 READ CW00 AR02 AR03", alMessages, bMonthButtons:=True)
+        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
+        Dim sAll As String = String.Join(vbLf, alRows)
+        Assert.Contains("Comparing records in the January, 2026 History File(#1)  to records in the current Master File(#2)", sAll)
+        ' ID 1's amount went from 10,000.00 to 12,000.00; ID 4 is gone from the master.
+        Assert.Contains("Changes to ID 000000000001", sAll)
+        Assert.Matches("#1= 10000\.00.*#2= 12000\.00.*\+2,000\.00", sAll)
+        Assert.Contains("ID 000000000004", sAll)
+        Assert.DoesNotContain("Changes to ID 000000000002", sAll)
+        ' The trial balance: ID 1 backed out and added again, ID 4 backed out; net -1,000.00.
+        Assert.Contains("000000000001) (-#1)Insurance premium 2026", sAll)
+        Assert.Contains("000000000004) (-Gone) Security deposit", sAll)
+        Assert.Matches("GrandTotal: 3 records for this Report\| \| \|-1,000\.00\|", sAll)
     End Sub
 
     <Fact>
@@ -298,27 +442,27 @@ Public Class ReportsTests
         Dim f As New FormReport
         Try
             ' Alpha: ?contains, -excludes, plain equals without case.
-            Assert.True(f.pfunFieldMeetsFilter(15, "Acme Insurance", "?acme"))
-            Assert.False(f.pfunFieldMeetsFilter(15, "Sample Software", "?acme"))
-            Assert.False(f.pfunFieldMeetsFilter(15, "Sample Software", "-Sample"))
-            Assert.True(f.pfunFieldMeetsFilter(15, "Acme Insurance", "-Sample"))
-            Assert.True(f.pfunFieldMeetsFilter(13, "ins", "INS" & vbCrLf & "SW"))
-            Assert.False(f.pfunFieldMeetsFilter(13, "RENT", "INS" & vbCrLf & "SW"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(15, "Acme Insurance", "?acme"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(15, "Sample Software", "?acme"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(15, "Sample Software", "-Sample"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(15, "Acme Insurance", "-Sample"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(13, "ins", "INS" & vbCrLf & "SW"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(13, "RENT", "INS" & vbCrLf & "SW"))
             ' ?blank and ?value.
-            Assert.True(f.pfunFieldMeetsFilter(16, "", "?blank"))
-            Assert.False(f.pfunFieldMeetsFilter(16, "T-1", "?blank"))
-            Assert.True(f.pfunFieldMeetsFilter(16, "T-1", "?value"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(16, "", "?blank"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(16, "T-1", "?blank"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(16, "T-1", "?value"))
             ' Numeric: whole values, both > and < must hold.
-            Assert.True(f.pfunFieldMeetsFilter(4, "9000.00", ">5000" & vbCrLf & "<10000"))
-            Assert.False(f.pfunFieldMeetsFilter(4, "12000.00", ">5000" & vbCrLf & "<10000"))
-            Assert.True(f.pfunFieldMeetsFilter(4, "12,000.00", "12000"))
-            Assert.False(f.pfunFieldMeetsFilter(4, "1000.00", "-1000"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(4, "9000.00", ">5000" & vbCrLf & "<10000"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(4, "12000.00", ">5000" & vbCrLf & "<10000"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(4, "12,000.00", "12000"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(4, "1000.00", "-1000"))
             ' Partial values: #start.length, and #n the n-th hyphenated part of a GL number.
-            Assert.True(f.pfunFieldMeetsFilter(15, "Acme Insurance", "#1.4" & vbCrLf & "ACME"))
-            Assert.False(f.pfunFieldMeetsFilter(15, "Sample Software", "#1.4" & vbCrLf & "ACME"))
-            Assert.True(f.pfunFieldMeetsFilter(9, "123-45-6789", "#2" & vbCrLf & "45"))
-            Assert.True(f.pfunFieldMeetsFilter(9, "123 45 6789", "#2" & vbCrLf & "45"))
-            Assert.False(f.pfunFieldMeetsFilter(9, "123-46-6789", "#2" & vbCrLf & "45"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(15, "Acme Insurance", "#1.4" & vbCrLf & "ACME"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(15, "Sample Software", "#1.4" & vbCrLf & "ACME"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(9, "123-45-6789", "#2" & vbCrLf & "45"))
+            Assert.True(ModFASB.pfunFieldMeetsFilter(9, "123 45 6789", "#2" & vbCrLf & "45"))
+            Assert.False(ModFASB.pfunFieldMeetsFilter(9, "123-46-6789", "#2" & vbCrLf & "45"))
         Finally
             f.Dispose()
         End Try
