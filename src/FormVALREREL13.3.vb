@@ -329,6 +329,8 @@ Partial Public Class FormVALREREL13
                         sError &= "Effective interest rate could not be calculated" & smfeed
                     Else
                         samRecord(16) = Format(dEIR, "#0.00000")
+                        ' The payment stream takes its yield from the original EIR (34).
+                        samRecord(34) = samRecord(16)
                     End If
                 End If
 

@@ -295,20 +295,20 @@ Partial Public Class FormVALREREL500RetroLoans
             RD(1) = "Totals"
             RD(2) = " " 'added to balance
             RD(3) = " " 'cash out
-            RD(4) = "=SUM(D14:D" & s 'sum additions
-            RD(5) = "=SUM(E14:E" & s 'inflow - cash flow
-            RD(6) = "=SUM(F14:F" & s 'stated interest
-            RD(7) = "=SUM(G14:G" & s 'amortization value
-            RD(8) = "=SUM(H14:H" & s 'interest income
+            RD(4) = "=SUM(D14:D" & s & ")" 'sum additions
+            RD(5) = "=SUM(E14:E" & s & ")" 'inflow - cash flow
+            RD(6) = "=SUM(F14:F" & s & ")" 'stated interest
+            RD(7) = "=SUM(G14:G" & s & ")" 'amortization value
+            RD(8) = "=SUM(H14:H" & s & ")" 'interest income
             RD(9) = " " 'unamortized discount
             RD(10) = " " 'carrying amount
             RD(11) = " " 'pool principal
             RD(12) = " " 'balance
             RD(13) = " " 'yield
             RD(14) = " " 'monthly yield
-            RD(15) = "=SUM(O14:O" & s 'scheudle cash
-            RD(16) = "=SUM(P14:P" & s 'running cash schedule
-            RD(17) = "=SUM(Q14:Q" & s 'running total adjustments
+            RD(15) = "=SUM(O14:O" & s & ")" 'scheudle cash
+            RD(16) = "=SUM(P14:P" & s & ")" 'running cash schedule
+            RD(17) = "=SUM(Q14:Q" & s & ")" 'running total adjustments
             RD(18) = " " 'adjustments posting months
             RD(19) = "=SUM(S14:S" & s & ")" 'cash balanci
             alExcel.Add(Join(RD, smdot))

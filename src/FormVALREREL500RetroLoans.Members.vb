@@ -519,6 +519,7 @@ Partial Class FormVALREREL500RetroLoans
             Else
                 dterm = modCalcTime(modGetDate(samRecord(3), True), modGetDate(samRecord(22), True), 1)
                 dterm += 1
+                samRecord(72) = Format(dterm, "#0")
             End If
         End If
 

@@ -324,6 +324,16 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Private Function CallOwn(ByVal sName As String, ByVal args As List(Of String), ByVal sAddress As String) As XLCellValue
             Dim e As XLError? = Nothing
             Select Case sName
+                Case "EFFECT" ' EFFECT(nominal_rate, npery): the annual rate of a nominal rate compounded npery times
+                    If args.Count < 2 Then Return XLError.IncompatibleValue
+                    Dim dNominal, dPeriods As Double
+                    e = Scalar(args(0), sAddress, dNominal)
+                    If e.HasValue Then Return e.Value
+                    e = Scalar(args(1), sAddress, dPeriods)
+                    If e.HasValue Then Return e.Value
+                    dPeriods = Math.Floor(dPeriods)
+                    If dNominal <= 0 OrElse dPeriods < 1 Then Return XLError.NumberInvalid
+                    Return (1 + dNominal / dPeriods) ^ dPeriods - 1
                 Case "NPV"
                     If args.Count < 2 Then Return XLError.IncompatibleValue
                     Dim dRate As Double

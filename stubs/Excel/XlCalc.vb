@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft Excel's automation library (Microsoft.Office.Interop.Excel), which these machines
 ' lack and no registry serves. This file: what the stand-in works out itself, since ClosedXML does not:
 ' Excel's reading of typed input (numbers, percents, currency, dates) and the worksheet functions RATE,
-' NPV and IRR, which ClosedXML 0.105.1 answers with #NAME?.
+' NPV, IRR and EFFECT, which ClosedXML 0.105.1 answers with #NAME?.
 Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports ClosedXML.Excel
@@ -119,7 +119,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
             Friend Arguments As New List(Of String)
         End Class
 
-        Private Shared ReadOnly rxOwn As New Regex("(?<![A-Z0-9_.])(RATE|NPV|IRR)\s*\(")
+        Private Shared ReadOnly rxOwn As New Regex("(?<![A-Z0-9_.])(RATE|NPV|IRR|EFFECT)\s*\(")
         Private Shared ReadOnly rxIsReference As New Regex("^\s*\$?[A-Z]{1,3}\$?[0-9]{1,7}(:\$?[A-Z]{1,3}\$?[0-9]{1,7})?\s*$")
 
         ''' <summary>The formula with the inside of its string literals blanked, so only its own text is searched.</summary>

@@ -107,13 +107,18 @@ Public Class BondDeferralTests
         End Sub
     End Class
 
-    ' The screen of menu code sCode, loaded, its calendar month set to December 2024, the rows of
-    ' sFile imported through its F6 (as after F7 read the file); returns the screen.
-    Private Shared Function ImportFile(f As Form, ByVal sFile As String) As Form
+    ' The screen of menu code sCode, loaded, its calendar month set to December 2024 (or, on the
+    ' date-to-date screen, its days from dFrom up to dTo), the rows of sFile imported through its
+    ' F6 (as after F7 read the file); returns the screen.
+    Private Shared Function ImportFile(f As Form, ByVal sFile As String, Optional ByVal dFrom As Date = #12/31/2024#, Optional ByVal dTo As Date = Nothing) As Form
         f.Show()
         Application.DoEvents()
         ' DP1 (the calendar month) is a WithEvents control, so it is reached through its property.
-        CType(f.GetType().GetProperty("DP1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = New Date(2024, 12, 31)
+        CType(f.GetType().GetProperty("DP1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = dFrom
+        If dTo <> Nothing Then
+            CType(f.GetType().GetProperty("DP2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = dTo
+            CallPrivate(f, "pfunAssignDays")
+        End If
         ' Under Mono a text box scrolled from the import's worker thread waits forever for an X
         ' event that the screen's own thread takes: the results box is made tall enough that its
         ' note needs no scrolling.
@@ -195,6 +200,10 @@ Public Class BondDeferralTests
                    Dim f As Form = ImportFile(New FormVALREREL44, "Bonds.txt")
                    AssertBondsAmortized(3, 8)
                    Assert.Contains("Error rows count: 1", ImportErrorRows(f))
+                   ' The trial balance, journal voucher and posting file report (2), as F8 sets it.
+                   SetPrivate(f, "bIncludeTheJournal", True)
+                   SetPrivate(f, "bIncludeDetail", True)
+                   AssertPostingFileWritten(f, "4100", "1500")
                    f.Close()
                End Sub)
     End Sub
@@ -210,6 +219,10 @@ Public Class BondDeferralTests
                    Dim sa() As String = Records().First(Function(r) r(30).Contains("discount"))
                    Assert.Equal(3200D, CDec(sa(4)))
                    Assert.Contains("Error rows count: 1", ImportErrorRows(f))
+                   ' The trial balance, journal voucher and posting file report (2), as F8 sets it.
+                   SetPrivate(f, "bIncludeTheJournal", True)
+                   SetPrivate(f, "bIncludeDetail", True)
+                   AssertPostingFileWritten(f, "4100", "1500")
                    f.Close()
                End Sub)
     End Sub
@@ -243,6 +256,7 @@ Public Class BondDeferralTests
                    Dim l = ContractRecords()
                    Assert.Equal(3, l.Count)
                    Assert.True(l.All(Function(r) Math.Abs(CDec(r(25))) > 0D))
+                   AssertPostingFileWritten(f, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub
@@ -259,23 +273,27 @@ Public Class BondDeferralTests
                    For Each sa In l
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))) + Math.Abs(CDec(sa(26))))
                    Next
+                   AssertPostingFileWritten(f, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub
 
     ' V16: date-to-date recognition (020): each row is recognized from its begin date up to its
-    ' calculate-to date; the row ending on 02/30/2024 is refused.
+    ' calculate-to date; the row ending on 02/30/2024 is refused. Calculated for the days of 2024,
+    ' both rows are recognized within them, so the journal voucher posts them.
     <Fact>
     Public Sub DateToDateRecognition()
         StartScreen("20")
         RunSta(Sub()
-                   Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt")
+                   Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt", #1/1/2024#, #1/1/2025#)
                    Dim l = ContractRecords()
                    Assert.Equal(2, l.Count)
-                   ' Both ended before December 2024: recognized in full.
+                   ' Both ended within 2024: recognized in full, all of it in the days calculated.
                    For Each sa In l
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))))
+                       Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(24))))
                    Next
+                   AssertPostingFileWritten(f, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub

@@ -291,6 +291,38 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' V2 (500): the retrospective loans Loans500.txt (each loan with its MONTH, SCHEDULE and
+    ' PAYMENTS rows) imported by F7 as of April 2024: each loan's term runs begin to maturity, its
+    ' schedule is worked out in the Excel formulas and the discount (par less price) is split
+    ' between what is recognized and what is left; the month's recognition is posted.
+    <Fact(Skip:="passes alone (-method), but the screens tested after it in the same process then stall under Mono: issue 10")>
+    Public Sub RetrospectiveLoansAreWorkedOutInTheirWorkbook()
+        StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL500RetroLoans
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500.txt", New Date(2024, 4, 30))
+                       Dim l = Records()
+                       Assert.True(2 = l.Count, f.RTB2.Text)
+                       Dim sa() As String = l.First(Function(r) r(30) = "R500-1")
+                       Assert.Equal("84", sa(72))
+                       Assert.Equal(20000D, CDec(sa(8)))
+                       Assert.Equal(CDec(sa(8)), CDec(sa(25)) + CDec(sa(26)))
+                       Assert.NotEqual(0D, CDec(sa(24)))
+                       Dim dMonth As Decimal = l.Sum(Function(r) CDec(r(24)))
+                       Assert.Contains("Apr'2024 recognition: " & Format(dMonth, "#,##0.00"), f.RTB2.Text)
+                       Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
+                       Assert.True(sPosting.Contains(vbTab & Format(Math.Abs(dMonth), "0.00")), sPosting)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASB.bmVALREREL72BusinessVersion = False
+            ModFASB.bmVALREREL72IsOmnibus = False
+        End Try
+    End Sub
+
 #End Region
 
 End Class

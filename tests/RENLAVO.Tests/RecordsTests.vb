@@ -601,6 +601,11 @@ Public Class RecordsTests
                    Clipboard.SetText(Join({"Account" & vbTab & "Amount" & vbTab & "Description",
                                            "6100EMP" & vbTab & "400.00" & vbTab & "Rent",
                                            "1400" & vbTab & "-400.00" & vbTab & "Prepaid rent"}, vbCrLf))
+                   ' The X clipboard answers once the paste text is offered.
+                   Dim dtWait As Date = Now.AddSeconds(5)
+                   Do While Not Clipboard.GetText().Contains("Prepaid rent") AndAlso Now < dtWait
+                       Application.DoEvents()
+                   Loop
                    Using d As New ScreenDriver
                        d.OnEveryScreen(GetType(FormReportView), Sub(v As Form) v.Close())
                        d.OnEveryScreen(GetType(FormViewClipboard), Sub(v As Form) v.Close())
