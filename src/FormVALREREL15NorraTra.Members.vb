@@ -346,15 +346,7 @@ Partial Public Class FormVALREREL15NorraTra
         MLVText = ""
         smFormReportViewSortStuff = ""
         If Not bmCancelPBar Then
-            salPage = modfunJVCreateUploadFile(smSSJournalCustomUploadCreate, almJVArray)
-            If Not bmCancelPBar AndAlso salPage.Count > 0 Then
-                modDatasubSaveAnyFile(smUSCcopyfile, "Posting file", salPage, False)
-                Dim ta As New ArrayList
-                For i As Integer = 0 To salPage.Count - 1
-                    ta.Add(CStr(salPage(i)).Replace(smFeed, ""))
-                Next
-                qsubCopyToClipboard(ta, True, smUSCcopyfile)
-            End If
+            qsubSaveJVPostingFile()
         End If
         salPage = New ArrayList
     End Sub

@@ -364,15 +364,7 @@ Partial Public Class FormVALREREL44
 
         If bmCancelPBar = False Then
             ' The posting file of the journal voucher is saved, then copied to the clipboard.
-            salPage = modfunJVCreateUploadFile(smSSJournalCustomUploadCreate, almJVArray)
-            If bmCancelPBar = False AndAlso salPage.Count > 0 Then
-                modDatasubSaveAnyFile(smUSCcopyfile, "Posting file", salPage, False)
-                Dim ta As New ArrayList
-                For iRow As Integer = 0 To salPage.Count - 1
-                    ta.Add(CStr(salPage(iRow)).Replace(smFeed, ""))
-                Next
-                qsubCopyToClipboard(ta, True, smUSCcopyfile)
-            End If
+            qsubSaveJVPostingFile()
         End If
         ' Puts back the standard samRecord layout for the current choice after the field remapping
         ' above.

@@ -861,4 +861,18 @@ Partial Public Class MasterForm
 
 #End Region
 
+    ''' <summary>
+    ''' The posting file of the journal voucher (almJVArray) in the custom upload layout: saved to
+    ''' smUSCcopyfile, then copied to the clipboard, unless the progress bar was cancelled.
+    ''' </summary>
+    Friend Sub qsubSaveJVPostingFile()
+        salPage = modfunJVCreateUploadFile(smSSJournalCustomUploadCreate, almJVArray)
+        If bmCancelPBar OrElse salPage.Count = 0 Then Return
+        modDatasubSaveAnyFile(smUSCcopyfile, "Posting file", salPage, False)
+        Dim ta As New ArrayList
+        For i As Integer = 0 To salPage.Count - 1
+            ta.Add(CStr(salPage(i)).Replace(smFeed, ""))
+        Next
+        qsubCopyToClipboard(ta, True, smUSCcopyfile)
+    End Sub
 End Class
