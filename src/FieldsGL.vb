@@ -152,8 +152,9 @@ Public Class FieldsGL
             allabelsA.Add(lb)
             alBoxes.Add(tb)
             ' Fields 4 and 8 are locked because psubF4 writes them itself: 4 is the balance and 8
-            ' is the last posting date. psubGetNextBox and psubGetPriorBox step over them.
-            Select Case i
+            ' is the last posting date. psubGetNextBox and psubGetPriorBox step over them. Only a
+            ' GL account has them; the other records edited here type their fields 4 and 8.
+            Select Case If(smAPPU = "GLQ" Or i = 30, i, 0)
                 Case 4
                     tb.Enabled = False
                     ToolTip1.SetToolTip(lb, "Locked out from access. Right click ""Field names"" for more information.")
@@ -794,7 +795,7 @@ Public Class FieldsGL
             If iCurrent = 29 Then
                 iCurrent = iCurrent - 1
             Else
-                If iCurrent = 3 Or iCurrent = 7 Then
+                If smAPPU = "GLQ" And (iCurrent = 3 Or iCurrent = 7) Then
                     iCurrent = iCurrent + 1
                 End If
             End If
@@ -821,7 +822,7 @@ Public Class FieldsGL
         Dim iCurrent As Integer
         Try
             iCurrent = alBoxes.IndexOf(iCurrentBox)
-            If iCurrent = 5 Or iCurrent = 9 Then
+            If smAPPU = "GLQ" And (iCurrent = 5 Or iCurrent = 9) Then
                 iCurrent = iCurrent - 1
             End If
             iCurrent = iCurrent - 1

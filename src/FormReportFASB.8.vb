@@ -304,8 +304,11 @@ Partial Public Class FormReportFASB
             lblNavigate.Visible = False
             LabelF1.Text = ModLabel.modLabelSetText(LabelF1, "Screen Help  F1")
             LabelF1.Visible = True
+            ' Month-end runs for one month: the import month shows "For" the month, as the
+            ' other applications' Report Options show it, and its Prior button changes it.
             If ModCustomer.bEOM Then
-                lblCalcDate1.Visible = False
+                lblCalcFrom.Text = "For"
+                lblCaclThru.Visible = False
                 lblCalcDate2.Visible = False
                 btnCalcThruPrior.Visible = False
                 btnCalcThruNext.Visible = False
@@ -315,7 +318,7 @@ Partial Public Class FormReportFASB
         RB1.Checked = True
         RB2.Checked = False
 
-        alHistoryFiles = New ArrayList
+        alHistoryFiles = ModFASB.modfunFASBHistoryFiles()
 
         psubPanelHistoryVisible()
 

@@ -461,7 +461,9 @@ Partial Public Class FormReportFASB
 
     ''' <summary>
     ''' The journal postings of the work file: each record's This Period recognition (field 24)
-    ''' debits field 9 and credits field 10; a negative amount switches the two sides.
+    ''' debits field 9 (the fee expense) and credits field 10 (its prepaid); an income fee (field 6
+    ''' "I") credits its income and debits its unearned fees, as DEQ's deferred revenue posts; a
+    ''' negative amount switches the two sides.
     ''' </summary>
     Private Function pfunWorkJournal() As ArrayList
         Dim alJV As New ArrayList
@@ -473,11 +475,16 @@ Partial Public Class FormReportFASB
             If dAmount = 0 Then Continue For
             Dim sDebit As String = "D"
             Dim sCredit As String = "C"
+            If InStr(UCase(samRecord(6)), "I") > 0 Then
+                sDebit = "C"
+                sCredit = "D"
+            End If
             If dAmount < 0 Then
                 dAmount *= -1
                 dJournalSwitches += dAmount
-                sDebit = "C"
-                sCredit = "D"
+                Dim sSide As String = sDebit
+                sDebit = sCredit
+                sCredit = sSide
             End If
             Dim sDescription As String = sMonth & samRecord(6) & " " & samRecord(30)
             alJV.Add(modfunAllocatePackJVArray(Trim(samRecord(9)), "", sDescription, sDebit, dAmount, samRecord(30)))

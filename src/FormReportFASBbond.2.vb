@@ -358,7 +358,9 @@ Partial Public Class FormReportFASBbond
 
                 qsubPBar(-1, 100, "Reading History.  Please wait ....  Task " & iTaskNumber + 1)
 
-                almRecords = modDataFunReadAnyFileNew(sHistoryFileName, "History File")
+                ' No history file for the month leaves nothing to read (an empty name would read the file
+                ' named last).
+                If Trim(sHistoryFileName) = "" Then almRecords = New ArrayList Else almRecords = modDataFunReadAnyFileNew(sHistoryFileName, "History File")
                 qsubPBar(102, 0, "")
 
             End If

@@ -159,13 +159,13 @@ Partial Public Class FormReportGL
     End Sub
 
     ''' <summary>
-    ''' Sets imError to the index of the first box from 1 to 14 whose Tag is "Error", or to 0 if
-    ''' there is none. balBoxes must hold at least 15 items.
+    ''' Sets imError to the index of the first date box (1 to 12) whose Tag is "Error", or to 0 if
+    ''' there is none.
     ''' </summary>
     Private Sub psubTestTag()
         Dim i As Integer
         imError = 0
-        For i = 1 To 14
+        For i = 1 To 12
             If CType(balBoxes.Item(i), TextBox).Tag Is "Error" Then
                 imError = i
                 Exit For

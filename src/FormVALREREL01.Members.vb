@@ -617,10 +617,6 @@ Partial Class FormVALREREL01
         ' Substring throws.
         Me.iKeepMyFormHeight = moddata.iMyFormHeight
 
-        PanelScreens.Top = 0
-        PanelScreens.Left = 0
-        ModColor.psubModColorBlueFade(Me, Me.PanelScreens)
-
         ' Function labels are laid left to right in the order F1, F2, F3, F6, F5, F9, F8, with
         ' gaps of 15, 20 or 30. For example, F1 at Left 0 puts F2 at 135 and F3 at 270.
         If qfunWin7() Then
@@ -872,25 +868,25 @@ Partial Class FormVALREREL01
         End Try
     End Sub
 
-    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             psubF1()
         End If
     End Sub
 
-    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             btnf2_Click(sender, New System.EventArgs)
         End If
     End Sub
 
-    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             btnf3_Click(sender, New System.EventArgs)
         End If
     End Sub
 
-    Private Sub LabelF3_VisibleChanged(sender As Object, e As System.EventArgs)
+    Private Sub LabelF3_VisibleChanged(sender As Object, e As System.EventArgs) Handles LabelF3.VisibleChanged
         LabelF8.Visible = LabelF3.Visible
         LabelF9.Visible = LabelF3.Visible
     End Sub

@@ -470,9 +470,16 @@ Public Class FormVALREREL08More
 			Dim sCode As String = sPieces(0)
 			' Row layout from the amortization list: field 3 feeds ThisMonth, field 7 feeds
 			' Accumulated, field 6 feeds Balance and field 8 is the day count.
-			amCR(1) = CDec(sPieces(3))
-			amCR(2) = CDec(sPieces(7))
-			amCR(3) = CDec(sPieces(6))
+			If ModDocVALREREL.smUSCchoice = "6" Then
+				' Sum of the years digits over the Term: moddata.modCalculate's method 2 for this
+				' month, as code 14 calculates it.
+				samRecord(6) = "2"
+				qsubCalcOneRecord(1)
+			Else
+				amCR(1) = CDec(sPieces(3))
+				amCR(2) = CDec(sPieces(7))
+				amCR(3) = CDec(sPieces(6))
+			End If
 			If dReversal < 0 Then
 				amCR(1) = amCR(1) * -1
 				amCR(2) = amCR(2) * -1

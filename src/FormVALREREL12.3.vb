@@ -584,7 +584,7 @@ Partial Public Class FormVALREREL12
         ' Ensure pBar removal every time.
         qsubPBar(alPastedArray.Count + 1, 0, " ")
 
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' sCalcDate goes back to the held date, since the second pass moves it forward.
         sCalcDate = sHoldCalcDate ' restore the date changed above
 

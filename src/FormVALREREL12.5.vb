@@ -7,7 +7,7 @@ Partial Public Class FormVALREREL12
     Dim sExcelReportFileName, sExcelReportFileNameOpened As String
     Dim iModCalcCounter As Integer
 
-    Dim bTheyPasted, bLVwasCopied As Boolean
+    Dim bTheyPasted As Boolean = True, bLVwasCopied As Boolean
 
     Friend WithEvents LabelF3 As System.Windows.Forms.Label
     Friend WithEvents LabelF2 As System.Windows.Forms.Label

@@ -486,7 +486,7 @@ Partial Public Class FormVALREREL13
             sRTB2 = sRTB2 & "No records were pasted." & smFeed
         End If
 
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         'and restore!
         sCalcDate = sOriginalCalcDate
         qsubPBar(alPastedArray.Count + 1, 0, " ")

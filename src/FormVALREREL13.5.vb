@@ -21,7 +21,7 @@ Partial Public Class FormVALREREL13
 	Private sExcelReportFileName As String
 	Private sExcelReportFileNameOpened As String
 	Private bIncludeDetail As Boolean
-	Private bTheyPasted As Boolean
+	Private bTheyPasted As Boolean = True
 
 	Private Sub psubF6()
 

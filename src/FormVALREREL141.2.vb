@@ -1294,7 +1294,7 @@ Partial Public Class FormVALREREL141
 
         ' The recap text is built across the whole method and written to RTB2 once here, on
         ' every path.
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
         Dim lbar As Integer
         lbar = CInt(Val(LBar2.Text))

@@ -7,6 +7,41 @@ Partial Public Class FormVALREREL141
     Private sFileImportDate As String
     Private bWeHaveaPriorMonthMasterFile As Boolean  '2022.07.26
 
+    ''' <summary>
+    ''' A row's double-click: the record's pool schedule, written to the workbook by the Excel thread.
+    ''' </summary>
+    Private Sub ListView1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
+
+        iRetroViewWhichSchedule = 0
+        If ListView1.Items.Count = 0 Then Exit Sub
+        qsubGetListViewIndex(ListView1)
+        Dim iindex As Integer
+        ' alindex maps the list row to a record index; "No" (total rows) opens nothing.
+        Try
+            If UCase(CStr(alindex(qIndex))) = "NO" Then Exit Sub
+            iindex = CInt(alindex(qIndex))
+        Catch ex As Exception
+            Exit Sub
+        End Try
+        If iindex < 0 OrElse iindex >= almRecords.Count Then Exit Sub
+
+        Dim alpaymentstream As New ArrayList
+        alpaymentstream.Add(almRecords(iindex))
+        ModFASBUSCLoans141.modfunFASBLoanPaymentStream141(sCalcDate, False, alpaymentstream, 0, smVALREREL502FileImportDate)
+        If alFASBErrors.Count < 2 Then
+            oThread = New Thread(AddressOf psubOpenExcelThreadStart)
+            qsubPBarStartoThread(Me, "Populate Excel")
+        Else
+            Dim sMsg As String = smFeed
+            For i As Integer = 1 To alFASBErrors.Count - 1
+                sMsg &= alFASBErrors(i) & smFeed
+            Next
+            qsubOK(sMsg, "Unable to produce schedule")
+        End If
+        alFASBErrors = New ArrayList
+
+    End Sub
+
     Private Sub psubOpenExcelThreadStart()
         Try
 
@@ -33,6 +68,17 @@ Partial Public Class FormVALREREL141
         ModListView.bmAllowPBarToCancel = False
 
     End Sub
+    Private Sub LabelF8_VisibleChanged(sender As Object, e As EventArgs) Handles LabelF8.VisibleChanged
+        ' As on the sibling screens: the menus that report on or copy this screen are enabled only
+        ' while LabelF8 is visible (after a calculation). Each menu system holds only its own items.
+        For Each mi As MenuItem In New MenuItem() {mmenuF8, mMenuF2, mmenucash}
+            If mi IsNot Nothing Then mi.Enabled = LabelF8.Visible
+        Next
+        For Each tsmi As ToolStripMenuItem In New ToolStripMenuItem() {menuReportsThisScreen, menuReportsReportList, menuCashFlow, menuFileCopy}
+            If tsmi IsNot Nothing Then tsmi.Enabled = LabelF8.Visible
+        Next
+    End Sub
+
     Private Sub CashFlowReport_click(sender As Object, e As EventArgs)
 
         ' The report is refused unless both dates give the same value from modDateYYMM.
@@ -455,7 +501,8 @@ Partial Public Class FormVALREREL141
 
                 ' Only the text before the first dot is kept, so "202403Loans.v2.xlsx" yields
                 ' "202403Loans".
-                Dim sSplitSelectedFiles() As String = Split(sExcelReportFileNameOpened, "\", -1, CompareMethod.Text)
+                ' The platform's separator first: the file dialog gives a path of its own kind.
+                Dim sSplitSelectedFiles() As String = Split(System.IO.Path.GetFileName(sExcelReportFileNameOpened), "\", -1, CompareMethod.Text)
                 sLoanFileNameOnly = sSplitSelectedFiles(UBound(sSplitSelectedFiles))
                 sSplitSelectedFiles = Split(sLoanFileNameOnly, ".", -1, CompareMethod.Text)
                 sLoanFileNameOnly = sSplitSelectedFiles(0)

@@ -934,7 +934,7 @@ Partial Public Class FormVALREREL15
             almRecords = New ArrayList 'reset for next pass
         End If
 
-        moddocumentation.psubModDocCreateRichTextBox(Me.RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(Me.RTB2, True, sRTB2)
         sCalcDate = sSaveCF
         moddata.amCF(1) = sSaveCF
         moddata.amCF(2) = sSaveCF

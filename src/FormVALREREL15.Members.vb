@@ -170,6 +170,7 @@ Partial Public Class FormVALREREL15
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
         alSTarray = New ArrayList
+        If bTheyPasted OrElse bTheFileWasImported Then alReDoArray = New ArrayList
         Me.Cursor = Cursors.WaitCursor
         mMenuF2.Enabled = False
         mMenuF3.Enabled = False

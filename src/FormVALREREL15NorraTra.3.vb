@@ -973,7 +973,7 @@ Partial Public Class FormVALREREL15NorraTra
             alGraph = New ArrayList
             almRecords = New ArrayList
         End If
-        psubModDocCreateRichTextBox(Me.RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(Me.RTB2, True, sRTB2)
 
         ' Restores the picker-based calc date and amCF that the second pass shifted. Every path
         ' reaches this point, so later calculations never see the shifted date.

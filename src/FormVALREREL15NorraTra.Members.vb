@@ -141,7 +141,7 @@ Partial Public Class FormVALREREL15NorraTra
     End Sub
 
     Private Function pfunPasteData() As Boolean
-        If bTheFileWasImported Then Return alPastedArray.Count > 0
+        If bTheFileWasImported OrElse Not bTheyPasted Then Return alPastedArray.Count > 0
         alPastedArray = New ArrayList
         Dim smsg As String = ""
         Try
@@ -167,6 +167,7 @@ Partial Public Class FormVALREREL15NorraTra
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
         alSTarray = New ArrayList
+        If bTheyPasted OrElse bTheFileWasImported Then alReDoArray = New ArrayList
         Me.Cursor = Cursors.WaitCursor
         mMenuF2.Enabled = False
         mMenuF3.Enabled = False

@@ -2031,7 +2031,7 @@ Partial Public Class FormVALREREL17
         End If
         ' iLongTermMonths is restored on every path, including a canceled or empty import.
         iLongTermMonths = iLongTermMonthsOriginal
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' This undoes the second-pass date shift so later code sees the picker's calculation date
         ' again. Keep it after everything that reads sCalcDate or amCF.
         sCalcDate = sSaveSmCalcDate

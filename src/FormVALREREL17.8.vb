@@ -31,7 +31,7 @@ Partial Public Class FormVALREREL17
 #End Region
 #Region "booleans"
 
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
     Private bLVwasCopied As Boolean
 
 #End Region

@@ -1273,7 +1273,7 @@ Partial Public Class FormVALREREL18
             almRecords = New ArrayList
          End If
 
-         ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+         ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
          ' This restores the month for other users of sCalcDate and amCF after the second-pass
          ' shift.

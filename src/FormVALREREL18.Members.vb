@@ -62,8 +62,6 @@ Partial Public Class FormVALREREL18
     End Sub
 
     Private Sub btnf6_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' F6 takes the records from the clipboard.
-        bTheyPasted = True
         bTheFileWasImported = False
         psubF6()
     End Sub
@@ -121,7 +119,6 @@ Partial Public Class FormVALREREL18
     Private Sub psubF7()
         Dim OpenFileDialog1 As New OpenFileDialog
         bTheFileWasImported = False
-        bTheyPasted = False
         If Not bmOkayToOpenAndImportAFile Then
             Dim fol As New ClassOpenAFile2012Dec
             OpenFileDialog1.Filter = fol.ClassOpenAFileBrowseFilters(2)
@@ -143,7 +140,7 @@ Partial Public Class FormVALREREL18
     End Sub
 
     Private Function pfunPasteData() As Boolean
-        If bTheFileWasImported Then Return alPastedArray.Count > 0
+        If bTheFileWasImported OrElse Not bTheyPasted Then Return alPastedArray.Count > 0
         alPastedArray = New ArrayList
         Dim smsg As String = ""
         Try
@@ -169,6 +166,7 @@ Partial Public Class FormVALREREL18
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
         alSTarray = New ArrayList
+        If bTheyPasted OrElse bTheFileWasImported Then alReDoArray = New ArrayList
         Me.Cursor = Cursors.WaitCursor
         mMenuF2.Enabled = False
         mMenuF3.Enabled = False
@@ -178,7 +176,6 @@ Partial Public Class FormVALREREL18
             oThread = New System.Threading.Thread(AddressOf psubF6ThreadForPPQ)
             qsubPBarStartoThread(Me, "Importing a file")
         End If
-        bTheyPasted = False
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
     End Sub

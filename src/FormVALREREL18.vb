@@ -25,7 +25,7 @@ Partial Public Class FormVALREREL18
 
     Private sWasDate As String         'must have date to paste
 
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
 
     Private sCalcDate As String
     Private mMenuF5 As System.Windows.Forms.MenuItem

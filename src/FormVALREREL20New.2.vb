@@ -967,7 +967,7 @@ Partial Public Class FormVALREREL20New
             alGraph = New ArrayList
             almRecords = New ArrayList
         End If
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         sCalcDate = sSaveCalcDate
         bmodU04CalculateActualDays = False
         bmodU04IncludeThruDate = False

@@ -95,7 +95,8 @@ Partial Public Class FormVALREREL20New
     Private Sub psubF7()
         Dim OpenFileDialog1 As New OpenFileDialog
         bTheFileWasImported = False
-        bTheyPasted = False
+        ' A file's rows are new input, as pasted rows are: psubF6 starts its lists over.
+        bTheyPasted = True
         If Not bmOkayToOpenAndImportAFile Then
             Dim fol As New ClassOpenAFile2012Dec
             OpenFileDialog1.Filter = fol.ClassOpenAFileBrowseFilters(2)
@@ -252,15 +253,7 @@ Partial Public Class FormVALREREL20New
         MLVText = ""
         smFormReportViewSortStuff = ""
         If Not bmCancelPBar Then
-            salPage = modfunJVCreateUploadFile(smSSJournalCustomUploadCreate, almJVArray)
-            If Not bmCancelPBar AndAlso salPage.Count > 0 Then
-                modDatasubSaveAnyFile(smUSCcopyfile, "Posting file", salPage, False)
-                Dim ta As New ArrayList
-                For i As Integer = 0 To salPage.Count - 1
-                    ta.Add(CStr(salPage(i)).Replace(smFeed, ""))
-                Next
-                qsubCopyToClipboard(ta, True, smUSCcopyfile)
-            End If
+            qsubSaveJVPostingFile()
         End If
         salPage = New ArrayList
     End Sub

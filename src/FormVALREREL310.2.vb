@@ -904,7 +904,7 @@ Partial Public Class FormVALREREL310
         End If
         ' Every path, cancel included, reaches this point. RTB2 is therefore always rebuilt, and
         ' EndUpdate always pairs with the BeginUpdate at the top.
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         sCalcDate = sCalcDateWas 'restore original value
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
     End Sub

@@ -480,7 +480,7 @@ Partial Public Class FormVALREREL40Omnibus
             sRTB2 &= "Be up and running in no time" & smFeed
             sRTB2 &= "     You can even preserve current deferral balances (no adjusting journal entries)." & smFeed
         End If
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' The calculation date is taken from DP1 on every path, including when too few rows were
         ' pasted.
         sCalcDate = ChangeToMDY(DP1.Value.ToShortDateString)

@@ -1,5 +1,44 @@
 Partial Class FormVALREREL41
 
+    ''' <summary>
+    ''' "Update Schedule F7": the typed terms are tested and moved into samRecord, the effective
+    ''' rate is solved from them (or the override taken) and shown, and the schedule is filled.
+    ''' </summary>
+    Private Sub BtnDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDisplay.Click
+        Dim sMsg As String = pfunMoveTextToVariables()
+        If sMsg = "" Then
+            dEIR = modfunFASBBondCalculateRate()
+            If dEIRoverride <> 0 Then dEIR = dEIRoverride
+            If dEIR <= -9999 Then sMsg = "Effective interest rate could not be calculated" & smFeed
+        End If
+        If sMsg <> "" Then
+            psubdisplayerror(sMsg)
+            Exit Sub
+        End If
+        samRecord(16) = Format(dEIR, "#0.00000")
+        samRecord(34) = samRecord(16)
+        TboxEIRC.Text = samRecord(16)
+        psubFillListView()
+    End Sub
+
+    ''' <summary>
+    ''' The keys the screen's labels name: F1 help, F2 print, F3 copy, F4 or Escape close, F7 update.
+    ''' </summary>
+    Private Sub FormVALREREL41_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                psubF1()
+            Case Keys.F2
+                If LabelF2.Visible Then btnf2_Click(sender, e)
+            Case Keys.F3
+                If LabelF3.Visible Then btnf3_Click(sender, e)
+            Case Keys.F4, Keys.Escape
+                psubEscape()
+            Case Keys.F7
+                BtnDisplay_Click(sender, e)
+        End Select
+    End Sub
+
     Private Sub psubSetDesiredBlank()
         PanelDesired.Visible = False
         LabelDDiscount.Text = "Discount"

@@ -513,7 +513,7 @@ Partial Public Class FormVALREREL44
             sRTB2 &= "No records were imported." & smFeed
         End If
 
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
         ' sCalcDate may have moved to the end of the second period. This restores the date taken
         ' from DP1, or the entry value when nothing was pasted.

@@ -14,7 +14,7 @@ Partial Public Class FormVALREREL44
     Dim bParAmortizationReport As Boolean
     Dim sExcelReportFileNameOpened As String
     Dim bIncludeDetail As Boolean
-    Dim bTheyPasted As Boolean
+    Dim bTheyPasted As Boolean = True
 
     ''' <summary>
     ''' Builds report rows from almRecords by remapping samRecord fields per report type. It then

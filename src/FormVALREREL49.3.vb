@@ -578,7 +578,7 @@ Partial Public Class FormVALREREL49
         Else
             sRTB2 = sRTB2 & "No records were imported." & smFeed
         End If
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
         ' sCDCalcDateWas was reset to the picker date, so this undoes the second-pass shift rather
         ' than bringing back the value from before the call.

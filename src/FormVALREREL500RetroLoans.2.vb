@@ -1137,7 +1137,7 @@ Partial Public Class FormVALREREL500RetroLoans
         If bmMarketing = True Then
         Else
         End If
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
 
         ' sCalcDate is restored from sBivStartDate. When rows were imported, that holds the DP1

@@ -357,23 +357,23 @@ Partial Public Class FormVALREREL500RetroLoans
             samRecord(75) = "0.00"
             '^^^^ end of excel format CSV
 
-            TboxPrincipal.Text = Trim(sa(1))
-            TboxTerm.Text = sa(2)
-            TboxIncome.Text = sa(3)
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sa(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sa(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sa(3))
             ' The "%" sign is stripped so a value such as "5.25%" is read as 5.25.
-            TboxRate.Text = Trim(sa(4).Replace("%", ""))
-            TboxPayment.Text = Trim(sa(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sa(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sa(5).Replace("%", "")))
             ' A blank column F is accepted as 0.00 only when column F holds issue or acquisition
             ' costs. In every other case it stays blank for validation.
             If Trim(TboxPayment.Text) = "" Then
                 If bDoingIssueCosts Or bColumnFisIssueCosts Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                 End If
             End If
             'acquisition costs rarely start out at 0
             If Trim(TboxPayment.Text) = "" Then
                 If bColumnFisAcquisitionCosts Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                 End If
             End If
             Dim sMsg As String = ""

@@ -1046,7 +1046,7 @@ Partial Public Class FormVALREREL501Retro
         End If
 
         ' Every path, including cancel and no records, ends by writing the recap text.
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
         sCalcDate = sSaveCalcDate
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)

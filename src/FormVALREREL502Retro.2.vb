@@ -901,7 +901,7 @@ Partial Public Class FormVALREREL502Retro
             ' lines.
             sRTB2 = "Canceled" & smFeed
         End If
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' sCalcDate may have been moved forward for the second pass, so it is set back to the
         ' as-of date here.
         sCalcDate = sAsOfDateName

@@ -30,7 +30,7 @@ Partial Public Class FormVALREREL52
     Private Sub FormJournalPaste_KeyDown( _
         ByVal sender As Object, _
         ByVal e As System.Windows.Forms.KeyEventArgs _
-        )
+        ) Handles MyBase.KeyDown
 
         smKeyDown = e.KeyCode
         Select Case smKeyDown

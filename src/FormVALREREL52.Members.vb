@@ -541,8 +541,8 @@ Partial Class FormVALREREL52
                 dpayment = CDbl(TboxPayment.Text)
                 If dpayment = Nothing Then dpayment = 0 'new 10/15/2014 may be blank for this schedule
                 If pfuntesttextboxes = "" Then
-                    'make payment a negative - payment = deferral acct used
-                    dpayment = dprincipal + dpayment
+                    ' A price under 200 is a percent of par (98.64), otherwise dollars (98,640.00).
+                    If dpayment < 200 Then dpayment = dprincipal * (dpayment / 100)
                     If dpayment = Nothing Then dpayment = 0
                     Try
                         ' This is the price per 100 of par. 99,500 / 100,000 * 100 gives 99.50000.

@@ -260,6 +260,29 @@ Partial Class FormVALREREL58
         BtnDisplay_Click(sender, New System.EventArgs)
     End Sub
 
+    ''' <summary>
+    ''' The keys the screen's labels name: F1 help, F2 print, F3 copy, F4 or Escape close,
+    ''' F7 update, F8 Open Excel, F9 paste.
+    ''' </summary>
+    Private Sub FormVALREREL58_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                btnf1_Click(sender, e)
+            Case Keys.F2
+                If LabelF2.Visible Then btnf2_Click(sender, e)
+            Case Keys.F3
+                If LabelF3.Visible Then btnf3_Click(sender, e)
+            Case Keys.F4, Keys.Escape
+                btnEscape_Click(sender, e)
+            Case Keys.F7
+                btnf7_Click(sender, e)
+            Case Keys.F8
+                If LabelF8.Visible Then btnf8_Click(sender, e)
+            Case Keys.F9
+                If LabelF9.Visible Then btnf9_Click(sender, e)
+        End Select
+    End Sub
+
     Private Sub psubdisplayerror(ByVal serror As String)
         ' An empty error text still produces a message, so the user is never left without
         ' feedback.
@@ -1022,9 +1045,6 @@ Partial Class FormVALREREL58
         LabelF3.Visible = True
         mMenuF2.Enabled = True
         mMenuF3.Enabled = True
-        ' File Open and Copy follow the F2 and F3 menu states.
-        menuFileOpen.Enabled = mMenuF2.Enabled
-        menuFileCopy.Enabled = mMenuF3.Enabled
 
         ModListView.psubListViewSetHorizontalBar(ListView1, LBar2)
         Me.Cursor = System.Windows.Forms.Cursors.Default

@@ -184,7 +184,7 @@ Partial Public Class FormVALREREL584RetroMCA
         bmAllowPBarToCancel = True
         Dim alJunk As ArrayList
 
-        alJunk = modExcelFormulas.modExcelVALREREL584(samRecord, sParOrPrincipal, iRetroViewWhichSchedule, sFileMonthForSchedule, sCalcDate)
+        alJunk = modExcelFormulas.modExcelVALREREL584(samRecord, sParOrPrincipal, iRetroViewWhichSchedule, smVALREREL502FileImportDate, sCalcDate)
 
         ' A non-empty result is shown as an error. Item 0 is never displayed; the messages start
         ' at item 1.

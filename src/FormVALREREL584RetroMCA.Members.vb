@@ -135,6 +135,17 @@ Partial Class FormVALREREL584RetroMCA
             bImportFileIsLoanFile = True
             sLabelFileNameText = System.IO.Path.GetFileName(sFileName)
             sLoanFileNameOnly = Split(sLabelFileNameText, ".")(0)
+            ' The file's month (File YYYYMM Date) is the month its name starts with (YYYYMM), to
+            ' which the calendar is set; a name without one takes the calendar's month.
+            sCalendarRestrictionDate = ""
+            If sLoanFileNameOnly Like "######*" Then
+                sCalendarRestrictionDate = sLoanFileNameOnly.Substring(0, 6)
+                psubSetNewCalendarDate()
+            End If
+            Dim sFileMonth As String = ChangeToMDY(DP1.Value.ToShortDateString)
+            smVALREREL502FileImportDate = sFileMonth.Substring(0, 2) & "/01/" & sFileMonth.Substring(6, 4)
+            ' A new file is calculated for its first deferral; another is chosen afterwards.
+            imVALREREL584FeeToImport = 1
             ' History mode compares the deals with last month's: the deals file's name starts YYYYMM.
             If bmVALREREL584UseHistoryFiles Then
                 modsubVALREREL584SetHistoryFileNames(sFileName, sLoanFileNameOnly)

@@ -434,7 +434,7 @@ Partial Public Class FormVALREREL71Bonds
     ''' Each function key acts only while its label or button is visible, so hiding a control also
     ''' disables its key. Escape and F1 always act.
     ''' </summary>
-    Private Sub FormJournalPaste_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub FormJournalPaste_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
 
         smKeyDown = e.KeyCode
 

@@ -34,7 +34,7 @@ Partial Public Class FormVALREREL71Bonds
         psubPrintPrefs()
     End Sub
 
-    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF1.MouseUp
         If e.Button = MouseButtons.Left Then psubF1()
     End Sub
 
@@ -264,7 +264,7 @@ Partial Public Class FormVALREREL71Bonds
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub BtnDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDisplay.Click
 
         Dim e2 As New EventArgs
         ' Runs the rate or price step first. Its bErrorOccurred result decides whether a schedule
@@ -317,7 +317,7 @@ Partial Public Class FormVALREREL71Bonds
             psubPrintListView(False)
         End If
     End Sub
-    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button = MouseButtons.Left Then
             Dim e2 As New EventArgs
             btnf2_Click(sender, e2)
@@ -389,7 +389,7 @@ Partial Public Class FormVALREREL71Bonds
 
     End Sub
 
-    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = MouseButtons.Left Then
             Dim e2 As New EventArgs
             btnf3_Click(sender, e2)

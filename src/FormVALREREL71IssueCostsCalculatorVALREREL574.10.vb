@@ -279,7 +279,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub
 
-    Private Sub BtnDisplay_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BtnDisplay_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnDisplay.Click
         Dim eArgs As New System.EventArgs
         BtnEIR_Click(sender, eArgs)
         If Not bErrorOccurred Then

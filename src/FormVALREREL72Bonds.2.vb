@@ -1442,7 +1442,7 @@ Partial Public Class FormVALREREL72Bonds
 
 
 
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' Restores the valuation date saved at the start, undoing the second-pass shift of
         ' sCalcDate.
         sCalcDate = sKeepValuationDate

@@ -1455,7 +1455,7 @@ Partial Public Class FormVALREREL72CyleVia
 
         End If
 
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
         ' Restores the date saved before the second pass moved it forward.
         sCalcDate = holdsSCalcDate

@@ -28,7 +28,7 @@ Partial Public Class FormVALREREL72CyleVia
     Dim alPastedArray As ArrayList
     Dim sWasDate As String
 
-    Dim bTheyPasted As Boolean
+    Dim bTheyPasted As Boolean = True
 
     Dim _
                 mMenuNETReport As System.Windows.Forms.MenuItem, _

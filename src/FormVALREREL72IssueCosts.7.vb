@@ -116,7 +116,7 @@ Partial Public Class FormVALREREL72IssueCosts
     ''' <summary>
     ''' pfunPasteData does nothing and returns True unless this is True.
     ''' </summary>
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
     Private Sub psubF7()
         ' F7 also works in marketing mode even when its label is hidden.
         If LabelF7.Visible = True Or ModCustomer.bmMarketing = True Then

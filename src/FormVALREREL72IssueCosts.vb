@@ -1413,7 +1413,7 @@ Partial Public Class FormVALREREL72IssueCosts
             sRTB2 &= "No records were imported." & smFeed
         End If
 
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
         ' Restores the saved date, so the second-pass shift does not outlast this method.
         sCalcDate = sSaveCalcDate

@@ -1050,7 +1050,7 @@ Private Sub psubFillListViewForBonds()
         End If
 
 
-        psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' Puts back the date saved at the start, undoing the second-pass shift for later code.
         sCalcDate = sWasCalcdate
 

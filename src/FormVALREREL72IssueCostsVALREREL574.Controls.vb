@@ -159,7 +159,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
     Dim bParAmortizationReport As Boolean
     Dim bTakeAllThisMonth As Boolean
     Dim bTheFileWasImported As Boolean
-    Dim bTheyPasted As Boolean
+    Dim bTheyPasted As Boolean = True
     Dim bUseReportView As Boolean
     Dim dGroupTotalExtensions(,) As Double
     Dim iMaturedEarly As Integer

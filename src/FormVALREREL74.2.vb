@@ -1454,7 +1454,7 @@ Partial Public Class FormVALREREL74
 
         If Not bmMarketing Then
         End If
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' This restores sCalcDate to the picker date, or to its entry value when nothing was
         ' pasted, undoing the second-pass period end set above.
         sCalcDate = sWasCalculationDate

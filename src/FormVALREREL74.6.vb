@@ -32,7 +32,7 @@ Partial Public Class FormVALREREL74
     Dim bFirstRowPastedOkay As Boolean
     Dim alPastedArray As ArrayList
     Dim sWasDate As String
-    Dim bTheyPasted As Boolean
+    Dim bTheyPasted As Boolean = True
 
     ''' <summary>
     ''' Imports the pasted bond rows: it resets per-import state, trims rows at a STOP row, may ask

@@ -1,6 +1,6 @@
 Partial Class FormVALREREL76
 
-    Private Sub BtnDisplay_Click(sender As Object, e As EventArgs)
+    Private Sub BtnDisplay_Click(sender As Object, e As EventArgs) Handles BtnDisplay.Click
         'This is just a rename of the BtnEIR Click procedure contained in mastermodule
 
 
@@ -973,6 +973,8 @@ Partial Class FormVALREREL76
                             dpayment *= -1
                             TboxPayment.Text = Format(dpayment, "##.00000")
                         End If
+                        ' A price under 200 is a percent of par (98.64), otherwise dollars (98,640.00).
+                        If dpayment < 200 Then dpayment = dprincipal * (dpayment / 100)
                 End Select
 
                 ' Price, discount and premium are written only while no error has been collected.

@@ -1301,7 +1301,7 @@ Partial Public Class FormVALREREL78
             sRTB2 = sRTB2 & "No records were imported." & smFeed
         End If
 
-        Call psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         ' sDateCopy was reset to the picker date when rows exist. sCalcDate therefore ends at the
         ' period start, not at the second-pass end date.
         sCalcDate = sDateCopy

@@ -24,7 +24,7 @@ Partial Public Class FormVALREREL78
     Private alPastedArray As ArrayList
     Private alReDoArray As ArrayList
     Private sWasDate As String
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
 
     Friend WithEvents LabelF3 As System.Windows.Forms.Label
     Friend WithEvents LabelF2 As System.Windows.Forms.Label

@@ -1393,7 +1393,7 @@ Partial Public Class FormVALREREL80
         '
         ' *********************************
         If binnermonthsOkayToDisplayListView Then
-            psubModDocCreateRichTextBox(Me.RTB2, True, sRTB2)
+            ModInvokeDelegates.ModInvokeCreateRichTextBox(Me.RTB2, True, sRTB2)
         End If
         '
         sCalcDate = sTempCalculationDate

@@ -300,15 +300,15 @@ Partial Public Class FormVALREREL80
             samRecord(51) = ""
             samRecord(52) = ""
 
-            TboxPrincipal.Text = Trim(arPassed(1))
-            TboxTerm.Text = arPassed(2)
-            TboxIncome.Text = arPassed(3)
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(arPassed(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, arPassed(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, arPassed(3))
 
             'Adjusted Coupon Rate: If it's blank, set it to "0"
-            TboxRate.Text = Trim(arPassed(4).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(arPassed(4).Replace("%", "")))
             ' The rate is only taken from column E in VALREREL82 mode. Otherwise it is forced to zero.
-            If Not bmVALREREL80isVALREREL82 Then TboxRate.Text = "0.00000"
-            TboxPayment.Text = Trim(arPassed(5).Replace("%", ""))
+            If Not bmVALREREL80isVALREREL82 Then ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, "0.00000")
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(arPassed(5).Replace("%", "")))
             Try
                 dTrackOriginalAndNewProceeds = TboxPayment.Text
             Catch ex As Exception
@@ -398,7 +398,7 @@ Partial Public Class FormVALREREL80
                                 ' This replaces the column F proceeds placed in TboxPayment, and
                                 ' it happens before the textbox test reads it. Example: face
                                 ' 1,000,000, expense 2,000 and revenue 5,000 give 997,000.00.
-                                TboxPayment.Text = Format(dFaceValue + dExpense - dRevenue, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValue + dExpense - dRevenue, "#,##0.00"))
 
                                 'Get the rows commissions income/expense variables ready
                                 If bJustTestingIfMultipleFeesAreGood Then
@@ -444,7 +444,7 @@ Partial Public Class FormVALREREL80
                                 If dExpense < 0 Then
                                     sErrorMessage &= "Invalid Column U: " & arPassed(20) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dFaceValue + dExpense - dRevenue, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValue + dExpense - dRevenue, "#,##0.00"))
 
                                 'Get the rows commissions income/expense variables ready
                                 If bJustTestingIfMultipleFeesAreGood Then
@@ -476,7 +476,7 @@ Partial Public Class FormVALREREL80
                                 If dExpense < 0 Then
                                     sErrorMessage &= "Invalid Column Y: " & arPassed(24) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dFaceValue + dExpense - dRevenue, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValue + dExpense - dRevenue, "#,##0.00"))
 
                                 'Get the rows commissions income/expense variables ready
                                 If bJustTestingIfMultipleFeesAreGood Then
@@ -508,7 +508,7 @@ Partial Public Class FormVALREREL80
                                 If dExpense < 0 Then
                                     sErrorMessage &= "Invalid Column AC: " & arPassed(28) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dFaceValue + dExpense - dRevenue, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValue + dExpense - dRevenue, "#,##0.00"))
 
                                 'Get the rows commissions income/expense variables ready
                                 If bJustTestingIfMultipleFeesAreGood Then
@@ -691,7 +691,7 @@ Partial Public Class FormVALREREL80
                 ' dnoterate and cost-basis column 40 before the EIR is calculated.
                 If sEarlyRedemptionDate <> "" Then
                     samRecord(1) = sCouponInterest
-                    TboxRate.Text = samRecord(1)
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, samRecord(1))
                     dnoterate = CDbl(TboxRate.Text)
                     samRecord(40) = samRecord(1)
                 End If

@@ -324,7 +324,7 @@ Partial Public Class FormVALREREL81
     End Sub
 
 
-    Private Sub FormJournalPaste_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
+    Private Sub FormJournalPaste_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Integer = eventArgs.KeyCode
         smKeyDown = KeyCode
         Dim Shift As Integer = eventArgs.KeyData \ &H10000

@@ -27,7 +27,7 @@ Partial Public Class FormVALREREL81
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
-    Private Sub BtnDisplay_Click(sender As Object, e As EventArgs)
+    Private Sub BtnDisplay_Click(sender As Object, e As EventArgs) Handles BtnDisplay.Click
         'This is just a rename of the BtnEIR Click procedure contained in mastermodule
 
 

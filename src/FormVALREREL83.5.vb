@@ -31,7 +31,7 @@ Partial Public Class FormVALREREL83
     ''' and 67 is the C key. Each function key only acts while its label is visible, so the keyboard
     ''' can never run an action the screen is hiding.
     ''' </summary>
-    Private Sub FormJournalPaste_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub FormJournalPaste_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         smKeyDown = CStr(e.KeyCode)
         Select Case smKeyDown
             Case "27"
@@ -314,7 +314,7 @@ LoopThroughDesired:
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub BtnDisplay_Click(sender As Object, e As EventArgs)
+    Private Sub BtnDisplay_Click(sender As Object, e As EventArgs) Handles BtnDisplay.Click
         Dim kEvent As New EventArgs
         ' The rate is always recalculated first, so the schedule is never built from stale input.
         BtnEIR_Click(sender, kEvent)

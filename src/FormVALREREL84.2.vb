@@ -1402,7 +1402,7 @@ Partial Public Class FormVALREREL84
 
         ' When inner-month display is off, the summary text and list refresh are not shown.
         If binnermonthsOkayToDisplayListView Then
-            ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+            ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         End If
         ' Restores the start date moved by the second pass or an inner month.
         sCalcDate = SSaveCalcDate

@@ -262,17 +262,17 @@ Partial Public Class FormVALREREL84
             samRecord(70) = ""
 
             'Add the beginning data
-            TboxPrincipal.Text = Trim(das(1)) '09/23/14 was grid(1) 
-            TboxTerm.Text = das(2) '09/23/14 was grid(2)
-            TboxIncome.Text = das(3) '09/23/14 was grid(3)
-            TboxRate.Text = Trim(das(4).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(das(1))) '09/23/14 was grid(1) 
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, das(2)) '09/23/14 was grid(2)
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, das(3)) '09/23/14 was grid(3)
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(das(4).Replace("%", "")))
             ' Outside VALREREL82, the rate from column E is discarded and the cost basis rate is forced
             ' to zero.
             If bmVALREREL80isVALREREL82 = False Then
                 'please make sure cost basis rate is 0% for EltaLio retail accounts without % participation.
-                TboxRate.Text = "0.00000"
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, "0.00000")
             End If
-            TboxPayment.Text = Trim(das(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(das(5).Replace("%", "")))
 
             Try
                 ' das(5) is already scaled by % Owned at this point.
@@ -367,7 +367,7 @@ Partial Public Class FormVALREREL84
                                 If dOtherNewProceedsIncreases < 0 Then
                                     sError += "Invalid Column Q: " & das(16) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood Then
                                     Dim sXXX As String = "Z"
                                     If dNewAccretionFees > dOtherNewProceedsIncreases Then sXXX = "D"
@@ -418,7 +418,7 @@ Partial Public Class FormVALREREL84
                                 If dOtherNewProceedsIncreases < 0 Then
                                     sError += "Invalid Column U: " & das(20) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood Then
                                     Dim sXXX As String = "Z"
                                     If dNewAccretionFees > dOtherNewProceedsIncreases Then sXXX = "D"
@@ -457,7 +457,7 @@ Partial Public Class FormVALREREL84
                                 If dOtherNewProceedsIncreases < 0 Then
                                     sError += "Invalid Column Y: " & das(24) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood Then
                                     Dim sXXX As String = "Z"
                                     If dNewAccretionFees > dOtherNewProceedsIncreases Then sXXX = "D"
@@ -496,7 +496,7 @@ Partial Public Class FormVALREREL84
                                 If dOtherNewProceedsIncreases < 0 Then
                                     sError += "Invalid Column AC: " & das(28) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dNewFaceValue + dOtherNewProceedsIncreases - dNewAccretionFees, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood Then
                                     Dim sXXX As String = "Z"
                                     If dNewAccretionFees > dOtherNewProceedsIncreases Then sXXX = "D"
@@ -596,7 +596,7 @@ Partial Public Class FormVALREREL84
             If sError = "" Then
                 If sC <> "" Then
                     samRecord(1) = sT
-                    TboxRate.Text = samRecord(1)
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, samRecord(1))
                     dnoterate = CDbl(TboxRate.Text)
                     samRecord(40) = samRecord(1)
 

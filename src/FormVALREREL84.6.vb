@@ -283,7 +283,7 @@ Partial Public Class FormVALREREL84
                                     ' On any report the run is cancelled and the messages are
                                     ' shown in RTB2 instead of filling the list.
                                     bmCancelPBar = True
-                                    psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+                                    ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
                                 End If
 
                             End If

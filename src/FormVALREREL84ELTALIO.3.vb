@@ -1771,7 +1771,7 @@ Partial Public Class FormVALREREL84ELTALIO
         End If
 
         If binnermonthsOkayToDisplayListView Then
-            psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+            ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         End If
 
         ' sCalcDate is moved to the period's end month above, so it is restored for the

@@ -375,16 +375,16 @@ Partial Public Class FormVALREREL84ELTALIO
             samRecord(58) = "0"
             samRecord(70) = ""
 
-            TboxPrincipal.Text = Trim(sValues(1))
-            TboxTerm.Text = sValues(2)
-            TboxIncome.Text = sValues(3)
-            TboxRate.Text = Trim(sValues(4).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sValues(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sValues(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sValues(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sValues(4).Replace("%", "")))
             If bmVALREREL80isVALREREL82 = False Then
                 ' Outside VALREREL82 the rate box is forced to zero, so column E, the participation
                 ' rate, is never taken as a note rate.
-                TboxRate.Text = "0.00000"
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, "0.00000")
             End If
-            TboxPayment.Text = Trim(sValues(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sValues(5).Replace("%", "")))
             '08/09/22 ticket #743 - DEFERRAL FEES
             Try
                 ' The original proceeds are taken before any fee case rewrites TboxPayment.
@@ -500,7 +500,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 ' Payment = face + Q - P. Example: face 100,000, P 2,000 and Q 500
                                 ' give "98,500.00". The stored fee is the absolute difference,
                                 ' 1,500.
-                                TboxPayment.Text = Format(dFaceValueInTextBox + d2 - d1, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValueInTextBox + d2 - d1, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood = True Then
                                     ' The letter is D when P exceeds Q, P when Q exceeds P, and Z
                                     ' when they are equal. Case 1 assigns the letter and later
@@ -553,7 +553,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 If d2 < 0 Then
                                     smNotes &= "Invalid Column U: " & sValues(20) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dFaceValueInTextBox + d2 - d1, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValueInTextBox + d2 - d1, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood = True Then
                                     Dim sTempLetterForFee As String = "Z"
                                     If d1 > d2 Then
@@ -597,7 +597,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 If d2 < 0 Then
                                     smNotes &= "Invalid Column Y: " & sValues(24) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dFaceValueInTextBox + d2 - d1, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValueInTextBox + d2 - d1, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood = True Then
                                     Dim sTempLetterForFee As String = "Z"
                                     If d1 > d2 Then
@@ -640,7 +640,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 If d2 < 0 Then
                                     smNotes &= "Invalid Column AC: " & sValues(28) & " can not be negative." & smFeed
                                 End If
-                                TboxPayment.Text = Format(dFaceValueInTextBox + d2 - d1, "#,##0.00")
+                                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dFaceValueInTextBox + d2 - d1, "#,##0.00"))
                                 If bJustTestingIfMultipleFeesAreGood = True Then
                                     Dim sTempLetterForFee As String = "Z"
                                     If d1 > d2 Then
@@ -863,7 +863,7 @@ Partial Public Class FormVALREREL84ELTALIO
                     'use only when BONDS. Otherwise, the conversions manage this field.
                     'ADVANCE RATE UNIFIED
                     samRecord(1) = sCalcRateCode
-                    TboxRate.Text = samRecord(1)
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, samRecord(1))
                     dnoterate = CDbl(TboxRate.Text)
                     samRecord(40) = samRecord(1)
                 End If

@@ -247,7 +247,7 @@ Partial Public Class FormVALREREL84ELTALIO
                 moddata.bmCancelPBar = True
 
                 ' desination textbox, replace existing text
-                psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+                ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
               End If
             End If
           End If

@@ -509,6 +509,12 @@ Partial Public Class MasterForm
 #Region " Clipboard "
 
     Friend Sub qsubSetDataObjectFromText(ByVal sText As String)
+        ' Under Mono a Clipboard set on a worker thread can't be read on the screens' thread (the
+        ' read waits forever), so a worker sets it on the thread of its progress screen.
+        If FPBarForm.Visible AndAlso FPBarForm.InvokeRequired Then
+            FPBarForm.Invoke(New Action(Of String)(AddressOf qsubSetDataObjectFromText), sText)
+            Return
+        End If
         Try
             If sText = "" Then
                 Clipboard.Clear()
@@ -685,7 +691,7 @@ Partial Public Class MasterForm
     End Function
 
     ''' <summary>
-    ''' "code description" for a code of field 9 (GL names) or 13, 14, 15, 17 (the description
+    ''' "code description" for a code of fields 9, 10, 11 (the debit, credit and group accounts: GL names) or 13, 14, 15, 17 (the description
     ''' files of samCompanies(0, 9..13)); the code alone when the file does not list it.
     ''' </summary>
     Friend Function qfunXApp(ByVal iField As Integer, ByVal sCode As String) As String
@@ -695,7 +701,7 @@ Partial Public Class MasterForm
         End If
         Dim alList As ArrayList
         Select Case iField
-            Case 9
+            Case 9, 10, 11
                 If GLNames Is Nothing Then GLNames = modDataFunReadAnyFile(samCompanies(0, 9), "Description file")
                 alList = GLNames
             Case 13

@@ -2552,4 +2552,25 @@ Module ModFASB
 
     End Function
 
+    ''' <summary>
+    ''' The history files of the FASB Report Options screens, found as the other applications'
+    ''' Report Options find theirs: every file holding the master file name in the working
+    ''' folder's EOM(year)File(company) folders, where the monthly posting saves them; each named
+    ''' as that posting names it, folder "\" file, since its year and month are read from the part
+    ''' after the last "\".
+    ''' </summary>
+    Friend Function modfunFASBHistoryFiles() As ArrayList
+        Dim alFiles As New ArrayList
+        If Not bmCreateHistory Then Return alFiles
+        Try
+            For Each sFolder As String In System.IO.Directory.GetDirectories(System.IO.Directory.GetCurrentDirectory(), "EOM*File" & CStr(imCompanyNumber))
+                For Each sFile As String In System.IO.Directory.GetFiles(sFolder)
+                    If InStr(System.IO.Path.GetFileName(sFile), sqFileMaster, CompareMethod.Text) > 0 Then alFiles.Add(sFolder & "\" & System.IO.Path.GetFileName(sFile))
+                Next
+            Next
+        Catch
+        End Try
+        Return alFiles
+    End Function
+
 End Module

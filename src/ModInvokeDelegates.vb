@@ -11,6 +11,7 @@ Module ModInvokeDelegates
     Private Delegate Sub ModInvokeListViewSubItemTextDelegate(ByVal lv As ListView, ByVal iItem As Integer, ByVal iSubItem As Integer, ByVal sText As String)
     Private Delegate Sub ModInvokeChangeProgressBarTextDelegate(ByVal fForm As Form, ByVal cControl As Control, ByVal sText As String)
     Private Delegate Sub ModInvokeProgressBarDelegate(ByVal pBar As ProgressBar, ByVal iMinimum As Integer, ByVal iMaximum As Integer, ByVal iValue As Integer)
+    Private Delegate Sub ModInvokeCreateRichTextBoxDelegate(ByVal modRTB As RichTextBox, ByVal bNew As Boolean, ByVal sDoc As String)
 
     Friend Sub ModInvokeListViewAddItem(ByVal lv As ListView, ByVal lvi As ListViewItem)
         If lv.InvokeRequired Then
@@ -69,7 +70,8 @@ Module ModInvokeDelegates
     End Sub
 
     ''' <summary>
-    ''' Sets the text of a control of a progress form (the GboxProgression caption, a label).
+    ''' Sets the text of a control: a progress form's GboxProgression caption or label, or a text box
+    ''' of a screen that its calculation thread fills.
     ''' </summary>
     Friend Sub ModInvokeChangeProgressBarText(ByVal fForm As Form, ByVal cControl As Control, ByVal sText As String)
         If cControl.InvokeRequired Then
@@ -77,6 +79,18 @@ Module ModInvokeDelegates
         Else
             cControl.Text = sText
             cControl.Refresh()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Fills a screen's results box (ModDocumentation.psubModDocCreateRichTextBox) when a worker
+    ''' thread has finished its import.
+    ''' </summary>
+    Friend Sub ModInvokeCreateRichTextBox(ByVal modRTB As RichTextBox, ByVal bNew As Boolean, ByVal sDoc As String)
+        If modRTB.InvokeRequired Then
+            modRTB.Invoke(New ModInvokeCreateRichTextBoxDelegate(AddressOf ModInvokeCreateRichTextBox), New Object() {modRTB, bNew, sDoc})
+        Else
+            psubModDocCreateRichTextBox(modRTB, bNew, sDoc)
         End If
     End Sub
 

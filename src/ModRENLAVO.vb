@@ -166,10 +166,10 @@ Module ModRENLAVO
                                         If bmBondsAreCompoundInterest Then
                                             oform = New FormVALREREL71CyleVia
                                         Else
-                                            oform = New FormVALREREL71
+                                            oform = New FormVALREREL71Bonds
                                         End If
                                     Case "RALRIVEX20220428"
-                                        oform = New FormVALREREL71
+                                        oform = New FormVALREREL71Bonds
                                     Case Else
                                         If bmVALRERELPar2 Then
                                             If bmVALREREL574 Then
@@ -178,7 +178,7 @@ Module ModRENLAVO
                                                 oform = New FormVALREREL71Bonds
                                             End If
                                         Else
-                                            oform = New FormVALREREL71
+                                            oform = New FormVALREREL71Bonds
                                         End If
                                 End Select
                         End Select

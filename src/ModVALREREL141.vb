@@ -169,7 +169,8 @@ Module ModVALREREL141
         ' Any failure deriving the history file names is ignored, and names not yet assigned keep
         ' their old values.
         Try
-            Dim saFName() As String = Split(sFileName, "\", -1, CompareMethod.Text)
+            ' The platform's separator first: the file dialog gives a path of its own kind.
+            Dim saFName() As String = Split(System.IO.Path.GetFileName(sFileName), "\", -1, CompareMethod.Text)
             Dim sFN As String
             sFN = saFName(UBound(saFName))
 
@@ -239,7 +240,7 @@ Module ModVALREREL141
 
         Dim sMessage As String = " File import Row " & irow & ", Record: " & sLoan & " "
 
-        modsubVALRERELUnpackFASBRecord(sData, sMessage, True)
+        modsubVALRERELUnpackFASBRecord141(sData, sMessage, True)
 
         ' If unpacking fails, the key is not registered, so the row is not checked for duplicates.
         If bUnpackedOkay = False Then

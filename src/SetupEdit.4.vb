@@ -211,8 +211,14 @@ Partial Public Class SetupEdit
         iLongestIDLength = imodLongestIDLength
         iOriginalFileTotal = almRecords.Count
         alActions = New ArrayList
+        ' aGLArrayList: each distinct set of debit, credit and control accounts the records use,
+        ' offered by the Field Editing screen when a record's debit account is blank.
+        aGLArrayList = New ArrayList
         For i As Integer = 0 To almRecords.Count - 1
             alActions.Add(" ")
+            modUnpack(CStr(almRecords(i)))
+            Dim sSet As String = Trim(samRecord(9)) & cmChar & Trim(samRecord(10)) & cmChar & Trim(samRecord(11))
+            If i > 0 And Trim(samRecord(9)) <> "" And Not aGLArrayList.Contains(sSet) Then aGLArrayList.Add(sSet)
         Next
     End Sub
 

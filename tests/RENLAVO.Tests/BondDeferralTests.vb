@@ -1,7 +1,7 @@
 ' Bond portfolio and deferral-recognition calculators (issue 11): the import screens of the
 ' "Amortization Schedules" menu, each run as the program runs it: the screen opened for its menu
-' code in the sample VALREREL company (18), the rows of a file handed to its import (F6, the path
-' F7 takes after reading a file), the amounts calculated as of a month, and the journal voucher's
+' code in the sample VALREREL company (18), the rows of a file pasted as a user pastes them (put
+' on the clipboard, F6), the amounts calculated as of a month, and the journal voucher's
 ' posting file. The files are in tests/RENLAVO.Tests/data: Bonds.txt (a fixed-rate discount
 ' bond, a callable premium bond, a zero-rate bond and one row whose begin date is no date),
 ' Deferrals.txt and DateToDate.txt (contracts, one row with a mistake, then the SD and SC rows
@@ -46,12 +46,9 @@ Public Class BondDeferralTests
         Return sWork
     End Function
 
-    Private Shared Function TestRows(ByVal sName As String) As ArrayList
-        Dim al As New ArrayList
-        For Each sLine As String In File.ReadAllLines(Path.Combine(CheckoutFolder(Path.Combine("tests", "RENLAVO.Tests", "data", sName)), "tests", "RENLAVO.Tests", "data", sName))
-            al.Add(sLine.Replace(vbTab, moddata.cmChar))
-        Next
-        Return al
+    ' The rows of a sample file as a worksheet copies them: tab-separated, CRLF rows.
+    Private Shared Function TestRows(ByVal sName As String) As String
+        Return Join(File.ReadAllLines(Path.Combine(CheckoutFolder(Path.Combine("tests", "RENLAVO.Tests", "data", sName)), "tests", "RENLAVO.Tests", "data", sName)), vbCrLf)
     End Function
 
     Private Shared Function CallPrivate(o As Object, sName As String, ParamArray args() As Object) As Object
@@ -109,7 +106,7 @@ Public Class BondDeferralTests
 
     ' The screen of menu code sCode, loaded, its calendar month set to December 2024 (or, on the
     ' date-to-date screen, its days from dFrom up to dTo), the rows of sFile imported through its
-    ' F6 (as after F7 read the file); returns the screen.
+    ' F6 as a user pastes them (copied from a worksheet); returns the screen.
     Private Shared Function ImportFile(f As Form, ByVal sFile As String, Optional ByVal dFrom As Date = #12/31/2024#, Optional ByVal dTo As Date = Nothing) As Form
         f.Show()
         Application.DoEvents()
@@ -119,20 +116,11 @@ Public Class BondDeferralTests
             CType(f.GetType().GetProperty("DP2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = dTo
             CallPrivate(f, "pfunAssignDays")
         End If
-        ' Under Mono a text box scrolled from the import's worker thread waits forever for an X
-        ' event that the screen's own thread takes: the results box is made tall enough that its
-        ' note needs no scrolling.
-        CType(f.GetType().GetProperty("RTB2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), RichTextBox).Height = 3000
-        SetPrivate(f, "alPastedArray", TestRows(sFile))
-        SetPrivate(f, "bTheFileWasImported", True)
-        SetPrivate(f, "bTheyPasted", False)
-        For Each sList As String In New String() {"alReDoArray", "alPass1Interest", "alIDindex"}
-            Dim fi As FieldInfo = f.GetType().GetField(sList, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
-            If fi IsNot Nothing AndAlso fi.GetValue(f) Is Nothing Then fi.SetValue(f, New ArrayList)
-        Next
+        ' The rows copied from a worksheet (Excel copies CRLF rows) are pasted with F6.
+        Clipboard.SetText(TestRows(sFile))
         ' The import ends with a note of what was done (a message box), answered as a user would.
         Using c As New ScreenCloser(f)
-            CallPrivate(f, "psubF6")
+            CallPrivate(f, "btnf6_Click", f, EventArgs.Empty)
             Application.DoEvents()
         End Using
         Return f
@@ -328,6 +316,24 @@ Public Class BondDeferralTests
             If moddata.modDateYYMM(p(0)) = moddata.modDateYYMM("03/01/2024") Then dMarch = CDec(p(17))
         Next
         Assert.True(dMarch <> 0D, "March (before AccrueFrom) has no interest in the NET stream")
+    End Sub
+
+    ' Another month chosen after a paste recalculates the pasted rows, not what the clipboard
+    ' holds by then (018).
+    <Fact>
+    Public Sub AnotherMonthRecalculatesThePastedRows()
+        StartScreen("18")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL18, "Deferrals.txt")
+                   Clipboard.SetText("Not a record")
+                   CType(f.GetType().GetProperty("DP1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), DateTimePicker).Value = #1/31/2025#
+                   Using c As New ScreenCloser(f)
+                       CallPrivate(f, "DP1_CloseUp", f, EventArgs.Empty)
+                       Application.DoEvents()
+                   End Using
+                   Assert.Equal(3, ContractRecords().Count)
+                   f.Close()
+               End Sub)
     End Sub
 
     ' Date-to-date: the days run from the begin date up to, not including, the "Calculate TO" date.

@@ -1,6 +1,6 @@
 ' The one-loan and one-bond calculator screens (issue 9) as the Amortization Schedules menu opens
 ' them: the screen made for its menu code in the sample VALREREL company (18), shown, and set up by
-' its Load (help text in the right panel, its own menu bar, saved input or defaults read, the
+' its Load (help text in the right panel, its own menu bar or menu strip, saved input or defaults read, the
 ' screen marked loaded).
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -54,7 +54,7 @@ Public Class CalculatorScreensLoadTests
     <InlineData("58", "", "FormVALREREL58")>
     <InlineData("61", "", "FormVALREREL61")>
     <InlineData("70", "", "FormVALREREL70")>
-    <InlineData("71", "", "FormVALREREL71")>
+    <InlineData("71", "", "FormVALREREL71Bonds")>
     <InlineData("71", "CYLEVIA", "FormVALREREL71CyleVia")>
     <InlineData("76", "", "FormVALREREL76")>
     Public Sub CalculatorOpensWithHelpMenuAndInput(ByVal sCode As String, ByVal sClient As String, ByVal sForm As String)
@@ -68,7 +68,9 @@ Public Class CalculatorScreensLoadTests
                 Application.DoEvents()
                 Assert.True(CBool(Member(f, "bIAmLoaded")))
                 Assert.NotEqual("", CType(Member(f, "RTB1"), RichTextBox).Text.Trim())
-                Assert.True(f.Menu.MenuItems.Count >= 4)
+                ' The bond screen (071) puts the 2019 menu strip in place of the form's menu.
+                Dim ms As MenuStrip = f.Controls.OfType(Of MenuStrip)().FirstOrDefault()
+                Assert.True(If(ms IsNot Nothing, ms.Items.Count, f.Menu.MenuItems.Count) >= 4)
                 f.Close()
             End Using
         Finally

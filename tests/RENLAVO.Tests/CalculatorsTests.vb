@@ -267,6 +267,114 @@ Public Class CalculatorsTests
         End Try
     End Sub
 
+    ' Code 071 as the Amortization Schedules menu opens it (no Par2 option): the user types the
+    ' bond's terms, clicks "Update Schedule" and gets the schedule; F4 closes the screen.
+    <Fact>
+    Public Sub Code71UpdateScheduleBuildsTheScheduleAndF4Closes()
+        NewRecord()
+        moddata.smDate = "01/15/2030"
+        ModFASB.bmVALRERELPar2 = False
+        ModDocVALREREL.smUSCchoice = "71"
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("71")
+        ModDocVALREREL.modsubUSCsetSamRecord("71")
+        Dim f As FormVALREREL71Bonds = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL71Bonds)
+        f.Show()
+        Application.DoEvents()
+        f.TboxPrincipal.Text = "100,000.00"
+        f.TboxRate.Text = "5.00000"
+        f.TboxPayment.Text = "98,000.00"
+        f.TboxTerm.Text = "01/01/2030"
+        f.TboxIncome.Text = "12/31/2031"
+        f.BtnDisplay.PerformClick()
+        Assert.Contains("|424.66|", RowText(f.ListView1, "Jan'2030"))
+        CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F4))
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    ' The calculator the Amortization Schedules menu opens for sCode, shown, with the terms typed
+    ' into its boxes (pairs of box name and text).
+    Private Shared Function ShownCalculator(ByVal sCode As String, ParamArray typed() As String) As Form
+        NewRecord()
+        moddata.smDate = "01/15/2030"
+        ModDocVALREREL.bmUSCcrossapp = False
+        ModDocVALREREL.smUSCchoice = sCode
+        ModDocVALREREL.modsetVALRERELWorkingFileNames(sCode)
+        ModDocVALREREL.modsubUSCsetSamRecord(sCode)
+        Dim f As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+        f.Show()
+        Application.DoEvents()
+        For i As Integer = 0 To typed.Length - 1 Step 2
+            CType(f.GetType().GetProperty(typed(i), BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), TextBox).Text = typed(i + 1)
+        Next
+        Return f
+    End Function
+
+    Private Shared Sub Press(ByVal f As Form, ByVal k As Keys)
+        CallPrivate(f, "OnKeyDown", New KeyEventArgs(k))
+    End Sub
+
+    Private Shared Sub Click(ByVal f As Form, ByVal sButton As String)
+        CType(f.GetType().GetProperty(sButton, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), Button).PerformClick()
+    End Sub
+
+    ' Codes 052 (effective interest) and 076 (straight line): a price typed as a percent of par,
+    ' as the screens' examples show (98.64), buys the bond at that percent: 98.62% of 149,200.00 is
+    ' 147,141.04 and 98% of 49,200.00 is 48,216.00. F7 builds the 052 schedule, "Update Schedule"
+    ' the 076 one.
+    <Fact>
+    Public Sub Code52And76TakeAPriceInPercentOfPar()
+        Using f As Form = ShownCalculator("52", "TboxPrincipal", "149,200.00", "TboxRate", "6.125", "TboxPayment", "98.62", "TboxTerm", "12/15/2026", "TboxIncome", "03/15/2030")
+            Press(f, Keys.F7)
+            Assert.Contains("|147,141.04|", RowText(ListViewOf(f), "Begin"))
+            Assert.Contains("|761.54|", RowText(ListViewOf(f), "Jan'2027"))
+            f.Close()
+        End Using
+        Using f As Form = ShownCalculator("76", "TboxPrincipal", "49,200.00", "TboxRate", "5.00", "TboxPayment", "98", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
+            Click(f, "BtnDisplay")
+            Assert.Contains("|48,216.00|", String.Join("", ListViewOf(f).Items.Cast(Of ListViewItem)().Select(Function(r) RowText(ListViewOf(f), r.Text))))
+            Assert.Contains("|208.93|", RowText(ListViewOf(f), "Jan'2027"))
+            f.Close()
+        End Using
+    End Sub
+
+    ' Code 058 (one loan with rate changes): "Update Schedule" on 165,000.00 at 6.125% for 360
+    ' months of 1,002.56 gives a first month of 842.19 interest and 164,839.63 left; F4 closes.
+    ' Code 041 (bond with issue costs): F7 on 149,200.00 at 1.125% less 500.00 of costs starts
+    ' the schedule at 148,700.00 and accrues 139.88 of coupon a 30-day month; Escape closes.
+    <Fact>
+    Public Sub Code58And41UpdateScheduleAndClose()
+        Dim f As Form = ShownCalculator("58", "TboxPrincipal", "165,000.00", "TboxRate", "6.125", "TboxPayment", "1,002.56", "TboxTerm", "360", "TboxIncome", "", "TboxExpense", "500.00")
+        Click(f, "BtnDisplay")
+        Dim sRow As String = RowText(ListViewOf(f), "Mo 001")
+        Assert.Contains("|842.19|", sRow)
+        Assert.Contains("|164,839.63|", sRow)
+        Press(f, Keys.F4)
+        Assert.True(f.IsDisposed)
+        f = ShownCalculator("41", "TboxPrincipal", "149,200.00", "TboxRate", "1.125", "TboxPayment", "-500.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031", "TBoxConvertibleDate", "", "TBoxConvertibleRate", "")
+        Press(f, Keys.F7)
+        Assert.Contains("|148,700.00|", RowText(ListViewOf(f), "Begin"))
+        Assert.Contains("|139.88|", RowText(ListViewOf(f), "Jan'2027"))
+        Press(f, Keys.Escape)
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    ' Codes 081 (FASB 91 rate) and 083 (daily interest): F7 builds the schedule from the typed
+    ' terms (081: 5% coupon on 49,200.00 accrues 208.93 in January's 31 days; 083: 49,200.00 repaid
+    ' over 1,826 days is 26.94 a day) and F4 closes the screen.
+    <Fact>
+    Public Sub Code81And83ComputeOnF7AndCloseOnF4()
+        Dim f As Form = ShownCalculator("81", "TboxPrincipal", "49,200.00", "TboxRate", "5.00", "TboxPayment", "48,216.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
+        Press(f, Keys.F7)
+        Assert.Contains("|208.93|", RowText(ListViewOf(f), "Jan'2027"))
+        Press(f, Keys.F4)
+        Assert.True(f.IsDisposed)
+        f = ShownCalculator("83", "TboxPrincipal", "49,200.00", "TboxPayment", "49,000.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
+        Press(f, Keys.F7)
+        Assert.Contains("|26.94|", RowText(ListViewOf(f), "12/16/2026"))
+        Press(f, Keys.F4)
+        Assert.True(f.IsDisposed)
+    End Sub
+
     ' The cells of the first schedule row whose label holds sMonth, joined by "|".
     Private Shared Function RowText(lv As ListView, sMonth As String) As String
         For Each lvi As ListViewItem In lv.Items

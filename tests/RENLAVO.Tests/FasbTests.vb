@@ -344,7 +344,7 @@ Public Class FasbTests
 
     ' The bond Report Options screen of company 10 (ABQ) run on the tasks sTasks for November 2024
     ' as a monthly posting of the import file; returns the report views' rows.
-    Private Shared Function RunBondReportOptions(ByVal sTasks As String) As String
+    Private Shared Function RunBondReportOptions(ByVal sTasks As String, Optional ByVal sFrom As String = "11/01/2024", Optional ByVal sThru As String = "11/30/2024") As String
         ModFASB.sFASBImportFileName = "FASBabq10.txt"
         ModFASB.sFASBGLTableName = "GLTABLE.txt"
         ModFASB.sFASBImportTableName = "BCOMMON"
@@ -353,7 +353,7 @@ Public Class FasbTests
         Try
             f.Show()
             System.Windows.Forms.Application.DoEvents()
-            Return RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, sTasks, "11/01/2024", "11/30/2024", AddressOf f.psubDoReports)
+            Return RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, sTasks, sFrom, sThru, AddressOf f.psubDoReports)
         Finally
             f.Close()
         End Try
@@ -385,6 +385,111 @@ Public Class FasbTests
         Next
     End Sub
 
+    ' B1 a month on: the monthly posting of December 2024 on the Report Options screen goes on
+    ' from November's history (data/EOM2024File10, the month before the screen's month): the
+    ' premium bond B1002 amortizes one month, 15.72, to 495.99 accumulated, as its schedule does.
+    <Fact>
+    Public Sub BondMonthlyPostingGoesOnFromThePriorMonthsHistory()
+        Dim sWork As String = StartFasbCompany(10)
+        File.WriteAllLines(Path.Combine(sWork, "FutureOptions10.txt"), {"12/01/2024", "12/31/2024"})
+        Directory.CreateDirectory(Path.Combine(sWork, "EOM2024File10"))
+        ' Bond B0999, matured, is left out: the bonds of the history are those of the import file.
+        File.WriteAllLines(Path.Combine(sWork, "EOM2024File10", "202411Bonds10.txt"), File.ReadAllLines(Path.Combine(DataFolder(), "EOM2024File10", "202411Bonds10.txt")).Where(Function(s) Not s.Contains("B0999")))
+        Dim sAll As String = RunBondReportOptions("RE00 CW00 SW01 PW01", "12/01/2024", "12/31/2024")
+        Assert.Contains("B1002|", sAll)
+        Dim b2 As String() = File.ReadAllLines(Path.Combine(sWork, "EOM2024File10", "202412" & ModCustomer.sqFileMaster)).Select(Function(s) Split(" " & vbTab & s, vbTab)).First(Function(a) a(30) = "B1002")
+        Assert.Equal({"15.72", "495.99"}, {b2(24), b2(25)})
+    End Sub
+
+    ' B3: the bond Report Options screen opened on November 2024 finds that month's history file
+    ' (data/EOM2024File10); its "View record listing for this History file" lists the history's
+    ' bonds, and double-clicking a bond shows its schedule in the report view.
+    <Fact>
+    Public Sub BondHistoryListingOpensABondsSchedule()
+        Dim sWork As String = StartFasbCompany(10)
+        ModCustomer.samReports(0, 1) = "Trial Balance Listing"
+        ModCustomer.samReports(0, 2) = "READ CW00 SW01 PW01"
+        File.WriteAllLines(Path.Combine(sWork, "FutureOptions10.txt"), {"11/01/2024", "11/30/2024"})
+        Directory.CreateDirectory(Path.Combine(sWork, "EOM2024File10"))
+        File.Copy(Path.Combine(DataFolder(), "EOM2024File10", "202411Bonds10.txt"), Path.Combine(sWork, "EOM2024File10", "202411Bonds10.txt"))
+        Dim alBonds As New List(Of String)
+        Dim alSchedule As New List(Of String)
+        Dim bClicked As Boolean = False
+        Dim f As New FormReportFASBbond
+        ' The schedule's report view opens inside the bond view's double-click: a timer of its own
+        ' reads and closes it.
+        Dim tSchedule As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tSchedule.Tick, Sub()
+                                       For Each r As FormReportView In System.Windows.Forms.Application.OpenForms.OfType(Of FormReportView)().ToList()
+                                           If Not r.Visible Then Continue For
+                                           For Each item As System.Windows.Forms.ListViewItem In r.ListView1.Items
+                                               alSchedule.Add(String.Join("|", item.SubItems.Cast(Of System.Windows.Forms.ListViewItem.ListViewSubItem)().Select(Function(c) c.Text)))
+                                           Next
+                                           r.Close()
+                                       Next
+                                   End Sub
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each v As FormViewABQbonds In System.Windows.Forms.Application.OpenForms.OfType(Of FormViewABQbonds)().ToList()
+                                   If Not v.Visible OrElse bClicked Then Continue For
+                                   bClicked = True
+                                   For Each item As System.Windows.Forms.ListViewItem In v.ListView1.Items
+                                       alBonds.Add(item.Text)
+                                   Next
+                                   v.ListView1.Items(alBonds.IndexOf("B1002")).Selected = True
+                                   tSchedule.Start()
+                                   GetType(FormViewABQbonds).GetMethod("ListView1_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(v, {v.ListView1, EventArgs.Empty})
+                                   v.Close()
+                               Next
+                           End Sub
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Assert.Equal("11/01/2024", f.tboxCalcFrom.Text)
+            t.Start()
+            GetType(FormReportFASBbond).GetMethod("Labelfuturego_MouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.LabelFutureGo, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0)})
+        Finally
+            t.Stop()
+            t.Dispose()
+            tSchedule.Stop()
+            tSchedule.Dispose()
+            f.Close()
+        End Try
+        Assert.Equal({"B0999", "B1001", "B1002", "B1003", "B1005"}, alBonds.OrderBy(Function(s) s).ToArray())
+        ' The schedule goes on from the history month to par: the whole premium amortized.
+        Assert.Contains("ID|B1002| | | | | | |", alSchedule)
+        Assert.Contains("2024, Nov|History|480.27|480.27|1,144.73|250.00|234.36|51,144.73|", alSchedule)
+        Assert.StartsWith("2030, Feb|Future|20.86|1,625.00|0.00|", alSchedule.Last())
+        Assert.EndsWith("|50,000.00|", alSchedule.Last())
+    End Sub
+
+    ' B5: the FASB bond listing (System Menu "Lee ---> FASB Bond listing", psubGoto("26")) lists
+    ' the bond on its screen a month a row, from the purchase month to maturity, the discount
+    ' accreted to par.
+    <Fact>
+    Public Sub FasbBondListingAmortizesTheBondToMaturity()
+        StartFasbCompany(10)
+        Dim f As System.Windows.Forms.Form = ModRENLAVO.modTHRIFTYGetForm("FASBKEN1")
+        Dim k As FormKENforBonds = Assert.IsType(Of FormKENforBonds)(f)
+        Dim alRows As New List(Of String)
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            GetType(FormKENforBonds).GetMethod("LabelF3_MouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(k, {k.LabelF3, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0)})
+            For Each item As System.Windows.Forms.ListViewItem In k.ListView1.Items
+                alRows.Add(String.Join("|", item.SubItems.Cast(Of System.Windows.Forms.ListViewItem.ListViewSubItem)().Select(Function(c) c.Text)))
+            Next
+        Finally
+            f.Close()
+        End Try
+        ' The screen's sample bond: 10,000.00 par bought at 9,732.00 on 01/01/2007, maturing
+        ' 06/30/2008; columns: month, discount, this period, accumulated, balance, ..., carrying value.
+        Assert.Equal(18, alRows.Count)
+        Assert.StartsWith("01/31/2007|268.00|13.53|13.53|254.47|", alRows(0))
+        Dim sLast() As String = Split(alRows.Last(), "|")
+        Assert.Equal({"06/30/2008", "268.00", "0.00", "10,000.00"}, {sLast(0), sLast(3), sLast(4), sLast(7)})
+    End Sub
+
     ' A month after the system date is not posted: its history file is not written.
     <Fact>
     Public Sub BondHistoryIsNotSavedForAMonthAfterTheSystemDate()
@@ -402,25 +507,37 @@ Public Class FasbTests
     End Sub
 
     ' B2 on the loan Report Options screen: the monthly posting of the PDQ import file prints
-    ' the loan trial balance, a row a loan and the report total.
+    ' the loan trial balance, a row a loan and the report total, and writes the upload file: an
+    ' expense fee debits its expense and credits its prepaid, an income fee (as deferred revenue)
+    ' debits its unearned fees and credits its income.
     <Fact>
     Public Sub LoanReportOptionsPrintTheTrialBalanceOfTheImportFile()
-        StartFasbCompany(11)
+        Dim sWork As String = StartFasbCompany(11)
         ModFASB.sFASBImportFileName = "Unitpdq11.txt"
         ModFASB.sFASBImportTableName = "STANDARD"
+        bmUpload = True
         Dim f As New FormReportFASB
         Dim sAll As String
+        Dim t As System.Windows.Forms.Timer = AnswerMessageBoxes(New List(Of String))
         Try
             f.Show()
             System.Windows.Forms.Application.DoEvents()
-            sAll = RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, "RE00 CW00 SW01 PW01", "12/01/2024", "12/31/2024", AddressOf f.psubDoReports)
+            sAll = RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, "RE00 CW00 SW01 PW01 UN00", "12/01/2024", "12/31/2024", AddressOf f.psubDoReports)
         Finally
+            t.Stop()
+            t.Dispose()
             f.Close()
         End Try
         For Each sLoan As String In {"L2001|", "L2002|", "L2003|", "L2004|"}
             Assert.Contains(sLoan, sAll)
         Next
         Assert.Contains("Report: ", sAll)
+        ' Upload lines: A, the posting number, the account in 15 columns, D or C.
+        Dim asPostings = File.ReadAllLines(Path.Combine(sWork, "Upload11.txt")).Select(Function(s) Trim(Mid(s, 7, 15)) & " " & Mid(s, 22, 1)).ToList()
+        For Each sPosting As String In {"MyExpense D", "MyPrepaid C", "MyUnearned D", "MyIncome C"}
+            Assert.Contains(sPosting, asPostings)
+        Next
+        Assert.DoesNotContain("MyIncome D", asPostings)
     End Sub
 
     ' Answers every message box of the program with its default button while it runs; the

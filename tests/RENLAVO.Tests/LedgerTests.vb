@@ -131,6 +131,37 @@ Public Class LedgerTests
         Assert.DoesNotContain("Sales", sMaster)
     End Sub
 
+    ' F6 adds an account: the ID dialog (FormGetOneValue) takes 1200, the field screen its
+    ' description, and F4 on the listing writes it to the Master File.
+    <Fact>
+    Public Sub GlListingAddsAnAccountUnderTheIDEnteredInTheIDDialog()
+        Dim sWork As String = StartCompany(5)
+        RunSta(Sub()
+                   Dim f As New SetupEditGL
+                   f.Show()
+                   Application.DoEvents()
+                   Dim bID As Boolean = False
+                   Using tmrID As System.Windows.Forms.Timer = WhenShown("FormGetOneValue", Sub(o As Form)
+                                                                                                If bID Then Exit Sub
+                                                                                                bID = True
+                                                                                                CType(o, FormGetOneValue).TextBox1.Text = "1200"
+                                                                                                CallPrivate(o, "LabelF4_MouseUp", o, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                                                            End Sub),
+                         tmrFields As System.Windows.Forms.Timer = WhenShown("FieldsGL", Sub(o As Form)
+                                                                                             CType(CType(GetPrivate(o, "alBoxes"), ArrayList)(1), TextBox).Text = "Receivables"
+                                                                                             CallPrivate(o, "psubF4")
+                                                                                         End Sub)
+                       CallPrivate(f, "LabelF6_MouseUp", f.LabelF6, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                   End Using
+                   Assert.True(bID)
+                   Assert.Equal("New", f.ListView1.Items(RowOf(f.ListView1, "1200")).SubItems(0).Text)
+                   CallPrivate(f, "psubF4")
+                   Application.DoEvents()
+               End Sub)
+        Dim sAccount As String = File.ReadAllLines(Path.Combine(sWork, "Master5.glq")).Single(Function(l) l.StartsWith("Receivables"))
+        Assert.Equal("1200", sAccount.Split(ControlChars.Tab)(29))
+    End Sub
+
     ' F7 on account 1010: FieldsGL posts 250.00 to it with offset 2990; the listing posts the
     ' offset to 2990's balance and history and flags both accounts Edited.
     <Fact>
@@ -181,16 +212,23 @@ Public Class LedgerTests
                    ModCustomer.bEOM = False
                    ModCustomer.samReports(0, 1) = "Trial Balance Listing"
                    ModCustomer.samReports(0, 2) = "READ CW00 SW01 EW01"
-                   Dim f As New FormReportGL
-                   Try
-                       f.Show()
-                       Application.DoEvents()
-                       f.tboxCalcFrom.Text = "02/01/2026"
-                       f.tboxCalcThru.Text = "02/28/2026"
-                       f.psubDoReports()
-                   Finally
-                       f.Close()
-                   End Try
+                   ' The Report Options screen opens modally, as REPORTSGL opens it; its screen icon,
+                   ' clicked as the user clicks it, checks the boxes, runs the reports and closes it.
+                   Dim bClicked As Boolean = False
+                   Using tmrView As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close()),
+                         tmr As System.Windows.Forms.Timer = WhenShown("FormReportGL", Sub(o As Form)
+                                                                                          If bClicked Then Exit Sub
+                                                                                          bClicked = True
+                                                                                          Dim f As FormReportGL = CType(o, FormReportGL)
+                                                                                          f.tboxCalcFrom.Text = "02/01/2026"
+                                                                                          f.tboxCalcThru.Text = "02/28/2026"
+                                                                                          CallPrivate(f, "LabelCRTRecords_MouseUp", f.LabelCRTRecords, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                                                      End Sub)
+                       Using f As New FormReportGL
+                           f.ShowDialog()
+                       End Using
+                   End Using
+                   Assert.True(bClicked)
                End Sub)
         Dim saExport() As String = File.ReadAllLines(Path.Combine(sWork, ModCustomer.samCompanies(0, 15)))
         ' February 2026: 1010 received 10,000.00 in January and 5,000.00 in February.
@@ -271,8 +309,9 @@ Public Class LedgerTests
                End Sub)
     End Sub
 
-    ' F7 edits a client on the SetUp Edit records screen, which has no posting for these records;
-    ' F4 there and on the listing writes the Master File.
+    ' F7 edits a client on the SetUp Edit records screen, which has no posting for these records
+    ' and so leaves their fields 4 and 8 (Address, Email) open; F4 there and on the listing writes
+    ' the Master File.
     <Fact>
     Public Sub FdsClientEditedOnTheFieldScreenIsSavedByF4()
         Dim sWork As String = StartCompany(6)
@@ -282,20 +321,26 @@ Public Class LedgerTests
                    Application.DoEvents()
                    SetPrivate(f, "iRow", RowOf(f.ListView1, "1"))
                    Dim bPostingShown As Boolean = True
+                   Dim bAddressOpen As Boolean = False
                    Using tmr As System.Windows.Forms.Timer = WhenShown("FieldsGL", Sub(o As Form)
                                                                                       bPostingShown = CType(o, FieldsGL).PanelPost.Visible
-                                                                                      CType(CType(GetPrivate(o, "alBoxes"), ArrayList)(3), TextBox).Text = "Chris Poe"
+                                                                                      Dim alBoxes As ArrayList = CType(GetPrivate(o, "alBoxes"), ArrayList)
+                                                                                      CType(alBoxes(3), TextBox).Text = "Chris Poe"
+                                                                                      bAddressOpen = CType(alBoxes(4), TextBox).Enabled
+                                                                                      CType(alBoxes(4), TextBox).Text = "1 Elm Street"
                                                                                       CallPrivate(o, "psubF4")
                                                                                   End Sub)
                        CallPrivate(f, "psubEditSelectedRecord", 1)
                    End Using
                    Assert.False(bPostingShown)
+                   Assert.True(bAddressOpen)
                    Assert.Equal("Edited", f.ListView1.Items(RowOf(f.ListView1, "1")).SubItems(0).Text)
                    CallPrivate(f, "psubF4")
                    Application.DoEvents()
                End Sub)
         Dim sAcme As String = File.ReadAllLines(Path.Combine(sWork, "Master6.fds")).Single(Function(l) l.Contains("Acme Rentals"))
         Assert.Equal("Chris Poe", sAcme.Split(ControlChars.Tab)(2))
+        Assert.Equal("1 Elm Street", sAcme.Split(ControlChars.Tab)(3))
     End Sub
 
 #End Region
@@ -442,6 +487,160 @@ Public Class LedgerTests
                End Sub)
         Assert.Equal(sForm, sOpened)
         If sChoice <> "" Then Assert.Equal(sChoice, sOpenedChoice)
+    End Sub
+
+    ' U06 on its sample loan (165,000.00 at 6.125% for 360 payments of 1,002.56, costs 500.00):
+    ' fee income of 1,000.00 leaves 500.00 of net income, which the effective rate spreads over
+    ' the payments (the rate at which they are worth 164,500.00).
+    <Fact>
+    Public Sub U06EffectiveRateSpreadsTheNetFeeIncomeOverThePayments()
+        StartCompany(16)
+        ModDocVALREREL.bmUSCcrossapp = False
+        RunSta(Sub()
+                   Using f As New FormU06EffectiveRate
+                       f.Show()
+                       Application.DoEvents()
+                       f.TboxIncome.Text = "1000.00"
+                       GetType(FormVALREREL01).GetMethod("BtnDisplay_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                       Assert.Equal(6.1535, CDbl(f.TboxEIRC.Text), 4)
+                   End Using
+               End Sub)
+    End Sub
+
+    ' Rows of tests/RENLAVO.Tests/data/sName put on the Clipboard, as a user copies them from a
+    ' worksheet.
+    Private Shared Sub CopyRows(ByVal sName As String)
+        Dim sFile As String = Path.Combine("tests", "RENLAVO.Tests", "data", sName)
+        Clipboard.SetText(Join(File.ReadAllLines(Path.Combine(CheckoutFolder(sFile), sFile)), vbCrLf) & vbCrLf)
+    End Sub
+
+    ' The records the paste left, less the subtotal, skip and error rows, by amount.
+    Private Shared Function PastedContract(ByVal dAmount As Decimal) As String()
+        For Each s As String In moddata.almRecords
+            moddata.modUnpack(s)
+            If IsNumeric(moddata.samRecord(4)) AndAlso CDec(moddata.samRecord(4)) = dAmount Then Return CType(moddata.samRecord.Clone(), String())
+        Next
+        Throw New Xunit.Sdk.XunitException("no contract of " & dAmount)
+    End Function
+
+    ' U02: contracts pasted (F6) into the monthly amortization screen are recognized as of its
+    ' month: the annual contract begun 01/01/2024 takes its twelfth 1,000.00 in December 2024 and
+    ' leaves nothing.
+    <Fact>
+    Public Sub U02PastedContractsAreRecognizedAsOfTheMonth()
+        StartCompany(13)
+        ' The System Menu has shown its first company's fields before (psubDisplayCompany).
+        ModCustomer.psubModCustomerPPQ()
+        ModDocVALREREL.smUSCchoice = "1"
+        RunSta(Sub()
+                   Using f As New FormVALREREL15
+                       f.Show()
+                       Application.DoEvents()
+                       f.DP1.Value = #12/31/2024#
+                       ' A results box shorter than the import's note, which it must scroll.
+                       f.RTB2.Height = 40
+                       CopyRows("Deferrals.txt")
+                       Using tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
+                           CallPrivate(f, "btnf6_Click", f, EventArgs.Empty)
+                       End Using
+                   End Using
+               End Sub)
+        Dim sa() As String = PastedContract(12000D)
+        Assert.Equal(1000D, Math.Abs(CDec(sa(24))))
+        Assert.Equal(0D, CDec(sa(26)))
+    End Sub
+
+    ' U04: contracts pasted (F6) into the date-to-date screen, with the U04 switches the System
+    ' Menu sets, are recognized for the days from 01/01/2024 up to 01/01/2025: the sponsorship
+    ' ended 04/10/2024 is recognized in full within them.
+    <Fact>
+    Public Sub U04PastedContractsAreRecognizedForTheDays()
+        StartCompany(14)
+        ' The System Menu has shown its first company's fields before (psubDisplayCompany).
+        ModCustomer.psubModCustomerPPQ()
+        ModDocVALREREL.smUSCchoice = "1"
+        moddata.bmodU04CalculateActualDays = True
+        ModCustomer.bEOM = True
+        Try
+            RunSta(Sub()
+                       Using f As New FormVALREREL20New
+                           f.Show()
+                           Application.DoEvents()
+                           f.DP1.Value = #1/1/2024#
+                           f.DP2.Value = #1/1/2025#
+                           CallPrivate(f, "pfunAssignDays")
+                           f.RTB2.Height = 40
+                           CopyRows("DateToDate.txt")
+                           Using tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
+                               CallPrivate(f, "btnf6_Click", f, EventArgs.Empty)
+                           End Using
+                       End Using
+                   End Sub)
+        Finally
+            moddata.bmodU04CalculateActualDays = False
+            ModCustomer.bEOM = False
+        End Try
+        Dim sa() As String = PastedContract(9000D)
+        Assert.Equal(9000D, Math.Abs(CDec(sa(24))))
+        Assert.Equal(9000D, Math.Abs(CDec(sa(25))))
+    End Sub
+
+    ' U05: pasted postings (account, amount, description) are processed (F7) into the upload file,
+    ' which goes on the Clipboard; the Clipboard window then lists its rows.
+    <Fact>
+    Public Sub U05PastedPostingsGoToTheUploadFileAndTheClipboardWindow()
+        Dim sWork As String = StartCompany(15)
+        ModCustomer.psubModCustomerPPQ()
+        Dim bUpload As Boolean = moddata.bmUpload
+        moddata.bmUpload = True
+        Dim sClipboardWindow As String = ""
+        Try
+            RunSta(Sub()
+                       Clipboard.SetText(Join({"Account" & vbTab & "Amount" & vbTab & "Description",
+                                               "6100" & vbTab & "400.00" & vbTab & "Rent",
+                                               "1400" & vbTab & "-400.00" & vbTab & "Prepaid rent"}, vbCrLf))
+                       Using tmrView As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close()),
+                             tmr As System.Windows.Forms.Timer = WhenShown("FormViewClipboard", Sub(o As Form)
+                                                                                                   sClipboardWindow = o.Text
+                                                                                                   o.Close()
+                                                                                               End Sub)
+                           Using f As New FormU05Upload
+                               f.Show()
+                               Application.DoEvents()
+                               GetType(FormVALREREL65).GetMethod("btnf2_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                               f.TboxJV.Text = "JV7"
+                               f.TBoxDescription.Text = "Monthly rent"
+                               GetType(FormVALREREL65).GetMethod("btnf7_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                           End Using
+                       End Using
+                   End Sub)
+        Finally
+            moddata.bmUpload = bUpload
+        End Try
+        Assert.Contains("Prepaid rent", File.ReadAllText(Path.Combine(sWork, ModCustomer.samCompanies(0, 17))))
+        Assert.StartsWith("Clipboard: ", sClipboardWindow)
+    End Sub
+
+    ' U07: 780.00 over a Term of 12 months by the sum of the years digits (78) takes 12/78,
+    ' 120.00, in the first month and 1/78, 10.00, in the twelfth, which leaves nothing.
+    <Fact>
+    Public Sub U07SumOfYearsDigitsSpreadsTheAmountOverTheTerm()
+        StartCompany(17)
+        ModDocVALREREL.bmUSCcrossapp = False
+        RunSta(Sub()
+                   Using f As New FormU07SYD
+                       f.Show()
+                       Application.DoEvents()
+                       f.TboxPrincipal.Text = "780.00"
+                       f.TboxPayment.Text = "12"
+                       GetType(FormVALREREL08More).GetMethod("BtnDisplay_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                       Dim months = f.ListView1.Items.Cast(Of ListViewItem)().Where(Function(r) r.Text.Contains("/")).ToList()
+                       Assert.Equal(12, months.Count)
+                       Assert.Equal("120.00", months(0).SubItems(1).Text)
+                       Assert.Equal("10.00", months(11).SubItems(1).Text)
+                       Assert.Equal("0.00", months(11).SubItems(3).Text)
+                   End Using
+               End Sub)
     End Sub
 
 #End Region

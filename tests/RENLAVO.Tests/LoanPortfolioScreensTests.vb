@@ -174,13 +174,6 @@ Public Class LoanPortfolioScreensTests
         f.Show()
         Application.DoEvents()
         dp.Value = dMonth
-        ' The results box is filled by the calculation thread; under Mono a text box that paints
-        ' or scrolls while another thread fills it breaks (its lines change under the painter, the
-        ' scroll waits on the display for ever), so it is hidden and tall while the import runs.
-        Dim rtb2 As RichTextBox = CType(f.GetType().GetProperty("RTB2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), RichTextBox)
-        Dim iHeight As Integer = rtb2.Height
-        rtb2.Visible = False
-        rtb2.Height = 10000
         ofd.FileName = Path.Combine(FolderHolding(Path.Combine("tests", "RENLAVO.Tests", "data", sFile)), sFile)
         ' The dialog is not shown: the file named in it is taken, as after the user picked it.
         GetType(MasterForm).GetField("bqAskFileImportOpenQuestion", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, False)
@@ -188,8 +181,6 @@ Public Class LoanPortfolioScreensTests
         Using c As New ScreenCloser(f)
             CallPrivate(f, "psubF7")
             Application.DoEvents()
-            rtb2.Height = iHeight
-            rtb2.Visible = True
         End Using
     End Sub
 
@@ -219,10 +210,11 @@ Public Class LoanPortfolioScreensTests
 
     ' Each loan of the file is a record whose discount (8) is its face value (2) less its
     ' proceeds (27), split between what is recognized up to the month (25) and what is left (26),
-    ' some of it recognized; returns the month's recognition (24) of them all.
-    Friend Shared Function AssertDiscountsAmortized(iExpected As Integer) As Decimal
+    ' some of it recognized; returns the month's recognition (24) of them all. sResults: the
+    ' screen's results box, which tells why a row was left out.
+    Friend Shared Function AssertDiscountsAmortized(iExpected As Integer, sResults As String) As Decimal
         Dim l = Records()
-        Assert.Equal(iExpected, l.Count)
+        Assert.True(iExpected = l.Count, l.Count & " records: " & sResults)
         Dim dMonth As Decimal = 0
         For Each sa In l
             Assert.Equal(CDec(sa(2)) - CDec(sa(27)), CDec(sa(8)))
@@ -243,7 +235,7 @@ Public Class LoanPortfolioScreensTests
         RunSta(Sub()
                    Dim f As New FormVALREREL80
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
-                   Dim dMonth As Decimal = AssertDiscountsAmortized(3)
+                   Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
                    Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
                    Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
@@ -259,7 +251,7 @@ Public Class LoanPortfolioScreensTests
         RunSta(Sub()
                    Dim f As New FormVALREREL84
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
-                   Dim dMonth As Decimal = AssertDiscountsAmortized(3)
+                   Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
                    Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
                    Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
@@ -278,7 +270,7 @@ Public Class LoanPortfolioScreensTests
             RunSta(Sub()
                        Dim f As New FormVALREREL84ELTALIO
                        ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans84ELTALIO.txt", New Date(2024, 12, 31))
-                       Dim dMonth As Decimal = AssertDiscountsAmortized(3)
+                       Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                        Dim sa() As String = Records().First(Function(r) r(30) = "E84-2")
                        Assert.Equal(80000D, CDec(sa(2)))
                        Assert.Equal(77600D, CDec(sa(27)))
@@ -295,7 +287,7 @@ Public Class LoanPortfolioScreensTests
     ' PAYMENTS rows) imported by F7 as of April 2024: each loan's term runs begin to maturity, its
     ' schedule is worked out in the Excel formulas and the discount (par less price) is split
     ' between what is recognized and what is left; the month's recognition is posted.
-    <Fact(Skip:="passes alone (-method), but the screens tested after it in the same process then stall under Mono: issue 10")>
+    <Fact>
     Public Sub RetrospectiveLoansAreWorkedOutInTheirWorkbook()
         StartVALREREL("500", "500")
         ModFASB.bmVALREREL72BusinessVersion = True
@@ -321,6 +313,44 @@ Public Class LoanPortfolioScreensTests
             ModFASB.bmVALREREL72BusinessVersion = False
             ModFASB.bmVALREREL72IsOmnibus = False
         End Try
+    End Sub
+
+    ' V20 (099): "Compare 2 directories" takes the list pasted on it: the PDF to write, the line of
+    ' its last page and the pictures to put before that page; its worker routine builds the PDF, a
+    ' page a picture sized to it, then the page with the line. The routine is run on the screen's
+    ' thread: run as a worker it ends the program when the finished PDF cannot be opened, and this
+    ' machine has no PDF viewer (the one error of opening it is answered).
+    <Fact>
+    Public Sub CompareDirectoriesPastesItsListIntoAPdf()
+        StartVALREREL("99", "99")
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "renlavo-compare-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Dim sPicture As String = Path.Combine(sDir, "Page1.png")
+        Using bmp As New System.Drawing.Bitmap(200, 100)
+            bmp.Save(sPicture, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Dim sPdf As String = Path.Combine(sDir, "Marketing.pdf")
+        ' Paths are written with "\" as the program writes them: one without is taken from the
+        ' program's marketing folder.
+        Dim sList As String = Join({sPdf.Replace("/", "\"), "Compare 2 directories", sPicture.Replace("/", "\")}, vbCrLf)
+        Dim sShown As String = ""
+        RunSta(Sub()
+                   Dim f As New FormVALRERELCompareDirectories
+                   f.Show()
+                   Application.DoEvents()
+                   Clipboard.SetDataObject(sList)
+                   Using c As New ScreenCloser(f)
+                       Assert.True(CBool(CallPrivate(f, "pfunPasteData")), f.RTB2.Text)
+                       CallPrivate(f, "psubF6ThreadForBonds")
+                       Application.DoEvents()
+                       sShown = String.Join(" / ", c.Messages)
+                   End Using
+                   f.Close()
+               End Sub)
+        Assert.True(File.Exists(sPdf), "no PDF: " & sShown)
+        Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Assert.Equal(2, doc.PageCount)
+        Assert.Equal(275.0, doc.Pages(0).Width.Point)
     End Sub
 
 #End Region

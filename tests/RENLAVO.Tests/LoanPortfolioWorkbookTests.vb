@@ -1,6 +1,7 @@
-' Excel (issue 12): the retrospective workbooks of the loan portfolio screens 501 and 502, and the
-' import of screen 141. Each test imports a portfolio through the screen's File menu and lets the
-' screen calculate it as of December 2024; for 501 and 502 it then opens one loan's schedule as
+' Excel (issue 12): the retrospective workbooks of the loan portfolio screens 501, 502 and 584, the
+' import of screen 141 and the deals files of screen 584 with their history. Each test imports a
+' portfolio through the screen's File menu and lets the screen calculate it as of a month (December
+' 2024; March 2024 for 584); for 501, 502 and 584 it then opens one loan's schedule as
 ' the screen does (double-click, then the schedule chosen in the option box) and reads back the
 ' workbook saved and handed to Excel (the stand-in stubs/ExcelProgram/Excel).
 Imports System.Reflection
@@ -210,21 +211,28 @@ Partial Public Class ExcelTests
         RetroLoanWorkbookHoldsTheSchedule("RetroRecords.xlsx", False)
     End Sub
 
-    ' 141: the pools of Pools141.txt with the columns I to O the screen's files carry, as the file of
+    ' 141: the pools of Pools141.txt (columns A to G a loan's, H the CPR rate, I the current pool, J
+    ' an early payoff date, K to M the original pool, pool P&I and pool term to go) as the file of
     ' December 2024 (its name starts with its month), November's history on file. The import
     ' verifies the file, reads last month's history and calculates the pools: each pool with a
     ' payment date is listed and goes into December's history; November's pool the file no longer
     ' has is listed as missing.
     <Fact>
     Public Sub PoolFileIsImportedComparedWithLastMonthAndCalculated()
-        PortfolioWorkFolder("Pools141.txt", "202412Pools.txt")
-        Dim alLines As New List(Of String)(File.ReadAllLines("202412Pools.txt"))
-        For k As Integer = 0 To alLines.Count - 1
-            alLines(k) &= If(k = 0, vbTab & "Payments Per Year" & vbTab & "J" & vbTab & "K" & vbTab & "L" & vbTab & "M" & vbTab & "N" & vbTab & "O", vbTab & "12" & New String(CChar(vbTab), 6))
-        Next
-        File.WriteAllLines("202412Pools.txt", alLines)
-        Dim answerer As MessageAnswerer = Nothing
         Dim alRows As New List(Of String)
+        Dim sMasters As String = ImportPools(Sub(f) alRows.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.Text.Trim())))
+        Assert.True(alRows.Contains("POOL-A") AndAlso alRows.Contains("POOL-B") AndAlso alRows.Contains("POOL-C"), String.Join(" | ", alRows))
+        Assert.DoesNotContain("POOL-D", alRows)
+        Assert.Contains("POOL-Z", alRows)
+        Dim sHistory As String = File.ReadAllText(sMasters.Replace("\", "/") & "/Master202412Pools1.txt")
+        Assert.True({"POOL-A", "POOL-B", "POOL-C"}.All(Function(s) sHistory.Contains(s)) AndAlso Not sHistory.Contains("POOL-Z"), sHistory)
+    End Sub
+
+    ' The pools imported on the 141 screen as the test above has it, then the step given while the
+    ' screen is open; returns the master files folder.
+    Private Shared Function ImportPools(thenDo As Action(Of Form)) As String
+        PortfolioWorkFolder("Pools141.txt", "202412Pools.txt")
+        Dim answerer As MessageAnswerer = Nothing
         Dim sMasters As String = Nothing
         RunSta(Sub()
                    sMasters = ModForm.qfunGetWorkingFolder(ModRENLAVO.smProgram) & "\" & ModDocVALREREL.smVALREREL310ExcelMasterFilesFolder
@@ -233,20 +241,242 @@ Partial Public Class ExcelTests
                    Dim f As Form = Nothing
                    answerer = New MessageAnswerer
                    Try
-                       ' The screen reads the file's month from a Windows path.
-                       f = ImportThroughScreen("141", Directory.GetCurrentDirectory() & "\202412Pools.txt", New Date(2024, 12, 31))
-                       alRows.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.Text.Trim()))
+                       ' The path as the file dialog gives it here; the screen reads the file's month from its name.
+                       f = ImportThroughScreen("141", Path.Combine(Directory.GetCurrentDirectory(), "202412Pools.txt"), New Date(2024, 12, 31))
+                       thenDo(f)
                    Finally
                        answerer.Dispose()
                        If f IsNot Nothing Then f.Close() : f.Dispose()
                    End Try
                End Sub)
-        Dim sMessages As String = String.Join(" // ", answerer.Messages)
-        Assert.True(alRows.Contains("POOL-A") AndAlso alRows.Contains("POOL-B") AndAlso alRows.Contains("POOL-C"), String.Join(" | ", alRows) & " // " & sMessages)
-        Assert.DoesNotContain("POOL-D", alRows)
-        Assert.Contains("POOL-Z", alRows)
-        Dim sHistory As String = File.ReadAllText(sMasters.Replace("\", "/") & "/Master202412Pools1.txt")
-        Assert.True({"POOL-A", "POOL-B", "POOL-C"}.All(Function(s) sHistory.Contains(s)) AndAlso Not sHistory.Contains("POOL-Z"), sHistory)
+        Return sMasters
+    End Function
+
+    ' 141, Reports, "Remaining Terms + Cash Flow Report" (December 2024, the file's month): each pool
+    ' but the one paid off early with its original and current pool, their difference, the pool's
+    ' P&I (POOL-A's from rate, current pool and term), its term to go and the CPR balance's (60
+    ' months from January less the 12 paid); the report goes to Excel.
+    <Fact>
+    Public Sub PoolCashFlowReportShowsThePools()
+        Using excel As New ExcelProgramOnPath
+            ImportPools(Sub(f)
+                            ' The Reports menu's item, enabled once the pools are calculated.
+                            Dim mi As ToolStripMenuItem = CType(Member(f, "menuCashFlow"), ToolStripMenuItem)
+                            Assert.True(mi.Enabled, "Cash Flow Report not enabled")
+                            mi.PerformClick()
+                            If moddata.oThread IsNot Nothing Then moddata.oThread.Join(TimeSpan.FromMinutes(2))
+                            If moddata.pThread IsNot Nothing Then moddata.pThread.Join(TimeSpan.FromMinutes(2))
+                            Application.DoEvents()
+                        End Sub)
+            excel.Opened(1)
+        End Using
+        ' The work folder's.
+        Dim sBook As String = RetroWorkbookPath()
+        Assert.True(File.Exists(sBook), "no cash flow report")
+        Using wb As New XLWorkbook(sBook)
+            Dim ws As IXLWorksheet = wb.Worksheet(1)
+            Dim sSheet As String = SheetText(ws)
+            Dim row = Function(sId As String) ws.RowsUsed().FirstOrDefault(Function(r) r.Cell(1).GetString().Trim() = sId)
+            Assert.True(row("POOL-A") IsNot Nothing AndAlso row("POOL-B") IsNot Nothing AndAlso row("POOL-C") Is Nothing, sSheet)
+            Dim a As IXLRow = row("POOL-A")
+            Assert.Equal({3000000.0, 2400000.0, 600000.0, Math.Round(-Pmt(0.005, 48, 2400000.0), 2), 48.0}, Enumerable.Range(3, 5).Select(Function(c) Number(a.Cell(c).GetFormattedString())))
+            Assert.Equal(48.0, Number(a.Cell(9).GetFormattedString()))
+            Assert.Equal(42000.0, Number(row("POOL-B").Cell(6).GetFormattedString()))
+        End Using
+    End Sub
+
+    ' 141: POOL-A's schedule (double-click): a row a month of its 60, the CPR balance paying its
+    ' interest at 6% and a level payment with 8% CPR prepayments, the fee income of 1,500
+    ' recognized at the IRR of those payments on the book value, December 2024 marked; the list
+    ' shows that IRR and December's recognition and balances.
+    <Fact>
+    Public Sub PoolWorkbookIsTheScheduleOfThePool()
+        Dim sOpened() As String
+        Dim sRow() As String = Nothing
+        Using excel As New ExcelProgramOnPath
+            ImportPools(Sub(f)
+                            sRow = CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "POOL-A").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim()).ToArray()
+                            OpenSchedule(f, "POOL-A")
+                        End Sub)
+            sOpened = excel.Opened(1)
+        End Using
+        Dim sBook As String = RetroWorkbookPath()
+        Assert.Equal({sBook}, sOpened)
+        Using wb As New XLWorkbook(sBook)
+            Dim ws As IXLWorksheet = wb.Worksheet(1)
+            Dim sSheet As String = SheetText(ws)
+            Assert.True(ws.Cell("A1").GetText() = "Record: POOL-A" AndAlso ws.Cell("A66").GetText() = "Totals", sSheet)
+            Assert.Equal({100000.0, 1500.0, 98500.0}, {"F5", "G5", "H5"}.Select(Function(c) ws.Cell(c).GetDouble()))
+            ' January 2024: a month's interest at 6%, the level payment's principal and 8% CPR's SMM.
+            Assert.Equal(500.0, ws.Cell("C6").GetDouble())
+            Dim dPrincipal As Double = Math.Round(-Pmt(0.005, 60, 100000.0) - 500, 2)
+            dPrincipal += Math.Round((100000.0 - dPrincipal) * (1 - 0.92 ^ (1 / 12)), 2)
+            Assert.Equal(dPrincipal, ws.Cell("K6").GetDouble(), 2)
+            ' The IRR makes the payments worth the book value; the whole fee is recognized.
+            Dim r As Double = ws.Cell("B4").GetDouble() / 12
+            Dim dWorth As Double = Enumerable.Range(6, 60).Sum(Function(k) ws.Cell(k, 2).GetDouble() / (1 + r) ^ (k - 5))
+            Assert.Equal(98500.0, dWorth, 0)
+            Assert.Equal(1500.0, ws.Cell("D66").GetDouble(), 2)
+            Assert.Equal(100000.0, ws.Cell("K66").GetDouble(), 2)
+            Assert.True(ws.Cell("A17").GetText().Contains("12   ") AndAlso ws.Cell("M17").Style.Font.Bold, sSheet)
+            Assert.Equal(Math.Round(ws.Cell("B4").GetDouble() * 100, 5), Number(sRow(1)))
+            Assert.Equal({ws.Cell("L17").GetDouble(), ws.Cell("G17").GetDouble(), ws.Cell("F17").GetDouble()}, {Number(sRow(3)), Number(sRow(5)), Number(sRow(6))})
+        End Using
+    End Sub
+
+    ' 584: the deals file of March 2024 (its name starts 202403), three merchant cash advances
+    ' and one (row 5) with a First Pay Date that is no date, imported through the screen's File menu and
+    ' calculated as of March 2024 (the file's month). Each deal is listed with its deferral, the
+    ' part recognized through March and the face value its payments leave; the fourth is reported;
+    ' the journal voucher writes the posting file.
+    <Fact>
+    Public Sub McaDealsFileIsImportedAndCalculatedForItsMonth()
+        Dim alRows As New List(Of String())
+        Dim sRtb As String = ""
+        Dim sPosting As String = ""
+        ImportMcaDeals(Sub(f)
+                           alRows.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim()).ToArray()))
+                           sPosting = LoanPortfolioScreensTests.PostingFile(f, "psubF8PrintJournal", 1)
+                       End Sub, sRtb)
+        Dim sList As String = String.Join(vbLf, alRows.Select(Function(r) String.Join(" | ", r))) & vbLf & sRtb
+        Dim deal = Function(sId As String) alRows.FirstOrDefault(Function(r) r(0) = sId)
+        Assert.True(deal("M1001") IsNot Nothing AndAlso deal("M1002") IsNot Nothing AndAlso deal("M1003") IsNot Nothing AndAlso deal("M1004") Is Nothing, sList)
+        Assert.Contains("Row 5  Invalid First Pay Date", sRtb)
+        ' The deferral is income less expense, times the percent owned.
+        Assert.Equal({5600.0, 5000.0, 1850.0}, {"M1001", "M1002", "M1003"}.Select(Function(s) Number(deal(s)(3))))
+        ' M1002 pays 25,000 weekly over the 48 weeks from 5 February: 8 payments through March.
+        Assert.Equal(25000.0 - 8 * Math.Round(25000.0 / 48, 2), Number(deal("M1002")(5)), 2)
+        For Each r As String() In {deal("M1001"), deal("M1002"), deal("M1003")}
+            ' Part recognized through March and part deferred make the deferral.
+            Assert.True(Number(r(4)) > 0 AndAlso Number(r(6)) > 0, sList)
+            Assert.Equal(Number(r(3)), Number(r(4)) + Number(r(6)), 2)
+        Next
+        ' The journal voucher of the trial balance (F8, report 1) posts March's recognition of
+        ' the three deals.
+        Dim dMonth As Decimal = LoanPortfolioScreensTests.Records().Sum(Function(sa) CDec(sa(24)))
+        Assert.True(dMonth > 0D AndAlso sPosting.Contains(vbTab & Format(dMonth, "0.00")), sPosting)
+    End Sub
+
+    ' The deals file imported on the 584 screen as the test above has it, then the step given
+    ' while the screen is open; sRtb gets the results text and the messages answered.
+    Private Shared Sub ImportMcaDeals(thenDo As Action(Of Form), ByRef sRtb As String)
+        PortfolioWorkFolder("Mca584Deals.txt", "202403Deals.txt")
+        sRtb = ImportMcaFile("202403Deals.txt", New Date(2024, 3, 31), thenDo)
+    End Sub
+
+    ' A deals file of the current folder imported on the 584 screen (the screen reads the file's
+    ' month from a Windows path) and calculated as of dMonth; returns the results text and the
+    ' messages answered.
+    Private Shared Function ImportMcaFile(sFile As String, dMonth As Date, thenDo As Action(Of Form)) As String
+        Dim answerer As MessageAnswerer = Nothing
+        Dim sText As String = ""
+        RunSta(Sub()
+                   Dim f As Form = Nothing
+                   answerer = New MessageAnswerer
+                   Try
+                       f = ImportThroughScreen("584", Directory.GetCurrentDirectory() & "\" & sFile, dMonth)
+                       If moddata.oThread IsNot Nothing Then moddata.oThread.Join(TimeSpan.FromMinutes(2))
+                       Application.DoEvents()
+                       sText = CType(Member(f, "RTB2"), RichTextBox).Text
+                       thenDo(f)
+                   Finally
+                       answerer.Dispose()
+                       If f IsNot Nothing Then f.Close() : f.Dispose()
+                   End Try
+               End Sub)
+        Return sText & vbLf & String.Join(" // ", answerer.Messages)
+    End Function
+
+    ' 584: deal M1002's schedule (double-click, then the workbook handed to Excel): a row a day
+    ' from its first payment, the weekly payment on each due day, the balances at the rate the
+    ' screen lists, and totals that repay the face value and recognize the whole deferral.
+    <Fact>
+    Public Sub McaWorkbookIsTheScheduleOfTheDeal()
+        Dim sBook As String = RetroWorkbookPath()
+        If File.Exists(sBook) Then File.Delete(sBook)
+        Dim sRtb As String = ""
+        Dim sRow() As String = Nothing
+        Dim sMonth As String = ""
+        Dim sOpened() As String = Nothing
+        Using excel As New ExcelProgramOnPath
+            ImportMcaDeals(Sub(f)
+                               sRow = CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "M1002").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim()).ToArray()
+                               sMonth = LoanPortfolioScreensTests.Records().First(Function(sa) sa(30) = "M1002")(24)
+                               OpenSchedule(f, "M1002")
+                           End Sub, sRtb)
+            sOpened = excel.Opened(1)
+        End Using
+        sBook = RetroWorkbookPath()
+        Assert.True(File.Exists(sBook), "no workbook; " & sRtb)
+        Assert.Equal({sBook}, sOpened)
+        Using wb As New XLWorkbook(sBook)
+            Dim ws As IXLWorksheet = wb.Worksheet(1)
+            Dim sSheet As String = SheetText(ws)
+            Assert.True(ws.Cell("A1").GetText() = "M1002" AndAlso ws.Cell("A12").GetText().Contains("05 February 2024"), sSheet)
+            ' The opening row: face value, deferral and the carrying balance they leave.
+            Assert.Equal({25000.0, 5000.0, 20000.0}, {ws.Cell("H11").GetDouble(), ws.Cell("I11").GetDouble(), ws.Cell("J11").GetDouble()})
+            Assert.Equal(Math.Round(25000.0 / 48, 2), ws.Cell("B12").GetDouble())
+            ' The effective rate is the screen's, and at it (a week a payment) the 48 payments are
+            ' worth the carrying balance.
+            Dim dRate As Double = ws.Cell("L11").GetDouble()
+            Assert.Equal(Number(sRow(1)) / 100, dRate, 7)
+            Dim rowTotal As IXLRow = ws.RowsUsed().First(Function(r) r.Cell(1).GetString().StartsWith("Total days a payment was due"))
+            Dim dWorth As Double = 0
+            Dim iPaid As Integer = 0
+            For iRow As Integer = 12 To rowTotal.RowNumber() - 1
+                Dim dPaid As Double
+                If ws.Cell(iRow, 2).TryGetValue(dPaid) Then iPaid += 1 : dWorth += dPaid / (1 + dRate / 52) ^ iPaid
+            Next
+            Assert.Equal(48, iPaid)
+            Assert.Equal(20000.0, dWorth, 0)
+            ' At the end of March the schedule leaves the face value and deferral the screen lists,
+            ' and shows the month's recognition the screen calculated.
+            Dim rowMarch As IXLRow = ws.RowsUsed().Last(Function(r) r.Cell(1).GetString().Contains("March 2024"))
+            Assert.Equal(Number(sRow(5)), rowMarch.Cell(8).GetDouble(), 2)
+            Assert.Equal(Number(sRow(6)), rowMarch.Cell(9).GetDouble(), 2)
+            Assert.Equal(Number(sMonth), rowMarch.Cell(13).GetDouble(), 2)
+            Assert.Equal(25000.0, rowTotal.Cell(2).GetDouble())
+            Assert.Equal(5000.0, rowTotal.Cell(5).GetDouble())
+            Assert.Equal("#,##0.00_);(#,##0.00)", ws.Cell("B12").Style.NumberFormat.Format)
+            Assert.Equal("0.00000%", ws.Cell("L12").Style.NumberFormat.Format)
+        End Using
+    End Sub
+
+    ' 584 with history files (MCAparams.txt, sixth letter T): each month's import saves the
+    ' deals' history in the master files folder, and the next month's import reads it: where
+    ' March's history shows a recognition 100.00 off the schedule's (as booked), April's
+    ' recognition of that deal catches the difference up, the other deals' stays.
+    <Fact>
+    Public Sub McaHistoryOfLastMonthIsReadWithTheNextFile()
+        PortfolioWorkFolder("Mca584Deals.txt", "202403Deals.txt")
+        File.Copy("202403Deals.txt", "202404Deals.txt")
+        File.WriteAllText("MCAparams.txt", "FTTFFT" & vbCrLf)
+        Dim sMasters As String = ModForm.qfunGetWorkingFolder(ModRENLAVO.smProgram).Replace("\", "/") & "/" & ModDocVALREREL.smVALREREL310ExcelMasterFilesFolder
+        ' A deal's line of a month's history: key (YYYYMM and ID), balance, recognized, life to
+        ' date, payments.
+        Dim line = Function(sMonth As String, sId As String) As String()
+                       Dim sFile As String = sMasters & "/Master" & sMonth & "Deals1.txt"
+                       Assert.True(File.Exists(sFile), "no history " & sFile)
+                       Dim sLine As String = File.ReadAllLines(sFile).FirstOrDefault(Function(l) l.StartsWith(sMonth & sId & "\"))
+                       Assert.True(sLine IsNot Nothing, sId & " not in " & sFile)
+                       Return sLine.Split("\"c)
+                   End Function
+        ImportMcaFile("202403Deals.txt", New Date(2024, 3, 31), Sub(f) Return)
+        Assert.Equal(689.48D, CDec(line("202403", "M1002")(2)))
+        ImportMcaFile("202404Deals.txt", New Date(2024, 4, 30), Sub(f) Return)
+        Dim dApril As Decimal = CDec(line("202404", "M1002")(2))
+        Dim dAprilOther As Decimal = CDec(line("202404", "M1001")(2))
+        ' March's recognition of M1002 booked 100.00 short.
+        Dim sHistory As String = sMasters & "/Master202403Deals1.txt"
+        Dim alMarch As List(Of String) = File.ReadAllLines(sHistory).ToList()
+        Dim iLine As Integer = alMarch.FindIndex(Function(l) l.StartsWith("202403M1002\"))
+        Dim saLine() As String = alMarch(iLine).Split("\"c)
+        saLine(2) = Format(CDec(saLine(2)) - 100D, "#,##0.00")
+        alMarch(iLine) = String.Join("\", saLine)
+        File.WriteAllLines(sHistory, alMarch)
+        ImportMcaFile("202404Deals.txt", New Date(2024, 4, 30), Sub(f) Return)
+        Assert.Equal(dApril + 100D, CDec(line("202404", "M1002")(2)))
+        Assert.Equal(dAprilOther, CDec(line("202404", "M1001")(2)))
     End Sub
 
 #End Region

@@ -174,6 +174,43 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' F6, the fields typed, then Tab into the blank debit account: the sets of accounts the other
+    ' records use are offered, and the one picked is saved with the record.
+    <Fact>
+    Public Sub AddedRecordTakesTheAccountSetPickedFromOtherRecords()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim sOffered As String = ""
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FormOptionBox), Sub(b As Form)
+                                                              Dim lv As ListView = CType(b, FormOptionBox).ListView1
+                                                              sOffered = moddata.smHelpDescription
+                                                              lv.Items(1).Selected = True
+                                                              CallPrivate(b, "ListView1_DoubleClick", lv, EventArgs.Empty)
+                                                          End Sub)
+                       d.OnScreen(GetType(FieldsABC), Sub(screen As Form)
+                                                          Dim fields As FieldsABC = CType(screen, FieldsABC)
+                                                          fields.tboxDesc.Text = "Typed by test"
+                                                          fields.tboxAcquired.Text = "01/01/2026"
+                                                          fields.tboxAmount.Text = "6000"
+                                                          fields.tboxTerm.Text = "12"
+                                                          ' The box it opens is answered on a later tick.
+                                                          fields.BeginInvoke(Sub()
+                                                                                 CallPrivate(fields, "tboxDesc_Enter", fields.tboxGLDebit, EventArgs.Empty)
+                                                                                 CallPrivate(fields, "psubF4")
+                                                                             End Sub)
+                                                      End Sub)
+                       Dim f As SetupEdit = OpenRecordListing()
+                       CallPrivate(f, "psubCreateNewRecord", 0)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Assert.Contains("3 different sets", sOffered)
+                   Dim rec As String() = MasterLines().Last()
+                   Assert.Equal("Typed by test", rec(1))
+                   Assert.Equal({"6200", "1400"}, {rec(9), rec(10)})
+               End Sub)
+    End Sub
+
     ' F7: the selected record's changed field is saved, and its amounts are calculated again.
     <Fact>
     Public Sub EditedRecordIsSavedAndRecalculated()

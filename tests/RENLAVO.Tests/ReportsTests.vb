@@ -167,6 +167,24 @@ Public Class ReportsTests
         Assert.Contains("23,400.00", sAll)
     End Sub
 
+    ' The credit account's subtotal on the trial balance and its journal voucher line carry the
+    ' account's name from the General Ledger Names file, as the debit accounts' do.
+    <Fact>
+    Public Sub CreditAccountSubtotalAndJournalLineShowTheAccountName()
+        StartCompany()
+        ModCustomer.imReportNumber = 2
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim alMessages As New List(Of String)
+        ' The trial balance (subtotals on the GL accounts) and the journal voucher, as one run.
+        Dim alRows As List(Of String) = RunReport("Journal Voucher", "READ CW00 SW01 PW01 PW02", alMessages)
+        ' The subtotal rows start with the account, the journal lines hold it in their second cell.
+        Dim saWith1400() As String = alRows.Where(Function(s) Split(s, "|")(0).StartsWith("1400") Or Split(s & "||", "|")(1).Trim() = "1400").ToArray()
+        Assert.Equal(3, saWith1400.Length)
+        Assert.All(saWith1400, Sub(s) Assert.Contains("Prepaid expenses", s))
+    End Sub
+
     ' Printing: the Trial Balance sent to the printer (report printer chosen, print preferences set
     ' to go straight to the default printer). Under Mono the PrintDocument goes to CUPS (the
     ' machine's default printer is a CUPS PDF printer); the screen's document also prints to a
