@@ -33,7 +33,7 @@ Partial Public Class FormVALREREL15
     ''' Rows kept so the schedule can be rebuilt when the JV level changes.
     ''' </summary>
     Private alReDoArray As ArrayList
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
     Private sCalcDate As String
 
     Dim mMenuRefresh As New MenuItem("Assigned")

@@ -63,8 +63,7 @@ Partial Public Class FormVALREREL15
     End Sub
 
     Private Sub btnf6_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' F6 takes the records from the clipboard.
-        bTheyPasted = True
+        ' F6 takes the records from the clipboard; a rerun (bTheyPasted False) takes the saved rows.
         bTheFileWasImported = False
         psubF6()
     End Sub
@@ -122,7 +121,6 @@ Partial Public Class FormVALREREL15
     Private Sub psubF7()
         Dim OpenFileDialog1 As New OpenFileDialog
         bTheFileWasImported = False
-        bTheyPasted = False
         If Not bmOkayToOpenAndImportAFile Then
             Dim fol As New ClassOpenAFile2012Dec
             OpenFileDialog1.Filter = fol.ClassOpenAFileBrowseFilters(2)
@@ -144,7 +142,7 @@ Partial Public Class FormVALREREL15
     End Sub
 
     Private Function pfunPasteData() As Boolean
-        If bTheFileWasImported Then Return alPastedArray.Count > 0
+        If bTheFileWasImported OrElse Not bTheyPasted Then Return alPastedArray.Count > 0
         alPastedArray = New ArrayList
         Dim smsg As String = ""
         Try
@@ -180,7 +178,6 @@ Partial Public Class FormVALREREL15
             oThread = New System.Threading.Thread(AddressOf psubF6ThreadForPPQ)
             qsubPBarStartoThread(Me, "Importing a file")
         End If
-        bTheyPasted = False
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
     End Sub

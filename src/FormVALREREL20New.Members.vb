@@ -118,7 +118,7 @@ Partial Public Class FormVALREREL20New
     End Sub
 
     Private Function pfunPasteData() As Boolean
-        If bTheFileWasImported Then Return alPastedArray.Count > 0
+        If bTheFileWasImported OrElse Not bTheyPasted Then Return alPastedArray.Count > 0
         alPastedArray = New ArrayList
         Dim smsg As String = ""
         Try

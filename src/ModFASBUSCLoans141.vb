@@ -1,10 +1,11 @@
 Module ModFASBUSCLoans141
 
     ''' <summary>
-    ''' Purchased loan pools (141). The pool records of the import file (the FASB loan layout that
+    ''' Purchased loan pools (141). The pool records of the import file (the pool layout that
     ''' modfunVALREREL141ModifyImportFile verified) run through the loan-fee stream as of
-    ''' sCalcThruDate; sFileImportDate, the month of the file, is kept for the pool schedules. For a
-    ''' file the month's history follows: the pools of last month's history (alHistoryIDPriorMonth)
+    ''' sCalcThruDate, which checks and lists them; each then takes its pool fields and the month's
+    ''' values of its CPR pool schedule. sFileImportDate, the month of the file, is kept for the pool
+    ''' schedules. For a file the month's history follows: the pools of last month's history (alHistoryIDPriorMonth)
     ''' that this file no longer has go to alVALREREL584PriorMonthMissingID with the deferral balance
     ''' they had, and each pool's ID with its balance, recognized and deferred fee is saved as this
     ''' month's history file in the master files folder. For one record (bisThisAFile False, alimport

@@ -370,7 +370,10 @@ Public Class CalculatorsTests
         Assert.True(f.IsDisposed)
         f = ShownCalculator("83", "TboxPrincipal", "49,200.00", "TboxPayment", "49,000.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
         Press(f, Keys.F7)
-        Assert.Contains("|26.94|", RowText(ListViewOf(f), "12/16/2026"))
+        ' Daily rate: 49,000 = 49,200/1,826 a day discounted (RATE 0.00000446207), 0.16063% a 360-day
+        ' year; day 2: B 48,973.28, interest 48,973.28 x 0.16063%/360 = 0.22, deferral 200-0.44 = 199.56.
+        Assert.Contains("|48,973.28|26.94|0.22|26.72|48,946.56|199.56|49,146.12|", RowText(ListViewOf(f), "12/16/2026"))
+        Assert.Contains("|0.00|0.00|0.00|", RowText(ListViewOf(f), "12/14/2031"))
         Press(f, Keys.F4)
         Assert.True(f.IsDisposed)
     End Sub
