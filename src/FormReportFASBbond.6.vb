@@ -84,6 +84,11 @@ Partial Public Class FormReportFASBbond
             LabelCRTTotals.Visible = False
             LabelSendToPrinter.Visible = False
         End If
+        ' Report 97's history listing label takes the print labels' place in the screens bar.
+        If imReportNumber = 97 Then
+            LabelFutureGo.Top = LabelEsc.Top - 2
+            LabelFutureGo.Left = LBar3.Right + 10
+        End If
 
         Dim sToday As String = smDate
         RBExpandNo.Checked = True

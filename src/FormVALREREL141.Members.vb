@@ -36,6 +36,66 @@ Partial Class FormVALREREL141
         Me.Close()
     End Sub
 
+    ' The function keys and labels act as on FormVALREREL584RetroMCA: each only while its label
+    ' is visible (F7 and F9 check their labels themselves); Escape always closes.
+    Private Sub FormJournalPaste_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        smKeyDown = e.KeyCode
+        Select Case smKeyDown
+            Case Keys.Escape
+                btnEscape_Click(sender, New System.EventArgs)
+            Case Keys.F1
+                btnf1_Click(sender, New System.EventArgs)
+            Case Keys.F3
+                If LabelF3.Visible = True Then btnf3_Click(sender, New System.EventArgs)
+            Case Keys.C
+                If (Control.ModifierKeys And Keys.Control) = Keys.Control AndAlso LabelF3.Visible = True Then btnf3_Click(sender, New System.EventArgs)
+            Case Keys.F4
+                If LabelF4.Visible = True Then btnf4_Click(sender, New System.EventArgs)
+            Case Keys.F7
+                btnf7_Click(sender, New System.EventArgs)
+            Case Keys.F8
+                If LabelF8.Visible = True Then btnf8_Click(sender, New System.EventArgs)
+            Case Keys.F9
+                psubF9LoadSetupEditPMethods()
+        End Select
+    End Sub
+
+    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp
+        If e.Button = MouseButtons.Left Then
+            btnf1_Click(sender, New System.EventArgs)
+        End If
+    End Sub
+
+    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
+        If e.Button = MouseButtons.Left Then
+            btnf3_Click(sender, New System.EventArgs)
+        End If
+    End Sub
+
+    Private Sub LabelF4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF4.MouseUp
+        If e.Button = MouseButtons.Left Then
+            btnf4_Click(sender, New System.EventArgs)
+        End If
+    End Sub
+
+    Private Sub LabelF7_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF7.MouseUp
+        If e.Button = MouseButtons.Left Then
+            btnf7_Click(sender, New System.EventArgs)
+        End If
+    End Sub
+
+    Private Sub LabelF8_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF8.MouseUp
+        If e.Button = MouseButtons.Left Then
+            btnf8_Click(sender, New System.EventArgs)
+        End If
+    End Sub
+
+    Private Sub LabelF9_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF9.MouseUp
+        If e.Button = MouseButtons.Left Then
+            psubF9LoadSetupEditPMethods()
+        End If
+    End Sub
+
     Private Sub mEditFind_click(ByVal sender As Object, ByVal e As System.EventArgs)
         qsubFind(Me, ListView1)
     End Sub

@@ -189,7 +189,7 @@ Partial Public Class FormVALREREL584RetroMCA
         Cursor = Cursors.Default
         bmUSCcrossapp = False
     End Sub
-    Private Sub LabelF3_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub LabelF3_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelF3.VisibleChanged
         LabelF5.Visible = LabelF3.Visible
         LabelF11.Visible = LabelF3.Visible
     End Sub

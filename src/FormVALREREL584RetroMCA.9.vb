@@ -353,7 +353,7 @@ Partial Public Class FormVALREREL584RetroMCA
         ModForm.qsubMoveCursor(alMoveCursorArray)
     End Sub
 
-    Private Sub FormJournalPaste_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub FormJournalPaste_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         smKeyDown = e.KeyCode
         ' Each function key acts only while its label is visible, so keys for hidden buttons do
         ' nothing. Escape always runs. F2 has no case here.
@@ -515,7 +515,7 @@ Partial Public Class FormVALREREL584RetroMCA
     Private Sub btnPrintPrefs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         psubPrintPrefs()
     End Sub
-    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             psubF1()
         End If

@@ -74,11 +74,10 @@ Partial Public Class FormVALREREL584RetroMCA
 	''Use these when they can put in their own file names
 	Private sPaymentsFileName As String	'WE WERE GOING TO HAVE THE USER PICK THEM. MIGHT DO IT YET
 	''' <summary>
-	''' This list is Nothing until it is created with New. Items come back as Object, and with
-	''' Option Strict Off the cast to a concrete type is implicit, so a wrong element type fails
-	''' where it is used, not where it was added.
+	''' The rows of the payments file. No code here reads one into it yet (see sPaymentsFileName):
+	''' while it is empty, pfunCreatePaydownList takes the payments pick as canceled.
 	''' </summary>
-	Private alimportExcelPayments As ArrayList
+	Private alimportExcelPayments As New ArrayList
 	''Use this for those who can do the whole calc in one fell swoop
 	Dim bCalculatingAnotherFee As Boolean
 	Private dTotalDeferralIncome As Double

@@ -401,14 +401,18 @@ Public Class FasbTests
         Assert.Equal({"15.72", "495.99"}, {b2(24), b2(25)})
     End Sub
 
-    ' B3: the bond Report Options screen opened on November 2024 finds that month's history file
-    ' (data/EOM2024File10); its "View record listing for this History file" lists the history's
+    ' B3: the bond Report Options screen opened as Future Projections (report 97) on November 2024
+    ' finds that month's history file (data/EOM2024File10); its "View record listing for this
+    ' History file  F4" lists the history's
     ' bonds, and double-clicking a bond shows its schedule in the report view.
     <Fact>
     Public Sub BondHistoryListingOpensABondsSchedule()
         Dim sWork As String = StartFasbCompany(10)
-        ModCustomer.samReports(0, 1) = "Trial Balance Listing"
-        ModCustomer.samReports(0, 2) = "READ CW00 SW01 PW01"
+        ' Report 97, as the System Menu's psubF6 sets it for Future Projections.
+        Dim iReport As Integer = ModCustomer.imReportNumber
+        ModCustomer.imReportNumber = 97
+        ModCustomer.samReports(0, 1) = "Future Projections Report"
+        ModCustomer.samReports(0, 2) = "READ CW00 FP00 SW01 PW97 FE00"
         File.WriteAllLines(Path.Combine(sWork, "FutureOptions10.txt"), {"11/01/2024", "11/30/2024"})
         Directory.CreateDirectory(Path.Combine(sWork, "EOM2024File10"))
         File.Copy(Path.Combine(DataFolder(), "EOM2024File10", "202411Bonds10.txt"), Path.Combine(sWork, "EOM2024File10", "202411Bonds10.txt"))
@@ -446,14 +450,17 @@ Public Class FasbTests
             f.Show()
             System.Windows.Forms.Application.DoEvents()
             Assert.Equal("11/01/2024", f.tboxCalcFrom.Text)
+            Assert.True(f.LabelFutureGo.Visible)
             t.Start()
-            GetType(FormReportFASBbond).GetMethod("Labelfuturego_MouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.LabelFutureGo, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0)})
+            ' F4, the label's key on report 97.
+            GetType(FormReportFASBbond).GetMethod("MasterPPQ_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, New System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.F4)})
         Finally
             t.Stop()
             t.Dispose()
             tSchedule.Stop()
             tSchedule.Dispose()
             f.Close()
+            ModCustomer.imReportNumber = iReport
         End Try
         Assert.Equal({"B0999", "B1001", "B1002", "B1003", "B1005"}, alBonds.OrderBy(Function(s) s).ToArray())
         ' The schedule goes on from the history month to par: the whole premium amortized.

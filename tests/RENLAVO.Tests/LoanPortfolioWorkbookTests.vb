@@ -81,6 +81,8 @@ Partial Public Class ExcelTests
         ModCustomer.psubModCustomerReadSystem()
         ModCustomer.psubModCustomerPPQ()
         moddata.FPBarForm = New FormProgressBar
+        ' No cancel left pending by an earlier import (a canceled import leaves it set).
+        moddata.bmCancelPBar = False
         Return sWork
     End Function
 
@@ -324,6 +326,19 @@ Partial Public Class ExcelTests
         End Using
     End Sub
 
+    ' 141: the function keys work on the screen as its labels do: with the pools listed, F4
+    ' (Finished) closes the screen.
+    <Fact>
+    Public Sub PoolScreenClosesOnF4()
+        Dim bClosed As Boolean = False
+        ImportPools(Sub(f)
+                        FindMethod(f.GetType(), "OnKeyDown").Invoke(f, {New KeyEventArgs(Keys.F4)})
+                        Application.DoEvents()
+                        bClosed = f.IsDisposed OrElse Not f.Visible
+                    End Sub)
+        Assert.True(bClosed, "F4 left the 141 screen open")
+    End Sub
+
     ' 584: the deals file of March 2024 (its name starts 202403), three merchant cash advances
     ' and one (row 5) with a First Pay Date that is no date, imported through the screen's File menu and
     ' calculated as of March 2024 (the file's month). Each deal is listed with its deferral, the
@@ -477,6 +492,20 @@ Partial Public Class ExcelTests
         ImportMcaFile("202404Deals.txt", New Date(2024, 4, 30), Sub(f) Return)
         Assert.Equal(dApril + 100D, CDec(line("202404", "M1002")(2)))
         Assert.Equal(dAprilOther, CDec(line("202404", "M1001")(2)))
+    End Sub
+
+    ' 584 with payments allowed (MCAparams.txt, first letter T) and no payments file read: the
+    ' payments list is empty, which the import takes as a canceled payments pick; the import
+    ' stops with that error and the cancel message, listing no deal, instead of hanging.
+    <Fact>
+    Public Sub McaImportWithPaymentsAllowedAndNoPaymentsFileIsCanceled()
+        PortfolioWorkFolder("Mca584Deals.txt", "202403Deals.txt")
+        File.WriteAllText("MCAparams.txt", "TTT" & vbCrLf)
+        Dim iRows As Integer = -1
+        Dim sRtb As String = ImportMcaFile("202403Deals.txt", New Date(2024, 3, 31), Sub(f) iRows = CType(Member(f, "ListView1"), ListView).Items.Count)
+        Assert.Contains("Canceled", ModFASB.alFASBErrors.Cast(Of Object)().Select(Function(o) CStr(o)))
+        Assert.Contains("All records may not be accounted for.", sRtb)
+        Assert.Equal(0, iRows)
     End Sub
 
 #End Region
