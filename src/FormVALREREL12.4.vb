@@ -202,15 +202,15 @@ Partial Public Class FormVALREREL12
             samRecord(36) = "0.00"
 
             'fill in by column(1)..
-            TboxPrincipal.Text = Trim(sArray(1)) 'face or as is amount
-            TboxTerm.Text = sArray(2) 'Term
-            TboxIncome.Text = sArray(3)
-            TboxRate.Text = Trim(sArray(4).Replace("%", ""))
-            TboxPayment.Text = Trim(sArray(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sArray(1))) 'face or as is amount
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sArray(2)) 'Term
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sArray(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sArray(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sArray(5).Replace("%", "")))
 
             If Trim(TboxPayment.Text) = "" AndAlso bDoingIssueCosts Then
                 'if payment not given, set same as principal
-                TboxPayment.Text = TboxPrincipal.Text
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, TboxPrincipal.Text)
             End If
 
             dYear = 0

@@ -530,7 +530,7 @@ Partial Public Class FormVALREREL12
             ' value that was used.
             If dprincipal < 0 Then
                 dprincipal = dprincipal * -1
-                TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Format(dprincipal, "#,##0.00"))
             End If
 
             ' The straight-line record keeps par in field 14 (set from dLVPar after the check).
@@ -558,7 +558,7 @@ Partial Public Class FormVALREREL12
 
             If dnoterate < 0 Then
                 dnoterate = dnoterate * -1
-                TboxRate.Text = Format(dnoterate, "#0.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Format(dnoterate, "#0.00000"))
             End If
 
             ' The coupon goes to field 15 (from dLVCouponRate) and to 40, the rate the NET
@@ -609,7 +609,7 @@ Partial Public Class FormVALREREL12
             If dpayment < 0 Then
                 If bColumnFisIssueCosts = False Then
                     dpayment = dpayment * -1
-                    TboxPayment.Text = Format(dpayment, "##.00000")
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dpayment, "##.00000"))
                 End If
             End If
 

@@ -171,14 +171,14 @@ Partial Public Class FormVALREREL13
             samRecord(32) = sImportHeader
             samRecord(36) = "0.00"
 
-            TboxPrincipal.Text = Trim(saRow(1))
-            TboxTerm.Text = saRow(2)
-            TboxIncome.Text = saRow(3)
-            TboxRate.Text = Trim(saRow(4).Replace("%", ""))
-            TboxPayment.Text = Trim(saRow(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(saRow(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, saRow(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, saRow(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(saRow(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(saRow(5).Replace("%", "")))
             ' In issue-cost mode, a blank payment column takes the principal value.
             If Trim(TboxPayment.Text) = "" AndAlso bDoingIssueCosts Then
-                TboxPayment.Text = TboxPrincipal.Text
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, TboxPrincipal.Text)
             End If
             Dim s7 As String = ""
             Dim u As Integer = UBound(saRow)

@@ -146,7 +146,7 @@ Partial Public Class FormVALREREL17
             Dim indexNumber As Integer = 0
             ' The text is forced to "1" just before it is parsed, so iReadingFirstRowInt is 1 and
             ' the header branch below always runs.
-            TboxCopyRow.Text = "1"
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxCopyRow, "1")
             Dim iReadingFirstRowInt As Integer = 1
             Try
                 iReadingFirstRowInt = CInt(TboxCopyRow.Text)

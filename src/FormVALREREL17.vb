@@ -549,7 +549,7 @@ Partial Public Class FormVALREREL17
                     Case "%C"   '	Do Cancellation routine
                         bCancellationsFileShouldExist = True
                         CBFontSize.Visible = False
-                        Label1.Text = " Double click a row to view all months.                              Change the date to calculate for a different month."
+                        ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, Label1, " Double click a row to view all months.                              Change the date to calculate for a different month.")
                         ' Each %C token narrows the label by another 40 pixels.
                         With Label1
                             .Width = .Width - 40

@@ -228,15 +228,15 @@ Partial Public Class FormVALREREL44
 
             ' Columns B to F are placed in the textboxes because pfuntesttextboxes validates from
             ' them. Percent signs are stripped from the rate and payment.
-            TboxPrincipal.Text = Trim(cAr(1))   'Principal
-            TboxTerm.Text = cAr(2)
-            TboxIncome.Text = cAr(3)
-            TboxRate.Text = Trim(cAr(4).Replace("%", ""))
-            TboxPayment.Text = Trim(cAr(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(cAr(1)))   'Principal
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, cAr(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, cAr(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(cAr(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(cAr(5).Replace("%", "")))
 
             ' In issue-cost mode a blank payment column is accepted as zero.
             If Trim(TboxPayment.Text) = "" AndAlso Trim(TboxPayment.Text) = "" AndAlso (bDoingIssueCosts Or bColumnFisIssueCosts) Then
-                TboxPayment.Text = "0.00"
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
             End If
             Dim sbasis As String = ""
             Dim iup As Integer = UBound(cAr)

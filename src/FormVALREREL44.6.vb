@@ -375,7 +375,7 @@ Partial Public Class FormVALREREL44
                 ' A negative par is accepted as its absolute value, and the box is rewritten so
                 ' the screen shows the value that was stored.
                 dprincipal *= -1
-                TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Format(dprincipal, "#,##0.00"))
             End If
             samRecord(2) = Format(dprincipal, "#,##0.00")
 
@@ -399,7 +399,7 @@ Partial Public Class FormVALREREL44
             dnoterate = CDbl(TboxRate.Text)
             If dnoterate < 0 Then
                 dnoterate *= -1
-                TboxRate.Text = Format(dnoterate, "#0.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Format(dnoterate, "#0.00000"))
             End If
             samRecord(1) = Format(dnoterate, "#0.00000")
             samRecord(40) = samRecord(1)
@@ -458,7 +458,7 @@ Partial Public Class FormVALREREL44
                 ' is turned positive.
                 If bColumnFisIssueCosts = False Then
                     dpayment *= -1
-                    TboxPayment.Text = Format(dpayment, "##.00000")
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dpayment, "##.00000"))
                 End If
             End If
             ' Price work needs a valid par, so it is skipped after any earlier error. Any

@@ -229,17 +229,17 @@ Partial Public Class FormVALREREL49
             samRecord(42) = ""
             ' The row values go through the text boxes because pfuntesttextboxes reads and
             ' validates them there. Rate and payment have "%" removed first.
-            TboxPrincipal.Text = Trim(sArr(1))
-            TboxTerm.Text = sArr(2)
-            TboxIncome.Text = sArr(3)
-            TboxRate.Text = Trim(sArr(4).Replace("%", ""))
-            TboxPayment.Text = Trim(sArr(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sArr(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sArr(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sArr(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sArr(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sArr(5).Replace("%", "")))
             ' A blank column F is accepted as 0.00 only for issue-cost imports. Otherwise it is
             ' left for pfuntesttextboxes to reject.
             If Trim(TboxPayment.Text) = "" Then
                 If Trim(TboxPayment.Text) = "" Then
                     If bDoingIssueCosts Or bColumnFisIssueCosts Then
-                        TboxPayment.Text = "0.00"
+                        ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                     End If
                 End If
             End If

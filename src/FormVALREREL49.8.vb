@@ -267,7 +267,7 @@ Partial Public Class FormVALREREL49
             ' value that was used.
             If dprincipal < 0 Then
                 dprincipal = dprincipal * -1
-                TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Format(dprincipal, "#,##0.00"))
             End If
 
             samRecord(2) = Format(dprincipal, "#,##0.00")
@@ -294,7 +294,7 @@ Partial Public Class FormVALREREL49
 
             If dnoterate < 0 Then
                 dnoterate = dnoterate * -1
-                TboxRate.Text = Format(dnoterate, "#0.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Format(dnoterate, "#0.00000"))
             End If
 
             ' The rate is kept as text with five decimals in both record slots.
@@ -344,7 +344,7 @@ Partial Public Class FormVALREREL49
             If dpayment < 0 Then
                 If bColumnFisIssueCosts = False Then
                     dpayment = dpayment * -1
-                    TboxPayment.Text = Format(dpayment, "##.00000")
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dpayment, "##.00000"))
                 End If
             End If
 

@@ -19,7 +19,7 @@ Partial Public Class FormVALREREL502Retro
         End If
     End Sub
 
-    Private Sub FormVALREREL502Retro_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL502Retro_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 
         Dim intScrollWidth As Integer = modColorfunHowWideAmI(Me)
         Try

@@ -143,7 +143,7 @@ Partial Public Class FormVALREREL52
     ''' A visible F5 label means the input is unsaved. Choosing Cancel keeps the form open, and the
     ''' clipboard prompt is asked only if closing is still going ahead.
     ''' </summary>
-    Private Sub FormVALREREL52_Closing(sender As Object, e As CancelEventArgs)
+    Private Sub FormVALREREL52_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Dim ans As String
 
         If LabelF5.Visible = True Then
@@ -201,7 +201,7 @@ Partial Public Class FormVALREREL52
     ''' PanelScreens is widened by the extra form width, and the control whose name is PanelScreens
     ''' plus "PB" (any case) is given the same width.
     ''' </summary>
-    Private Sub FormVALREREL52_Resize(sender As Object, e As EventArgs)
+    Private Sub FormVALREREL52_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         Dim iX As Integer
         iX = ModColor.modColorfunHowWideAmI(Me)
         Try

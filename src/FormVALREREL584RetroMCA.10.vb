@@ -638,7 +638,7 @@ Partial Public Class FormVALREREL584RetroMCA
         qsubFind(Me, ListView1)
     End Sub
 
-    Private Sub FormVALREREL584RetroMCA_Resize(sender As Object, e As EventArgs)
+    Private Sub FormVALREREL584RetroMCA_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 
         Dim iAdjustWidth As Integer = ModColor.modColorfunHowWideAmI(Me)
         ' An exception stops the remaining layout steps for this resize without any message.

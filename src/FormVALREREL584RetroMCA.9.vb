@@ -402,7 +402,7 @@ Partial Public Class FormVALREREL584RetroMCA
                 End If
         End Select
     End Sub
-    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
         Dim ocontrol As Control
         ocontrol = ContextMenu1.SourceControl
 
@@ -525,7 +525,7 @@ Partial Public Class FormVALREREL584RetroMCA
     ''' If the list was copied and the clipboard check returns False, closing is cancelled and the
     ''' form stays open.
     ''' </summary>
-    Private Sub FormVALREREL584RetroMCA_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub FormVALREREL584RetroMCA_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If bLVwasCopied = True Then
             If qfunShouldClipboardbeCleared(False) Then
             Else

@@ -219,7 +219,7 @@ Partial Public Class FormVALREREL59
         If e.Button = MouseButtons.Left Then psubF1()
 
     End Sub
-    Private Sub FormVALREREL59_Closing(sender As Object, e As CancelEventArgs)
+    Private Sub FormVALREREL59_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' The clipboard is only checked when this screen copied its list.
         If bLVwasCopied Then
 
@@ -258,7 +258,7 @@ Partial Public Class FormVALREREL59
             End Try
         End If
     End Sub
-    Private Sub FormVALREREL59_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL59_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 
         Dim iChangeInWidth As Integer = modColorfunHowWideAmI(Me)
 

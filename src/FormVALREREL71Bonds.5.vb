@@ -513,7 +513,7 @@ Partial Public Class FormVALREREL71Bonds
     ''' The menu is rebuilt into a new ContextMenu on every popup and then compared against
     ''' ContextMenu1.
     ''' </summary>
-    Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs)
+    Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs) Handles ContextMenu1.Popup
 
         Dim con As Control = ContextMenu1.SourceControl
 

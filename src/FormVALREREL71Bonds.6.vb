@@ -43,7 +43,7 @@ Partial Public Class FormVALREREL71Bonds
     ''' unsaved-input flag. "C" cancels the close, and the clipboard check then runs only if the
     ''' close is still going ahead.
     ''' </summary>
-    Private Sub FormVALREREL71Bonds_Closing(sender As Object, e As CancelEventArgs)
+    Private Sub FormVALREREL71Bonds_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         If LabelF5.Visible = True Then
             Select Case qfunMsgBox("Save input and display options?", "Input or Display Data was changed", "YNC", "Y", "")
                 Case "Y"
@@ -62,7 +62,7 @@ Partial Public Class FormVALREREL71Bonds
         End If
     End Sub
 
-    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ' Resets module-wide state this screen set, so the next screen that uses it starts clean.
         imGraphInputLV2Highlight = 0
         modLVsubReopenAndSaveReportWidths(10, ListView1)
@@ -72,7 +72,7 @@ Partial Public Class FormVALREREL71Bonds
         ListView1.Dispose()
     End Sub
 
-    Private Sub RTB1_mouseup(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = MouseButtons.Left Then
             ListView1.SelectedItems.Clear()
             Try
@@ -82,7 +82,7 @@ Partial Public Class FormVALREREL71Bonds
 
     End Sub
 
-    Private Sub FormVALREREL71Bonds_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL71Bonds_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Dim iOffset As Integer = modColorfunHowWideAmI(Me)
         Try
         Catch ex As Exception : End Try

@@ -85,7 +85,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         End If
     End Sub
 
-    Private Sub FormVALREREL71IssueCostsCalculatorVALREREL574_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub FormVALREREL71IssueCostsCalculatorVALREREL574_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
         psubSaveInputData()
         ' Input is saved before the clipboard check, so it is saved even if closing is then
         ' cancelled. The close is cancelled when a schedule was copied and
@@ -117,7 +117,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         End If
     End Sub
 
-    Private Sub FormVALREREL71IssueCostsCalculatorVALREREL574_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormVALREREL71IssueCostsCalculatorVALREREL574_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Dim iExtraWidth As Integer = ModColor.modColorfunHowWideAmI(Me)
         Dim ctl As System.Windows.Forms.Control
         Try

@@ -230,18 +230,18 @@ Partial Public Class FormVALREREL72Bonds
 
                 ' Row values go through the form's text boxes so pfuntesttextboxes, below, checks
                 ' imported rows the same way. Percent signs are stripped from rate and payment.
-                TboxPrincipal.Text = Trim(sArray(1))
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sArray(1)))
 
-                TboxTerm.Text = sArray(2)
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sArray(2))
 
-                TboxIncome.Text = sArray(3) 'Income: sArray(3)
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sArray(3)) 'Income: sArray(3)
 
-                TboxRate.Text = Trim(sArray(4).Replace("%", ""))
-                TboxPayment.Text = Trim(sArray(5).Replace("%", ""))
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sArray(4).Replace("%", "")))
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sArray(5).Replace("%", "")))
                 ' A blank column F is accepted as 0.00 when that column holds issue or acquisition
                 ' costs.
-                If Trim(TboxPayment.Text) = "" AndAlso (bDoingIssueCosts Or bColumnFisIssueCosts) Then TboxPayment.Text = "0.00"
-                If Trim(TboxPayment.Text) = "" AndAlso bColumnFisAcquisitionCosts Then TboxPayment.Text = "0.00"
+                If Trim(TboxPayment.Text) = "" AndAlso (bDoingIssueCosts Or bColumnFisIssueCosts) Then ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
+                If Trim(TboxPayment.Text) = "" AndAlso bColumnFisAcquisitionCosts Then ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
 
                 Dim sFrequency As String = ""
                 Dim LastArrayIndex As Integer = UBound(sArray)

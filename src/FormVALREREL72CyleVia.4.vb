@@ -337,24 +337,24 @@ Partial Public Class FormVALREREL72CyleVia
 
             ' The pricing routine reads these text boxes, so they must be filled before
             ' pfuntesttextboxes and the rate calculation run.
-            TboxPrincipal.Text = Trim(sTextArray(1))
-            TboxTerm.Text = sTextArray(2)
-            TboxIncome.Text = sTextArray(3)
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sTextArray(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sTextArray(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sTextArray(3))
             ' Percent signs are dropped, so "5.25%" and "5.25" are read the same.
-            TboxRate.Text = Trim(sTextArray(4).Replace("%", ""))
-            TboxPayment.Text = Trim(sTextArray(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sTextArray(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sTextArray(5).Replace("%", "")))
             ' A blank column F becomes zero only when F holds issue or acquisition costs.
             ' Otherwise it stays blank for pfuntesttextboxes to judge.
             If Trim(TboxPayment.Text) = "" Then
 
                 If bDoingIssueCosts = True Or bColumnFisIssueCosts = True Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                 End If
             End If
             If Trim(TboxPayment.Text) = "" Then
 
                 If bColumnFisAcquisitionCosts = True Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                 End If
             End If
 

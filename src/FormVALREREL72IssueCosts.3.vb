@@ -258,18 +258,18 @@ processdataload:
             ' Columns B to F are loaded into the form's text boxes before pfuntesttextboxes
             ' runs at the validation step below. A "%" is stripped from columns E and F, so
             ' "5.25%" is read as 5.25.
-            TboxPrincipal.Text = Trim(sSplit(1))
-            TboxTerm.Text = sSplit(2)
-            TboxIncome.Text = sSplit(3)
-            TboxRate.Text = Trim(sSplit(4).Replace("%", ""))
-            TboxPayment.Text = Trim(sSplit(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sSplit(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sSplit(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sSplit(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sSplit(4).Replace("%", "")))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sSplit(5).Replace("%", "")))
             ' A blank column F becomes 0.00 only in the issue cost and acquisition cost
             ' layouts. In other layouts it is left for validation.
             If Trim(TboxPayment.Text) = "" AndAlso (bDoingIssueCosts Or bColumnFisIssueCosts) Then
-                TboxPayment.Text = "0.00"
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
             End If
             If Trim(TboxPayment.Text) = "" AndAlso bColumnFisAcquisitionCosts Then
-                TboxPayment.Text = "0.00"
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
             End If
 
             Dim sInterestPaymentFrequency As String = ""

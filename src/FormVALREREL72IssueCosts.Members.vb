@@ -410,7 +410,7 @@ Partial Public Class FormVALREREL72IssueCosts
             ' A negative par is flipped and written back so the box matches the stored record.
             If dprincipal < 0 Then
                 dprincipal *= -1
-                TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Format(dprincipal, "#,##0.00"))
             End If
             samRecord(2) = Format(dprincipal, "#,##0.00")
 
@@ -469,7 +469,7 @@ Partial Public Class FormVALREREL72IssueCosts
             dnoterate = TboxRate.Text
             If dnoterate < 0 Then
                 dnoterate *= -1
-                TboxRate.Text = Format(dnoterate, "#0.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Format(dnoterate, "#0.00000"))
             End If
             samRecord(1) = Format(dnoterate, "#0.00000")
             ' Field 40 holds a copy of the note rate.
@@ -521,7 +521,7 @@ Partial Public Class FormVALREREL72IssueCosts
                 If bColumnFisIssueCosts Then
                 Else
                     dpayment *= -1
-                    TboxPayment.Text = Format(dpayment, "##.00000")
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dpayment, "##.00000"))
                 End If
             End If
 

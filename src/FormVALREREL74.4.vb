@@ -225,19 +225,19 @@ Partial Public Class FormVALREREL74
             samRecord(47) = "0.00"  'this is for the cash interest
 
             'now add the empty columns
-            TboxPrincipal.Text = Trim(cx(1))
-            TboxTerm.Text = cx(2)
-            TboxIncome.Text = cx(3)
-            TboxRate.Text = Trim(cx(4).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(cx(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, cx(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, cx(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(cx(4).Replace("%", "")))
 
-            TboxPayment.Text = Trim(cx(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(cx(5).Replace("%", "")))
 
             ' A blank column F becomes 0.00 only in the issue-cost or column F cost modes. In
             ' every other mode it stays blank for the textbox tests.
             If Trim(TboxPayment.Text) = "" Then  'we are going off to do an independent issue costs
 
                 If bDoingIssueCosts Or bColumnFisIssueCosts Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                 End If
 
 
@@ -246,7 +246,7 @@ Partial Public Class FormVALREREL74
 
             If Trim(TboxPayment.Text) = "" Then
                 If bColumnFisAcquisitionCosts Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
                 End If
 
 

@@ -407,7 +407,7 @@ Partial Public Class FormVALREREL74
             ' value that was used.
             If dprincipal < 0 Then
                 dprincipal = dprincipal * -1
-                TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Format(dprincipal, "#,##0.00"))
             End If
             moddata.samRecord(2) = Format(dprincipal, "#,##0.00")
             If ModCustomer.bShortFile Then
@@ -439,7 +439,7 @@ Partial Public Class FormVALREREL74
             dnoterate = CDbl(TboxRate.Text)
             If dnoterate < 0 Then
                 dnoterate = dnoterate * -1
-                TboxRate.Text = Format(dnoterate, "#0.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Format(dnoterate, "#0.00000"))
             End If
             moddata.samRecord(1) = Format(dnoterate, "#0.00000")
             ' Slot 40 receives the same formatted rate as slot 1.
@@ -481,7 +481,7 @@ Partial Public Class FormVALREREL74
             ' positive and written back to the box.
             If dpayment < 0 AndAlso bColumnFisIssueCosts = False Then
                 dpayment = dpayment * -1
-                TboxPayment.Text = Format(dpayment, "##.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dpayment, "##.00000"))
             End If
             ' Price conversion needs a valid Par and dates, so it runs only when no earlier field
             ' failed. Otherwise only the parse above is checked.

@@ -299,25 +299,25 @@ Partial Public Class FormVALREREL78
 
             ' Columns B to F are placed in the form's text boxes so pfuntesttextboxes can
             ' check them. Percent signs are stripped from rate and payment.
-            TboxPrincipal.Text = Trim(sPiece(1))
-            TboxTerm.Text = sPiece(2)
-            TboxIncome.Text = sPiece(3)
-            TboxRate.Text = Trim(sPiece(4).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Trim(sPiece(1)))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxTerm, sPiece(2))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxIncome, sPiece(3))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Trim(sPiece(4).Replace("%", "")))
 
-            TboxPayment.Text = Trim(sPiece(5).Replace("%", ""))
+            ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Trim(sPiece(5).Replace("%", "")))
 
             ' A blank payment becomes 0.00 only for issue-cost or acquisition-cost imports.
             ' Otherwise it stays blank for pfuntesttextboxes to judge.
             If Trim(TboxPayment.Text) = "" Then
                 If bDoingIssueCosts = True Or bColumnFisIssueCosts = True Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
 
                 End If
             End If
 
             If Trim(TboxPayment.Text) = "" Then
                 If bColumnFisAcquisitionCosts = True Then
-                    TboxPayment.Text = "0.00"
+                    ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, "0.00")
 
                 End If
             End If

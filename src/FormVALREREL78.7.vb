@@ -329,7 +329,7 @@ Partial Public Class FormVALREREL78
             dprincipal = TboxPrincipal.Text
             If dprincipal < 0 Then
                 dprincipal *= -1
-                TboxPrincipal.Text = Format(dprincipal, "#,##0.00")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPrincipal, Format(dprincipal, "#,##0.00"))
             End If
             samRecord(2) = Format(dprincipal, "#,##0.00")
             'Short file
@@ -361,7 +361,7 @@ Partial Public Class FormVALREREL78
             dnoterate = TboxRate.Text
             If dnoterate < 0 Then
                 dnoterate *= -1
-                TboxRate.Text = Format(dnoterate, "#0.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxRate, Format(dnoterate, "#0.00000"))
             End If
             ' samRecord(40) keeps a copy of the rate in the same five-decimal form.
             samRecord(1) = Format(dnoterate, "#0.00000")
@@ -403,7 +403,7 @@ Partial Public Class FormVALREREL78
             ' first.
             If dpayment < 0 AndAlso bColumnFisIssueCosts = False Then
                 dpayment *= -1
-                TboxPayment.Text = Format(dpayment, "##.00000")
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, TboxPayment, Format(dpayment, "##.00000"))
             End If
             ' Price is worked out only when no earlier field failed, since it is measured against
             ' par.

@@ -117,7 +117,7 @@ Partial Public Class FormVALREREL83
     End Sub
 
 
-    Private Sub FormVALREREL83_Closing(sender As Object, e As CancelEventArgs)
+    Private Sub FormVALREREL83_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' A visible F5 label marks unsaved input. Answering C cancels the close before the
         ' clipboard check runs.
         If LabelF5.Visible = True Then
@@ -160,7 +160,7 @@ Partial Public Class FormVALREREL83
         End If
     End Sub
 
-    Private Sub FormVALREREL83_Resize(sender As Object, e As EventArgs)
+    Private Sub FormVALREREL83_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         Dim dwidth As Integer = modColorfunHowWideAmI(Me)
         Try
             PanelScreens.Width = 800 + dwidth
@@ -661,7 +661,7 @@ LoopThroughDesired:
 
     End Sub
 
-    Private Sub FormVALREREL83_FormClosed(sender As Object, e As FormClosedEventArgs)
+    Private Sub FormVALREREL83_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
 
         Try
             ' Failures while releasing the Excel variables are ignored so the form can still

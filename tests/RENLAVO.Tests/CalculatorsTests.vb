@@ -184,11 +184,26 @@ Public Class CalculatorsTests
             Next
         End Sub
 
+        ' Closes f, answering what its closing asks (save input? clear the Clipboard?) without
+        ' counting those among the action's messages.
+        Friend Sub CloseScreen(ByVal f As Form)
+            Dim n As Integer = Messages.Count
+            f.Close()
+            Messages.RemoveRange(n, Messages.Count - n)
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
             tmr.Stop()
             tmr.Dispose()
         End Sub
     End Class
+
+    ' Closes f (or presses its closing key) as the user would, answering what its closing asks.
+    Private Shared Sub CloseAnswered(ByVal f As Form, Optional ByVal k As Keys = Keys.None)
+        Using New ActionAnswerer
+            If k = Keys.None Then f.Close() Else Press(f, k)
+        End Using
+    End Sub
 
     ' The loan calculator as the menu opens it for code 001, shown, with 100,000 at 6% for 12
     ' monthly payments of 8,606.64 typed and its schedule displayed.
@@ -239,7 +254,7 @@ Public Class CalculatorsTests
     Public Sub BondCalculatorsAccrueTheTypedCoupon()
         Using f As FormVALREREL71Bonds = ShownBondCalculator()
             Assert.Contains("|424.66|", RowText(f.ListView1, "Jan'2030"))
-            f.Close()
+            CloseAnswered(f)
         End Using
         NewRecord()
         moddata.smDate = "01/15/2030"
@@ -287,7 +302,7 @@ Public Class CalculatorsTests
         f.TboxIncome.Text = "12/31/2031"
         f.BtnDisplay.PerformClick()
         Assert.Contains("|424.66|", RowText(f.ListView1, "Jan'2030"))
-        CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F4))
+        CloseAnswered(f, Keys.F4)
         Assert.True(f.IsDisposed)
     End Sub
 
@@ -327,7 +342,7 @@ Public Class CalculatorsTests
             Press(f, Keys.F7)
             Assert.Contains("|147,141.04|", RowText(ListViewOf(f), "Begin"))
             Assert.Contains("|761.54|", RowText(ListViewOf(f), "Jan'2027"))
-            f.Close()
+            CloseAnswered(f)
         End Using
         Using f As Form = ShownCalculator("76", "TboxPrincipal", "49,200.00", "TboxRate", "5.00", "TboxPayment", "98", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
             Click(f, "BtnDisplay")
@@ -374,7 +389,7 @@ Public Class CalculatorsTests
         ' year; day 2: B 48,973.28, interest 48,973.28 x 0.16063%/360 = 0.22, deferral 200-0.44 = 199.56.
         Assert.Contains("|48,973.28|26.94|0.22|26.72|48,946.56|199.56|49,146.12|", RowText(ListViewOf(f), "12/16/2026"))
         Assert.Contains("|0.00|0.00|0.00|", RowText(ListViewOf(f), "12/14/2031"))
-        Press(f, Keys.F4)
+        CloseAnswered(f, Keys.F4)
         Assert.True(f.IsDisposed)
     End Sub
 
@@ -407,7 +422,7 @@ Public Class CalculatorsTests
                 Try
                     CallPrivate(f, "btnf2_Click", f, EventArgs.Empty)
                 Finally
-                    f.Close()
+                    a.CloseScreen(f)
                 End Try
                 Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
                 Assert.Contains("PrintPreviewDialog", a.Screens)
@@ -428,7 +443,7 @@ Public Class CalculatorsTests
                 Try
                     CallPrivate(f, "btnf3_Click", f, EventArgs.Empty)
                 Finally
-                    f.Close()
+                    a.CloseScreen(f)
                 End Try
                 Assert.Equal(2, a.Messages.Count)
                 Assert.Contains("copied to the Clipboard", a.Messages(1))
@@ -457,14 +472,14 @@ Public Class CalculatorsTests
         Using f As FormVALREREL71Bonds = ShownBondCalculator()
             f.TboxRate.Text = "4.25000"
             CallPrivate(f, "btnf5_Click", f, EventArgs.Empty)
-            f.Close()
+            CloseAnswered(f)
         End Using
         ModDocVALREREL.smUSCchoice = "471"
         Using g As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
             g.Show()
             Application.DoEvents()
             Assert.Equal("4.25000", CType(g, FormVALREREL71Bonds).TboxRate.Text)
-            g.Close()
+            CloseAnswered(g)
         End Using
     End Sub
 
@@ -479,7 +494,7 @@ Public Class CalculatorsTests
                 Try
                     CallPrivate(f, "btnf6_Click", f, EventArgs.Empty)
                 Finally
-                    f.Close()
+                    a.CloseScreen(f)
                 End Try
                 Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
                 Assert.Contains("FormGraphInput", a.Screens)
@@ -502,7 +517,7 @@ Public Class CalculatorsTests
                 Try
                     CallPrivate(f, "pdf_Click", f, EventArgs.Empty)
                 Finally
-                    f.Close()
+                    a.CloseScreen(f)
                 End Try
                 ' This machine has no PDF viewer: the one error of opening the file is answered.
                 Assert.True(a.Messages.All(Function(m) m.StartsWith("An error occurred trying to open:")), String.Join(vbLf, a.Messages))
