@@ -74,7 +74,7 @@ Partial Public Class FormVALREREL52
     ''' Falls back to RTB1 when the menu has no source control. The menu is built fresh each time
     ''' from the current F-key items.
     ''' </summary>
-    Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs)
+    Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs) Handles ContextMenu1.Popup
         Dim oControl As System.Windows.Forms.Control
 
         oControl = ContextMenu1.SourceControl
@@ -133,7 +133,7 @@ Partial Public Class FormVALREREL52
     Private Sub btnPrintPrefs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         psubPrintPrefs()
     End Sub
-    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF1.MouseUp
 
         If e.Button = MouseButtons.Left Then psubF1()
 
@@ -172,7 +172,7 @@ Partial Public Class FormVALREREL52
     ''' <summary>
     ''' The column widths are saved from ListView1 before it is disposed at the end.
     ''' </summary>
-    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ModListView.imGraphInputLV2Highlight = 0
         modLVsubReopenAndSaveReportWidths(1, ListView1)
         bFASBisBalloon = False
@@ -187,7 +187,7 @@ Partial Public Class FormVALREREL52
     ''' A left click clears the list selection and then opens any help link at the caret. Link
     ''' errors are ignored.
     ''' </summary>
-    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = MouseButtons.Left Then
             ListView1.SelectedItems.Clear()
             Try
@@ -414,7 +414,7 @@ Partial Public Class FormVALREREL52
         psubPrintListView()
     End Sub
 
-    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF2.MouseUp
 
         If e.Button = MouseButtons.Left Then btnf2_Click(sender, New System.EventArgs)
 
@@ -444,7 +444,7 @@ Partial Public Class FormVALREREL52
         psubCopyListView()
     End Sub
 
-    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF3.MouseUp
 
         If e.Button = MouseButtons.Left Then btnf3_Click(sender, New System.EventArgs)
 

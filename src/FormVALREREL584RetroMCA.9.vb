@@ -555,7 +555,7 @@ Partial Public Class FormVALREREL584RetroMCA
         ListView1.Dispose()
 
     End Sub
-    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' A left click clears the list selection and then tries to open a help link at the
             ' caret. Any error from that is ignored.

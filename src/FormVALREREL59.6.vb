@@ -20,7 +20,7 @@ Partial Public Class FormVALREREL59
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
 
     Private Sub FormJournalPaste_KeyDown(ByVal sender As Object, _
-            ByVal e As System.Windows.Forms.KeyEventArgs)
+            ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         smKeyDown = CType(e.KeyCode, String)
 
@@ -213,7 +213,7 @@ Partial Public Class FormVALREREL59
     End Sub
 
     Private Sub LabelF1_MouseUp(ByVal sender As Object, _
-           ByVal e As System.Windows.Forms.MouseEventArgs)
+           ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp
 
 
         If e.Button = MouseButtons.Left Then psubF1()
@@ -231,7 +231,7 @@ Partial Public Class FormVALREREL59
         End If
     End Sub
     Private Sub FormJournalPaste_Closed(ByVal sender As Object, _
-           ByVal e As System.EventArgs)
+           ByVal e As System.EventArgs) Handles Me.Closed
         imRVWidthReportNumber = 1
         ' Column widths are saved before ListView1 is disposed. The shared lists are then replaced
         ' with empty ones so the next open starts without this screen's data.
@@ -246,7 +246,7 @@ Partial Public Class FormVALREREL59
         ListView1.Dispose()
     End Sub
     Private Sub RTB1_mouseup(ByVal sender As Object, _
-            ByVal e As System.Windows.Forms.MouseEventArgs)
+            ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = MouseButtons.Left Then
             ListView1.SelectedItems.Clear()
             Try
@@ -375,7 +375,7 @@ Partial Public Class FormVALREREL59
 
     End Sub
     Private Sub LabelF2_MouseUp(ByVal sender As Object, _
-           ByVal e As System.Windows.Forms.MouseEventArgs)
+           ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF2.MouseUp
 
 
         If e.Button = MouseButtons.Left Then btnf2_Click(sender, New System.EventArgs)
@@ -499,7 +499,7 @@ Partial Public Class FormVALREREL59
 
 
     Private Sub LabelF3_MouseUp(ByVal sender As Object, _
-           ByVal e As System.Windows.Forms.MouseEventArgs)
+           ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = MouseButtons.Left Then btnf3_Click(sender, New System.EventArgs)
 
     End Sub

@@ -380,6 +380,7 @@ Partial Class FormVALREREL61
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
         alSTarray = New ArrayList
+        If bTheyPasted OrElse bTheFileWasImported Then alReDoArray = New ArrayList
         Me.Cursor = Cursors.WaitCursor
         mMenuF2.Enabled = False
         mMenuF3.Enabled = False

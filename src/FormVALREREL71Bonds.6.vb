@@ -631,7 +631,7 @@ Partial Public Class FormVALREREL71Bonds
         If bmWeb Then LabelF5.Visible = False
 
     End Sub
-    Private Sub LabelF3_VisibleChanged(sender As Object, e As EventArgs)
+    Private Sub LabelF3_VisibleChanged(sender As Object, e As EventArgs) Handles LabelF3.VisibleChanged
         ' F8 follows F3 only when Excel is available, and F9 only when smPDFExists is set.
         ' Otherwise they stay hidden.
         If bmTheyHaveExcel Then

@@ -164,7 +164,7 @@ Partial Public Class FormVALREREL71CyleVia
     Private Sub btnf2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         psubPrintListView()
     End Sub
-    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Dim ee As New System.EventArgs
             btnF2_Click(sender, ee)
@@ -217,7 +217,7 @@ Partial Public Class FormVALREREL71CyleVia
     Private Sub btnf3_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         psubCopyListView()
     End Sub
-    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Dim ee As New System.EventArgs
             btnf3_Click(sender, ee)
@@ -441,7 +441,7 @@ Partial Public Class FormVALREREL71CyleVia
         If bmWeb Then LabelF5.Visible = False
     End Sub
 
-    Private Sub LabelF3_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub LabelF3_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelF3.VisibleChanged
         If bmTheyHaveExcel Then
             ' The F8 export is offered only when Excel is available. The F9 PDF option follows F3
             ' either way.

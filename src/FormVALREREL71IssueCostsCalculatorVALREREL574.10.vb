@@ -14,7 +14,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
 	Dim bErrorOccurred As Boolean
 	Dim sRTBLinks() As String
 
-    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
         Dim ctlClicked As System.Windows.Forms.Control = ContextMenu1.SourceControl
         ' A click with no source control, or a click in RTB1, is handled as RTB1.
         If ctlClicked Is Nothing Then
@@ -79,7 +79,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         psubPrintPrefs()
     End Sub
 
-    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             psubF1()
         End If
@@ -96,7 +96,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         End If
     End Sub
 
-    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ' Resets shared module state that this form changed, so the next form that uses these
         ' modules does not inherit it.
         ModListView.imGraphInputLV2Highlight = 0
@@ -107,7 +107,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         ListView1.Dispose()
     End Sub
 
-    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             ListView1.SelectedItems.Clear()
             Try
@@ -326,7 +326,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         psubPrintListView(True)
     End Sub
 
-    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Dim eArgs As New System.EventArgs
             btnf2_Click(sender, eArgs)
@@ -410,7 +410,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         psubCopyListView()
     End Sub
 
-    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF3_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Dim eArgs As New System.EventArgs
             btnf3_Click(sender, eArgs)
@@ -639,7 +639,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
         End If
     End Sub
 
-    Private Sub LabelF3_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub LabelF3_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelF3.VisibleChanged
         ' The Excel and PDF labels follow F3 only when Excel is present or a PDF writer exists.
         ' Otherwise they stay hidden.
         If ModFormatExcel.bmTheyHaveExcel Then

@@ -30,7 +30,7 @@ Partial Public Class FormVALREREL76
     Dim ddaysinyear As Double
 
 
-    Private Sub Tboxoverride_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Tboxoverride_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TBoxOverride.TextChanged
 
 
         If bIAmLoaded = True Then

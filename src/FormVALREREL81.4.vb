@@ -377,7 +377,7 @@ Partial Public Class FormVALREREL81
 
     End Sub
 
-    Private Sub ContextMenu1_Popup(ByVal m_Sender As Object, ByVal m_event As EventArgs)
+    Private Sub ContextMenu1_Popup(ByVal m_Sender As Object, ByVal m_event As EventArgs) Handles ContextMenu1.Popup
         Dim ctlMessageReceiver As System.Windows.Forms.Control
         Dim sText As String
         Dim menuTitle As New ContextMenu
@@ -439,7 +439,7 @@ Partial Public Class FormVALREREL81
     End Sub
 
 
-    Private Sub LabelF4_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF4_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles LabelF4.MouseUp
         'If the user is holding down the control or alt key when the mouse is clicked,
         'the click is passed through to MouseUp rather than to .Click
         'this code corrects that problem and from now on, if the mouse is clicked on
@@ -463,13 +463,13 @@ Partial Public Class FormVALREREL81
         psubPrintPrefs()
     End Sub
 
-    Private Sub LabelF1_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF1_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp
         If eventArgs.Button = MouseButtons.Left Then 'left button
             psubF1()
         End If
     End Sub
 
-    Private Sub FormVALREREL81_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs)
+    Private Sub FormVALREREL81_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim sOut As String
         ' A visible LabelF5 is what triggers the save prompt. "Y" saves and closes, "C" cancels
         ' the close, any other answer closes without saving.
@@ -496,7 +496,7 @@ Partial Public Class FormVALREREL81
         End If
     End Sub
 
-    Private Sub FormJournalPaste_Closed(ByVal eventSender As Object, ByVal eventArgs As EventArgs)
+    Private Sub FormJournalPaste_Closed(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles Me.Closed
         imGraphInputLV2Highlight = 0
 
         ' Column widths are saved before ListView1 is disposed below; reversing the order would
@@ -513,7 +513,7 @@ Partial Public Class FormVALREREL81
 
     End Sub
 
-    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub RTB1_mouseup(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = MouseButtons.Left Then
             ' Clears the list selection, then opens the help link under the click position in
             ' RTB1. Errors from the link are ignored.

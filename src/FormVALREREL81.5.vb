@@ -111,7 +111,7 @@ Partial Public Class FormVALREREL81
         'this routine prints whatever is in the listview (win32 print spooler - default printer)
         psubPrintListView()
     End Sub
-    Private Sub LabelF2_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF2_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles LabelF2.MouseUp
         ' Only the left mouse button triggers the action.
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim ee As New System.EventArgs
@@ -119,7 +119,7 @@ Partial Public Class FormVALREREL81
         End If
     End Sub
 
-    Private Sub LabelF5_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF5_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles LabelF5.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim ee As New System.EventArgs
             btnf5_Click(sender, ee)
@@ -142,7 +142,7 @@ Partial Public Class FormVALREREL81
 
 
     End Sub
-    Private Sub LabelF6_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF6_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles LabelF6.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             psubf6()
         End If
@@ -154,7 +154,7 @@ Partial Public Class FormVALREREL81
         psubCopyListView()
 
     End Sub
-    Private Sub LabelF3_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub LabelF3_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim ee As New System.EventArgs
             btnf3_Click(sender, ee)
@@ -169,7 +169,7 @@ Partial Public Class FormVALREREL81
             LabelF6.Visible = False
         End If
     End Sub
-    Private Sub Tboxoverride_TextChanged(sender As Object, e As EventArgs)
+    Private Sub Tboxoverride_TextChanged(sender As Object, e As EventArgs) Handles TBoxOverride.TextChanged
         If bIAmLoaded = True Then
             LabelF5.Visible = True
             mMenuF5.Enabled = True

@@ -61,7 +61,7 @@ Partial Public Class FormVALREREL83
         End Select
     End Sub
 
-    Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs)
+    Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs) Handles ContextMenu1.Popup
         'For BOXES..
         'copy, recalculate, unlock, reset
         Dim C1 As Control = ContextMenu1.SourceControl
@@ -96,7 +96,7 @@ Partial Public Class FormVALREREL83
         qsubAreMenusIdentical(ContextMenu1, mnuNEW)
     End Sub
 
-    Private Sub LabelF4_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF4_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF4.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then btnf4_Click(sender, New System.EventArgs)
     End Sub
     Private Sub btnf4_Click(sender As Object, e As EventArgs)
@@ -112,7 +112,7 @@ Partial Public Class FormVALREREL83
     Private Sub btnPrintPrefs_Click(sender As Object, e As EventArgs)
         psubPrintPrefs()
     End Sub
-    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF1_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then psubF1()
     End Sub
 
@@ -138,7 +138,7 @@ Partial Public Class FormVALREREL83
         End If
     End Sub
 
-    Private Sub FormJournalPaste_Closed(sender As Object, e As EventArgs)
+    Private Sub FormJournalPaste_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         ' Shared module state is reset here so the next form that uses it starts clean.
         imGraphInputLV2Highlight = 0
 
@@ -149,7 +149,7 @@ Partial Public Class FormVALREREL83
         ListView1.Dispose()
     End Sub
 
-    Private Sub RTB1_mouseup(sender As Object, e As MouseEventArgs)
+    Private Sub RTB1_mouseup(sender As Object, e As MouseEventArgs) Handles RTB1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             'don't allow this to mess with listview selected items
             ListView1.SelectedItems.Clear()
@@ -368,11 +368,11 @@ LoopThroughDesired:
         psubPrintListView()
     End Sub
 
-    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF2_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF2.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then btnf2_Click(sender, New System.EventArgs)
     End Sub
 
-    Private Sub LabelF5_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF5_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF5.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then btnf5_Click(sender, New System.EventArgs)
     End Sub
 
@@ -395,7 +395,7 @@ LoopThroughDesired:
         psubCopyListView()
     End Sub
 
-    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub LabelF3_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelF3.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then btnf3_Click(sender, New System.EventArgs)
     End Sub
 
@@ -410,7 +410,7 @@ LoopThroughDesired:
         LabelF6.Visible = False
     End Sub
 
-    Private Sub Tboxoverride_TextChanged(sender As Object, e As EventArgs)
+    Private Sub Tboxoverride_TextChanged(sender As Object, e As EventArgs) Handles TBoxOverride.TextChanged
         If bIAmLoaded = False Then Exit Sub
         LabelF5.Visible = True
         mMenuF5.Enabled = True
@@ -543,7 +543,7 @@ LoopThroughDesired:
 
     End Sub
 
-    Private Sub CBFiscalMonth_Leave(sender As Object, e As EventArgs)
+    Private Sub CBFiscalMonth_Leave(sender As Object, e As EventArgs) Handles CBFiscalMonth.Leave
         'test in case they are widget changes
         If bIAmLoaded = False Then Exit Sub
         Try
@@ -560,7 +560,7 @@ LoopThroughDesired:
         End Try
     End Sub
 
-    Private Sub CBFiscalMonth_TextChanged(sender As Object, e As EventArgs)
+    Private Sub CBFiscalMonth_TextChanged(sender As Object, e As EventArgs) Handles CBFiscalMonth.TextChanged
         If bIAmLoaded = False Then Exit Sub
         psubFiscalMonthChanged()
         LabelF5.Visible = True
@@ -613,7 +613,7 @@ LoopThroughDesired:
 
     End Sub
 
-    Private Sub LabelF3_VisibleChanged(sender As Object, e As EventArgs)
+    Private Sub LabelF3_VisibleChanged(sender As Object, e As EventArgs) Handles LabelF3.VisibleChanged
         ' F8 (Excel) and F9 (PDF) follow the visibility of F3 (copy), but only when Excel is
         ' available.
         If bmTheyHaveExcel = True Then

@@ -5,7 +5,8 @@
 ' posting file. The files are in tests/RENLAVO.Tests/data: Bonds.txt (a fixed-rate discount
 ' bond, a callable premium bond, a zero-rate bond and one row whose begin date is no date),
 ' Deferrals.txt and DateToDate.txt (contracts, one row with a mistake, then the SD and SC rows
-' that total the rows above them under their accounts).
+' that total the rows above them under their accounts), Depreciation.txt (assets: cost, term,
+' salvage, then the SD and SC rows).
 Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
@@ -282,6 +283,40 @@ Public Class BondDeferralTests
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(24))))
                    Next
                    AssertPostingFileWritten(f, "2400", "4100")
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V17: effective-interest bond import (013): the coupon rate is kept on each bond, so the 5%
+    ' discount bond (80,000.00 at 96, yield 5.92633%) recognizes 48.51 in December 2024 (book
+    ' 77,318.18 x 5.92633% / 12 less the 333.33 coupon) and 566.69 in the year.
+    <Fact>
+    Public Sub EffectiveInterestBondImportKeepsTheCouponRate()
+        StartScreen("13")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL13, "Bonds.txt")
+                   Assert.Equal(3, Records().Count)
+                   Dim sa() As String = Records().First(Function(r) r(30).Contains("discount"))
+                   Assert.Equal(5D, CDec(sa(1)))
+                   Assert.Equal(48.51D, CDec(sa(24)))
+                   Assert.Equal(566.69D, CDec(sa(25)))
+                   Assert.Contains("Error rows count: 1", ImportErrorRows(f))
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V18: straight-line depreciation import (061): cost less salvage over the term in months, as
+    ' of December 2024; the journal voucher writes the posting file with the SD and SC accounts.
+    <Fact>
+    Public Sub DepreciationIsImportedAndPosted()
+        StartScreen("61")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL61, "Depreciation.txt")
+                   Dim l = ContractRecords()
+                   Assert.Equal(2, l.Count)
+                   ' The truck: (36,000.00 - 6,000.00) / 60 = 500.00 a month, twelve months taken.
+                   Assert.Equal({500D, 6000D, 30000D}, {CDec(l(0)(24)), CDec(l(0)(25)), CDec(l(0)(26))})
+                   AssertPostingFileWritten(f, "6100", "1590")
                    f.Close()
                End Sub)
     End Sub

@@ -381,7 +381,7 @@ Public Class CalculatorsTests
         Dim f As Form = ShownCalculator("81", "TboxPrincipal", "49,200.00", "TboxRate", "5.00", "TboxPayment", "48,216.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
         Press(f, Keys.F7)
         Assert.Contains("|208.93|", RowText(ListViewOf(f), "Jan'2027"))
-        Press(f, Keys.F4)
+        CloseAnswered(f, Keys.F4)
         Assert.True(f.IsDisposed)
         f = ShownCalculator("83", "TboxPrincipal", "49,200.00", "TboxPayment", "49,000.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
         Press(f, Keys.F7)
