@@ -535,7 +535,7 @@ Partial Public Class FormVALREREL584RetroMCA
         End If
     End Sub
 
-    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormJournalPaste_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         imRVWidthReportNumber = 1
         ' The report widths are saved from ListView1 here, so this must run before ListView1 is
         ' disposed at the end.

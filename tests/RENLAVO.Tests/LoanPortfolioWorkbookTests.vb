@@ -349,9 +349,12 @@ Partial Public Class ExcelTests
         Dim alRows As New List(Of String())
         Dim sRtb As String = ""
         Dim sPosting As String = ""
+        Dim dMonth As Decimal = 0D
         ImportMcaDeals(Sub(f)
                            alRows.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim()).ToArray()))
                            sPosting = LoanPortfolioScreensTests.PostingFile(f, "psubF8PrintJournal", 1)
+                           ' The screen's Closed handler empties its record list, so it is read here.
+                           dMonth = LoanPortfolioScreensTests.Records().Sum(Function(sa) CDec(sa(24)))
                        End Sub, sRtb)
         Dim sList As String = String.Join(vbLf, alRows.Select(Function(r) String.Join(" | ", r))) & vbLf & sRtb
         Dim deal = Function(sId As String) alRows.FirstOrDefault(Function(r) r(0) = sId)
@@ -368,7 +371,6 @@ Partial Public Class ExcelTests
         Next
         ' The journal voucher of the trial balance (F8, report 1) posts March's recognition of
         ' the three deals.
-        Dim dMonth As Decimal = LoanPortfolioScreensTests.Records().Sum(Function(sa) CDec(sa(24)))
         Assert.True(dMonth > 0D AndAlso sPosting.Contains(vbTab & Format(dMonth, "0.00")), sPosting)
     End Sub
 
@@ -502,8 +504,13 @@ Partial Public Class ExcelTests
         PortfolioWorkFolder("Mca584Deals.txt", "202403Deals.txt")
         File.WriteAllText("MCAparams.txt", "TTT" & vbCrLf)
         Dim iRows As Integer = -1
-        Dim sRtb As String = ImportMcaFile("202403Deals.txt", New Date(2024, 3, 31), Sub(f) iRows = CType(Member(f, "ListView1"), ListView).Items.Count)
-        Assert.Contains("Canceled", ModFASB.alFASBErrors.Cast(Of Object)().Select(Function(o) CStr(o)))
+        Dim saErrors() As String = {}
+        Dim sRtb As String = ImportMcaFile("202403Deals.txt", New Date(2024, 3, 31),
+                                           Sub(f)
+                                               iRows = CType(Member(f, "ListView1"), ListView).Items.Count
+                                               saErrors = ModFASB.alFASBErrors.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray()
+                                           End Sub)
+        Assert.Contains("Canceled", saErrors)
         Assert.Contains("All records may not be accounted for.", sRtb)
         Assert.Equal(0, iRows)
     End Sub
