@@ -757,8 +757,6 @@ Partial Public Class FormVALRERELCompareDirectories
             bmCancelPBar = False
 
 
-            ' PDFsharp is given the machine's fonts before the first PDF is drawn.
-            ModPDFsubSetFontResolver()
             qsubCreatePDF(alPastedArray)
 
             qsubPBarEndoThread()

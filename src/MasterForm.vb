@@ -138,6 +138,7 @@ Partial Public Class MasterForm
         'alpastedarray is: 1== message page will be printed from the BELTERA template
         'alpastedarray is: 2== the full path & file name of any other pages needing to be added to the pdf
         Try
+            ModPDFsubSetFontResolver()
             ' Index 1 is read unconditionally when the promo page is drawn, so at least two
             ' entries are required. With exactly two, the PDF holds only the promo page.
             If alPastedArray.Count < 2 Then
