@@ -1,8 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' The customer's company table and licence settings, read from System.txt (smSystemParam) at the
-''' start, and the field layout of the PPQ, FXQ, DEQ and ACR master files.
+''' The customer's company table and settings, read from System.txt (smSystemParam) at the
+''' start, this copy's licence values, and the field layout of the PPQ, FXQ, DEQ and ACR master files.
 ''' </summary>
 Module ModCustomer
 
@@ -32,7 +32,10 @@ Module ModCustomer
     Friend imCompanyNumber As Integer = 0
     Friend sqFileMaster As String = ""
 
-    ' Licence and demo settings
+    ' Licence and demo values of this build, a demonstration copy: no licensee, a demo file with
+    ' its record cap (ibShortCount, set at the start over moddata's unlimited default) and import
+    ' cap, the permanent expiration date, no renewal code and no rental client code (moddata's
+    ' smRentalClientCode stays ""). They belong to the copy that is built, not to System.txt.
     Friend smLicensee As String = ""
     Friend smLicenseDescription As String = ""
     Friend smExpirationDate As String = "12/31/2199"
@@ -42,7 +45,8 @@ Module ModCustomer
     Friend smRenewableLicenseExpirationDate As String = ""
     Friend smAnnualLicenseRenewalPricePage As String = ""
     Friend bShortFile As Boolean = True
-    Friend imMaxImport As Integer = 9999999
+    Friend Const imDemoShortCount As Integer = 26
+    Friend imMaxImport As Integer = 25
     Friend bmMarketing As Boolean = False
     Friend bmWeb As Boolean = False
     Friend smWebPage As String = ""
@@ -94,8 +98,8 @@ Module ModCustomer
     ''' <summary>
     ''' Reads System.txt (smSystemParam): TAB-separated lines. A "Company" line holds columns 1
     ''' to imCompanyColumns of one company; the companies are numbered 1, 2, ... in file order.
-    ''' Every other line is a setting name and its value (T/F for a switch). A copy with no
-    ''' licensee is a demo whatever ShortFile says.
+    ''' Every other line is a setting name and its value (T/F for a switch). The licence values
+    ''' are this build's own: the copy starts as the demo with its record cap.
     ''' </summary>
     Friend Sub psubModCustomerReadSystem()
         Dim alSystem As ArrayList = modDataFunReadAnyFile(smSystemParam, "System parameters")
@@ -108,30 +112,6 @@ Module ModCustomer
             Select Case UCase(Trim(saLine(0)))
                 Case "COMPANY"
                     alCompanies.Add(saLine)
-                Case "LICENSEE"
-                    smLicensee = sValue
-                Case "LICENSEDESCRIPTION"
-                    smLicenseDescription = sValue
-                Case "EXPIRATIONDATE"
-                    smExpirationDate = sValue
-                Case "RENEWALCODE"
-                    smRenewalCode = sValue
-                Case "RENEWALPRICEPAGE"
-                    smRenewalPricePage = sValue
-                Case "ANNUALLICENSE"
-                    bmThisIsAnAnnualLicense = (sValue = "T")
-                Case "RENEWABLELICENSEEXPIRATIONDATE"
-                    smRenewableLicenseExpirationDate = sValue
-                Case "ANNUALLICENSERENEWALPRICEPAGE"
-                    smAnnualLicenseRenewalPricePage = sValue
-                Case "RENTALCLIENTCODE"
-                    smRentalClientCode = sValue
-                Case "SHORTFILE"
-                    bShortFile = (sValue = "T")
-                Case "SHORTCOUNT"
-                    ibShortCount = CInt(sValue)
-                Case "MAXIMPORT"
-                    imMaxImport = CInt(sValue)
                 Case "MARKETING"
                     bmMarketing = (sValue = "T")
                 Case "WEB"
@@ -185,6 +165,7 @@ Module ModCustomer
             End Select
         Next
         If smLicensee = "" Then bShortFile = True
+        ibShortCount = imDemoShortCount
 
         imCompanyCount = alCompanies.Count
         ReDim samCompanies(imCompanyCount, imCompanyColumns)

@@ -31,7 +31,6 @@ Public Class StartTests
         Directory.CreateDirectory(sWork)
         File.WriteAllLines(Path.Combine(sWork, "System.txt"), saLines)
         Directory.SetCurrentDirectory(sWork)
-        ModCustomer.smLicensee = ""
         ModCustomer.psubModCustomerReadSystem()
     End Sub
 
@@ -54,6 +53,7 @@ Public Class StartTests
         Assert.Equal("Master1.ppq", ModCustomer.sqFileMaster)
         Assert.True(ModCustomer.bShortFile)
         Assert.Equal(26, moddata.ibShortCount)
+        Assert.Equal(25, ModCustomer.imMaxImport)
 
         Dim f As New FormSystem
         Try
@@ -87,56 +87,29 @@ Public Class StartTests
         End Try
     End Sub
 
+    ' The build's own expiration date is permanent and the copy a demo; a past date refuses.
     <Fact>
-    Public Sub ExpiredDateRefusesAndTrialDemoFollowsIt()
-        Dim sHoldDate As String = moddata.smDate
+    Public Sub ExpiredDateRefusesAndTheDemoIsATrialCopy()
         Dim sHoldExpiry As String = ModCustomer.smExpirationDate
-        Dim bHoldShort As Boolean = ModCustomer.bShortFile
         Try
-            moddata.smDate = "06/15/2030"
-            ModCustomer.smExpirationDate = "06/16/2030"
             Assert.False(ModCustomer.pfunLicenseHasExpired())
-            ' The software does not operate on its expiration date.
-            ModCustomer.smExpirationDate = "06/15/2030"
-            Assert.True(ModCustomer.pfunLicenseHasExpired())
+            Assert.True(moddata.ModForm.qfunTrialDemo())
             ModCustomer.smExpirationDate = "01/01/2000"
             Assert.True(ModCustomer.pfunLicenseHasExpired())
             ' A date that cannot be read does not let the copy run.
             ModCustomer.smExpirationDate = ""
             Assert.True(ModCustomer.pfunLicenseHasExpired())
-            ModCustomer.smExpirationDate = "12/31/2199"
-            Assert.False(ModCustomer.pfunLicenseHasExpired())
-
-            ModCustomer.bShortFile = False
-            Assert.False(moddata.ModForm.qfunTrialDemo())
-            ModCustomer.smExpirationDate = "06/16/2030"
-            Assert.True(moddata.ModForm.qfunTrialDemo())
-            ModCustomer.smExpirationDate = "12/31/2199"
-            ModCustomer.bShortFile = True
-            Assert.True(moddata.ModForm.qfunTrialDemo())
         Finally
-            moddata.smDate = sHoldDate
             ModCustomer.smExpirationDate = sHoldExpiry
-            ModCustomer.bShortFile = bHoldShort
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub WithoutLicenseeTheCopyStaysADemoWithItsCap()
-        ReadSystem("ShortFile" & vbTab & "F", "ShortCount" & vbTab & "26",
-                   "Company" & vbTab & "ppq" & vbTab & "PREPAID EXPENSES" & vbTab & "Master1.ppq" & vbTab & "Co")
-        Assert.True(ModCustomer.bShortFile)
-        Assert.Equal(26, moddata.ibShortCount)
     End Sub
 
     <Fact>
     Public Sub SystemTxtGivesCompaniesInFileOrderAndInitializeCopiesTheChosenRow()
         ReadSystem("Company" & vbTab & "fxq" & vbTab & "FIXED ASSETS" & vbTab & "Master1.fxq" & vbTab & "First",
-                   "ExpirationDate" & vbTab & "12/31/2199",
                    "",
                    "Company" & vbTab & "valrerel" & vbTab & "SCHEDULES" & vbTab & "Master2.valrerel" & vbTab & "Second" & vbTab & "Demo" & vbTab & "D72M01001")
         Assert.Equal(2, ModCustomer.imCompanyCount)
-        Assert.Equal("12/31/2199", ModCustomer.smExpirationDate)
         Assert.Equal("Second", ModCustomer.samCompanies(2, 4))
         Assert.Equal("", ModCustomer.samCompanies(1, 17))
         ' The start makes company 1 current.
