@@ -6,10 +6,6 @@ Partial Public Class FormSystem
     Private bIsSystemInitialized As Boolean = False
     Private smApplicationName As String = ""
     ''' <summary>
-    ''' The spreadsheet options of the company: "A" allocate, "U" upload.
-    ''' </summary>
-    Private smSSWhatTheyHave As String = ""
-    ''' <summary>
     ''' Title (0) and tasks (1) of report 99, the export of records (the "Export" line of the
     ''' Reports file).
     ''' </summary>
@@ -19,9 +15,7 @@ Partial Public Class FormSystem
     Private bALFA As Boolean = False
     Private smALFAFileName As String = ""
     Private smALFAFullFileName As String = ""
-    Private bmWhatsNew As Boolean = False
     Private bmUseSmallerPbar As Boolean = False
-    Private bmMaintainALogOnNotes As Boolean = False
     Private bmShowDemoOptionsInTaskbar As Boolean = False
     Private smjvlineCredits As String = ""
 

@@ -54,6 +54,8 @@ Module ModCustomer
     Friend bmDemoFuture As Boolean = False
     Friend bmDemoImport As Boolean = False
     Friend smSoftwareUpdate As String = ""
+    Friend bmWhatsNew As Boolean = False
+    Friend bmMaintainALogOnNotes As Boolean = False
 
     ' Calendar of the company
     Friend bmIsYearTwelveMonths As Boolean = True
@@ -87,6 +89,10 @@ Module ModCustomer
     Friend modAmoType As String = "Amortization"
     Friend imDescriptionFile As Integer = 0
     Friend smSSWhich As String = ""
+    ''' <summary>
+    ''' The spreadsheet options of the company: "A" allocate, "U" upload.
+    ''' </summary>
+    Friend smSSWhatTheyHave As String = ""
     Friend bmodSS As Boolean = False
     Friend bmSSAddNew As Boolean = False
     Friend bmExportFieldNames As Boolean = False
@@ -182,6 +188,12 @@ Module ModCustomer
                     msPasteFile = sValue
                 Case "TEMPFILE"
                     msTempFile = sValue
+                Case "WHATSNEW"
+                    bmWhatsNew = (sValue = "T")
+                Case "MAINTAINALOGONNOTES"
+                    bmMaintainALogOnNotes = (sValue = "T")
+                Case "SSWHATTHEYHAVE"
+                    smSSWhatTheyHave = sValue
             End Select
         Next
         If smLicensee = "" Then bShortFile = True
