@@ -455,10 +455,14 @@ Partial Public Class FormSystem
         ' shortcut is shown and the two single ones are disabled.
         If InStr(smSSWhatTheyHave, "A") <= 0 Then
             modLabelEnable(LabelSSAllocate, False)
+        ElseIf InStr(smSSWhatTheyHave, "U") <= 0 Then
+            psubAddLabel(LabelSSAllocate)
         End If
 
         If InStr(smSSWhatTheyHave, "U") <= 0 Then
             modLabelEnable(LabelSSUpload, False)
+        ElseIf InStr(smSSWhatTheyHave, "A") <= 0 Then
+            psubAddLabel(LabelSSUpload)
         End If
 
         If InStr(smSSWhatTheyHave, "A") > 0 And InStr(smSSWhatTheyHave, "U") > 0 Then

@@ -225,6 +225,8 @@ Partial Public Class FormSystem
                 Dim iCo As Integer = imCompanyNumber
                 Select Case smAPPU
                     Case "U01"
+                        ' The spreadsheet options are System.txt's: kept while U01 sets its own.
+                        Dim stSSWhatTheyHave As String = smSSWhatTheyHave
                         bHasMasterFile = True
                         bmAllocate = True
                         bmAdditionalReporting = True
@@ -235,7 +237,7 @@ Partial Public Class FormSystem
                         bmAllocate = False
                         bmAdditionalReporting = False
                         smSSWhich = ""
-                        smSSWhatTheyHave = ""
+                        smSSWhatTheyHave = stSSWhatTheyHave
                         bDisplayReportList = False
                     Case "U02"
                         ' ibShortCount is saved before the call and restored after it, so whatever
