@@ -537,6 +537,12 @@ Partial Public Class MasterForm
         If bUseProgramName = False Then  'Begin loading file to open by full path 
             myProcess.StartInfo.Arguments = vbNullString
             myProcess.StartInfo.FileName = Chr(34) & sFileToOpen & Chr(34)
+            ' Off Windows the document or link goes to xdg-open by name: Mono 6.8 does not hand
+            ' it on itself (mono/mono#19836).
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                myProcess.StartInfo.FileName = "xdg-open"
+                myProcess.StartInfo.Arguments = Chr(34) & sFileToOpen & Chr(34)
+            End If
         Else
             myProcess.StartInfo.FileName = sProgramName
             If Trim(sFileToOpen) <> "" Then
