@@ -167,4 +167,131 @@ Public Class StartTests
         Assert.Equal(31, Len(moddata.ModsFieldType))
     End Sub
 
+    ' The sample data with more System.txt lines, started as the README's start command starts it.
+    Private Shared Function StartWith(ParamArray saLines() As String) As String
+        Dim sWork As String = WorkCopy()
+        File.AppendAllLines(Path.Combine(sWork, "System.txt"), saLines)
+        moddata.smPPQdemoMessageHasBeenDisplayed = True
+        Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
+        Return sWork
+    End Function
+
+    ' MaintainALogOnNotes: running a report from the System Menu adds a notes check line to
+    ' NotesBytes1.txt (the notes file's bytes, 11 here).
+    <Fact>
+    Public Sub NotesLogGetsALineWhenAReportIsRun()
+        Dim sWork As String = StartWith("MaintainALogOnNotes" & vbTab & "T")
+        File.WriteAllLines(Path.Combine(sWork, ModID.smmodIDNotesFileName), {"000000000001" & vbTab & "Renewal due"})
+        Try
+            LoanPortfolioScreensTests.RunSta(Sub()
+                                                 Dim f As New FormSystem
+                                                 f.Show()
+                                                 Application.DoEvents()
+                                                 Using New LoanPortfolioScreensTests.ScreenCloser(f)
+                                                     f.ListView2.Items(2).Selected = True
+                                                     LoanPortfolioScreensTests.CallPrivate(f, "ListView2_MouseDown", f.ListView2, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                     LoanPortfolioScreensTests.CallPrivate(f, "ListView2_Click", f.ListView2, EventArgs.Empty)
+                                                 End Using
+                                                 f.Close()
+                                             End Sub)
+        Finally
+            ModCustomer.bmMaintainALogOnNotes = False
+        End Try
+        Dim saLine() As String = Split(File.ReadAllLines(Path.Combine(sWork, "NotesBytes1.txt"))(0), vbTab)
+        Assert.Equal("Screen: Report #3", saLine(1))
+        Assert.Equal("11", saLine(UBound(saLine)))
+    End Sub
+
+    ' WhatsNew: the System Menu shows What's New for PPQ, and the label opens its text (S96).
+    <Fact>
+    Public Sub WhatsNewLabelOpensItsText()
+        StartWith("WhatsNew" & vbTab & "T")
+        Dim sShown As String = ""
+        Try
+            LoanPortfolioScreensTests.RunSta(Sub()
+                                                 Dim f As New FormSystem
+                                                 f.Show()
+                                                 Application.DoEvents()
+                                                 Assert.Equal("What's New", Trim(f.LabelOptions.Text))
+                                                 Using tmr As New System.Windows.Forms.Timer With {.Interval = 100}
+                                                     AddHandler tmr.Tick, Sub()
+                                                                              For Each h As FormHelpRTB In Application.OpenForms.OfType(Of FormHelpRTB)().ToList()
+                                                                                  sShown = h.RTB1.Text
+                                                                                  h.Close()
+                                                                              Next
+                                                                          End Sub
+                                                     tmr.Start()
+                                                     LoanPortfolioScreensTests.CallPrivate(f, "LabelOptions_MouseUp", f.LabelOptions, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                 End Using
+                                                 f.Close()
+                                             End Sub)
+        Finally
+            ModCustomer.bmWhatsNew = False
+        End Try
+        Assert.StartsWith("What's New in this current release", sShown)
+    End Sub
+
+    ' SSWhatTheyHave AU (the sample data): "Allocate & Format a file" opens the paste screen (closed
+    ' by the test) in mode AU; with A alone the System Menu offers "Allocate a file" instead.
+    <Fact>
+    Public Sub SpreadsheetOptionsShowTheirLabelAndOpenThePasteScreenInTheirMode()
+        StartWith()
+        Dim sMode As String = ""
+        LoanPortfolioScreensTests.RunSta(Sub()
+                                             Dim f As New FormSystem
+                                             f.Show()
+                                             Application.DoEvents()
+                                             Assert.Contains("Allocate && Format a file", LabelTexts(f))
+                                             Using tmr As New System.Windows.Forms.Timer With {.Interval = 100}
+                                                 AddHandler tmr.Tick, Sub()
+                                                                          For Each p As FormVALREREL65 In Application.OpenForms.OfType(Of FormVALREREL65)().ToList()
+                                                                              sMode = ModCustomer.smSSWhich
+                                                                              If p.Visible Then p.Close()
+                                                                          Next
+                                                                      End Sub
+                                                 tmr.Start()
+                                                 Using New LoanPortfolioScreensTests.ScreenCloser(f)
+                                                     LoanPortfolioScreensTests.CallPrivate(f, "LabelSSBoth_MouseUp", f.LabelSSBoth, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                 End Using
+                                             End Using
+                                             ModCustomer.smSSWhatTheyHave = "A"
+                                             LoanPortfolioScreensTests.CallPrivate(f, "psubDisplayCompany")
+                                             Assert.Contains("Allocate a file", LabelTexts(f))
+                                             Assert.DoesNotContain("Format a file", LabelTexts(f))
+                                             f.Close()
+                                         End Sub)
+        Assert.Equal("AU", sMode)
+    End Sub
+
+    ' A link of the System Menu's help text goes to the program that opens links (xdg-open, here
+    ' stubs/Opener on the tests' PATH), with the demo's subject, and no error shows.
+    <Fact>
+    Public Sub HelpMailLinkIsHandedToTheOpener()
+        StartWith()
+        Dim sLog As String = Path.Combine(Path.GetTempPath(), "renlavo-opener-" & Guid.NewGuid().ToString("N") & ".txt")
+        Environment.SetEnvironmentVariable("OPENER_STANDIN_LOG", sLog)
+        Dim alMessages As List(Of String) = Nothing
+        Try
+            LoanPortfolioScreensTests.RunSta(Sub()
+                                                 Dim f As New FormSystem
+                                                 f.Show()
+                                                 Application.DoEvents()
+                                                 Using c As New LoanPortfolioScreensTests.ScreenCloser(f)
+                                                     LoanPortfolioScreensTests.CallPrivate(f, "RTB1_LinkClicked", f.RTB1, New LinkClickedEventArgs("mailto:support@vendor.example"))
+                                                     alMessages = c.Messages
+                                                 End Using
+                                                 f.Close()
+                                             End Sub)
+            For i As Integer = 1 To 50
+                If File.Exists(sLog) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Empty(alMessages)
+            Assert.StartsWith("mailto:support@vendor.example?subject=PREPAID EXPENSES Demo&body=", File.ReadAllText(sLog))
+        Finally
+            Environment.SetEnvironmentVariable("OPENER_STANDIN_LOG", Nothing)
+            File.Delete(sLog)
+        End Try
+    End Sub
+
 End Class
