@@ -438,6 +438,154 @@ Partial Class FormVALREREL42
         Me.Close()
     End Sub
 
+    Private dprincipal As Double
+    Private dnoterate As Double
+    Private dadjustedprincipal As Double
+    Private ddeferral As Double
 
+    ''' <summary>
+    ''' "Update Schedule F7": the typed terms are tested and moved into samRecord (the basis the
+    ''' radio buttons hold), and the straight-line schedule is filled.
+    ''' </summary>
+    Private Sub BtnDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDisplay.Click
+        psubsetRB1text()
+        Dim sMsg As String = pfuntesttextboxes()
+        If sMsg <> "" Then
+            psubdisplayerror(sMsg)
+            Exit Sub
+        End If
+        samRecord(21) = Format(ddaysinyear, "##0")
+        psubFillListView()
+    End Sub
+
+    ''' <summary>
+    ''' As on its twin 041: Par, coupon rate, Begin and Maturity TO dates, the Called/Sale Date and
+    ''' the cost (issuance cost negative, acquisition cost positive) are tested and moved into
+    ''' samRecord; the cost is the discount (field 4) or premium (field 5). Returns the error lines,
+    ''' "" when all pass.
+    ''' </summary>
+    Private Function pfuntesttextboxes() As String
+        Dim sMsg As String = ""
+        Try
+            dprincipal = Math.Abs(CDbl(TboxPrincipal.Text))
+            samRecord(2) = Format(dprincipal, "#,##0.00")
+        Catch
+            sMsg &= "Invalid Par: " & TboxPrincipal.Text & smFeed
+        End Try
+        Try
+            dnoterate = Math.Abs(CDbl(TboxRate.Text))
+            samRecord(1) = Format(dnoterate, "#0.00000")
+        Catch
+            sMsg &= "Invalid Rate: " & TboxRate.Text & smFeed
+        End Try
+        sMsg &= pfunTestDate(TboxTerm, 3, "Invalid Purchase date: ") & pfunTestDate(TboxIncome, 22, "Invalid TO date: ")
+        If sMsg = "" Then
+            If modDateYYYY(samRecord(3)) > modDateYYYY(samRecord(22)) Then
+                sMsg &= "TO date must be greater than Begin date." & smFeed & "   " & ShowAnyDate(samRecord(3)) & " TO " & ShowAnyDate(samRecord(22)) & smFeed & pfunModdocVALREREL("S71")
+            Else
+                dTerm = modCalcTime(modGetDate(samRecord(3), True), modGetDate(samRecord(22), True), 1) + 1
+            End If
+        End If
+        samRecord(31) = ""
+        If sMsg = "" AndAlso Trim(TBoxCallDate.Text) <> "" Then
+            sMsg = pfunTestDate(TBoxCallDate, 31, "Invalid Called/Sale Date: ")
+            If sMsg = "" AndAlso modDateYYYY(samRecord(31)) > modDateYYYY(samRecord(22)) Then sMsg &= "Invalid Called/Sale Date: Must be earlier than Maturity date." & smFeed
+            If sMsg = "" AndAlso modDateYYYY(samRecord(31)) <= modDateYYYY(samRecord(3)) Then sMsg &= "Invalid Called/Sale Date: Must be later than Begin date." & smFeed
+        End If
+        Dim dCost As Double = 0
+        Try
+            If Trim(TboxPayment.Text) <> "" Then dCost = CDbl(TboxPayment.Text)
+        Catch
+            sMsg &= "Invalid Issue Cost: " & TboxPayment.Text & smFeed
+        End Try
+        If sMsg = "" Then sMsg = ModfunFASBConvertibleBondsTestField3738(Trim(TBoxConvertibleDate.Text), Trim(TBoxConvertibleRate.Text), samRecord(1))
+        If sMsg = "" Then
+            dadjustedprincipal = dprincipal + dCost
+            samRecord(27) = Format(dadjustedprincipal, "#,##0.00")
+            samRecord(29) = samRecord(27)
+            samRecord(4) = Format(Math.Max(-dCost, 0), "#,##0.00")
+            samRecord(5) = Format(Math.Max(dCost, 0), "#,##0.00")
+            dincome = CDbl(samRecord(4))
+            dexpense = CDbl(samRecord(5))
+            ddeferral = Math.Abs(dCost)
+            samRecord(8) = Format(ddeferral, "#,##0.00")
+        End If
+        Return sMsg
+    End Function
+
+    ' The date typed in tb, tested and stored in samRecord(iField) as MM/DD/YYYY; the error line.
+    Private Function pfunTestDate(ByVal tb As TextBox, ByVal iField As Integer, ByVal sError As String) As String
+        samRecord(iField) = modTestDate(tb.Text)
+        Dim iCode As Integer = imError
+        If imError <> 0 Then
+            imError = 0
+            Return sError & tb.Text & smFeed & "   " & modErrorMessage(iCode) & smFeed
+        End If
+        samRecord(iField) = ChangeToMDY(samRecord(iField))
+        Return ""
+    End Function
+
+    Private Sub psubdisplayerror(ByVal serror As String)
+        If serror = "" Then serror = "A result could not be obtained based on the Input data."
+        qfunMsgBox(serror, "Error", "O", "O", "")
+    End Sub
+
+    ''' <summary>
+    ''' The keys the screen's labels name: F1 help, F2 print, F3 copy, F4 or Escape close, F5 save
+    ''' input, F6 graph, F7 update. A click on an F label is its key.
+    ''' </summary>
+    Private Sub FormVALREREL42_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                psubF1()
+            Case Keys.F2
+                If LabelF2.Visible Then psubPrintListView()
+            Case Keys.F3
+                If LabelF3.Visible Then psubCopyListView()
+            Case Keys.F4, Keys.Escape
+                psubEscape()
+            Case Keys.F5
+                If LabelF5.Visible Then psubSaveInputData()
+            Case Keys.F6
+                psubf6()
+            Case Keys.F7
+                BtnDisplay_Click(sender, e)
+        End Select
+    End Sub
+
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF5.MouseUp, LabelF6.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL42_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
+    End Sub
+
+    ''' <summary>
+    ''' Fills ListView1 with the straight-line schedule of the bond in samRecord carried at Par less
+    ''' issuance cost or plus acquisition cost, under the screen's headings: B = C plus or minus D,
+    ''' C = Par * Coupon for the month's days, D the month's even share of the cost by days,
+    ''' E = Par, F = prior F - D, G = Par minus or plus F; quarter and annual totals when CB1 asks.
+    ''' </summary>
+    Private Sub psubFillListView()
+        Cursor = Cursors.WaitCursor
+        ModInvokeListViewBeginUpdate(ListView1)
+        qsubDoing(True, "Calculating")
+        psubSetLV1ColumnNames()
+        imGraphInputLV2Highlight = 4
+        Dim iSign As Integer = 1
+        If dexpense > dincome Then iSign = -1
+        Dim alCells As New ArrayList
+        For Each s As String In modfunFASBBondStraightLine(dadjustedprincipal)
+            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+            alCells.Add(sa(0) & cmChar & Format(CDec(sa(1)) + iSign * CDec(sa(2)), "#,##0.00") & cmChar & sa(1) & cmChar & sa(2) & cmChar & Format(dprincipal, "#,##0.00") & cmChar & sa(3) & cmChar & Format(dprincipal - iSign * CDbl(sa(3)), "#,##0.00"))
+        Next
+        modsubFASBBondFillSchedule(ListView1, {" ", " ", " ", Format(dprincipal, "#,##0.00"), Format(ddeferral, "#,##0.00"), Format(dadjustedprincipal, "#,##0.00")}, alCells, 3, iEndingFiscalMonth, bShowQuarterlyTotals, bShowQuarterlyTotals)
+        ModInvokeListViewEndUpdate(ListView1)
+        qsubDoing(False, "")
+        Cursor = Cursors.Default
+        LabelF2.Visible = alCells.Count > 0
+        LabelF3.Visible = LabelF2.Visible
+        LabelF6.Visible = alGraph.Count > 2
+        mMenuF2.Enabled = LabelF2.Visible
+        mMenuF3.Enabled = LabelF2.Visible
+        mmenuF6.Enabled = LabelF6.Visible
+    End Sub
 
 End Class

@@ -89,6 +89,11 @@ Partial Public Class FormVALREREL48
         End With
 
         psubMyMainMenu()
+        ' The File menu shows copies of the items psubMyMainMenu made, and under Mono a copy does
+        ' not follow its original: the schedule's items are the shown copies.
+        With MainMenu1.MenuItems(0).MenuItems
+            mMenuF2 = .Item(2) : mMenuF3 = .Item(3) : mmenuF6 = .Item(4) : mMenuF5 = .Item(6) : mMenuRefresh = .Item(8)
+        End With
         psubInitialize() 'help text, column names, saved input or defaults
 
         alModColorChangeFontsForTheseForms = New ArrayList

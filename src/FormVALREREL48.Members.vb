@@ -213,6 +213,76 @@ Partial Class FormVALREREL48
         End If
     End Sub
 
+    ''' <summary>
+    ''' "Update Schedule F7": the typed terms are tested and moved into samRecord (the basis the
+    ''' radio buttons hold), and the straight-line schedule is filled.
+    ''' </summary>
+    Private Sub BtnDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDisplay.Click
+        psubsetRB1text()
+        Dim sMsg As String = pfunMoveTextToVariables()
+        If sMsg <> "" Then
+            psubdisplayerror(sMsg)
+            Exit Sub
+        End If
+        psubFillListView()
+    End Sub
 
+    ''' <summary>
+    ''' The keys the screen's labels name: F1 help, F2 print, F3 copy, F4 or Escape close, F5 save
+    ''' input, F6 graph, F7 update. A click on an F label is its key.
+    ''' </summary>
+    Private Sub FormVALREREL48_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                psubF1()
+            Case Keys.F2
+                If LabelF2.Visible Then psubPrintListView()
+            Case Keys.F3
+                If LabelF3.Visible Then psubCopyListView()
+            Case Keys.F4, Keys.Escape
+                psubEscape()
+            Case Keys.F5
+                If LabelF5.Visible Then psubSaveInputData()
+            Case Keys.F6
+                psubf6()
+            Case Keys.F7
+                BtnDisplay_Click(sender, e)
+        End Select
+    End Sub
+
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF5.MouseUp, LabelF6.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL48_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
+    End Sub
+
+    ''' <summary>
+    ''' Fills ListView1 with the straight-line schedule of the bond in samRecord bought at
+    ''' dadjustedprincipal, under the screen's headings: B = C plus or minus D, C = Par * Coupon
+    ''' for the month's days, D the month's even share of the premium or discount by days, E = Par,
+    ''' F = prior F - D, G = Par minus or plus F; quarter and annual totals when CB1 asks for them.
+    ''' </summary>
+    Private Sub psubFillListView()
+        Cursor = Cursors.WaitCursor
+        ModInvokeListViewBeginUpdate(ListView1)
+        qsubDoing(True, "Calculating")
+        psubSetLV1ColumnNames()
+        imGraphInputLV2Highlight = 4
+        Dim iSign As Integer = 1
+        If dexpense > dincome Then iSign = -1
+        Dim alCells As New ArrayList
+        For Each s As String In modfunFASBBondStraightLine(dadjustedprincipal)
+            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+            alCells.Add(sa(0) & cmChar & Format(CDec(sa(1)) + iSign * CDec(sa(2)), "#,##0.00") & cmChar & sa(1) & cmChar & sa(2) & cmChar & Format(dprincipal, "#,##0.00") & cmChar & sa(3) & cmChar & Format(dprincipal - iSign * CDbl(sa(3)), "#,##0.00"))
+        Next
+        modsubFASBBondFillSchedule(ListView1, {" ", " ", " ", Format(dprincipal, "#,##0.00"), Format(ddeferral, "#,##0.00"), Format(dadjustedprincipal, "#,##0.00")}, alCells, 3, iEndingFiscalMonth, bShowQuarterlyTotals, bShowQuarterlyTotals)
+        ModInvokeListViewEndUpdate(ListView1)
+        qsubDoing(False, "")
+        Cursor = Cursors.Default
+        LabelF2.Visible = alCells.Count > 0
+        LabelF3.Visible = LabelF2.Visible
+        LabelF6.Visible = alGraph.Count > 2
+        mMenuF2.Enabled = LabelF2.Visible
+        mMenuF3.Enabled = LabelF2.Visible
+        mmenuF6.Enabled = LabelF6.Visible
+    End Sub
 
 End Class

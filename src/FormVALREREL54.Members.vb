@@ -213,6 +213,90 @@ Partial Class FormVALREREL54
         End If
     End Sub
 
+    ''' <summary>
+    ''' "Update Schedule F7", as on its twin 041: the typed terms are tested and moved into
+    ''' samRecord, the effective rate is solved from the price (or the override taken) and shown,
+    ''' and the schedule is filled.
+    ''' </summary>
+    Private Sub BtnDisplay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDisplay.Click
+        psubsetRB1text()
+        Dim sMsg As String = pfunMoveTextToVariables()
+        If sMsg = "" Then
+            dEIR = modfunFASBBondCalculateRate()
+            If dEIRoverride <> 0 Then dEIR = dEIRoverride
+            If dEIR <= -9999 Then sMsg = "Effective interest rate could not be calculated" & smFeed
+        End If
+        If sMsg <> "" Then
+            psubdisplayerror(sMsg)
+            Exit Sub
+        End If
+        samRecord(16) = Format(dEIR, "#0.00000")
+        samRecord(34) = samRecord(16)
+        TboxEIRC.Text = samRecord(16)
+        psubFillListView()
+    End Sub
 
+    ''' <summary>
+    ''' The keys the screen's labels name: F1 help, F2 print, F3 copy, F4 or Escape close, F5 save
+    ''' input, F6 graph, F7 update. A click on an F label is its key.
+    ''' </summary>
+    Private Sub FormVALREREL54_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                psubF1()
+            Case Keys.F2
+                If LabelF2.Visible Then psubPrintListView()
+            Case Keys.F3
+                If LabelF3.Visible Then psubCopyListView()
+            Case Keys.F4, Keys.Escape
+                psubEscape()
+            Case Keys.F5
+                If LabelF5.Visible Then psubSaveInputData()
+            Case Keys.F6
+                psubf6()
+            Case Keys.F7
+                BtnDisplay_Click(sender, e)
+        End Select
+    End Sub
+
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF5.MouseUp, LabelF6.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL54_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
+    End Sub
+
+    ''' <summary>
+    ''' Fills ListView1 with the monthly effective interest schedule of the bond in samRecord bought
+    ''' at dadjustedprincipal, at dEIR, under the screen's headings: B = C plus or minus D,
+    ''' C = Par * Coupon, D = E - F or F - E, E = prior H * EIR, F = Par * Constant rate (the
+    ''' coupon), G = prior G - D, H = Par plus or minus G; quarter and annual totals when CB1 asks.
+    ''' </summary>
+    Private Sub psubFillListView()
+        Cursor = Cursors.WaitCursor
+        ModInvokeListViewBeginUpdate(ListView1)
+        qsubDoing(True, "Calculating")
+        psubSetLV1ColumnNames()
+        imGraphInputLV2Highlight = 5
+        Dim iSign As Integer = 1
+        If dexpense > dincome Then iSign = -1
+        Dim alCells As New ArrayList
+        Try
+            For Each s As String In modfunFASBBondAmortize(samRecord(3), samRecord(22), samRecord(2), Format(dadjustedprincipal, "#0.00"), Format(dConstantRate, "#0.00000"), Format(dEIR, "#0.00000"), samRecord(21), "", samRecord(20), False, "0", Format(ddeferral, "#0.00"))
+                Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+                alCells.Add(sa(0) & cmChar & Format(CDec(sa(5)) + iSign * CDec(sa(1)), "#,##0.00") & cmChar & sa(5) & cmChar & sa(1) & cmChar & sa(6) & cmChar & sa(5) & cmChar & Format(Math.Abs(CDbl(sa(4))), "#,##0.00") & cmChar & sa(7))
+            Next
+        Catch ex As Exception
+            alCells = New ArrayList
+            psubdisplayerror("The schedule could not be calculated: " & ex.Message)
+        End Try
+        modsubFASBBondFillSchedule(ListView1, {" ", " ", " ", " ", " ", Format(ddeferral, "#,##0.00"), Format(dadjustedprincipal, "#,##0.00")}, alCells, 5, iEndingFiscalMonth, bShowQuarterlyTotals, bShowQuarterlyTotals)
+        ModInvokeListViewEndUpdate(ListView1)
+        qsubDoing(False, "")
+        Cursor = Cursors.Default
+        LabelF2.Visible = alCells.Count > 0
+        LabelF3.Visible = LabelF2.Visible
+        LabelF6.Visible = alGraph.Count > 2
+        mMenuF2.Enabled = LabelF2.Visible
+        mMenuF3.Enabled = LabelF2.Visible
+        mmenuF6.Enabled = LabelF6.Visible
+    End Sub
 
 End Class

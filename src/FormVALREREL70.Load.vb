@@ -22,6 +22,11 @@ Partial Public Class FormVALREREL70
         psubModColorBlueFade(Me, PanelScreens)
 
         psubMyMainMenu()
+        ' The File menu shows copies of the items psubMyMainMenu made, and under Mono a copy does
+        ' not follow its original: the schedule's items are the shown copies.
+        With MainMenu1.MenuItems(0).MenuItems
+            mMenuF2 = .Item(2) : mMenuF3 = .Item(3) : mMenuF6 = .Item(4) : mMenuF5 = .Item(6) : mMenuRefresh = .Item(8)
+        End With
 
         alMLVColumnNames = New ArrayList  'must initialize before Initialize
         ' The quarterly and annual totals choice and fiscal month are kept in this file.

@@ -48,7 +48,7 @@ Partial Public Class FormVALREREL76
     End Sub
 
 
-    Private Sub RB3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RB3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RB3.CheckedChanged, RB4.CheckedChanged, RB5.CheckedChanged
 
         psubsetRB3text()
 
@@ -96,7 +96,7 @@ Partial Public Class FormVALREREL76
     End Sub
 
 
-    Private Sub RB1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RB1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RB1.CheckedChanged, RB6.CheckedChanged, RB7.CheckedChanged
         Dim dprevdays As Double
         dprevdays = ddaysinyear
         psubsetRB1text()
@@ -127,7 +127,7 @@ Partial Public Class FormVALREREL76
 
     End Sub
 
-    Private Sub LabelF6_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub LabelF6_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelF6.VisibleChanged
         ' Keeps mmenuF6 enabled only while LabelF6 is shown.
         mmenuF6.Enabled = LabelF6.Visible
     End Sub

@@ -1,23 +1,18 @@
 Partial Class FormVALREREL76
 
     ''' <summary>
-    ''' Fills ListView1 with the monthly effective interest schedule of the instrument in samRecord
-    ''' (par 2, begin 3, maturity 22, carrying amount 29, coupon 1, year days 21, payments 20) at
-    ''' dEIR (solved from the carrying amount when zero): a begin balances row, one row a month under
-    ''' the screen's headings (B = C plus or minus D, C = Par * Coupon, D the month's amortization,
-    ''' E and F the premium/discount balance less D, G = Par plus or minus F), quarter totals (CB1)
-    ''' or annual totals (CB1 or CB2) and a Totals row. The rate used is left in samRecord(34),
-    ''' which the Display button shows. alGraph gets the monthly rows.
-    ''' Column E is filled only while it is shown (bShowColumn4: a call price other than 100).
+    ''' Fills ListView1 with the straight-line schedule of the instrument in samRecord (par 2,
+    ''' begin 3, maturity 22, carrying amount 29, coupon 1, year days 21) under the screen's
+    ''' headings: B = C plus or minus D, C = Par * Coupon for the month's days, D the month's even
+    ''' share of the premium or discount by days, E (shown only with a call price other than 100,
+    ''' bShowColumn4) and F = prior F - D, G = Par minus or plus F; quarter totals (CB1), annual
+    ''' totals (CB1 or CB2) and a Totals row. alGraph gets the monthly rows.
     ''' </summary>
     Private Sub psubFillListView()
         Cursor = Cursors.WaitCursor
         ModInvokeDelegates.ModInvokeListViewBeginUpdate(ListView1)
         qsubDoing(True, "Calculating")
         psubSetLV1ColumnNames()
-
-        alGraph = New ArrayList
-        alGraph.Add("C")
         imGraphInputLV2Highlight = 4
 
         Dim dCarry As Double = dadjustedprincipal
@@ -25,135 +20,37 @@ Partial Class FormVALREREL76
             If Trim(samRecord(29)) <> "" Then dCarry = CDbl(samRecord(29))
         Catch
         End Try
-        Dim dPar As Double = 0
+        Dim dPar As Double = dprincipal
         Try
             dPar = CDbl(samRecord(2))
         Catch
-            dPar = dprincipal
         End Try
+        Dim iSign As Integer = 1
+        If dCarry > dPar Then iSign = -1
 
-        Dim alRows As New ArrayList
+        Dim alCells As New ArrayList
         Try
-            alRows = modfunFASBBondAmortize(samRecord(3), samRecord(22), samRecord(2), Format(dCarry, "#0.00"), samRecord(1), Format(dEIR, "#0.00000"), samRecord(21), "", samRecord(20), False, "0", Format(dCarry - dPar, "#0.00"))
+            For Each s As String In modfunFASBBondStraightLine(dCarry)
+                Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+                alCells.Add(sa(0) & cmChar & Format(CDec(sa(1)) + iSign * CDec(sa(2)), "#,##0.00") & cmChar & sa(1) & cmChar & sa(2) & cmChar & If(bShowColumn4, sa(3), " ") & cmChar & sa(3) & cmChar & Format(dPar - iSign * CDbl(sa(3)), "#,##0.00"))
+            Next
         Catch ex As Exception
-            alRows = New ArrayList
+            alCells = New ArrayList
             smRecalculatingCostBasisEIRerrormessage = "The schedule could not be calculated: " & ex.Message
         End Try
-
-        Dim bPremium As Boolean = dCarry > dPar
-        Dim lvItem As ListViewItem = pfunLVNewWHITEFiller("Begin Balances")
-        With lvItem
-            For k As Integer = 1 To 3
-                .SubItems.Add(" ")
-            Next
-            .SubItems.Add(If(bShowColumn4, Format(Math.Abs(dCarry - dPar), "#,##0.00"), " "))
-            .SubItems.Add(Format(Math.Abs(dCarry - dPar), "#,##0.00"))
-            .SubItems.Add(Format(dCarry, "#,##0.00"))
-        End With
-        ModInvokeListViewAddItem(ListView1, lvItem)
-
-        Dim dT(2) As Decimal, dQ(2) As Decimal, dA(2) As Decimal
-        For i As Integer = 0 To alRows.Count - 1
-            Dim sa() As String = Split(CStr(alRows(i)), cmChar, -1, CompareMethod.Text)
-            If i = 0 Then samRecord(34) = Format(CDbl(sa(2)), "#0.00000")
-            Dim dC As Decimal = CDec(sa(5))
-            Dim dD As Decimal = CDec(sa(1))
-            Dim dB As Decimal = dC + dD
-            If bPremium Then dB = dC - dD
-            Dim sBalance As String = Format(Math.Abs(CDbl(sa(4))), "#,##0.00")
-
-            lvItem = pfunLVNewWHITEFiller(modfunGetAlphaMonthTickYear(sa(0)))
-            With lvItem
-                .SubItems.Add(Format(dB, "#,##0.00"))
-                .SubItems.Add(Format(dC, "#,##0.00"))
-                .SubItems.Add(Format(dD, "#,##0.00"))
-                .SubItems.Add(If(bShowColumn4, sBalance, " "))
-                .SubItems.Add(sBalance)
-                .SubItems.Add(Format(CDbl(sa(7)), "#,##0.00"))
-            End With
-            ModInvokeListViewAddItem(ListView1, lvItem)
-
-            Dim sGraph As String = "1" & cmChar & sa(0).Substring(6, 4) & "-" & sa(0).Substring(0, 2) & " " & modFunGetAlphaFullMonth(sa(0)) & cmChar & lvItem.SubItems(0).Text & cmChar & "0"
-            For k As Integer = 1 To 6
-                sGraph &= cmChar & lvItem.SubItems(k).Text
-            Next
-            alGraph.Add(sGraph)
-
-            dT(0) += dB : dT(1) += dC : dT(2) += dD
-            Dim daRow() As Decimal = {dB, dC, dD}
-            For k As Integer = 0 To 2
-                dQ(k) += daRow(k)
-                dA(k) += daRow(k)
-            Next
-            psubAddPeriodTotals(sa(0), i = alRows.Count - 1, bShowQuarterlyTotals, bShowQuarterlyTotals Or bShowAnnualTotals, dQ, dA)
-        Next
-
-        If alRows.Count > 0 Then
-            lvItem = pfunLVNewWHITEFiller("Totals")
-            With lvItem
-                For k As Integer = 0 To 2
-                    .SubItems.Add(Format(dT(k), "#,##0.00"))
-                Next
-                .SubItems.Add(" ")
-                .SubItems.Add(" ")
-                .SubItems.Add(" ")
-            End With
-            ModInvokeListViewAddItem(ListView1, pfunLVBlue(lvItem, 1, "3", True))
-        Else
-            alGraph = New ArrayList
-        End If
+        Dim sDeferral As String = Format(Math.Abs(dCarry - dPar), "#,##0.00")
+        modsubFASBBondFillSchedule(ListView1, {" ", " ", " ", If(bShowColumn4, sDeferral, " "), sDeferral, Format(dCarry, "#,##0.00")}, alCells, 3, iEndingFiscalMonth, bShowQuarterlyTotals, bShowQuarterlyTotals Or bShowAnnualTotals)
 
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
         qsubDoing(False, "")
         Cursor = Cursors.Default
 
-        Dim bScheduled As Boolean = (alRows.Count > 0)
-        LabelF2.Visible = bScheduled
-        LabelF3.Visible = bScheduled
+        LabelF2.Visible = alCells.Count > 0
+        LabelF3.Visible = LabelF2.Visible
         LabelF6.Visible = (alGraph.Count > 2)
-        mMenuF2.Enabled = bScheduled
-        mMenuF3.Enabled = bScheduled
+        mMenuF2.Enabled = LabelF2.Visible
+        mMenuF3.Enabled = LabelF2.Visible
         mmenuF6.Enabled = LabelF6.Visible
-    End Sub
-
-    ''' <summary>
-    ''' The quarter and fiscal-year total rows after the month sMonth (MM/DD/YYYY) of the schedule
-    ''' (the CB1 choice: quarter rows, each followed at the fiscal year-end by the annual row; bLast
-    ''' closes the part quarter and year). The sums in dQ and dA restart after their row.
-    ''' </summary>
-    Private Sub psubAddPeriodTotals(ByVal sMonth As String, ByVal bLast As Boolean, ByVal bQuarters As Boolean, ByVal bYears As Boolean, ByRef dQ() As Decimal, ByRef dA() As Decimal)
-        Dim iMonth As Integer = CInt(sMonth.Substring(0, 2))
-        If bQuarters Then
-            Dim iQuarter As Integer = modfunGetaFiscalQuarter(iMonth, iEndingFiscalMonth)
-            If iQuarter > 0 OrElse bLast Then
-                Dim sQuarter As String = "Final"
-                If iQuarter > 0 Then sQuarter = Choose(iQuarter, "1st", "2nd", "3rd", "4th").ToString
-                psubAddTotalsRow(sQuarter & " Quarter total", dQ, ModColorST1)
-                dQ = New Decimal(dQ.Length - 1) {}
-            End If
-        End If
-        If bYears AndAlso (iMonth = iEndingFiscalMonth OrElse bLast) Then
-            ' A December year-end is labelled by year alone; any other also names the month.
-            Dim sYear As String = sMonth.Substring(6, 4) & " Annual Total"
-            If iEndingFiscalMonth <> 12 Then sYear = modFunGetAlphaMonth(sMonth) & " " & sYear
-            psubAddTotalsRow(sYear, dA, ModColorST2)
-            dA = New Decimal(dA.Length - 1) {}
-        End If
-    End Sub
-
-    Private Sub psubAddTotalsRow(ByVal sLabel As String, ByVal dSums() As Decimal, ByVal cBack As Color)
-        Dim lvItem As ListViewItem = pfunLVNewWHITEFiller(sLabel)
-        lvItem.UseItemStyleForSubItems = False
-        For k As Integer = 0 To dSums.Length - 1
-            lvItem.SubItems.Add(Format(dSums(k), "#,##0.00"))
-        Next
-        Do While lvItem.SubItems.Count < ListView1.Columns.Count
-            lvItem.SubItems.Add(" ")
-        Loop
-        For k As Integer = 0 To lvItem.SubItems.Count - 1
-            lvItem.SubItems(k).BackColor = cBack
-        Next
-        ModInvokeListViewAddItem(ListView1, lvItem)
     End Sub
 
 End Class

@@ -1119,6 +1119,31 @@ Partial Class FormVALREREL76
         Return pfuntesttextboxes
     End Function
 
+    ''' <summary>
+    ''' The keys the screen's labels name: F1 help, F2 print, F3 copy, F4 or Escape close, F5 save
+    ''' input, F6 graph, F7 update. A click on an F label is its key.
+    ''' </summary>
+    Private Sub FormVALREREL76_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1
+                psubF1()
+            Case Keys.F2
+                If LabelF2.Visible Then psubPrintListView()
+            Case Keys.F3
+                If LabelF3.Visible Then psubCopyListView()
+            Case Keys.F4, Keys.Escape
+                psubEscape()
+            Case Keys.F5
+                If LabelF5.Visible Then psubSaveInputData()
+            Case Keys.F6
+                psubf6()
+            Case Keys.F7
+                BtnDisplay_Click(sender, e)
+        End Select
+    End Sub
 
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF5.MouseUp, LabelF6.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL76_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
+    End Sub
 
 End Class

@@ -212,4 +212,105 @@ Module ModFASBbondAmortize
         Return ChangeDateToMDY(dt) & cmChar & Format(dAmort, "#,##0.00") & cmChar & Format(dEIR, "#0.00000") & cmChar & Format(dAccumulated, "#,##0.00") & cmChar & Format(modfunFASBRound(dBalance), "#,##0.00") & cmChar & Format(dParInterest, "#,##0.00") & cmChar & Format(dCarryInterest, "#,##0.00") & cmChar & Format(dCarry, "#,##0.00") & cmChar & Format(iMonthsLeft, "0")
     End Function
 
+    ''' <summary>
+    ''' Straight-line rows of the bond in samRecord (par 2, begin 3, maturity 22, coupon 1, year
+    ''' days 21, payments 20, Called/Sale Date 31) bought at dCarry: the premium or discount spread
+    ''' over the days by modfunFASBStraightLineAmortization, beside the coupon interest on par for
+    ''' the same month's days (the par interest of modfunFASBBondAmortize). Each row,
+    ''' cmChar-delimited: 0 month date, 1 coupon interest, 2 the month's amortization, 3 the
+    ''' premium or discount left. samRecord is left as it was.
+    ''' </summary>
+    Friend Function modfunFASBBondStraightLine(ByVal dCarry As Double) As ArrayList
+        Dim sPresent As String = modPack()
+        samRecord(4) = Format(Math.Abs(CDbl(samRecord(2)) - dCarry), "#0.00")
+        samRecord(12) = samRecord(22)
+        Dim alSL As ArrayList = modfunFASBStraightLineAmortization("", samRecord(31))
+        modUnpack(sPresent)
+        Dim htCoupon As New Hashtable
+        For Each s As String In modfunFASBBondAmortize(samRecord(3), samRecord(22), samRecord(2), samRecord(2), samRecord(1), samRecord(1), samRecord(21), "", samRecord(20), False, "0", "0")
+            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+            htCoupon(modDateYYMM(sa(0))) = sa(5)
+        Next
+        Dim alRows As New ArrayList
+        For Each s As String In alSL
+            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+            Dim sCoupon As String = "0.00"
+            If htCoupon.ContainsKey(modDateYYMM(sa(0))) Then sCoupon = CStr(htCoupon(modDateYYMM(sa(0))))
+            alRows.Add(sa(0) & cmChar & sCoupon & cmChar & sa(3) & cmChar & sa(6))
+        Next
+        Return alRows
+    End Function
+
+    ''' <summary>
+    ''' Fills a calculator's schedule lv after its heading rows: the Begin Balances row (sBegin, its
+    ''' cells), a row a month from alCells (cmChar-delimited: month date, then the cells), the
+    ''' quarter totals (bQuarters, the screen's CB1) and fiscal-year totals (bYears) of the first
+    ''' iSums amount columns, and a Totals row. alGraph gets the monthly rows.
+    ''' </summary>
+    Friend Sub modsubFASBBondFillSchedule(ByVal lv As ListView, ByVal sBegin() As String, ByVal alCells As ArrayList, ByVal iSums As Integer, ByVal iFiscal As Integer, ByVal bQuarters As Boolean, ByVal bYears As Boolean)
+        Dim lvItem As ListViewItem = pfunLVNewWHITEFiller("Begin Balances")
+        For Each s As String In sBegin
+            lvItem.SubItems.Add(s)
+        Next
+        ModInvokeListViewAddItem(lv, lvItem)
+        alGraph = New ArrayList
+        alGraph.Add("C")
+        Dim dT(iSums - 1) As Decimal, dQ(iSums - 1) As Decimal, dA(iSums - 1) As Decimal
+        For i As Integer = 0 To alCells.Count - 1
+            Dim sa() As String = Split(CStr(alCells(i)), cmChar, -1, CompareMethod.Text)
+            lvItem = pfunLVNewWHITEFiller(modfunGetAlphaMonthTickYear(sa(0)))
+            Dim sGraph As String = "1" & cmChar & sa(0).Substring(6, 4) & "-" & sa(0).Substring(0, 2) & " " & modFunGetAlphaFullMonth(sa(0)) & cmChar & lvItem.Text & cmChar & "0"
+            For k As Integer = 1 To sa.Length - 1
+                lvItem.SubItems.Add(sa(k))
+                sGraph &= cmChar & sa(k)
+                If k <= iSums Then
+                    dT(k - 1) += CDec(sa(k)) : dQ(k - 1) += CDec(sa(k)) : dA(k - 1) += CDec(sa(k))
+                End If
+            Next
+            ModInvokeListViewAddItem(lv, lvItem)
+            alGraph.Add(sGraph)
+            Dim iMonth As Integer = CInt(sa(0).Substring(0, 2))
+            Dim bLast As Boolean = (i = alCells.Count - 1)
+            If bQuarters Then
+                Dim iQuarter As Integer = modfunGetaFiscalQuarter(iMonth, iFiscal)
+                If iQuarter > 0 OrElse bLast Then
+                    Dim sQuarter As String = "Final"
+                    If iQuarter > 0 Then sQuarter = Choose(iQuarter, "1st", "2nd", "3rd", "4th").ToString
+                    psubAddTotalsRow(lv, sQuarter & " Quarter total", dQ, ModColorST1)
+                End If
+            End If
+            If bYears AndAlso (iMonth = iFiscal OrElse bLast) Then
+                ' A December year-end is labelled by year alone; any other also names the month.
+                Dim sYear As String = sa(0).Substring(6, 4) & " Annual Total"
+                If iFiscal <> 12 Then sYear = modFunGetAlphaMonth(sa(0)) & " " & sYear
+                psubAddTotalsRow(lv, sYear, dA, ModColorST2)
+            End If
+        Next
+        If alCells.Count > 0 Then
+            lvItem = pfunLVNewWHITEFiller("Totals")
+            psubAddCells(lvItem, dT, lv.Columns.Count - 1)
+            ModInvokeListViewAddItem(lv, pfunLVBlue(lvItem, 1, "3", True))
+        Else
+            alGraph = New ArrayList
+        End If
+    End Sub
+
+    ' A totals row of dSums in the colour cBack; the sums restart.
+    Private Sub psubAddTotalsRow(ByVal lv As ListView, ByVal sLabel As String, ByVal dSums() As Decimal, ByVal cBack As Color)
+        Dim lvItem As ListViewItem = pfunLVNewWHITEFiller(sLabel)
+        psubAddCells(lvItem, dSums, lv.Columns.Count - 1)
+        For Each c As ListViewItem.ListViewSubItem In lvItem.SubItems
+            c.BackColor = cBack
+        Next
+        ModInvokeListViewAddItem(lv, lvItem)
+        Array.Clear(dSums, 0, dSums.Length)
+    End Sub
+
+    ' The sums as cells, blanks after them up to iCells cells.
+    Private Sub psubAddCells(ByVal lvItem As ListViewItem, ByVal dSums() As Decimal, ByVal iCells As Integer)
+        For k As Integer = 0 To iCells - 1
+            If k < dSums.Length Then lvItem.SubItems.Add(Format(dSums(k), "#,##0.00")) Else lvItem.SubItems.Add(" ")
+        Next
+    End Sub
+
 End Module
