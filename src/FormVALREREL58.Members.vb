@@ -283,6 +283,11 @@ Partial Class FormVALREREL58
         End Select
     End Sub
 
+    ' A click on an F label is its key.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF8.MouseUp, LabelF9.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL58_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
+    End Sub
+
     Private Sub psubdisplayerror(ByVal serror As String)
         ' An empty error text still produces a message, so the user is never left without
         ' feedback.
@@ -309,26 +314,8 @@ Partial Class FormVALREREL58
         Dim sError As String = psubSetVariables("")
         If sError = "" Then
             psubSetSamRecord()
-            ' values used on the record being passed back
-            Dim sFirstAccrue As String = saccrue
-            If Not bIamAfile Then
-                If RB1.Checked Then
-                    ' Monthly (RB1) schedules start on the 15th; every other frequency starts on
-                    ' the 1st. Only the RB1 branch writes this date to samRecord(3) here.
-                    saccrue = smDate.Substring(0, 2) & "/15/" & smDate.Substring(6, 4)
-                    samRecord(3) = saccrue
-                Else
-                    saccrue = smDate.Substring(0, 2) & "/01/" & smDate.Substring(6, 4)
-                End If
-            End If
-            ' assign an "accrue" or last day if using a term in years: example is 1-31-11 rather than 10-31-10 for a "12" term input
-            If Not RB1.Checked AndAlso Not bIamAfile Then
-                ' For other frequencies the first accrue date is moved forward by dTermForCalcs
-                ' through modAddTime. This replaces the samRecord(3) value, so saccrue and
-                ' samRecord(3) differ from here on.
-                sFirstAccrue = ChangeDateToMDY(modAddTime(modGetDate(saccrue, True), CInt(dTermForCalcs), 1))
-                samRecord(3) = sFirstAccrue
-            End If
+            ' A pasted first payment date starts the schedule.
+            psubSetAccrueFromDates()
             ' A nonzero override is stored as the EIR. Otherwise 0 is stored, formatted "#0.00000"
             ' as "0.00000". This keeps samRecord(16) numeric for later formatting.
             If dEIRoverride <> 0 Then
@@ -382,6 +369,8 @@ Partial Class FormVALREREL58
         Dim smsaveRateBEGIN As String = moddata.samRecord(16)
         Dim smsaveRateBEGINIR As String = moddata.samRecord(30) 'this is a string (array)
         Dim smFileDesc As String = "Me" & moddata.cmChar
+        ' A pasted record's rate changes and paydowns are keyed under its own loan ID.
+        If bTheyPastedOkay Then smFileDesc = sPastedID & moddata.cmChar
         ' When imported, the header starts with the user description from field 30 instead of
         ' "Me".
         If bIWasCalledByImport = True Then
