@@ -210,6 +210,12 @@ Partial Public Class FormVALREREL12
         If iIndex < 0 OrElse iIndex >= almRecords.Count Then Exit Sub
         Try
             modUnpack(CStr(almRecords.Item(iIndex)))
+            ' The calculator reads par from field 2, maturity from 22 and the price from 27; this
+            ' screen's record keeps par in 14, maturity in 12 and the discount or premium (type D or
+            ' P in 11) in 4.
+            samRecord(2) = samRecord(14)
+            samRecord(22) = samRecord(12)
+            samRecord(27) = Format(CDbl(samRecord(14)) + If(samRecord(11) = "P", 1, -1) * CDbl(samRecord(4)), "#,##0.00")
             Dim sPriorID As String = smUSCchoice
             smUSCchoice = "48"
             modsetVALRERELWorkingFileNames(smUSCchoice)

@@ -104,6 +104,15 @@ Partial Public Class FormVALREREL48
         Catch ex As Exception
         End Try
 
+        ' Opened from a bond portfolio screen with a record (its terms are in the boxes): the
+        ' schedule is updated from them at once, as FormVALREREL41 fills it.
+        If bmUSCcrossapp Then
+            bIWasCalledByReports = True
+            BtnDisplay_Click(Me, EventArgs.Empty)
+            ' The flag is cleared so that cross-app data is loaded only once.
+            bmUSCcrossapp = False
+        End If
+
         If bShortFile Then
             ' In the short file Par cannot be edited, so focus starts on the rate instead.
             TboxPrincipal.ReadOnly = True

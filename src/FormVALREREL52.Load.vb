@@ -98,7 +98,8 @@ Partial Public Class FormVALREREL52
         ' Opened from the bond import screen (FormVALREREL13) with a record: the schedule is
         ' filled from it at once, as FormVALREREL41 does.
         If bmUSCcrossapp Then
-            dConstantRate = CDbl(samRecord(39))
+            ' Blank when the import kept no constant rate (013's records).
+            dConstantRate = Val(samRecord(39))
             samRecord(1) = samRecord(40) 'set the rate from the summary file
             dnoterate = CDbl(samRecord(1))
             dprincipal = CDbl(samRecord(2))

@@ -28,7 +28,7 @@ Public Class BondDeferralTests
     ' A scratch copy of data/ started as the System Menu starts it, the VALREREL company (18)
     ' current, and menu code sCode chosen as FormVALRERELMenu chooses it (working files, field
     ' names and record set).
-    Private Shared Function StartScreen(ByVal sCode As String) As String
+    Friend Shared Function StartScreen(ByVal sCode As String) As String
         Dim sRoot As String = CheckoutFolder(Path.Combine("data", "System.txt"))
         Dim sWork As String = Path.Combine(Path.GetTempPath(), "renlavo-bonds-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(sWork)
@@ -108,7 +108,7 @@ Public Class BondDeferralTests
     ' The screen of menu code sCode, loaded, its calendar month set to December 2024 (or, on the
     ' date-to-date screen, its days from dFrom up to dTo), the rows of sFile imported through its
     ' F6 as a user pastes them (copied from a worksheet); returns the screen.
-    Private Shared Function ImportFile(f As Form, ByVal sFile As String, Optional ByVal dFrom As Date = #12/31/2024#, Optional ByVal dTo As Date = Nothing) As Form
+    Friend Shared Function ImportFile(f As Form, ByVal sFile As String, Optional ByVal dFrom As Date = #12/31/2024#, Optional ByVal dTo As Date = Nothing) As Form
         f.Show()
         Application.DoEvents()
         ' DP1 (the calendar month) is a WithEvents control, so it is reached through its property.

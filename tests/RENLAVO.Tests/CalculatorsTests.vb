@@ -393,6 +393,32 @@ Public Class CalculatorsTests
         Assert.True(f.IsDisposed)
     End Sub
 
+    ' A bond's double-click on the portfolio screens 013 (effective interest), 012 (straight line)
+    ' and 044 (effective interest) opens its one-bond calculator (052, 048, 054) with the bond's
+    ' own terms and schedule: the 5% discount bond of Bonds.txt, 80,000.00 bought at 96 on
+    ' 01/01/2024, accrues 333.33 of coupon in January 2024 (30 days of a 360-day year).
+    <Fact>
+    Public Sub PortfolioDoubleClickOpensTheBondsCalculator()
+        For Each sCode As String In {"13", "12", "44"}
+            BondDeferralTests.StartScreen(sCode)
+            Dim f As Form = BondDeferralTests.ImportFile(CType(Activator.CreateInstance(Type.GetType("RENLAVO.FormVALREREL" & sCode & ", RENLAVO")), Form), "Bonds.txt")
+            Dim lv As ListView = ListViewOf(f)
+            lv.Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Contains("discount")).Selected = True
+            Dim sPar As String = "", sRow As String = ""
+            Using a As New ActionAnswerer
+                a.OnScreen = Sub(d As Form)
+                                 sPar = CType(d.GetType().GetProperty("TboxPrincipal", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(d), TextBox).Text
+                                 sRow = RowText(ListViewOf(d), "Jan'2024")
+                             End Sub
+                CallPrivate(lv, "OnDoubleClick", EventArgs.Empty)
+                Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
+            End Using
+            Assert.Equal(sCode & ": 80,000.00", sCode & ": " & sPar)
+            Assert.Contains("|333.33|", sRow)
+            f.Close()
+        Next
+    End Sub
+
     ' The cells of the first schedule row whose label holds sMonth, joined by "|".
     Private Shared Function RowText(lv As ListView, sMonth As String) As String
         For Each lvi As ListViewItem In lv.Items
