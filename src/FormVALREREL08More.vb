@@ -470,10 +470,11 @@ Public Class FormVALREREL08More
 			Dim sCode As String = sPieces(0)
 			' Row layout from the amortization list: field 3 feeds ThisMonth, field 7 feeds
 			' Accumulated, field 6 feeds Balance and field 8 is the day count.
-			If ModDocVALREREL.smUSCchoice = "6" Then
-				' Sum of the years digits over the Term: moddata.modCalculate's method 2 for this
-				' month, as code 14 calculates it.
-				samRecord(6) = "2"
+			If ModDocVALREREL.smUSCchoice = "6" Or ModDocVALREREL.smUSCchoice = "7" Then
+				' Over the Term by months, moddata.modCalculate for this month: sum of the years
+				' digits (method 2, as code 14 calculates it) for 6, straight line in 30-day months
+				' (method 1, as code 15 calculates it) for 7.
+				samRecord(6) = If(ModDocVALREREL.smUSCchoice = "6", "2", "1")
 				qsubCalcOneRecord(1)
 			Else
 				amCR(1) = CDec(sPieces(3))
