@@ -287,6 +287,9 @@ Partial Class FormVALREREL70
                             dpayment *= -1
                             TboxPayment.Text = Format(dpayment, "##.00000")
                         End If
+                        ' As the label says ("Price: $ or % of Par"), a price under 200 is a
+                        ' percent of par: 97 on 49,200.00 is 47,724.00.
+                        If dpayment < 200 Then dpayment = dprincipal * dpayment / 100
                 End Select
 
                 ' Price, discount and premium are written only while no error has been collected.

@@ -127,7 +127,7 @@ Partial Public Class FormVALREREL76
 
     End Sub
 
-    Private Sub LabelF6_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LabelF6.VisibleChanged
+    Private Sub LabelF6_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Keeps mmenuF6 enabled only while LabelF6 is shown.
         mmenuF6.Enabled = LabelF6.Visible
     End Sub

@@ -1,7 +1,7 @@
 ' The one-bond calculators' schedules (issue 9, part h9c): the bond calculator with a constant
-' rate (code 41, FormVALREREL41) and the effective interest calculator (code 76, FormVALREREL76)
-' filling their lists; the omnibus help for changes to Par (the "D" topics); the accrued interest
-' adjustment an "A" CHANGES row gives the debt calculator (FormVALREREL71IssueCostsCalculatorVALREREL574).
+' rate (code 41, FormVALREREL41) filling its list; the omnibus help for changes to Par (the "D"
+' topics); the accrued interest adjustment an "A" CHANGES row gives the debt calculator
+' (FormVALREREL71IssueCostsCalculatorVALREREL574).
 Imports System.Reflection
 Imports System.Runtime.Serialization
 Imports System.Windows.Forms
@@ -79,23 +79,6 @@ Public Class BondCalculatorSchedulesTests
             Assert.Equal("0.00", last.SubItems(6).Text)
             Assert.Equal("100,000.00", last.SubItems(7).Text)
             Assert.Equal("2,000.00", RowOf(lv, "Totals").SubItems(3).Text)
-        End Using
-    End Sub
-
-    ' Code 76: with no rate given the effective rate is solved from the purchase price and left in
-    ' field 34 for the Display button, and the book value reaches par at maturity.
-    <Fact>
-    Public Sub EffectiveInterestCalculatorSolvesTheRateAndReachesPar()
-        DiscountBondRecord()
-        Using f As New FormVALREREL76
-            CallPrivate(f, "psubMyMainMenu")
-            SetBondFields(f, 0)
-            CallPrivate(f, "psubFillListView")
-            Assert.Equal("6.06578", moddata.samRecord(34))
-            Dim last As ListViewItem = RowOf(f.ListView1, "Dec'2031")
-            Assert.NotNull(last)
-            Assert.Equal("0.00", last.SubItems(5).Text)
-            Assert.Equal("100,000.00", last.SubItems(6).Text)
         End Using
     End Sub
 

@@ -393,6 +393,94 @@ Public Class CalculatorsTests
         Assert.True(f.IsDisposed)
     End Sub
 
+    ' Codes 048 and 042 (straight line): the demo's Par of 149,200.00 bought at 97 from 01/01/2027
+    ' to 01/01/2030 spreads its 4,476.00 discount evenly, 124.33 in each 30-day month, beside
+    ' 497.33 of coupon at 4% (F7); 042's issuance cost of 500.00 from 12/15/2026 to 12/15/2031
+    ' is 8.33 a 30-day month ("Update Schedule").
+    <Fact>
+    Public Sub Code48And42SpreadTheDiscountEvenly()
+        Using f As Form = ShownCalculator("48", "TboxRate", "4", "TboxPayment", "97", "TboxTerm", "01/01/2027", "TboxIncome", "01/01/2030", "TBoxConvertibleDate", "")
+            Press(f, Keys.F7)
+            Assert.Contains("|621.66|497.33|124.33|149,200.00|4,351.67|144,848.33|", RowText(ListViewOf(f), "Jan'2027"))
+            Assert.Contains("|0.00|149,200.00|", RowText(ListViewOf(f), "Dec'2029"))
+            CloseAnswered(f)
+        End Using
+        Using f As Form = ShownCalculator("42", "TboxRate", "1.125", "TboxPayment", "-500.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031", "TBoxConvertibleDate", "")
+            Click(f, "BtnDisplay")
+            Assert.Contains("|148,700.00|", RowText(ListViewOf(f), "Begin"))
+            Assert.Contains("|139.88|8.33|", RowText(ListViewOf(f), "Jan'2027"))
+            CloseAnswered(f)
+        End Using
+    End Sub
+
+    ' Codes 054 (effective interest) and 070 (effective interest beside straight line), the bond
+    ' at 97 from 01/01/2027 to 01/01/2030 with its 4% coupon: F7 solves the effective rate and fills
+    ' the schedule. 054 (149,200.00, 360 days): 5.08025%, January accretes 612.70 - 497.33 = 115.37.
+    ' 070 (49,200.00, 365 days): January accretes 38.73 against 41.79 straight line (1,476.00 x 31
+    ' of 1,095 days), and the effective book value is 3.06 below the straight-line one.
+    <Fact>
+    Public Sub Code54And70SolveTheRateAndFillTheSchedule()
+        Using f As Form = ShownCalculator("54", "TboxRate", "4", "TboxPayment", "97", "TboxTerm", "01/01/2027", "TboxIncome", "01/01/2030", "TBoxConvertibleDate", "")
+            Press(f, Keys.F7)
+            Assert.Contains("|612.70|497.33|115.37|612.70|497.33|4,360.63|144,839.37|", RowText(ListViewOf(f), "Jan'2027"))
+            Assert.Equal("5.08025", CType(f.GetType().GetProperty("TboxEIRC", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), TextBox).Text)
+            CloseAnswered(f)
+        End Using
+        Using f As Form = ShownCalculator("70", "TboxRate", "4", "TboxPayment", "97", "TboxTerm", "01/01/2027", "TboxIncome", "01/01/2030", "TBoxConvertibleDate", "")
+            Press(f, Keys.F7)
+            Assert.Contains("|205.88|167.15|38.73|205.88|167.15|41.79|-3.06|47,762.73|47,765.79|-3.06|", RowText(ListViewOf(f), "Jan'2027"))
+            CloseAnswered(f)
+        End Using
+    End Sub
+
+    ' Code 076 (straight line): 49,200.00 at 97 from 01/01/2027 to 01/01/2030 on the 360-day
+    ' basis spreads its 1,476.00 discount at 41.00 a month (F7); File, Copy schedule copies it.
+    <Fact>
+    Public Sub Code76IsStraightLineAndItsFileMenuCopies()
+        Using f As Form = ShownCalculator("76", "TboxRate", "4", "TboxPayment", "97", "TboxTerm", "01/01/2027", "TboxIncome", "01/01/2030")
+            CType(f.GetType().GetProperty("RB1", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), RadioButton).Checked = True
+            Press(f, Keys.F7)
+            Assert.Contains("|41.00|", RowText(ListViewOf(f), "Feb'2027"))
+            Using a As New ActionAnswerer
+                f.Menu.MenuItems(0).MenuItems(3).PerformClick()
+                Assert.Contains("copied to the Clipboard", String.Join(vbLf, a.Messages))
+            End Using
+            Assert.Contains("41.00", File.ReadAllText(moddata.ModdataFunGetOurFolderPathAndFileName(ModDocVALREREL.smUSCcopyfile).Replace("\", Path.DirectorySeparatorChar)))
+            CloseAnswered(f)
+        End Using
+    End Sub
+
+    ' Code 058: a loan pasted with its rate change and paydown (the paste label, F9) is dated from
+    ' its first payment date and keyed under its loan ID: the 10,000.00 paydown with payment 4
+    ' leaves 101,093.55, and from payment 8 interest is at 7% (59,801.30 x 7% / 12 = 348.84).
+    <Fact>
+    Public Sub Code58PastedChangesChangeTheSchedule()
+        Using f As Form = ShownCalculator("58")
+            Clipboard.SetText(Join({"Loan ID" & vbTab & "First_Payment_Date" & vbTab & "Term" & vbTab & "Income" & vbTab & "Expense" & vbTab & "Principal" & vbTab & "Interest_Rate" & vbTab & "Payment" & vbTab & "Freq",
+                                    "L1" & vbTab & "02/01/2027" & vbTab & "12" & vbTab & "1200" & vbTab & "0" & vbTab & "165000" & vbTab & "6" & vbTab & "14200.96" & vbTab & "12",
+                                    "Loan ID" & vbTab & "Date" & vbTab & vbTab & vbTab & vbTab & vbTab & "New rate" & vbTab & "Paydown",
+                                    "L1" & vbTab & "P4" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "10000",
+                                    "L1" & vbTab & "P7" & vbTab & vbTab & vbTab & vbTab & vbTab & "7" & vbTab}, vbCrLf))
+            Dim lb As Label = CType(f.GetType().GetProperty("LabelF9", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), Label)
+            CallPrivate(lb, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+            Assert.Contains("|101,093.55|", RowText(ListViewOf(f), "Mo 04"))
+            Assert.Contains("|348.84|", RowText(ListViewOf(f), "Mo 08"))
+            CloseAnswered(f)
+        End Using
+    End Sub
+
+    ' Code 007 (30-day financial months): the demo's 1,200.01 over a Term of 12 is 100.00 a month,
+    ' whatever the begin day (F7).
+    <Fact>
+    Public Sub Code7SpreadsTheAmountIn30DayMonths()
+        Using f As Form = ShownCalculator("7", "TboxPayment", "12")
+            Press(f, Keys.F7)
+            Assert.Contains("|100.00|", RowText(ListViewOf(f), "Mar'2030"))
+            Assert.Contains("|0.00|", RowText(ListViewOf(f), "Dec'2030"))
+            CloseAnswered(f)
+        End Using
+    End Sub
+
     ' A bond's double-click on the portfolio screens 013 (effective interest), 012 (straight line)
     ' and 044 (effective interest) opens its one-bond calculator (052, 048, 054) with the bond's
     ' own terms and schedule: the 5% discount bond of Bonds.txt, 80,000.00 bought at 96 on
