@@ -226,20 +226,30 @@ Module ModFASBbondAmortize
         samRecord(12) = samRecord(22)
         Dim alSL As ArrayList = modfunFASBStraightLineAmortization("", samRecord(31))
         modUnpack(sPresent)
+        ' A New Rate (38) takes over the coupon from its New Rate Date (37) on.
         Dim htCoupon As New Hashtable
-        For Each s As String In modfunFASBBondAmortize(samRecord(3), samRecord(22), samRecord(2), samRecord(2), samRecord(1), samRecord(1), samRecord(21), "", samRecord(20), False, "0", "0")
-            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
-            htCoupon(modDateYYMM(sa(0))) = sa(5)
-        Next
+        Dim sSwitch As String = samRecord(22)
+        If Trim(samRecord(37)) <> "" AndAlso Val(samRecord(38)) > 0 Then sSwitch = samRecord(37)
+        psubAddCoupon(htCoupon, samRecord(3), sSwitch, samRecord(1))
+        If sSwitch <> samRecord(22) Then psubAddCoupon(htCoupon, sSwitch, samRecord(22), samRecord(38))
         Dim alRows As New ArrayList
         For Each s As String In alSL
             Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
             Dim sCoupon As String = "0.00"
-            If htCoupon.ContainsKey(modDateYYMM(sa(0))) Then sCoupon = CStr(htCoupon(modDateYYMM(sa(0))))
+            If htCoupon.ContainsKey(modDateYYMM(sa(0))) Then sCoupon = Format(htCoupon(modDateYYMM(sa(0))), "#,##0.00")
             alRows.Add(sa(0) & cmChar & sCoupon & cmChar & sa(3) & cmChar & sa(6))
         Next
         Return alRows
     End Function
+
+    ' The interest on the par of samRecord at sRate for each month's days from sFrom up to sTo,
+    ' added into htCoupon by month.
+    Private Sub psubAddCoupon(ByVal htCoupon As Hashtable, ByVal sFrom As String, ByVal sTo As String, ByVal sRate As String)
+        For Each s As String In modfunFASBBondAmortize(sFrom, sTo, samRecord(2), samRecord(2), sRate, sRate, samRecord(21), "", samRecord(20), False, "0", "0")
+            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+            htCoupon(modDateYYMM(sa(0))) = CDec(htCoupon(modDateYYMM(sa(0)))) + CDec(sa(5))
+        Next
+    End Sub
 
     ''' <summary>
     ''' Fills a calculator's schedule lv after its heading rows: the Begin Balances row (sBegin, its

@@ -396,7 +396,8 @@ Public Class CalculatorsTests
     ' Codes 048 and 042 (straight line): the demo's Par of 149,200.00 bought at 97 from 01/01/2027
     ' to 01/01/2030 spreads its 4,476.00 discount evenly, 124.33 in each 30-day month, beside
     ' 497.33 of coupon at 4% (F7); 042's issuance cost of 500.00 from 12/15/2026 to 12/15/2031
-    ' is 8.33 a 30-day month ("Update Schedule").
+    ' is 8.33 a 30-day month ("Update Schedule"), and its New Rate of 2.5% from 12/15/2028 on
+    ' makes the coupon 310.83 a month.
     <Fact>
     Public Sub Code48And42SpreadTheDiscountEvenly()
         Using f As Form = ShownCalculator("48", "TboxRate", "4", "TboxPayment", "97", "TboxTerm", "01/01/2027", "TboxIncome", "01/01/2030", "TBoxConvertibleDate", "")
@@ -405,10 +406,11 @@ Public Class CalculatorsTests
             Assert.Contains("|0.00|149,200.00|", RowText(ListViewOf(f), "Dec'2029"))
             CloseAnswered(f)
         End Using
-        Using f As Form = ShownCalculator("42", "TboxRate", "1.125", "TboxPayment", "-500.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031", "TBoxConvertibleDate", "")
+        Using f As Form = ShownCalculator("42", "TboxRate", "1.125", "TboxPayment", "-500.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031", "TBoxConvertibleDate", "12/15/2028", "TBoxConvertibleRate", "2.5")
             Click(f, "BtnDisplay")
             Assert.Contains("|148,700.00|", RowText(ListViewOf(f), "Begin"))
             Assert.Contains("|139.88|8.33|", RowText(ListViewOf(f), "Jan'2027"))
+            Assert.Contains("|310.83|8.33|", RowText(ListViewOf(f), "Jan'2029"))
             CloseAnswered(f)
         End Using
     End Sub
