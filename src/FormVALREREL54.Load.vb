@@ -89,6 +89,11 @@ Partial Public Class FormVALREREL54
         End With
 
         psubMyMainMenu()
+        ' The File menu shows copies of the items psubMyMainMenu made, and under Mono a copy does
+        ' not follow its original: the schedule's items are the shown copies.
+        With MainMenu1.MenuItems(0).MenuItems
+            mMenuF2 = .Item(2) : mMenuF3 = .Item(3) : mmenuF6 = .Item(4) : mMenuF5 = .Item(6) : mMenuRefresh = .Item(8)
+        End With
         psubInitialize() 'help text, column names, saved input or defaults
 
         alModColorChangeFontsForTheseForms = New ArrayList
@@ -98,6 +103,15 @@ Partial Public Class FormVALREREL54
             WindowState = FormWindowState.Maximized
         Catch ex As Exception
         End Try
+
+        ' Opened from a bond portfolio screen with a record (its terms are in the boxes): the
+        ' schedule is updated from them at once, as FormVALREREL41 fills it.
+        If bmUSCcrossapp Then
+            bIWasCalledByReports = True
+            BtnDisplay_Click(Me, EventArgs.Empty)
+            ' The flag is cleared so that cross-app data is loaded only once.
+            bmUSCcrossapp = False
+        End If
 
         If bShortFile Then
             ' In the short file Par cannot be edited, so focus starts on the rate instead.
