@@ -635,8 +635,8 @@ Public Class CalculatorsTests
                 Finally
                     a.CloseScreen(f)
                 End Try
-                ' This machine has no PDF viewer: the one error of opening the file is answered.
-                Assert.True(a.Messages.All(Function(m) m.StartsWith("An error occurred trying to open:")), String.Join(vbLf, a.Messages))
+                ' The PDF is handed to the opener (stubs/Opener) without an error.
+                Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
             End Using
             Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
             Dim sb As New System.Text.StringBuilder

@@ -353,7 +353,7 @@ Public Class ReportsTests
         moddata.bmPDFmessageWasDisplayed = True
         Dim alLines As New ArrayList From {"Demo Company - Prepaid Expenses", "Trial Balance Subsidiary Listing", "Insurance premium 2026   12,000.00   1,000.00", "Report Total   23,400.00"}
         moddata.imTitleLines = 2
-        ' The program opens the PDF it saved; this machine has no viewer, so that one error is answered.
+        ' The program hands the PDF it saved to the opener (stubs/Opener) without an error.
         Dim alMessages As New List(Of String)
         Dim tDialogs As Timer = AnswerDialogs(alMessages)
         Dim sError As String
@@ -364,7 +364,7 @@ Public Class ReportsTests
             tDialogs.Dispose()
         End Try
         Assert.Equal("", sError)
-        Assert.True(alMessages.All(Function(m) m.StartsWith("An error occurred trying to open:")), String.Join(vbLf, alMessages))
+        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
         Dim sPdf As String = moddata.modfungetVALRERELUserFolderpath() & moddata.smPDFfilename
         Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf.Replace("\", Path.DirectorySeparatorChar.ToString()), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
         Dim sb As New System.Text.StringBuilder
