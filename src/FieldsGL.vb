@@ -349,6 +349,8 @@ Public Class FieldsGL
                     If s <> "" Then
                         s = modTestDate(s)
                         If imError <> 0 Then
+                            ' The first failing field is the one psubAreFieldsOkay returns to.
+                            If sS = "" Then smHelpDescription = CStr(i)
                             sS = sS & "Field " & i & " " & saFName(i) & " invalid date: " & s & smFeed
                             sS = sS & modErrorMessage(imError) & smFeed
                             sS = sS & smFeed
