@@ -70,8 +70,10 @@ Partial Public Class FieldsABC
         If bmSetupEditAutoPasteIsActive And Not bIAmDefault And imWhat = 2 Then
             LabelTips.Text = "       AutoPaste"
         End If
-        ' Notes belong to records, so the Default record has none.
-        LabelNotes.Visible = bmAdditionalReporting And Not bIAmDefault And imWhat <> 1
+        ' Notes belong to records, so the Default record has none. LabelNotes sits in PanelNotes,
+        ' which the designer creates hidden.
+        PanelNotes.Visible = bmAdditionalReporting And Not bIAmDefault And imWhat <> 1
+        LabelNotes.Visible = PanelNotes.Visible
         LabelNotesText.Visible = LabelNotes.Visible
         If LabelNotes.Visible Then
             If bmmodIDNotesIsOpen = False Then modIDsubNotesOpen("C")
@@ -501,13 +503,14 @@ Partial Public Class FieldsABC
 
     ''' <summary>
     ''' F8 Adjustment: the amount (field 4) changes by the entered amount and the record continues
-    ''' from the 1st of this month on its Alternate fields: Alternate begin = this month, Alternate
-    ''' amount = last calculated balance plus the change, Alternate term = months to go.
+    ''' on its Alternate fields after the month its balance is calculated through (field 23):
+    ''' Alternate begin = the 1st of the next month, Alternate amount = that balance plus the
+    ''' change, Alternate term = months to go.
     ''' </summary>
     Private Sub psubbtnadjust()
         If Not LabelF8.Visible Then Exit Sub
         smHelpDescription = "Enter the increase (or, with a minus sign, the decrease) of " & saFName(4) & "." & smFeed _
-            & "The record continues from the 1st of this month on its Alternate fields." & smFeed _
+            & "The record continues on its Alternate fields from the month after " & Trim(tboxCalcDate.Text) & "." & smFeed _
             & cmChar & "Adjustment" & smdot & "0.00"
         If Not (qfunOpenAForm(Me, "GETONEVALUE") And modDialogResult = DialogResult.OK And smHelpDescription <> smsquare) Then Exit Sub
         Dim sChange As String = Trim(smHelpDescription)
@@ -521,7 +524,8 @@ Partial Public Class FieldsABC
         If IsNumeric(tboxAmount.Text) Then dAmount = CDec(tboxAmount.Text)
         If IsNumeric(tboxBalance.Text) Then dBalance = CDec(tboxBalance.Text)
         tboxAmount.Text = Format(dAmount + dChange, "0.00")
-        tboxAltBegin.Text = Format(DateSerial(Year(modGetDate(smDate, True)), Month(modGetDate(smDate, True)), 1), "MM/dd/yyyy")
+        Dim dThru As Date = modGetDate(tboxCalcDate.Text, True)
+        tboxAltBegin.Text = Format(DateSerial(Year(dThru), Month(dThru) + 1, 1), "MM/dd/yyyy")
         tboxAltAmount.Text = Format(dBalance + dChange, "0.00")
         tboxAltTerm.Text = Trim(tboxMonthsToGo.Text)
         For Each i As Integer In New Integer() {4, 18, 19, 20}
