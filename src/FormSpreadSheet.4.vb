@@ -444,7 +444,7 @@ Partial Public Class FormSpreadSheet
         bDuplicateID = False
         If Trim(sID) = "" Then
             ModIDAssignNextID(True)
-            sID = CStr(samRecord(30))
+            sID = modZeroFill(samRecord(30), imodLongestIDLength)
         Else
             sID = Trim(sID)
             Dim sKey As String = modZeroFill(sID, 12)

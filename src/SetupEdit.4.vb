@@ -508,6 +508,8 @@ Partial Public Class SetupEdit
                 Exit Sub
             End If
         End If
+        ' The new ID takes the zero-filled form of the Master File's IDs, as "000000000004".
+        samRecord(30) = modZeroFill(samRecord(30), iLongestIDLength)
         ' Calculated fields start over for the new record.
         For i As Integer = 23 To 29
             If saFType(i) = "M" Then samRecord(i) = "0.00" Else samRecord(i) = ""
