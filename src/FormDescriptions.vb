@@ -581,9 +581,8 @@ Partial Public Class FormDescriptions
 
             '=============  
             Try
-                DG1.CurrentRowIndex = x
-
                 sA = Trim(DG1.Item(x, 0))
+                DG1.CurrentRowIndex = x
             Catch
                 Return (sList)
             End Try
