@@ -343,6 +343,41 @@ Public Class LedgerTests
         Assert.Equal("1 Elm Street", sAcme.Split(ControlChars.Tab)(3))
     End Sub
 
+    ' A bad date there: after Field Errors the screen returns to that field (10, Updated), and the
+    ' date typed again is saved.
+    <Fact>
+    Public Sub FieldScreenReturnsToTheBadDateAfterFieldErrors()
+        Dim sWork As String = StartCompany(6)
+        RunSta(Sub()
+                   Dim f As New SetupEditBELTERA
+                   f.Show()
+                   Application.DoEvents()
+                   SetPrivate(f, "iRow", RowOf(f.ListView1, "1"))
+                   Dim bBack As Boolean = False
+                   Dim bDone As Boolean = False
+                   Using tmr As System.Windows.Forms.Timer = WhenShown("FieldsGL", Sub(o As Form)
+                                                                                      If bDone Then Exit Sub
+                                                                                      bDone = True
+                                                                                      Dim alBoxes As ArrayList = CType(GetPrivate(o, "alBoxes"), ArrayList)
+                                                                                      CType(alBoxes(10), TextBox).Text = "13/45/2026"
+                                                                                      ' The message box it opens is answered on a later tick.
+                                                                                      o.BeginInvoke(Sub()
+                                                                                                        CallPrivate(o, "psubF4")
+                                                                                                        bBack = o.Visible AndAlso GetPrivate(o, "iCurrentBox") Is alBoxes(10)
+                                                                                                        CType(alBoxes(10), TextBox).Text = "02/01/2026"
+                                                                                                        CallPrivate(o, "psubF4")
+                                                                                                    End Sub)
+                                                                                  End Sub)
+                       CallPrivate(f, "psubEditSelectedRecord", 1)
+                   End Using
+                   Assert.True(bBack)
+                   CallPrivate(f, "psubF4")
+                   Application.DoEvents()
+               End Sub)
+        Dim sAcme As String = File.ReadAllLines(Path.Combine(sWork, "Master6.fds")).Single(Function(l) l.Contains("Acme Rentals"))
+        Assert.Equal("02/01/2026", sAcme.Split(ControlChars.Tab)(9))
+    End Sub
+
 #End Region
 
 #Region "L1 LSBO records"

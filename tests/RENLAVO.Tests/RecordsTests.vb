@@ -169,7 +169,8 @@ Public Class RecordsTests
                    Assert.Equal(iBefore + 1, l.Count)
                    Dim rec As String() = l(l.Count - 1)
                    Assert.Equal("Added by test", rec(1))
-                   Assert.Equal(iBefore, CInt(rec(30)))
+                   ' The new ID is zero-filled as the Master File's IDs are.
+                   Assert.Equal(Format(iBefore, "000000000000"), rec(30))
                    Assert.Equal(moddata.smDate, rec(23))
                End Sub)
     End Sub
@@ -315,6 +316,61 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' F2 on the Field Editing screen opens the record's Notes; the note typed there is saved under
+    ' the record's ID.
+    <Fact>
+    Public Sub NoteOpenedByF2IsSavedUnderTheRecordId()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FormNotes), Sub(n As Form)
+                                                          CType(n, FormNotes).TextBox1.Text = "Renewal due June"
+                                                          CallPrivate(n, "FormNotes_KeyDown", n, New KeyEventArgs(Keys.F4))
+                                                      End Sub)
+                       ' The Notes screen it opens is answered on a later tick.
+                       d.OnScreen(GetType(FieldsABC), Sub(screen As Form) screen.BeginInvoke(Sub()
+                                                                                                 CallPrivate(screen, "FieldsABC_KeyDown", screen, New KeyEventArgs(Keys.F2))
+                                                                                                 CallPrivate(screen, "psubF4")
+                                                                                             End Sub))
+                       Dim f As SetupEdit = OpenRecordListing()
+                       SetPrivate(f, "iRow", 2)
+                       CallPrivate(f, "psubEditSelectedRecord", 1)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Assert.Contains("000000000002" & vbTab & "Renewal due June", File.ReadAllLines(ModID.smmodIDNotesFileName))
+               End Sub)
+    End Sub
+
+    ' F8 adds 600 to a calculated record: it goes on from the month after its Calculated Through
+    ' date, so saving does not take that month again.
+    <Fact>
+    Public Sub AdjustmentStartsTheMonthAfterTheBalance()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   For Each bAdjust As Boolean In {False, True}
+                       Using d As New ScreenDriver
+                           d.OnScreen(GetType(FormGetOneValue), Sub(g As Form)
+                                                                    CType(g, FormGetOneValue).TextBox1.Text = "600"
+                                                                    CallPrivate(g, "LabelF4_MouseUp", g, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                                End Sub)
+                           d.OnScreen(GetType(FieldsABC), Sub(screen As Form) screen.BeginInvoke(Sub()
+                                                                                                     If bAdjust Then CallPrivate(screen, "FieldsABC_KeyDown", screen, New KeyEventArgs(Keys.F8)) Else CType(screen, FieldsABC).tboxDesc.Text = "Calculated"
+                                                                                                     CallPrivate(screen, "psubF4")
+                                                                                                 End Sub))
+                           Dim f As SetupEdit = OpenRecordListing()
+                           SetPrivate(f, "iRow", 2)
+                           CallPrivate(f, "psubEditSelectedRecord", 1)
+                           CallPrivate(f, "psubF4")
+                       End Using
+                   Next
+                   Dim rec As String() = MasterLines()(2)
+                   Dim dThru As Date = Date.ParseExact(rec(23), "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
+                   Assert.Equal(New Date(dThru.Year, dThru.Month, 1).AddMonths(1).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), rec(18))
+                   ' Nothing is taken yet from the Alternate amount and term.
+                   Assert.Equal({CDec(rec(19)), CDec(rec(20))}, {CDec(rec(26)), CDec(rec(28))})
+               End Sub)
+    End Sub
+
 #End Region
 
 #Region "M2, M3 spreadsheets"
@@ -358,6 +414,8 @@ Public Class RecordsTests
                    Assert.Equal("6300", l(iBefore)(9))
                    Assert.Equal("Trade show booth", l(iBefore + 1)(1))
                    Assert.NotEqual(l(iBefore)(30), l(iBefore + 1)(30))
+                   ' Its blank Method cell takes the Default record's method: its own balance and term.
+                   Assert.Equal({"1", "600.00", "6"}, {l(iBefore + 1)(6), l(iBefore + 1)(26), l(iBefore + 1)(28)})
                End Sub)
     End Sub
 
@@ -451,7 +509,8 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M10: a value and description entered in the GL names Description File are saved to it.
+    ' M10: a value and description entered in the GL names Description File are saved to it by
+    ' Finished, also after Print Descriptions.
     <Fact>
     Public Sub DescriptionFileIsSaved()
         RunSta(Sub()
@@ -463,9 +522,14 @@ Public Class RecordsTests
                        Dim f As New FormDescriptions
                        f.Show()
                        Application.DoEvents()
+                       ' Typed into the new row's cells, then Print Descriptions and Finished are clicked.
+                       f.DG1.CurrentCell = New DataGridCell(iBefore, 1)
                        f.DG1(iBefore, 0) = "9999"
                        f.DG1(iBefore, 1) = "Suspense"
-                       CallPrivate(f, "psubSave")
+                       f.DG1.CurrentCell = New DataGridCell(iBefore, 0)
+                       d.OnEveryScreen(GetType(PrintPreviewDialog), Sub(v As Form) v.Close())
+                       CallPrivate(f, "LabelF3_MouseUp", f.LabelF3, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                       CallPrivate(f, "LabelF4_MouseUp", f.LabelF4, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                        f.Close()
                    End Using
                    Dim lines As String() = File.ReadAllLines(sFile)
