@@ -159,8 +159,12 @@ Public Class StartTests
             ModCustomer.psubModCustomerPPQ()
             Assert.Equal(30, moddata.imMaxFields)
             Assert.Equal("ID", moddata.saFName(30))
-            Dim sDefault As String = File.ReadAllLines(Path.Combine(DataFolder(), sCompany))(0)
-            Assert.Equal(moddata.modfundataReturnADefaultRecord(), sDefault)
+            ' The sample Default record carries its application's Method 1; the rest is the layout's
+            ' own Default record.
+            Dim asDefault As String() = Split(File.ReadAllLines(Path.Combine(DataFolder(), sCompany))(0), vbTab)
+            Assert.Equal("1", asDefault(5))
+            asDefault(5) = "0"
+            Assert.Equal(moddata.modfundataReturnADefaultRecord(), Join(asDefault, vbTab))
         Next
         ' The bond screens add fields 31 to 75 right after this layout.
         Assert.True(UBound(moddata.saFName) >= 75)
