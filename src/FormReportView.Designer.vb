@@ -20,6 +20,8 @@ Partial Class FormReportView
     Friend WithEvents btnGraph As System.Windows.Forms.Button
     Friend WithEvents btnPDF As System.Windows.Forms.Button
     Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents btnCopy As System.Windows.Forms.Button
+    Friend WithEvents btnExcel As System.Windows.Forms.Button
     Friend WithEvents GroupBoxReportView As System.Windows.Forms.GroupBox
     Friend WithEvents PBarReportView As System.Windows.Forms.ProgressBar
 
@@ -33,6 +35,8 @@ Partial Class FormReportView
         Me.btnGraph = New System.Windows.Forms.Button()
         Me.btnPDF = New System.Windows.Forms.Button()
         Me.btnClose = New System.Windows.Forms.Button()
+        Me.btnCopy = New System.Windows.Forms.Button()
+        Me.btnExcel = New System.Windows.Forms.Button()
         Me.GroupBoxReportView = New System.Windows.Forms.GroupBox()
         Me.PBarReportView = New System.Windows.Forms.ProgressBar()
         Me.PanelButtons.SuspendLayout()
@@ -64,6 +68,8 @@ Partial Class FormReportView
         Me.PanelButtons.Controls.Add(Me.btnPrint)
         Me.PanelButtons.Controls.Add(Me.btnGraph)
         Me.PanelButtons.Controls.Add(Me.btnPDF)
+        Me.PanelButtons.Controls.Add(Me.btnCopy)
+        Me.PanelButtons.Controls.Add(Me.btnExcel)
         Me.PanelButtons.Controls.Add(Me.btnClose)
         Me.PanelButtons.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.PanelButtons.Name = "PanelButtons"
@@ -74,33 +80,49 @@ Partial Class FormReportView
         '
         Me.btnPrint.Location = New System.Drawing.Point(8, 6)
         Me.btnPrint.Name = "btnPrint"
-        Me.btnPrint.Size = New System.Drawing.Size(110, 24)
+        Me.btnPrint.Size = New System.Drawing.Size(100, 24)
         Me.btnPrint.TabIndex = 0
         Me.btnPrint.Text = "Print F8"
         '
         'btnGraph
         '
-        Me.btnGraph.Location = New System.Drawing.Point(124, 6)
+        Me.btnGraph.Location = New System.Drawing.Point(114, 6)
         Me.btnGraph.Name = "btnGraph"
-        Me.btnGraph.Size = New System.Drawing.Size(110, 24)
+        Me.btnGraph.Size = New System.Drawing.Size(100, 24)
         Me.btnGraph.TabIndex = 1
         Me.btnGraph.Text = "Graph F6"
         '
         'btnPDF
         '
-        Me.btnPDF.Location = New System.Drawing.Point(240, 6)
+        Me.btnPDF.Location = New System.Drawing.Point(220, 6)
         Me.btnPDF.Name = "btnPDF"
-        Me.btnPDF.Size = New System.Drawing.Size(180, 24)
+        Me.btnPDF.Size = New System.Drawing.Size(150, 24)
         Me.btnPDF.TabIndex = 2
         Me.btnPDF.Text = "Populate Adobe F7"
+        '
+        'btnCopy
+        '
+        Me.btnCopy.Location = New System.Drawing.Point(376, 6)
+        Me.btnCopy.Name = "btnCopy"
+        Me.btnCopy.Size = New System.Drawing.Size(100, 24)
+        Me.btnCopy.TabIndex = 3
+        Me.btnCopy.Text = "Copy F3"
+        '
+        'btnExcel
+        '
+        Me.btnExcel.Location = New System.Drawing.Point(482, 6)
+        Me.btnExcel.Name = "btnExcel"
+        Me.btnExcel.Size = New System.Drawing.Size(150, 24)
+        Me.btnExcel.TabIndex = 4
+        Me.btnExcel.Text = "Populate Excel F5"
         '
         'btnClose
         '
         Me.btnClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnClose.Location = New System.Drawing.Point(426, 6)
+        Me.btnClose.Location = New System.Drawing.Point(638, 6)
         Me.btnClose.Name = "btnClose"
-        Me.btnClose.Size = New System.Drawing.Size(110, 24)
-        Me.btnClose.TabIndex = 3
+        Me.btnClose.Size = New System.Drawing.Size(100, 24)
+        Me.btnClose.TabIndex = 5
         Me.btnClose.Text = "Finished F4"
         '
         'GroupBoxReportView

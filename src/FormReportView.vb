@@ -5,7 +5,8 @@ Option Explicit On
 ''' The report view (key REPORTVIEW). It shows the report its caller built: the header text in
 ''' MLVText, the column headers in MLVColumns and the rows in MLV (ModListView.modListViewStepTwoNEW
 ''' lays them out), and prints the page lines of salPage (title lines imTitleLines) through the
-''' print document of MasterForm. bmFormReportViewCanPrint = False hides printing.
+''' print document of MasterForm. bmFormReportViewCanPrint = False hides printing. Copy and
+''' Populate Excel hand the rows on view to the clipboard and to a workbook.
 ''' </summary>
 Partial Class FormReportView
     Inherits MasterForm
@@ -73,6 +74,10 @@ Partial Class FormReportView
         Select Case e.KeyCode
             Case Keys.F4, Keys.Escape
                 Me.Close()
+            Case Keys.F3
+                btnCopy_Click(btnCopy, New System.EventArgs)
+            Case Keys.F5
+                btnExcel_Click(btnExcel, New System.EventArgs)
             Case Keys.F6
                 If btnGraph.Visible Then btnGraph_Click(btnGraph, New System.EventArgs)
             Case Keys.F7
@@ -112,6 +117,34 @@ Partial Class FormReportView
         Dim alpdf As New ArrayList
         alpdf.AddRange(salPage)
         ModFormPDF(Me, alpdf)
+    End Sub
+
+    ''' <summary>
+    ''' "Copy": the rows on view, headings first, go to the temporary copy file and from it to the
+    ''' clipboard, as the listings copy; with one row highlighted the user picks it or all rows.
+    ''' </summary>
+    Private Sub btnCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCopy.Click
+        Dim bSelectedOnly As Boolean = False
+        If ListView1.SelectedItems.Count = 1 Then
+            Select Case qfunAskWhichRowsToCopy("copy")
+                Case "C"
+                    Exit Sub
+                Case "N"
+                    bSelectedOnly = True
+            End Select
+        End If
+        Dim alLines As ArrayList = modfunListViewCopyRegular(ListView1, bSelectedOnly)
+        Dim sCopyFile As String = modfungetVALRERELUserFolderpath() & msTempFile
+        modDatasubSaveAnyFileNew(sCopyFile, "ReportView", alLines, True)
+        qsubSetDataObjectFromAFile(sCopyFile)
+        qsubOK(alLines.Count - 1 & modfunPlural(alLines.Count - 1, " row was ", " rows were ") & "copied to the Clipboard and can be pasted elsewhere, such as a spreadsheet.", "Copy complete")
+    End Sub
+
+    ''' <summary>
+    ''' "Populate Excel": the rows on view go to the export file and a workbook, which is opened.
+    ''' </summary>
+    Private Sub btnExcel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExcel.Click
+        modLVfunPopulateExcel(Me, samCompanies(0, 15), ListView1, True, 0, 0, "", lblDark)
     End Sub
 
     ''' <summary>

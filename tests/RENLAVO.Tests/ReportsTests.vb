@@ -67,8 +67,9 @@ Public Class ReportsTests
     ' thread). Every report view that opens is read (its rows, cells joined by "|") and closed,
     ' and so is every print preview (the page lines it shows, salPage); message boxes are
     ' answered into alMessages. With sPrintFile, the screen's printer prints to that file; with
-    ' bMonthButtons the months are picked with the screen's Prior / Next buttons.
-    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False) As List(Of String)
+    ' bMonthButtons the months are picked with the screen's Prior / Next buttons; onView acts on
+    ' each report view before it is read.
+    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False, Optional ByVal onView As Action(Of FormReportView) = Nothing) As List(Of String)
         ModCustomer.samReports(0, 1) = sTitle
         ModCustomer.samReports(0, 2) = sTasks
         Dim alRows As New List(Of String)
@@ -98,6 +99,9 @@ Public Class ReportsTests
                                For Each o As Form In Application.OpenForms
                                    Dim v As FormReportView = TryCast(o, FormReportView)
                                    If v IsNot Nothing AndAlso v.Visible Then
+                                       t.Stop()
+                                       If onView IsNot Nothing Then onView(v)
+                                       t.Start()
                                        For Each item As ListViewItem In v.ListView1.Items
                                            Dim s As String = ""
                                            For Each c As ListViewItem.ListViewSubItem In item.SubItems
@@ -165,6 +169,44 @@ Public Class ReportsTests
         ' January 2026: only the premium has begun, 12,000.00 over 12 months.
         Assert.Contains("1,000.00", sAll)
         Assert.Contains("23,400.00", sAll)
+    End Sub
+
+    ' The report view's Copy F3 puts its rows on the clipboard; its Populate Excel F5 writes them to
+    ' the export file and the workbook, figures as numbers.
+    <Fact>
+    Public Sub ReportViewCopiesItsRowsAndPopulatesExcel()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim sBook As String = moddata.modfungetVALRERELUserFolderpath() & "BELTERA-PopulateExcel.xlsx"
+        If File.Exists(sBook) Then File.Delete(sBook)
+        Dim sClip As String = ""
+        Dim alMessages As New List(Of String)
+        ' The workbook is handed to the Excel program, here the stand-in of the checkout.
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Path.Combine(CheckoutFolder(Path.Combine("stubs", "ExcelProgram", "Excel")), "stubs", "ExcelProgram") & Path.PathSeparator & sPath)
+        Try
+            RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onView:=Sub(v)
+                                                                                                  v.btnCopy.PerformClick()
+                                                                                                  sClip = Clipboard.GetText()
+                                                                                                  v.btnExcel.PerformClick()
+                                                                                                  Do While moddata.pThread IsNot Nothing AndAlso moddata.pThread.IsAlive
+                                                                                                      Application.DoEvents()
+                                                                                                  Loop
+                                                                                              End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
+        Assert.Contains("Insurance premium 2026" & vbTab & "Property and casualty" & vbTab & "000000000001" & vbTab & "01/01/2026" & vbTab & "12,000.00" & vbTab & "1,000.00", sClip)
+        Assert.Contains("Report Total", File.ReadAllText(moddata.modDataFunGetUserFolder(ModCustomer.samCompanies(0, 15), True).Replace("\", Path.DirectorySeparatorChar.ToString())))
+        Using wb As New ClosedXML.Excel.XLWorkbook(sBook.Replace("\", Path.DirectorySeparatorChar.ToString()))
+            Dim ws As ClosedXML.Excel.IXLWorksheet = wb.Worksheet(1)
+            Assert.Equal("Prepaid Amount", ws.Cell(1, 5).GetText())
+            Dim rTotal As ClosedXML.Excel.IXLRow = ws.RowsUsed().First(Function(r) r.Cell(1).GetString() = "Report Total")
+            Assert.Equal(23400.0, rTotal.Cell(5).GetDouble())
+        End Using
     End Sub
 
     ' The credit account's subtotal on the trial balance and its journal voucher line carry the
