@@ -523,16 +523,16 @@ Partial Public Class FormReport
                 ' control that is not a TextBox.
                 cbBox = ActiveControl
 
-                Dim ItBox As Integer = balBoxes.IndexOf(cbBox)
+                Dim iBoxEntered As Integer = balBoxes.IndexOf(cbBox)
                 ' psubleaveBoxes runs only when focus moves to a different box in balBoxes, not
                 ' when the same box is entered again.
-                If ItBox <> iTbox Then
+                If iBoxEntered <> iTbox Then
                     Try
                         psubleaveBoxes()
                     Catch
                     End Try
                 End If
-                iTbox = ItBox
+                iTbox = iBoxEntered
                 bUpdatingTBoxValues = True
                 bTempHelpBox = cbBox
                 psubEnter(iTbox)

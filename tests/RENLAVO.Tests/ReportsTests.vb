@@ -67,9 +67,9 @@ Public Class ReportsTests
     ' thread). Every report view that opens is read (its rows, cells joined by "|") and closed,
     ' and so is every print preview (the page lines it shows, salPage); message boxes are
     ' answered into alMessages. With sPrintFile, the screen's printer prints to that file; with
-    ' bMonthButtons the months are picked with the screen's Prior / Next buttons; onView acts on
-    ' each report view before it is read.
-    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False, Optional ByVal onView As Action(Of FormReportView) = Nothing) As List(Of String)
+    ' bMonthButtons the months are picked with the screen's Prior / Next buttons; onScreen acts on
+    ' the screen before "Go", onView on each report view before it is read.
+    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False, Optional ByVal onView As Action(Of FormReportView) = Nothing, Optional ByVal onScreen As Action(Of FormReport) = Nothing) As List(Of String)
         ModCustomer.samReports(0, 1) = sTitle
         ModCustomer.samReports(0, 2) = sTasks
         Dim alRows As New List(Of String)
@@ -90,6 +90,7 @@ Public Class ReportsTests
                                      f.tboxCalcThru.Text = sThru
                                      f.RB1.Checked = True
                                  End If
+                                 If onScreen IsNot Nothing Then onScreen(f)
                                  f.GetType().GetMethod("psubF4", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
                                  If f.Visible Then f.Close()
                              End Sub
@@ -207,6 +208,27 @@ Public Class ReportsTests
             Dim rTotal As ClosedXML.Excel.IXLRow = ws.RowsUsed().First(Function(r) r.Cell(1).GetString() = "Report Total")
             Assert.Equal(23400.0, rTotal.Cell(5).GetDouble())
         End Using
+    End Sub
+
+    ' A Begin Date typed as 13/45/2026 is flagged when the user leaves its box, and the report
+    ' does not run.
+    <Fact>
+    Public Sub ReportOptionsRefusesABadBeginDate()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim bFlagged As Boolean = False
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onScreen:=Sub(f)
+                                                                                                                                 f.tboxAcqFrom.Focus()
+                                                                                                                                 f.tboxAcqFrom.Text = "13/45/2026"
+                                                                                                                                 f.tboxReviewFrom.Focus()
+                                                                                                                                 bFlagged = CStr(f.tboxAcqFrom.Tag) = "Error" AndAlso Not f.LabelCRTRecords.Enabled
+                                                                                                                             End Sub)
+        Assert.True(bFlagged)
+        Assert.Empty(alRows)
     End Sub
 
     ' The credit account's subtotal on the trial balance and its journal voucher line carry the
