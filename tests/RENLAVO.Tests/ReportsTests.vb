@@ -283,6 +283,28 @@ Public Class ReportsTests
         Assert.Contains("23,400.00", sText)
     End Sub
 
+    ' The printed journal voucher keeps its lines together: one page for the sample's four lines.
+    <Fact>
+    Public Sub PrintedJournalVoucherHoldsItsLinesOnOnePage()
+        RequirePrinter()
+        Dim sWork As String = StartCompany()
+        ModCustomer.imReportNumber = 2
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = True
+        moddata.bmAlwaysUseDefaultPrinter = True
+        Dim sPrintFile As String = Path.Combine(sWork, "Printed.ps")
+        Dim alMessages As New List(Of String)
+        Try
+            RunReport("Journal Voucher", "READ CW00 SW01 PW02", alMessages, sPrintFile:=sPrintFile)
+        Finally
+            ModCustomer.bmReportPrinter = False
+            moddata.bmAlwaysUseDefaultPrinter = False
+        End Try
+        Dim sPrinted As String = File.ReadAllText(sPrintFile)
+        Assert.Contains("%%Pages: 1" & vbLf, sPrinted)
+        Assert.Contains("Journal Totals:", PostScriptText(sPrinted))
+    End Sub
+
     ' Printing and the print preview need a printer: without one the report thread's error ends
     ' the program (and the test run) through qsubFileError.
     Private Shared Sub RequirePrinter()
