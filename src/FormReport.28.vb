@@ -212,6 +212,8 @@ Partial Public Class FormReport
             Case Else
                 If bmAdditionalReporting And Not bmUseReportView Then
                     tboxReportName.Width = 450
+                    ' A narrower panel keeps room for the export box and its label.
+                    If tboxReportName.Width > PanelReportName.Width - (LbExportReport.Width + 28) Then tboxReportName.Width = PanelReportName.Width - (LbExportReport.Width + 28)
                     ' Setting Checked False, True, then False leaves the box unchecked. It raises
                     ' CheckedChanged twice when the value changes each time.
                     Dim XCb = CBExportReport

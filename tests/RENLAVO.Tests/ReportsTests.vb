@@ -231,6 +231,33 @@ Public Class ReportsTests
         Assert.Empty(alRows)
     End Sub
 
+    ' With the print preview format, Report Options offers "Export Report" beside the title; the
+    ' user checks it and the report goes to the export file and the clipboard.
+    <Fact>
+    Public Sub ExportReportBoxSendsTheReportToTheExportFileAndClipboard()
+        RequirePrinter()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = False
+        Dim bOnPanel As Boolean = False
+        Dim alMessages As New List(Of String)
+        Try
+            RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onScreen:=Sub(f)
+                                                                                                           bOnPanel = f.CBExportReport.Visible AndAlso f.CBExportReport.Width > 0 AndAlso f.LbExportReport.Right <= f.PanelReportName.Width
+                                                                                                           f.CBExportReport.Checked = True
+                                                                                                       End Sub)
+        Finally
+            bmUseReportView = True
+        End Try
+        Assert.True(bOnPanel)
+        Dim sExport As String = File.ReadAllText(moddata.modDataFunGetUserFolder(ModCustomer.samCompanies(0, 15), True).Replace("\", Path.DirectorySeparatorChar.ToString()))
+        Assert.Contains("000000000001) Insurance premium 2026 Property and casualty", sExport)
+        Assert.Contains("23,400.00", sExport)
+        Assert.Contains("Insurance premium 2026", Clipboard.GetText())
+    End Sub
+
     ' The credit account's subtotal on the trial balance and its journal voucher line carry the
     ' account's name from the General Ledger Names file, as the debit accounts' do.
     <Fact>
