@@ -411,8 +411,9 @@ Public Class ReportsTests
         Assert.Equal("2026 Oct" & vbTab & "Totals for Report Summary" & vbTab & vbTab & vbTab & "23400.00" & vbTab & "2700.00" & vbTab & "12300.00" & vbTab & "11100.00" & vbTab & "0.00" & vbTab & "0.00", saExport(11))
     End Sub
 
-    ' The History Audit report run from the Report Options screen (months picked with its own
-    ' buttons, so that it finds the history file of January 2026 from the test data): changes of
+    ' The History Audit report of the sample Reports file, run from the Report Options screen
+    ' (months picked with its own buttons, so that it finds the history file of January 2026
+    ' from the test data): changes of
     ' the January history against the current master (on the print preview), then the trial
     ' balance of the net change (on the report view).
     <Fact>
@@ -426,7 +427,9 @@ Public Class ReportsTests
         ModCustomer.bmReportPrinter = False
         bmUseReportView = True
         Dim alMessages As New List(Of String)
-        Dim alRows As List(Of String) = RunReport("History Audit Report: Changes", "AR01 READ CW00 AR02 AR03", alMessages, bMonthButtons:=True)
+        ' The audit line of the company's Reports file, as the System Menu lists it.
+        Dim saReport() As String = Split(moddata.modDataFunReadAnyFile(ModCustomer.samCompanies(0, 14), "Reports").Cast(Of String)().First(Function(s) s.StartsWith("History Audit")), vbTab)
+        Dim alRows As List(Of String) = RunReport(saReport(0), saReport(1), alMessages, bMonthButtons:=True)
         Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
         Dim sAll As String = String.Join(vbLf, alRows)
         Assert.Contains("Comparing records in the January, 2026 History File(#1)  to records in the current Master File(#2)", sAll)
