@@ -109,10 +109,10 @@ Partial Public Class FormReportFASBbond
         saDates(1, 1) = modDateYYYY(ChangeToMDY(tboxCalcFrom.Text))
         saDates(1, 2) = modDateYYYY(ChangeToMDY(tboxCalcThru.Text))
 
-        ' This assumes smDate has at least ten characters with the four-digit year at positions 6
-        ' through 9.
-        lblCalcDate1.Text = modFunGetAlphaMonth(sToday) + " " + sToday.Substring(6, 4)
-        lblCalcDate2.Text = lblCalcDate1.Text
+        ' The month labels show the months of the boxes, which are the months calculated.
+        sCalcDate1 = saDates(1, 1).Substring(0, 6)
+        sCalcDate2 = saDates(1, 2).Substring(0, 6)
+        psubDisplayNewCalcDates()
 
         Dim ipos As Integer = 0
         Dim sTitle As String = ModCustomer.samReports(0, 1)

@@ -513,6 +513,24 @@ Public Class FasbTests
         Assert.False(Directory.Exists(Path.Combine(sWork, "EOM2024File10")) AndAlso File.Exists(Path.Combine(sWork, "EOM2024File10", "202411" & ModCustomer.sqFileMaster)))
     End Sub
 
+    ' The bond and loan Report Options screens reopen on the months saved in FutureOptions<n>.txt,
+    ' the months they calculate, and show them, not the system month.
+    <Theory>
+    <InlineData(10)>
+    <InlineData(11)>
+    Public Sub ReportOptionsShowTheSavedMonthsTheyCalculate(ByVal iCompany As Integer)
+        Dim sWork As String = StartFasbCompany(iCompany)
+        File.WriteAllLines(Path.Combine(sWork, "FutureOptions" & iCompany & ".txt"), {"11/01/2024", "11/30/2024"})
+        Dim f As System.Windows.Forms.Form = If(iCompany = 10, CType(New FormReportFASBbond, System.Windows.Forms.Form), New FormReportFASB)
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Assert.Equal({"Nov 2024", "Nov 2024", "11/01/2024"}, {"lblCalcDate1", "lblCalcDate2", "tboxCalcFrom"}.Select(Function(n) f.Controls.Find(n, True)(0).Text))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
     ' B2 on the loan Report Options screen: the monthly posting of the PDQ import file prints
     ' the loan trial balance, a row a loan and the report total, and writes the upload file: an
     ' expense fee debits its expense and credits its prepaid, an income fee (as deferred revenue)
