@@ -212,6 +212,8 @@ Partial Public Class FormReport
             Case Else
                 If bmAdditionalReporting And Not bmUseReportView Then
                     tboxReportName.Width = 450
+                    ' A narrower panel keeps room for the export box and its label.
+                    If tboxReportName.Width > PanelReportName.Width - (LbExportReport.Width + 28) Then tboxReportName.Width = PanelReportName.Width - (LbExportReport.Width + 28)
                     ' Setting Checked False, True, then False leaves the box unchecked. It raises
                     ' CheckedChanged twice when the value changes each time.
                     Dim XCb = CBExportReport
@@ -523,16 +525,16 @@ Partial Public Class FormReport
                 ' control that is not a TextBox.
                 cbBox = ActiveControl
 
-                Dim ItBox As Integer = balBoxes.IndexOf(cbBox)
+                Dim iBoxEntered As Integer = balBoxes.IndexOf(cbBox)
                 ' psubleaveBoxes runs only when focus moves to a different box in balBoxes, not
                 ' when the same box is entered again.
-                If ItBox <> iTbox Then
+                If iBoxEntered <> iTbox Then
                     Try
                         psubleaveBoxes()
                     Catch
                     End Try
                 End If
-                iTbox = ItBox
+                iTbox = iBoxEntered
                 bUpdatingTBoxValues = True
                 bTempHelpBox = cbBox
                 psubEnter(iTbox)

@@ -67,8 +67,9 @@ Public Class ReportsTests
     ' thread). Every report view that opens is read (its rows, cells joined by "|") and closed,
     ' and so is every print preview (the page lines it shows, salPage); message boxes are
     ' answered into alMessages. With sPrintFile, the screen's printer prints to that file; with
-    ' bMonthButtons the months are picked with the screen's Prior / Next buttons.
-    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False) As List(Of String)
+    ' bMonthButtons the months are picked with the screen's Prior / Next buttons; onScreen acts on
+    ' the screen before "Go", onView on each report view before it is read.
+    Private Shared Function RunReport(ByVal sTitle As String, ByVal sTasks As String, ByVal alMessages As List(Of String), Optional ByVal sThru As String = "01/31/2026", Optional ByVal sPrintFile As String = "", Optional ByVal bMonthButtons As Boolean = False, Optional ByVal onView As Action(Of FormReportView) = Nothing, Optional ByVal onScreen As Action(Of FormReport) = Nothing) As List(Of String)
         ModCustomer.samReports(0, 1) = sTitle
         ModCustomer.samReports(0, 2) = sTasks
         Dim alRows As New List(Of String)
@@ -89,6 +90,7 @@ Public Class ReportsTests
                                      f.tboxCalcThru.Text = sThru
                                      f.RB1.Checked = True
                                  End If
+                                 If onScreen IsNot Nothing Then onScreen(f)
                                  f.GetType().GetMethod("psubF4", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
                                  If f.Visible Then f.Close()
                              End Sub
@@ -98,6 +100,9 @@ Public Class ReportsTests
                                For Each o As Form In Application.OpenForms
                                    Dim v As FormReportView = TryCast(o, FormReportView)
                                    If v IsNot Nothing AndAlso v.Visible Then
+                                       t.Stop()
+                                       If onView IsNot Nothing Then onView(v)
+                                       t.Start()
                                        For Each item As ListViewItem In v.ListView1.Items
                                            Dim s As String = ""
                                            For Each c As ListViewItem.ListViewSubItem In item.SubItems
@@ -167,6 +172,92 @@ Public Class ReportsTests
         Assert.Contains("23,400.00", sAll)
     End Sub
 
+    ' The report view's Copy F3 puts its rows on the clipboard; its Populate Excel F5 writes them to
+    ' the export file and the workbook, figures as numbers.
+    <Fact>
+    Public Sub ReportViewCopiesItsRowsAndPopulatesExcel()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim sBook As String = moddata.modfungetVALRERELUserFolderpath() & "BELTERA-PopulateExcel.xlsx"
+        If File.Exists(sBook) Then File.Delete(sBook)
+        Dim sClip As String = ""
+        Dim alMessages As New List(Of String)
+        ' The workbook is handed to the Excel program, here the stand-in of the checkout.
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Path.Combine(CheckoutFolder(Path.Combine("stubs", "ExcelProgram", "Excel")), "stubs", "ExcelProgram") & Path.PathSeparator & sPath)
+        Try
+            RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onView:=Sub(v)
+                                                                                                  v.btnCopy.PerformClick()
+                                                                                                  sClip = Clipboard.GetText()
+                                                                                                  v.btnExcel.PerformClick()
+                                                                                                  Do While moddata.pThread IsNot Nothing AndAlso moddata.pThread.IsAlive
+                                                                                                      Application.DoEvents()
+                                                                                                  Loop
+                                                                                              End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
+        Assert.Contains("Insurance premium 2026" & vbTab & "Property and casualty" & vbTab & "000000000001" & vbTab & "01/01/2026" & vbTab & "12,000.00" & vbTab & "1,000.00", sClip)
+        Assert.Contains("Report Total", File.ReadAllText(moddata.modDataFunGetUserFolder(ModCustomer.samCompanies(0, 15), True).Replace("\", Path.DirectorySeparatorChar.ToString())))
+        Using wb As New ClosedXML.Excel.XLWorkbook(sBook.Replace("\", Path.DirectorySeparatorChar.ToString()))
+            Dim ws As ClosedXML.Excel.IXLWorksheet = wb.Worksheet(1)
+            Assert.Equal("Prepaid Amount", ws.Cell(1, 5).GetText())
+            Dim rTotal As ClosedXML.Excel.IXLRow = ws.RowsUsed().First(Function(r) r.Cell(1).GetString() = "Report Total")
+            Assert.Equal(23400.0, rTotal.Cell(5).GetDouble())
+        End Using
+    End Sub
+
+    ' A Begin Date typed as 13/45/2026 is flagged when the user leaves its box, and the report
+    ' does not run.
+    <Fact>
+    Public Sub ReportOptionsRefusesABadBeginDate()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim bFlagged As Boolean = False
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onScreen:=Sub(f)
+                                                                                                                                 f.tboxAcqFrom.Focus()
+                                                                                                                                 f.tboxAcqFrom.Text = "13/45/2026"
+                                                                                                                                 f.tboxReviewFrom.Focus()
+                                                                                                                                 bFlagged = CStr(f.tboxAcqFrom.Tag) = "Error" AndAlso Not f.LabelCRTRecords.Enabled
+                                                                                                                             End Sub)
+        Assert.True(bFlagged)
+        Assert.Empty(alRows)
+    End Sub
+
+    ' With the print preview format, Report Options offers "Export Report" beside the title; the
+    ' user checks it and the report goes to the export file and the clipboard.
+    <Fact>
+    Public Sub ExportReportBoxSendsTheReportToTheExportFileAndClipboard()
+        RequirePrinter()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = False
+        Dim bOnPanel As Boolean = False
+        Dim alMessages As New List(Of String)
+        Try
+            RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onScreen:=Sub(f)
+                                                                                                           bOnPanel = f.CBExportReport.Visible AndAlso f.CBExportReport.Width > 0 AndAlso f.LbExportReport.Right <= f.PanelReportName.Width
+                                                                                                           f.CBExportReport.Checked = True
+                                                                                                       End Sub)
+        Finally
+            bmUseReportView = True
+        End Try
+        Assert.True(bOnPanel)
+        Dim sExport As String = File.ReadAllText(moddata.modDataFunGetUserFolder(ModCustomer.samCompanies(0, 15), True).Replace("\", Path.DirectorySeparatorChar.ToString()))
+        Assert.Contains("000000000001) Insurance premium 2026 Property and casualty", sExport)
+        Assert.Contains("23,400.00", sExport)
+        Assert.Contains("Insurance premium 2026", Clipboard.GetText())
+    End Sub
+
     ' The credit account's subtotal on the trial balance and its journal voucher line carry the
     ' account's name from the General Ledger Names file, as the debit accounts' do.
     <Fact>
@@ -217,6 +308,28 @@ Public Class ReportsTests
         Assert.Contains("Rent paid in advance", sText)
         Assert.Contains("GrandTotal: 3 records for this Report", sText)
         Assert.Contains("23,400.00", sText)
+    End Sub
+
+    ' The printed journal voucher keeps its lines together: one page for the sample's four lines.
+    <Fact>
+    Public Sub PrintedJournalVoucherHoldsItsLinesOnOnePage()
+        RequirePrinter()
+        Dim sWork As String = StartCompany()
+        ModCustomer.imReportNumber = 2
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = True
+        moddata.bmAlwaysUseDefaultPrinter = True
+        Dim sPrintFile As String = Path.Combine(sWork, "Printed.ps")
+        Dim alMessages As New List(Of String)
+        Try
+            RunReport("Journal Voucher", "READ CW00 SW01 PW02", alMessages, sPrintFile:=sPrintFile)
+        Finally
+            ModCustomer.bmReportPrinter = False
+            moddata.bmAlwaysUseDefaultPrinter = False
+        End Try
+        Dim sPrinted As String = File.ReadAllText(sPrintFile)
+        Assert.Contains("%%Pages: 1" & vbLf, sPrinted)
+        Assert.Contains("Journal Totals:", PostScriptText(sPrinted))
     End Sub
 
     ' Printing and the print preview need a printer: without one the report thread's error ends
@@ -298,8 +411,9 @@ Public Class ReportsTests
         Assert.Equal("2026 Oct" & vbTab & "Totals for Report Summary" & vbTab & vbTab & vbTab & "23400.00" & vbTab & "2700.00" & vbTab & "12300.00" & vbTab & "11100.00" & vbTab & "0.00" & vbTab & "0.00", saExport(11))
     End Sub
 
-    ' The History Audit report run from the Report Options screen (months picked with its own
-    ' buttons, so that it finds the history file of January 2026 from the test data): changes of
+    ' The History Audit report of the sample Reports file, run from the Report Options screen
+    ' (months picked with its own buttons, so that it finds the history file of January 2026
+    ' from the test data): changes of
     ' the January history against the current master (on the print preview), then the trial
     ' balance of the net change (on the report view).
     <Fact>
@@ -313,7 +427,9 @@ Public Class ReportsTests
         ModCustomer.bmReportPrinter = False
         bmUseReportView = True
         Dim alMessages As New List(Of String)
-        Dim alRows As List(Of String) = RunReport("History Audit Report: Changes", "AR01 READ CW00 AR02 AR03", alMessages, bMonthButtons:=True)
+        ' The audit line of the company's Reports file, as the System Menu lists it.
+        Dim saReport() As String = Split(moddata.modDataFunReadAnyFile(ModCustomer.samCompanies(0, 14), "Reports").Cast(Of String)().First(Function(s) s.StartsWith("History Audit")), vbTab)
+        Dim alRows As List(Of String) = RunReport(saReport(0), saReport(1), alMessages, bMonthButtons:=True)
         Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
         Dim sAll As String = String.Join(vbLf, alRows)
         Assert.Contains("Comparing records in the January, 2026 History File(#1)  to records in the current Master File(#2)", sAll)
