@@ -653,4 +653,48 @@ Public Class ReportsTests
         Assert.Equal("D", ModAllocate.smJournalDorC)
         Assert.Equal(1500D, ModAllocate.dmJournalAmount)
     End Sub
+
+    ' GLQ's Trial Balance Listing, clicked on the System Menu's Reports list: its Report Options
+    ' screen offers the printer icon, and the printed February 2026 listing holds the accounts.
+    <Fact>
+    Public Sub GlTrialBalanceFromTheReportsListPrintsOnThePrinter()
+        RequirePrinter()
+        Dim sWork As String = StartCompany()
+        Dim sPrintFile As String = Path.Combine(sWork, "Printed.ps")
+        Dim bPrinterIcon As Boolean = False
+        Dim t As Timer = AnswerDialogs(New List(Of String))
+        AddHandler t.Tick, Sub()
+                               For Each g As FormReportGL In Application.OpenForms.OfType(Of FormReportGL)().ToList()
+                                   If Not g.Visible OrElse bPrinterIcon Then Continue For
+                                   bPrinterIcon = g.LabelPrintRecords.Visible
+                                   If Not bPrinterIcon Then g.Close() : Continue For
+                                   g.PrintDocument1.PrinterSettings.PrintToFile = True
+                                   g.PrintDocument1.PrinterSettings.PrintFileName = sPrintFile
+                                   g.tboxCalcFrom.Text = "02/01/2026"
+                                   g.tboxCalcThru.Text = "02/28/2026"
+                                   g.GetType().GetMethod("LabelPrintRecords_MouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {g.LabelPrintRecords, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+                                   If g.Visible Then g.Close()
+                               Next
+                           End Sub
+        moddata.bmAlwaysUseDefaultPrinter = True
+        Dim f As New FormSystem
+        Try
+            f.Show()
+            Application.DoEvents()
+            f.ListView1.Items(4).Selected = True
+            Application.DoEvents()
+            f.ListView2.Items(0).Selected = True
+            GetType(FormSystem).GetMethod("ListView2_MouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.ListView2, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+            GetType(FormSystem).GetMethod("ListView2_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.ListView2, EventArgs.Empty})
+        Finally
+            moddata.bmAlwaysUseDefaultPrinter = False
+            t.Stop()
+            t.Dispose()
+            f.Close()
+        End Try
+        Assert.True(bPrinterIcon)
+        Dim sText As String = PostScriptText(File.ReadAllText(sPrintFile))
+        Assert.Contains("Cash in bank", sText)
+        Assert.Contains("15,000.00", sText)
+    End Sub
 End Class
