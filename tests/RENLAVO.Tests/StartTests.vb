@@ -61,8 +61,8 @@ Public Class StartTests
             System.Windows.Forms.Application.DoEvents()
             Assert.Equal(18, f.ListView1.Items.Count)
             Assert.Equal("Demo Company - Fixed Assets", f.ListView1.Items(2).Text)
-            ' PPQ: its five reports listed and the record listing among the screens.
-            Assert.Equal(5, f.ListView2.Items.Count)
+            ' PPQ: its six reports listed and the record listing among the screens.
+            Assert.Equal(6, f.ListView2.Items.Count)
             Assert.Contains("PREPAID EXPENSES record", LabelTexts(f))
 
             ' Choosing the fixed assets company rebuilds the screens and reports for FXQ.
