@@ -7,22 +7,22 @@ Imports System.Drawing.Color
 Partial Public Class FormVALREREL310
     Inherits RENLAVO.MasterForm
 
-    Dim dFourFeesBookValue() As Double
-    Dim dFourFeesTotal() As Double
+    Dim dFourFeesBookValue(4) As Double
+    Dim dFourFeesTotal(3) As Double
     Dim sFourFeesID As String
-    Dim dGroupTotalExtensions(,) As Double
+    Dim dGroupTotalExtensions(3, 3) As Double
     ''' <summary>
     ''' Rows are as in dWorksheetTotals. Columns 1 and 2 are rate numerators and column 3 is the
     ''' shared weight they are divided by.
     ''' </summary>
-    Dim dWorksheetTotalExtensions(,) As Double
+    Dim dWorksheetTotalExtensions(3, 3) As Double
     Dim alindex As ArrayList
     ''' <summary>
     ''' The first index is the kind (0 and 3 None, 1 Income, 2 Expense). Column 0 is the record
     ''' count and columns 1 to 6 are the amounts shown.
     ''' </summary>
-    Dim dGroupTotals(,) As Double
-    Dim dWorksheetTotals(,) As Double
+    Dim dGroupTotals(3, 6) As Double
+    Dim dWorksheetTotals(3, 6) As Double
     ''' <summary>
     ''' When True, psubMultipleFeeIDTotals still resets its fee totals but adds no row.
     ''' </summary>
