@@ -1297,6 +1297,8 @@ Partial Public Class FormVALREREL84
                             Else
                                 ListView1.Columns.Item(2).Text = "Deferral"
                                 ListView1.Columns.Item(10).Text = "Running Deferral"
+                                ' A file of fewer columns than a multiple-fee file has no fee headings: the column stays "Deferral".
+                                If smVALREREL10ColumnHeadersPTX IsNot Nothing Then
                                 Select Case imVALREREL10ImportMultipleFeesColumnNumber
                                     Case 0
                                         ' smVALREREL10ColumnHeadersPTX is indexed from 1, hence the +
@@ -1316,6 +1318,7 @@ Partial Public Class FormVALREREL84
                                         ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
                                         sVALREREL10ColHeader = ListView1.Columns.Item(2).Text
                                 End Select
+                                End If
                             End If
 
                             smVALREREL10DeferralDescription = sVALREREL10ColHeader

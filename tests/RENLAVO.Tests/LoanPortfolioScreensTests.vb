@@ -259,6 +259,23 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
+    ' V4 (084): Loans84.txt as of December 2026, its third loan beginning on 02/30/2026: K80-1
+    ' (80,000 bought for 76,000 over 2026-2027) gets the rate 080 gives it and December's
+    ' recognition, the bad row is listed as an error.
+    <Fact>
+    Public Sub IndexedRatePortfolioListsItsErrorRow()
+        StartVALREREL("84", "44")
+        RunSta(Sub()
+                   ' Opened as the menu opens it: with the multiple-fee import on.
+                   Dim f As FormVALREREL84 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL84)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans84.txt", New Date(2026, 12, 31))
+                   Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
+                   Assert.True(rows.Any(Function(r) r.StartsWith("K80-1|2.56741|") AndAlso r.Contains("|166.47|")), String.Join(vbLf, rows))
+                   Assert.Contains(rows, Function(r) r.StartsWith("Error"))
+                   f.Close()
+               End Sub)
+    End Sub
+
     ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
     ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted.
     <Fact>
