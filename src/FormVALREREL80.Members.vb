@@ -119,6 +119,11 @@ Partial Class FormVALREREL80
                 qsubPBarStartoThread(Me, "Importing")
             End If
         End If
+        ' The thread showed Label1, which enables the report menus: its reports and copy follow.
+        If mMenuF2.Enabled Then
+            LabelF8.Visible = True
+            LabelF3.Visible = True
+        End If
         ' The rows are dropped after each run; a recalculation takes them from alReDoArray.
         alPastedArray = New ArrayList
         If bmCancelPBar Then

@@ -237,6 +237,8 @@ Public Class LoanPortfolioScreensTests
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
                    Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
+                   ' Reports F8 and Copy F3 are offered once the file is calculated.
+                   Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
                    Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
                    Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
                    f.Close()
