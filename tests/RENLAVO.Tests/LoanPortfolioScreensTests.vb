@@ -36,6 +36,7 @@ Public Class LoanPortfolioScreensTests
     <InlineData("141", "", False, "FormVALREREL141")>
     <InlineData("310", "", False, "FormVALREREL310")>
     <InlineData("10", "", True, "FormVALREREL502Retro")>
+    <InlineData("10", "", False, "FormVALREREL501Retro")>
     <InlineData("80", "", False, "FormVALREREL80")>
     <InlineData("84", "", False, "FormVALREREL84")>
     <InlineData("84", "ELTALIO", False, "FormVALREREL84ELTALIO")>
@@ -48,6 +49,7 @@ Public Class LoanPortfolioScreensTests
         Dim bHold501 As Boolean = moddata.bmVALREREL501Retro
         ModFASBClients.sFASBClientCode = sClient
         moddata.bmVALREREL502Retro = bRetro502
+        moddata.bmVALREREL501Retro = (sForm = "FormVALREREL501Retro")
         ModDocVALREREL.smUSCchoice = sCode
         Dim f As Form = Nothing
         Try
