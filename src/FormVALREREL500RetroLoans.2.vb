@@ -1116,6 +1116,8 @@ Partial Public Class FormVALREREL500RetroLoans
                             Label1.BringToFront()
                             Label1.Refresh()
                         End If
+                        mMenuF2.Enabled = True
+                        mMenuF3.Enabled = True
                     Else 'i4SUSC < 0
                         sRTB2 &= "No records detected." & smFeed
                     End If 'i4susc > 0, else

@@ -64,7 +64,7 @@ Partial Public Class FormVALREREL500RetroLoans
                         RD(2) = samRecord(1) & "%"
                     Case 4
                         RD(1) = "Compounds per year"
-                        RD(2) = samRecord(21)
+                        RD(2) = samRecord(20)
                     Case 5
                         RD(1) = "Effective interest rate"
                         RD(2) = "=EFFECT(B3,B4)"
@@ -75,10 +75,9 @@ Partial Public Class FormVALREREL500RetroLoans
                         RD(2) = "=((1+B5)^(1/12)-1)"
                     Case 7
                         RD(1) = "Effective Yield"
-                        ' IRR runs over the monthly net flows in column E, starting at the loan
-                        ' row 13, and ^12 annualizes it. The range is fixed at rows 13 to 97
-                        ' whatever icashdates is.
-                        RD(2) = "=((1+IRR(E13:E97,))^12)-1"
+                        ' IRR runs over the monthly net flows in column E, from the loan row 13
+                        ' to the last month row (the totals row follows it), and ^12 annualizes it.
+                        RD(2) = "=((1+IRR(E13:E" & Format(13 + CInt(samRecord(72)), "#") & ",))^12)-1"
                     Case 8
                         RD(1) = "Effective Yield monthly"
                         RD(2) = "=((1+B7)^(1/12))-1"
@@ -192,9 +191,9 @@ Partial Public Class FormVALREREL500RetroLoans
 
             RD(1) = " "
             RD(2) = samRecord(2) 'added to balance
-            ' Cash out is the negated principal, so column E on row 13 holds the outflow that
-            ' starts the IRR series.
-            RD(3) = Format(CDbl(samRecord(2)) * -1, "#,##0.00")
+            ' Cash out is the carrying amount paid (column J), so column E on row 13 holds the
+            ' outflow that starts the IRR series.
+            RD(3) = "=-J13"
             RD(4) = " "
             RD(5) = RD(3)
             RD(6) = " "
@@ -248,7 +247,7 @@ Partial Public Class FormVALREREL500RetroLoans
                 RD(3) = "" 'cash out
                 ' Months beyond the supplied payments get a zero payment.
                 If UBound(acashpayments) >= iline Then RD(4) = acashpayments(iline) Else RD(4) = "0.00"
-                RD(5) = "=C" & srow & "+D" & srow 'net inflow
+                RD(5) = "=C" & srow & "+D" & srow & "+F" & srow 'net inflow: principal and stated interest
                 ' Each month reads the row above, so month 1 draws its balance, carrying amount
                 ' and discount from the loan row 13.
                 RD(6) = "=ROUND(L" & sprev & "*$B$6,2)" ' stated interest
@@ -267,10 +266,10 @@ Partial Public Class FormVALREREL500RetroLoans
                 RD(17) = ""
                 RD(18) = ""
                 RD(19) = "0.00 "
-                ' The last month pays the prior pool principal plus its stated interest, amortizes
-                ' all remaining discount and leaves every balance at zero.
+                ' The last month pays the prior pool principal (with its stated interest in column
+                ' E), amortizes all remaining discount and leaves every balance at zero.
                 If iline = icashdates Then
-                    RD(4) = "=K" & sprev & "+F" & srow
+                    RD(4) = "=K" & sprev
                     RD(7) = "=I" & sprev
                     RD(9) = "0.00"
                     RD(10) = "0.00"

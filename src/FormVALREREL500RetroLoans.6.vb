@@ -200,6 +200,7 @@ Partial Public Class FormVALREREL500RetroLoans
     '- - - - - - - - - - - - - - - - - - - - - - - - -
     If mMenuF2.Enabled Then
       LabelF8.Visible = True
+      mmenuF8.Enabled = True
       LabelF3.Visible = True
       CBFontSize.Visible = True
       CBQuickCalcs.Visible = True

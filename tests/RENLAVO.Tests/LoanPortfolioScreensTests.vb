@@ -336,6 +336,30 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' V2 (500): Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
+    ' a month over 2024-2028) yields what its price and its principal and interest give (a monthly
+    ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; Reports and Copy are enabled.
+    <Fact>
+    Public Sub RetrospectiveLoanYieldIsThatOfItsPriceAndPayments()
+        StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL500RetroLoans
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500Yields.txt", New Date(2026, 12, 31))
+                       Dim sa() As String = Records().First(Function(r) r(30) = "T500-1")
+                       Assert.Equal("6.02872", sa(16))
+                       Assert.Equal(339.77D, CDec(sa(24)))
+                       Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASB.bmVALREREL72BusinessVersion = False
+            ModFASB.bmVALREREL72IsOmnibus = False
+        End Try
+    End Sub
+
     ' V20 (099): "Compare 2 directories" takes the list pasted on it: the PDF to write, the line of
     ' its last page and the pictures to put before that page; its worker routine builds the PDF, a
     ' page a picture sized to it, then the page with the line. The routine is run on the screen's
