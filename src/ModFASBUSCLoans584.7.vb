@@ -53,7 +53,8 @@ Partial Module ModFASBUSCLoans584
     End Function
 
     ''' <summary>
-    ''' A payment on day iDay below the regular payment (field 69) earns only its share of the
+    ''' A payment on day iDay below the schedule's regular payment (field 2, the payment the deal
+    ''' is worked out with; with payments allowed, field 69's) earns only its share of the
     ''' day's interest; a payment that clears the principal (dPrincipalBalance at or below zero)
     ''' earns no more than what it paid above the principal it cleared. Returns the day's interest.
     ''' </summary>
@@ -63,7 +64,7 @@ Partial Module ModFASBUSCLoans584
         If dPaid <= 0.001 Then Return dDailyInterest
         Dim dRegular As Double = 0
         Try
-            dRegular = CDbl(samRecord(69))
+            dRegular = CDbl(samRecord(2))
         Catch ex As Exception
             dRegular = 0
         End Try

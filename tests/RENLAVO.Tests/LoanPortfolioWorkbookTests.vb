@@ -396,6 +396,23 @@ Partial Public Class ExcelTests
         Assert.True(dMonth > 0D AndAlso sPosting.Contains(vbTab & Format(dMonth, "0.00")), sPosting)
     End Sub
 
+    ' 584: D2001 (face 25,000, deferral 4,500, 200 a business day from 1 March 2024, the schedule
+    ' paying 193.80 so that the face value is repaid by 30 August) earns each payment day its
+    ' carrying balance at the listed rate over 365, in full: 1,274.86 over March's 21 payments.
+    <Fact>
+    Public Sub McaFullPaymentsEarnTheWholeDayOfIncome()
+        PortfolioWorkFolder("Mca584Days.txt", "202403Days.txt")
+        Dim sRow() As String = Nothing
+        ImportMcaFile("202403Days.txt", New Date(2024, 3, 31), Sub(f) sRow = CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "D2001").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim()).ToArray())
+        Dim dRate As Double = Number(sRow(1)) / 100 / 365, dCarrying As Double = 20500.0, dMarch As Double = 0
+        For iDay As Integer = 1 To 21
+            Dim dDay As Double = Math.Round(dCarrying * dRate, 2)
+            dMarch += dDay
+            dCarrying += dDay - 193.8
+        Next
+        Assert.Equal(Math.Round(dMarch, 2), Number(sRow(4)), 2)
+    End Sub
+
     ' The deals file imported on the 584 screen as the test above has it, then the step given
     ' while the screen is open; sRtb gets the results text and the messages answered.
     Private Shared Sub ImportMcaDeals(thenDo As Action(Of Form), ByRef sRtb As String)
