@@ -511,9 +511,14 @@ Partial Public Class FormVALREREL141
                 alPastedArray = modfunVALREREL141ModifyImportFile(sExcelReportFileNameOpened, alPastedArray, Me, sLoanFileNameOnly)
 
                 ' The error list always starts with a header entry, so more than one entry means
-                ' an error was recorded.
+                ' an error was recorded: the rows in error are shown and the import goes on, the
+                ' stream leaving them out of the list.
                 If alFASBErrors.Count > 1 Then
-                    Exit For
+                    Dim sVerifyErrors As String = smFeed
+                    For iError As Integer = 1 To alFASBErrors.Count - 1
+                        sVerifyErrors &= alFASBErrors(iError) & smFeed
+                    Next
+                    qsubOK(sVerifyErrors, "Import errors")
                 End If
 
                 If alPastedArray.Count = 0 And alFASBErrors.Count < 2 Then

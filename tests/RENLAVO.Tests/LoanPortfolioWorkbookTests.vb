@@ -252,6 +252,27 @@ Partial Public Class ExcelTests
         Assert.True({"POOL-A", "POOL-B", "POOL-C"}.All(Function(s) sHistory.Contains(s)) AndAlso Not sHistory.Contains("POOL-Z"), sHistory)
     End Sub
 
+    ' 141: a pool file whose PK-3 has the payment date 13/15/2026 (December 2026, November's
+    ' history on file): the bad row is listed as an error and the other pools are calculated.
+    <Fact>
+    Public Sub PoolFileErrorRowsAreListedAndTheGoodPoolsCalculated()
+        PortfolioWorkFolder("Pools141BadDate.txt", "202612Pools.txt")
+        Dim alRows As New List(Of String), sRtb As String = ""
+        RunSta(Sub()
+                   Dim sMasters As String = ModForm.qfunGetWorkingFolder(ModRENLAVO.smProgram) & "\" & ModDocVALREREL.smVALREREL310ExcelMasterFilesFolder
+                   Directory.CreateDirectory(sMasters)
+                   moddata.modDatasubSaveAnyFile(sMasters & "\Master202611Pools1.txt", "Saving Posting Masters files", New ArrayList From {"PK-1" & moddata.smdot & "1000.00"}, True)
+                   Dim answerer As New MessageAnswerer
+                   Dim f As Form = ImportThroughScreen("141", Path.Combine(Directory.GetCurrentDirectory(), "202612Pools.txt"), New Date(2026, 12, 31))
+                   answerer.Dispose()
+                   alRows.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.Text.Trim()))
+                   sRtb = CType(Member(f, "RTB2"), RichTextBox).Text & String.Join(" // ", answerer.Messages)
+                   f.Close() : f.Dispose()
+               End Sub)
+        Assert.True(alRows.Contains("PK-1") AndAlso alRows.Contains("PK-2") AndAlso Not alRows.Contains("PK-3"), String.Join(" | ", alRows) & vbLf & sRtb)
+        Assert.Contains("13/15/2026", sRtb)
+    End Sub
+
     ' The pools imported on the 141 screen as the test above has it, then the step given while the
     ' screen is open; returns the master files folder.
     Private Shared Function ImportPools(thenDo As Action(Of Form)) As String
