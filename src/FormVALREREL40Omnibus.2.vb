@@ -20,7 +20,8 @@ Partial Public Class FormVALREREL40Omnibus
     Private bTheyPasted As Boolean
     Private bUseYield As Boolean
     Private iAmImportErrorCount As Integer
-    Private sPD As String
+    ' The recap's bucket codes, premium first and discount second, as the bond screens hold them.
+    Private sPD As String = "PD"
     ''' <summary>
     ''' Checks each pasted row and lists the good ones with bucket subtotals, weighted rates and an
     ''' error row. It also builds the summary text for RTB2. Runs for a fresh paste and for a
