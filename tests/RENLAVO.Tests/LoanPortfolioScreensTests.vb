@@ -280,6 +280,26 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
+    ' V4 (082): the indexed-rate choice opens the 080 screen (ModRENLAVO) for notes with a coupon:
+    ' X82-1, 80,000 at 5% bought for 76,000 over 2026-2027, yields 7.70559 and recognizes 165.97
+    ' in December 2026 beside its 333.33 interest; Reports and Copy are offered.
+    <Fact>
+    Public Sub IndexedRateNotesAreAmortizedOnThe080Screen()
+        StartVALREREL("82", "44")
+        Try
+            RunSta(Sub()
+                       Dim f As FormVALREREL80 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL80)
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Indexed82.txt", New Date(2026, 12, 31))
+                       Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
+                       Assert.True(rows.Any(Function(r) r.StartsWith("X82-1|7.70559|") AndAlso r.Contains("|165.97|") AndAlso r.Contains("|333.33|")), String.Join(vbLf, rows))
+                       Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASBClients.bmVALREREL80isVALREREL82 = False
+        End Try
+    End Sub
+
     ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
     ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted.
     <Fact>
