@@ -328,26 +328,8 @@ Partial Class FormVALREREL59
         ' it.
         samRecord(14) = "1"                               'this is 1 if rows in spreadsheet are blank for cash flow schedule
         bFASBZERORATEOKAY = False
-        ' ListView1 must already have at least 14 columns or Columns.Item throws.
-        With ListView1
-
-            .Columns.Item(0).Text = saShortFName(30)
-            .Columns.Item(1).Text = "EffectiveRate"       'eff rate
-            .Columns.Item(2).Text = saShortFName(8)      'payment
-
-            .Columns.Item(3).Text = saShortFName(24)
-            .Columns.Item(4).Text = saShortFName(25)
-            .Columns.Item(5).Text = saShortFName(26)
-            .Columns.Item(6).Text = saShortFName(2)       'begbal
-            .Columns.Item(7).Text = saShortFName(29)      'time
-            .Columns.Item(8).Text = saShortFName(3)       'rate
-            .Columns.Item(9).Text = saShortFName(22)      'monthly rate
-            .Columns.Item(10).Text = saShortFName(1)      'interest
-            .Columns.Item(11).Text = saShortFName(6)      'paydown
-
-            .Columns.Item(12).Text = "Row"
-            .Columns.Item(13).Text = ""
-        End With
+        ' The schedule's columns keep the captions the designer gives them (month, interest, par,
+        ' deferral and carrying amount).
 
         ModInvokeDelegates.ModInvokeListViewItemsClear(ListView1)
         ' Report widths are read only before the form counts as loaded, so later calls keep the

@@ -43,6 +43,7 @@ Public Class LoanPortfolioScreensTests
     <InlineData("500", "", False, "FormVALREREL500RetroLoans")>
     <InlineData("584", "", False, "FormVALREREL584RetroMCA")>
     <InlineData("99", "", False, "FormVALRERELCompareDirectories")>
+    <InlineData("59", "", False, "FormVALREREL59")>
     Public Sub PortfolioScreenOpensWithItsMenusAndHelp(sCode As String, sClient As String, bRetro502 As Boolean, sForm As String)
         PpqWorkFolder()
         Dim sHoldClient As String = ModFASBClients.sFASBClientCode
