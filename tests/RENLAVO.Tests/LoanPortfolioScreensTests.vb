@@ -36,18 +36,21 @@ Public Class LoanPortfolioScreensTests
     <InlineData("141", "", False, "FormVALREREL141")>
     <InlineData("310", "", False, "FormVALREREL310")>
     <InlineData("10", "", True, "FormVALREREL502Retro")>
+    <InlineData("10", "", False, "FormVALREREL501Retro")>
     <InlineData("80", "", False, "FormVALREREL80")>
     <InlineData("84", "", False, "FormVALREREL84")>
     <InlineData("84", "ELTALIO", False, "FormVALREREL84ELTALIO")>
     <InlineData("500", "", False, "FormVALREREL500RetroLoans")>
     <InlineData("584", "", False, "FormVALREREL584RetroMCA")>
     <InlineData("99", "", False, "FormVALRERELCompareDirectories")>
+    <InlineData("59", "", False, "FormVALREREL59")>
     Public Sub PortfolioScreenOpensWithItsMenusAndHelp(sCode As String, sClient As String, bRetro502 As Boolean, sForm As String)
         PpqWorkFolder()
         Dim sHoldClient As String = ModFASBClients.sFASBClientCode
         Dim bHold501 As Boolean = moddata.bmVALREREL501Retro
         ModFASBClients.sFASBClientCode = sClient
         moddata.bmVALREREL502Retro = bRetro502
+        moddata.bmVALREREL501Retro = (sForm = "FormVALREREL501Retro")
         ModDocVALREREL.smUSCchoice = sCode
         Dim f As Form = Nothing
         Try
@@ -237,6 +240,8 @@ Public Class LoanPortfolioScreensTests
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
                    Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
+                   ' Reports F8 and Copy F3 are offered once the file is calculated.
+                   Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
                    Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
                    Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
                    f.Close()
@@ -257,6 +262,43 @@ Public Class LoanPortfolioScreensTests
                    Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
                    f.Close()
                End Sub)
+    End Sub
+
+    ' V4 (084): Loans84.txt as of December 2026, its third loan beginning on 02/30/2026: K80-1
+    ' (80,000 bought for 76,000 over 2026-2027) gets the rate 080 gives it and December's
+    ' recognition, the bad row is listed as an error.
+    <Fact>
+    Public Sub IndexedRatePortfolioListsItsErrorRow()
+        StartVALREREL("84", "44")
+        RunSta(Sub()
+                   ' Opened as the menu opens it: with the multiple-fee import on.
+                   Dim f As FormVALREREL84 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL84)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans84.txt", New Date(2026, 12, 31))
+                   Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
+                   Assert.True(rows.Any(Function(r) r.StartsWith("K80-1|2.56741|") AndAlso r.Contains("|166.47|")), String.Join(vbLf, rows))
+                   Assert.Contains(rows, Function(r) r.StartsWith("Error"))
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V4 (082): the indexed-rate choice opens the 080 screen (ModRENLAVO) for notes with a coupon:
+    ' X82-1, 80,000 at 5% bought for 76,000 over 2026-2027, yields 7.70559 and recognizes 165.97
+    ' in December 2026 beside its 333.33 interest; Reports and Copy are offered.
+    <Fact>
+    Public Sub IndexedRateNotesAreAmortizedOnThe080Screen()
+        StartVALREREL("82", "44")
+        Try
+            RunSta(Sub()
+                       Dim f As FormVALREREL80 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL80)
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Indexed82.txt", New Date(2026, 12, 31))
+                       Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
+                       Assert.True(rows.Any(Function(r) r.StartsWith("X82-1|7.70559|") AndAlso r.Contains("|165.97|") AndAlso r.Contains("|333.33|")), String.Join(vbLf, rows))
+                       Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASBClients.bmVALREREL80isVALREREL82 = False
+        End Try
     End Sub
 
     ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
@@ -307,6 +349,30 @@ Public Class LoanPortfolioScreensTests
                        Assert.Contains("Apr'2024 recognition: " & Format(dMonth, "#,##0.00"), f.RTB2.Text)
                        Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
                        Assert.True(sPosting.Contains(vbTab & Format(Math.Abs(dMonth), "0.00")), sPosting)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASB.bmVALREREL72BusinessVersion = False
+            ModFASB.bmVALREREL72IsOmnibus = False
+        End Try
+    End Sub
+
+    ' V2 (500): Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
+    ' a month over 2024-2028) yields what its price and its principal and interest give (a monthly
+    ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; Reports and Copy are enabled.
+    <Fact>
+    Public Sub RetrospectiveLoanYieldIsThatOfItsPriceAndPayments()
+        StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL500RetroLoans
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500Yields.txt", New Date(2026, 12, 31))
+                       Dim sa() As String = Records().First(Function(r) r(30) = "T500-1")
+                       Assert.Equal("6.02872", sa(16))
+                       Assert.Equal(339.77D, CDec(sa(24)))
+                       Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
                        f.Close()
                    End Sub)
         Finally

@@ -213,6 +213,28 @@ Partial Public Class ExcelTests
         RetroLoanWorkbookHoldsTheSchedule("RetroRecords.xlsx", False)
     End Sub
 
+    ' 310: Loans310.txt imported by "Import a Loan File" as of December 2024: L310-1 (100,000 at
+    ' 6%, fee income 720, 36 payments of 3,042.19) gets its effective rate, the loan whose rate is
+    ' "five" is an error row.
+    <Fact>
+    Public Sub CurrentBalanceLoansAreImportedWithTheirErrorRows()
+        PortfolioWorkFolder("Loans310.txt", "Loans310.txt")
+        ' The calculator menu leaves no fee-column headings before it opens the screen.
+        ReDim ModDocVALREREL.smVALREREL10GeneralLedgerColumnHeaderNames(1)
+        Dim sRow As String = "", sRtb As String = ""
+        RunSta(Sub()
+                   Dim answerer As New MessageAnswerer
+                   Dim f As Form = ImportThroughScreen("310", Path.Combine(Directory.GetCurrentDirectory(), "Loans310.txt"), New Date(2024, 12, 31))
+                   answerer.Dispose()
+                   Dim lv As ListView = CType(Member(f, "ListView1"), ListView)
+                   sRow = String.Join("|", lv.Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "L310-1").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
+                   sRtb = CType(Member(f, "RTB2"), RichTextBox).Text
+                   f.Close() : f.Dispose()
+               End Sub)
+        Assert.StartsWith("L310-1|6.4858", sRow)
+        Assert.Contains("Invalid Rate: five", sRtb)
+    End Sub
+
     ' 141: the pools of Pools141.txt (columns A to G a loan's, H the CPR rate, I the current pool, J
     ' an early payoff date, K to M the original pool, pool P&I and pool term to go) as the file of
     ' December 2024 (its name starts with its month), November's history on file. The import
@@ -228,6 +250,27 @@ Partial Public Class ExcelTests
         Assert.Contains("POOL-Z", alRows)
         Dim sHistory As String = File.ReadAllText(sMasters.Replace("\", "/") & "/Master202412Pools1.txt")
         Assert.True({"POOL-A", "POOL-B", "POOL-C"}.All(Function(s) sHistory.Contains(s)) AndAlso Not sHistory.Contains("POOL-Z"), sHistory)
+    End Sub
+
+    ' 141: a pool file whose PK-3 has the payment date 13/15/2026 (December 2026, November's
+    ' history on file): the bad row is listed as an error and the other pools are calculated.
+    <Fact>
+    Public Sub PoolFileErrorRowsAreListedAndTheGoodPoolsCalculated()
+        PortfolioWorkFolder("Pools141BadDate.txt", "202612Pools.txt")
+        Dim alRows As New List(Of String), sRtb As String = ""
+        RunSta(Sub()
+                   Dim sMasters As String = ModForm.qfunGetWorkingFolder(ModRENLAVO.smProgram) & "\" & ModDocVALREREL.smVALREREL310ExcelMasterFilesFolder
+                   Directory.CreateDirectory(sMasters)
+                   moddata.modDatasubSaveAnyFile(sMasters & "\Master202611Pools1.txt", "Saving Posting Masters files", New ArrayList From {"PK-1" & moddata.smdot & "1000.00"}, True)
+                   Dim answerer As New MessageAnswerer
+                   Dim f As Form = ImportThroughScreen("141", Path.Combine(Directory.GetCurrentDirectory(), "202612Pools.txt"), New Date(2026, 12, 31))
+                   answerer.Dispose()
+                   alRows.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.Text.Trim()))
+                   sRtb = CType(Member(f, "RTB2"), RichTextBox).Text & String.Join(" // ", answerer.Messages)
+                   f.Close() : f.Dispose()
+               End Sub)
+        Assert.True(alRows.Contains("PK-1") AndAlso alRows.Contains("PK-2") AndAlso Not alRows.Contains("PK-3"), String.Join(" | ", alRows) & vbLf & sRtb)
+        Assert.Contains("13/15/2026", sRtb)
     End Sub
 
     ' The pools imported on the 141 screen as the test above has it, then the step given while the
@@ -372,6 +415,23 @@ Partial Public Class ExcelTests
         ' The journal voucher of the trial balance (F8, report 1) posts March's recognition of
         ' the three deals.
         Assert.True(dMonth > 0D AndAlso sPosting.Contains(vbTab & Format(dMonth, "0.00")), sPosting)
+    End Sub
+
+    ' 584: D2001 (face 25,000, deferral 4,500, 200 a business day from 1 March 2024, the schedule
+    ' paying 193.80 so that the face value is repaid by 30 August) earns each payment day its
+    ' carrying balance at the listed rate over 365, in full: 1,274.86 over March's 21 payments.
+    <Fact>
+    Public Sub McaFullPaymentsEarnTheWholeDayOfIncome()
+        PortfolioWorkFolder("Mca584Days.txt", "202403Days.txt")
+        Dim sRow() As String = Nothing
+        ImportMcaFile("202403Days.txt", New Date(2024, 3, 31), Sub(f) sRow = CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "D2001").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim()).ToArray())
+        Dim dRate As Double = Number(sRow(1)) / 100 / 365, dCarrying As Double = 20500.0, dMarch As Double = 0
+        For iDay As Integer = 1 To 21
+            Dim dDay As Double = Math.Round(dCarrying * dRate, 2)
+            dMarch += dDay
+            dCarrying += dDay - 193.8
+        Next
+        Assert.Equal(Math.Round(dMarch, 2), Number(sRow(4)), 2)
     End Sub
 
     ' The deals file imported on the 584 screen as the test above has it, then the step given
