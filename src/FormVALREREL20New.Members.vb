@@ -40,7 +40,18 @@ Partial Public Class FormVALREREL20New
             Case CStr(Keys.V)
                 If (ModifierKeys And Keys.Control) = Keys.Control Then btnf6_Click(sender, New System.EventArgs)
             Case CStr(Keys.F7) : btnf7_Click(sender, New System.EventArgs)
+            Case CStr(Keys.F4) : psubEscape()
+            Case CStr(Keys.F8)
+                If LabelF8.Visible Then
+                    oThread = New System.Threading.Thread(AddressOf psubF8ThreadForJV)
+                    qsubPBarStartoThread(Me, "Journal Voucher")
+                End If
         End Select
+    End Sub
+
+    ' A function label does what its key does.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL20New_KeyDown(sender, New KeyEventArgs([Enum].Parse(GetType(Keys), Mid(sender.Name, 6))))
     End Sub
 
     Private Sub btnEscape_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -376,6 +376,25 @@ Partial Class FormVALREREL61
         psubF1()
     End Sub
 
+    ' A function key acts only while its label is visible, as on its twin FormVALREREL59.
+    Private Sub FormVALREREL61_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+        smKeyDown = e.KeyCode
+        Select Case smKeyDown
+            Case CStr(Keys.Escape) : psubEscape()
+            Case CStr(Keys.F1) : psubF1()
+            Case CStr(Keys.F2) : If LabelF2.Visible Then btnf2_Click(sender, New System.EventArgs)
+            Case CStr(Keys.F3) : If LabelF3.Visible Then btnf3_Click(sender, New System.EventArgs)
+            Case CStr(Keys.F4) : If LabelF4.Visible Then psubEscape()
+            Case CStr(Keys.F6) : If LabelF6.Visible Then btnf6_Click(sender, New System.EventArgs)
+            Case CStr(Keys.F7) : If LabelF7.Visible Then btnf7_Click(sender, New System.EventArgs)
+        End Select
+    End Sub
+
+    ' A function label does what its key does.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL61_KeyDown(sender, New KeyEventArgs([Enum].Parse(GetType(Keys), Mid(sender.Name, 6))))
+    End Sub
+
     Private Sub psubF6()
         bFirstRowPastedOkay = False
         almRecords = New ArrayList
@@ -390,6 +409,9 @@ Partial Class FormVALREREL61
             oThread = New System.Threading.Thread(AddressOf psubF6ThreadForPPQ)
             qsubPBarStartoThread(Me, "Importing a file")
         End If
+        ' Reports and Copy are offered once the import has results, as their menu items are.
+        LabelF2.Visible = mMenuF2.Enabled
+        LabelF3.Visible = mMenuF3.Enabled
         bTheyPasted = False
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
