@@ -178,6 +178,9 @@ Partial Public Class FormVALREREL15
             oThread = New System.Threading.Thread(AddressOf psubF6ThreadForPPQ)
             qsubPBarStartoThread(Me, "Importing a file")
         End If
+        ' Under Mono the list does not get the keyboard back from a closed dialog by itself, so
+        ' F2 and F3 would go unheard; it is given focus again.
+        ListView1.Focus()
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
     End Sub
@@ -243,6 +246,7 @@ Partial Public Class FormVALREREL15
         alGraph = New ArrayList
         If alGraphTemp.Count > 0 Then alGraph.AddRange(alGraphTemp)
         imRVWidthReportNumber = 1
+        ListView1.Focus()
         Me.Cursor = Cursors.Default
     End Sub
 
