@@ -82,6 +82,8 @@ Public Class BondDeferralTests
         Implements IDisposable
         Private ReadOnly tmr As New System.Windows.Forms.Timer With {.Interval = 200}
         Private ReadOnly screen As Form
+        ' The row double-clicked in a report selection (option box); closed unanswered when below 0.
+        Friend OptionRow As Integer = -1
 
         Sub New(ByVal fScreen As Form)
             screen = fScreen
@@ -92,6 +94,13 @@ Public Class BondDeferralTests
         Private Sub Tick(sender As Object, e As EventArgs)
             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                 If f Is screen OrElse Not f.Visible OrElse f Is moddata.FPBarForm Then Continue For
+                If TypeOf f Is FormOptionBox AndAlso OptionRow >= 0 Then
+                    Dim lv As ListView = CType(f, FormOptionBox).ListView1
+                    lv.Items(OptionRow).Selected = True
+                    OptionRow = -1
+                    CallPrivate(f, "ListView1_DoubleClick", lv, EventArgs.Empty)
+                    Continue For
+                End If
                 If TypeOf f Is FormMessageBox Then
                     moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
                 End If
@@ -317,6 +326,103 @@ Public Class BondDeferralTests
                    ' The truck: (36,000.00 - 6,000.00) / 60 = 500.00 a month, twelve months taken.
                    Assert.Equal({500D, 6000D, 30000D}, {CDec(l(0)(24)), CDec(l(0)(25)), CDec(l(0)(26))})
                    AssertPostingFileWritten(f, "6100", "1590")
+                   f.Close()
+               End Sub)
+    End Sub
+
+#End Region
+
+#Region "Function keys and labels after an import (issue 21)"
+
+    ' A function label clicked, or a key pressed, as the user does on the screen.
+    Private Shared Sub Press(f As Form, ByVal sLabel As String)
+        Dim lbl As Label = CType(f.GetType().GetProperty(sLabel, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Label)
+        Assert.True(lbl.Visible, sLabel & " is not shown")
+        CallPrivate(lbl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
+    Private Shared Sub PressKey(f As Form, ByVal k As Keys)
+        CallPrivate(f, "OnKeyDown", New KeyEventArgs(k))
+    End Sub
+
+    ' Reports (press) with the journal voucher (row iRow of the report selection) writes the
+    ' posting file with the accounts of the records.
+    Private Shared Sub AssertReportsPostJournal(f As Form, press As Action, ByVal iRow As Integer, ParamArray saAccounts() As String)
+        If File.Exists(ModDocVALREREL.smUSCcopyfile) Then File.Delete(ModDocVALREREL.smUSCcopyfile)
+        Using c As New ScreenCloser(f) With {.OptionRow = iRow}
+            press()
+            Application.DoEvents()
+        End Using
+        Assert.True(File.Exists(ModDocVALREREL.smUSCcopyfile), "no posting file")
+        Dim sPosting As String = File.ReadAllText(ModDocVALREREL.smUSCcopyfile)
+        For Each sAccount As String In saAccounts
+            Assert.Contains(sAccount, sPosting)
+        Next
+    End Sub
+
+    ' Copy (press) puts the schedule on the Clipboard.
+    Private Shared Sub AssertCopied(f As Form, press As Action, ByVal sFigure As String)
+        Clipboard.SetText("nothing")
+        Using c As New ScreenCloser(f)
+            press()
+            Application.DoEvents()
+        End Using
+        Assert.Contains(sFigure, Clipboard.GetText())
+    End Sub
+
+    ' 015 (also 014, 016 and U02): F3 copies the schedule, the annual contract's 1,000.00 of
+    ' December 2024 among it; F2's journal voucher writes the posting file.
+    <Fact>
+    Public Sub MonthlyRecognitionKeysCopyAndPost()
+        StartScreen("15")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL15, "Deferrals.txt")
+                   AssertCopied(f, Sub() PressKey(f, Keys.F3), "1000.00")
+                   AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F2), 1, "2400", "4100")
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' 018: the same keys.
+    <Fact>
+    Public Sub StraightLineRecognitionKeysCopyAndPost()
+        StartScreen("18")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL18, "Deferrals.txt")
+                   AssertCopied(f, Sub() PressKey(f, Keys.F3), "1000.00")
+                   AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F2), 1, "2400", "4100")
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' 020: the labels Copy F3 and Reports F2 the import shows; the sponsorship's 9,000.00 is
+    ' recognized in the days of 2024.
+    <Fact>
+    Public Sub DateToDateLabelsCopyAndPost()
+        StartScreen("20")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt", #1/1/2024#, #1/1/2025#)
+                   AssertCopied(f, Sub() Press(f, "LabelF3"), "9000.00")
+                   AssertReportsPostJournal(f, Sub() Press(f, "LabelF2"), 1, "2400", "4100")
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' 061: Paste F6 imports, then Copy F3 and Reports F2 show: the truck's 500.00 a month is
+    ' copied and the journal voucher (third report) posts.
+    <Fact>
+    Public Sub DepreciationLabelsPasteCopyAndPost()
+        StartScreen("61")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL61, "Depreciation.txt")
+                   moddata.almRecords = New ArrayList
+                   Using c As New ScreenCloser(f)
+                       Press(f, "LabelF6")
+                       Application.DoEvents()
+                   End Using
+                   Assert.Equal(2, ContractRecords().Count)
+                   AssertCopied(f, Sub() Press(f, "LabelF3"), "500.00")
+                   AssertReportsPostJournal(f, Sub() Press(f, "LabelF2"), 2, "6100", "1590")
                    f.Close()
                End Sub)
     End Sub
