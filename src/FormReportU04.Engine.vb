@@ -349,11 +349,6 @@ Partial Public Class FormReportU04
             dJournalSwitches += dmJournalAmount
             If smJournalDorC = "D" Then smJournalDorC = "C" Else smJournalDorC = "D"
         End If
-        If smJournalDorC = "D" Then
-            daWorker(2) += dmJournalAmount
-        Else
-            daWorker(3) += dmJournalAmount
-        End If
     End Sub
 
     ''' <summary>

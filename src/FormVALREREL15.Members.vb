@@ -14,6 +14,9 @@ Partial Public Class FormVALREREL15
     Private Sub FormVALREREL15_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = samCompanies(imCompanyNumber, 4)
         qsubSetFormSizes(Me)
+        ' Opened for U02 or U04 from the System Menu, the screen names its working files (copy and
+        ' posting file) as the Amortization Schedules menu names them before it opens the screen.
+        If smAPPU <> "VALREREL" Then modsetVALRERELWorkingFileNames(smUSCchoice)
         AddHandler ListView1.DoubleClick, AddressOf ListView1_DoubleClick
         psubMyMainMenu()
         psubInitialize()

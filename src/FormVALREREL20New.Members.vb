@@ -11,6 +11,9 @@ Partial Public Class FormVALREREL20New
     Private Sub FormVALREREL20New_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = samCompanies(imCompanyNumber, 4)
         qsubSetFormSizes(Me)
+        ' Opened for U02 or U04 from the System Menu, the screen names its working files (copy and
+        ' posting file) as the Amortization Schedules menu names them before it opens the screen.
+        If smAPPU <> "VALREREL" Then modsetVALRERELWorkingFileNames(smUSCchoice)
         AddHandler ListView1.DoubleClick, AddressOf ListView1_DoubleClick
         psubMyMainMenu()
         psubInitialize()
@@ -155,6 +158,12 @@ Partial Public Class FormVALREREL20New
         alFormOptionArray = New ArrayList
         alFormOptionArray.Add("Trial Balance: records, calculations and subtotals by general ledger accounts.  Print and sort options")
         alFormOptionArray.Add("Journal Voucher and general ledger posting file (Change level of detail using File menu: " & mMenuF6.Text.Replace("&", "") & ")")
+        ' U04 also offers the reports of its Report Options screen, from the company's Reports file.
+        Dim alReports As New ArrayList
+        If smAPPU = "U04" Then alReports = modDataFunReadAnyFile(samCompanies(0, 14), "Reports")
+        For Each sReport As String In alReports
+            alFormOptionArray.Add(Split(sReport, cmChar)(0))
+        Next
         Dim smsg As String = smFeed & "Please double click desired report." & smFeed & smFeed & cmChar & "Report"
         Dim sanswer As String = ModForm.qfunOptionBox(Me, smsg, "Report Selection", "C", "C", "", True)
         Me.Refresh()
@@ -173,11 +182,40 @@ Partial Public Class FormVALREREL20New
             Case 1
                 oThread = New System.Threading.Thread(AddressOf psubF8ThreadForJV)
                 qsubPBarStartoThread(Me, "Journal Voucher")
+            Case Is > 1
+                psubU04Reports(iselect - 1, Split(alReports(iselect - 2) & cmChar, cmChar))
         End Select
         alGraph = New ArrayList
         If alGraphTemp.Count > 0 Then alGraph.AddRange(alGraphTemp)
         imRVWidthReportNumber = 1
+        ListView1.Focus()
         Me.Cursor = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' U04's report iReport (title and tasks in saReport) on its Report Options screen: the pasted
+    ''' records, less the subtotal, skip and error rows, become the master file after the Default
+    ''' record, and FormReportU04 reads them, calculates their days for its dates as U04 does, and
+    ''' prints the journal voucher and writes the upload file.
+    ''' </summary>
+    Private Sub psubU04Reports(ByVal iReport As Integer, ByVal saReport() As String)
+        imReportNumber = iReport
+        samReports(0, 1) = saReport(0)
+        samReports(0, 2) = saReport(1)
+        Dim alMaster As New ArrayList
+        alMaster.Add(modfundataReturnADefaultRecord())
+        For Each s As String In almRecords
+            modUnpack(s)
+            Select Case UCase(samRecord(1))
+                Case "ST", "GT", "SC", "SD", "SKIP", "ERROR"
+                Case Else
+                    alMaster.Add(s)
+            End Select
+        Next
+        modDatasubSaveAnyFile(sqFileMaster, "Master File", alMaster, True)
+        bmodU04CalculateActualDays = True
+        qfunOpenAForm(Me, "REPORTSU04")
+        bmodU04CalculateActualDays = False
     End Sub
 
     Private Sub psubPrintListView()

@@ -585,6 +585,101 @@ Public Class LedgerTests
         Assert.Equal(9000D, Math.Abs(CDec(sa(25))))
     End Sub
 
+#Region "U02 and U04 after a paste: keys, labels and the Report Options screen (issue 21)"
+
+    ' U02: after a paste, F2's journal voucher (second report) writes the posting file with the
+    ' SD and SC accounts.
+    <Fact>
+    Public Sub U02ReportsKeyPostsTheJournalVoucher()
+        StartCompany(13)
+        ModCustomer.psubModCustomerPPQ()
+        ModDocVALREREL.smUSCchoice = "1"
+        Dim sPosting As String = ""
+        RunSta(Sub()
+                   Using f As New FormVALREREL15
+                       f.Show()
+                       Application.DoEvents()
+                       f.DP1.Value = #12/31/2024#
+                       CopyRows("Deferrals.txt")
+                       Using tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
+                           CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F6))
+                       End Using
+                       If File.Exists(ModDocVALREREL.smUSCcopyfile) Then File.Delete(ModDocVALREREL.smUSCcopyfile)
+                       Using tmrOption As System.Windows.Forms.Timer = WhenShown("FormOptionBox", AddressOf PickSecondRow),
+                             tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
+                           CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F2))
+                       End Using
+                       sPosting = File.ReadAllText(ModDocVALREREL.smUSCcopyfile)
+                   End Using
+               End Sub)
+        Assert.Contains("2400", sPosting)
+        Assert.Contains("4100", sPosting)
+    End Sub
+
+    ' The report selection answered with its second row, or with the row in the option box's Tag.
+    Private Shared Sub PickSecondRow(o As Form)
+        If Equals(o.Tag, "answered") Then Return
+        Dim lv As ListView = CType(o, FormOptionBox).ListView1
+        lv.Items(If(o.Tag Is Nothing, 1, lv.Items.Count - 1)).Selected = True
+        o.Tag = "answered"
+        CallPrivate(o, "ListView1_DoubleClick", lv, EventArgs.Empty)
+    End Sub
+
+    ' U04: after a paste, the label Reports F2 offers the report of its Report Options screen
+    ' (FormReportU04, the company's Reports file): for the days of 2024 it calculates the pasted
+    ' records again, shows the journal voucher (Totals Only, on screen) and writes the upload file
+    ' (company column 17) with the 12,000.00 both contracts recognized in 2024.
+    <Fact>
+    Public Sub U04ReportsRunTheReportOptionsScreenOnThePastedRecords()
+        Dim sWork As String = StartCompany(14)
+        ModCustomer.psubModCustomerPPQ()
+        ModDocVALREREL.smUSCchoice = "1"
+        moddata.bmodU04CalculateActualDays = True
+        ModCustomer.bEOM = True
+        Dim bUpload As Boolean = moddata.bmUpload
+        moddata.bmUpload = True
+        Try
+            RunSta(Sub()
+                       Using f As New FormVALREREL20New
+                           f.Show()
+                           Application.DoEvents()
+                           f.DP1.Value = #1/1/2024#
+                           f.DP2.Value = #1/1/2025#
+                           CallPrivate(f, "pfunAssignDays")
+                           CopyRows("DateToDate.txt")
+                           Using tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
+                               CallPrivate(f, "LabelF_MouseUp", f.LabelF6, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                           End Using
+                           Using tmrOption As System.Windows.Forms.Timer = WhenShown("FormOptionBox", Sub(o As Form)
+                                                                                                         If o.Tag Is Nothing Then o.Tag = "last"
+                                                                                                         PickSecondRow(o)
+                                                                                                     End Sub),
+                                 tmrReport As System.Windows.Forms.Timer = WhenShown("FormReportU04", Sub(o As Form)
+                                                                                                         Dim r As FormReportU04 = CType(o, FormReportU04)
+                                                                                                         If Equals(r.Tag, "run") Then Return
+                                                                                                         r.Tag = "run"
+                                                                                                         r.tboxCalcFrom.Text = "01/01/2024"
+                                                                                                         r.tboxCalcThru.Text = "12/31/2024"
+                                                                                                         CallPrivate(r, "LabelCRTTotals_MouseUp", r.LabelCRTTotals, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                                                                         r.Close()
+                                                                                                     End Sub),
+                                 tmrView As System.Windows.Forms.Timer = WhenShown("PrintPreviewDialog", Sub(o As Form) o.Close())
+                               CallPrivate(f, "LabelF_MouseUp", f.LabelF2, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                           End Using
+                       End Using
+                   End Sub)
+        Finally
+            moddata.bmodU04CalculateActualDays = False
+            ModCustomer.bEOM = False
+            moddata.bmUpload = bUpload
+        End Try
+        Dim sUpload As String = File.ReadAllText(Path.Combine(sWork, ModCustomer.samCompanies(0, 17)))
+        Assert.Contains("D00001200000", sUpload)
+        Assert.Contains("C00001200000", sUpload)
+    End Sub
+
+#End Region
+
     ' U05: pasted postings (account, amount, description) are processed (F7) into the upload file,
     ' which goes on the Clipboard; the Clipboard window then lists its rows.
     <Fact>
