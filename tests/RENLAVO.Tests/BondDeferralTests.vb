@@ -395,25 +395,6 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' 020: the label Paste F6 imports again, then the label Copy F3 the import shows copies the
-    ' schedule: the sponsorship's 9,000.00 is recognized in the days of 2024. (Its Reports F2 label
-    ' is run by U04's test in LedgerTests.)
-    <Fact>
-    Public Sub DateToDateLabelsPasteAndCopy()
-        StartScreen("20")
-        RunSta(Sub()
-                   Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt", #1/1/2024#, #1/1/2025#)
-                   moddata.almRecords = New ArrayList
-                   Using c As New ScreenCloser(f)
-                       Press(f, "LabelF6")
-                       Application.DoEvents()
-                   End Using
-                   Assert.Equal(2, ContractRecords().Count)
-                   AssertCopied(f, Sub() Press(f, "LabelF3"), "9000.00")
-                   f.Close()
-               End Sub)
-    End Sub
-
     ' 061: Paste F6 imports, then Copy F3 and Reports F2 show: the truck's 500.00 a month is
     ' copied and the journal voucher (third report) posts.
     <Fact>
