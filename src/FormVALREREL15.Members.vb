@@ -14,6 +14,9 @@ Partial Public Class FormVALREREL15
     Private Sub FormVALREREL15_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = samCompanies(imCompanyNumber, 4)
         qsubSetFormSizes(Me)
+        ' Opened for U02 or U04 from the System Menu, the screen names its working files (copy and
+        ' posting file) as the Amortization Schedules menu names them before it opens the screen.
+        If smAPPU <> "VALREREL" Then modsetVALRERELWorkingFileNames(smUSCchoice)
         AddHandler ListView1.DoubleClick, AddressOf ListView1_DoubleClick
         psubMyMainMenu()
         psubInitialize()
@@ -178,6 +181,9 @@ Partial Public Class FormVALREREL15
             oThread = New System.Threading.Thread(AddressOf psubF6ThreadForPPQ)
             qsubPBarStartoThread(Me, "Importing a file")
         End If
+        ' Under Mono the list does not get the keyboard back from a closed dialog by itself, so
+        ' F2 and F3 would go unheard; it is given focus again.
+        ListView1.Focus()
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
     End Sub
@@ -243,6 +249,7 @@ Partial Public Class FormVALREREL15
         alGraph = New ArrayList
         If alGraphTemp.Count > 0 Then alGraph.AddRange(alGraphTemp)
         imRVWidthReportNumber = 1
+        ListView1.Focus()
         Me.Cursor = Cursors.Default
     End Sub
 
