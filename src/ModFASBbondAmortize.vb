@@ -127,10 +127,18 @@ Module ModFASBbondAmortize
 
     ''' <summary>
     ''' The bond's monthly payment stream: ModFASBConvertibleCostBasis builds it for par and cost
-    ''' basis bonds alike.
+    ''' basis bonds alike. An Omnibus record (040/059) keeps its Start and Original values in 31 to
+    ''' 57: the stream is handed the record's coupon (40, 39) and EIR (34) with no sale (31), new
+    ''' rate (37), call (43, 44) or sale EIR (46), and 31 to 57 are put back after it.
     ''' </summary>
     Friend Function modfunFASBBondPaymentStream(ByVal bBumpYIELD As Boolean, ByVal sCalcMonth As String, ByVal sEarly As String) As ArrayList
-        Return ModFASBConvertibleCostBasis.modfunFASBConvertibleBondPaymentStreamCostBasis(bBumpYIELD, sCalcMonth, sEarly)
+        If smUSCchoice <> "40" AndAlso smUSCchoice <> "59" Then Return ModFASBConvertibleCostBasis.modfunFASBConvertibleBondPaymentStreamCostBasis(bBumpYIELD, sCalcMonth, sEarly)
+        Dim saOmnibus() As String = CType(samRecord.Clone(), String())
+        samRecord(31) = "" : samRecord(34) = samRecord(16) : samRecord(37) = "" : samRecord(39) = samRecord(1) : samRecord(40) = samRecord(1)
+        samRecord(43) = "" : samRecord(44) = "100" : samRecord(46) = "0"
+        Dim alStream As ArrayList = ModFASBConvertibleCostBasis.modfunFASBConvertibleBondPaymentStreamCostBasis(bBumpYIELD, sCalcMonth, sEarly)
+        Array.Copy(saOmnibus, 31, samRecord, 31, samRecord.Length - 31)
+        Return alStream
     End Function
 
     ''' <summary>

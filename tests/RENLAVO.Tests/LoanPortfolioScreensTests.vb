@@ -421,4 +421,19 @@ Public Class LoanPortfolioScreensTests
 
 #End Region
 
+    ' V6 (040): Omnibus40.txt (Start Jan 2026) imported by Open Excel (F7) as of March 2026: P40-2,
+    ' 200,000 at 4% bought at 98 on 01/01/2025, carries 2025's stream (730.64 recognized) into its
+    ' start and recognizes 64.02 in March, 915.84 in all.
+    <Fact>
+    Public Sub OmnibusPackageIsImportedAndCalculated()
+        StartVALREREL("40", "40")
+        RunSta(Sub()
+                   Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 3, 31))
+                   Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
+                   Assert.True(rows.Any(Function(r) r.StartsWith("P40-2|4.44685|") AndAlso r.Contains("|64.02|915.84|")), f.RTB2.Text & String.Join(vbLf, rows))
+                   f.Close()
+               End Sub)
+    End Sub
+
 End Class
