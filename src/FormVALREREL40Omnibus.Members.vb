@@ -258,4 +258,13 @@ Partial Class FormVALREREL40Omnibus
         qsubMoveCursor(alMoveCursorArray)
     End Sub
 
+    ' A double click on a package row shows its schedule; the rows follow almRecords, the totals
+    ' rows after them have no record.
+    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
+        qsubGetListViewIndex(ListView1)
+        If qIndex < 0 OrElse qIndex >= almRecords.Count Then Exit Sub
+        modUnpack(CStr(almRecords(qIndex)))
+        psubDisplayASchedule()
+    End Sub
+
 End Class
