@@ -217,8 +217,8 @@ Partial Class FormVALREREL40Omnibus
         bThisIsSecondPass = False
     End Sub
 
-    ' The worksheet columns this screen reads (A to Z).
-    Private Const iMaxImportColumns As Integer = 26
+    ' The worksheet columns this screen reads (A to BZ: twelve month groups and the delay column).
+    Private Const iMaxImportColumns As Integer = 78
     Private sExcelReportFileNameOpened As String = ""
 
     ''' <summary>

@@ -436,4 +436,19 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
+    ' V6 (140): the Omnibus screen with paydowns entered as balances: Omnibus140.txt's package
+    ' (through column AF) is paid down to a 90,000 balance on February 15 and recognizes 67.95 in
+    ' December 2026, its EIR solved again after the paydown.
+    <Fact>
+    Public Sub OmnibusPaydownBalancesAreImported()
+        StartVALREREL("140", "40")
+        RunSta(Sub()
+                   Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus140.txt", New Date(2026, 12, 31))
+                   Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
+                   Assert.True(rows.Any(Function(r) r.StartsWith("P140-1|6.16454|5,000.00|67.95|1,292.94|3,707.06|90,000.00|")), f.RTB2.Text & String.Join(vbLf, rows))
+                   f.Close()
+               End Sub)
+    End Sub
+
 End Class
