@@ -217,8 +217,8 @@ Partial Class FormVALREREL40Omnibus
         bThisIsSecondPass = False
     End Sub
 
-    ' The worksheet columns this screen reads (A to Z).
-    Private Const iMaxImportColumns As Integer = 26
+    ' The worksheet columns this screen reads (A to BZ: twelve month groups and the delay column).
+    Private Const iMaxImportColumns As Integer = 78
     Private sExcelReportFileNameOpened As String = ""
 
     ''' <summary>
@@ -256,6 +256,15 @@ Partial Class FormVALREREL40Omnibus
         End Try
         Me.Cursor = Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
+    End Sub
+
+    ' A double click on a package row shows its schedule; the rows follow almRecords, the totals
+    ' rows after them have no record.
+    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
+        qsubGetListViewIndex(ListView1)
+        If qIndex < 0 OrElse qIndex >= almRecords.Count Then Exit Sub
+        modUnpack(CStr(almRecords(qIndex)))
+        psubDisplayASchedule()
     End Sub
 
 End Class
