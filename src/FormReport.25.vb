@@ -122,6 +122,8 @@ Partial Public Class FormReport
         dCalcDollarsRemainEnd = 0
         dCalcDollarsTermBegin = 0
         dCalcDollarsTermEnd = 0
+        dAmountWeightedTermBegin = 0
+        dAmountWeightedTermEnd = 0
         Dim xxx, dEndedTerm As Decimal
         xxx = 0
         dEndedTerm = 0

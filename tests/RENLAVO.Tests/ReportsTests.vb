@@ -386,7 +386,8 @@ Public Class ReportsTests
 
     ' Future Projections (System Menu "Future Projections": report 97 and its own task stream)
     ' for January through December 2026: the summary page on the print preview, one row a month,
-    ' and the same rows saved to the export file.
+    ' and the same rows saved to the export file. The projection is run twice from the screen
+    ' (Yes to run another report): the second shows the same dollar weighted averages.
     <Fact>
     Public Sub FutureProjectionsShowEachMonthAndSaveTheExportFile()
         RequirePrinter()
@@ -396,9 +397,14 @@ Public Class ReportsTests
         ModCustomer.bmReportPrinter = False
         bmUseReportView = True
         Dim alMessages As New List(Of String)
-        Dim alRows As List(Of String) = RunReport("Future Projections Report", "READ CW00 FP00 SW01 PW97 FE00", alMessages, "12/31/2026")
-        ' Only the screen's own question after a projection: run another report.
-        Assert.True(alMessages.Count = 1 AndAlso alMessages(0).StartsWith("Run another report?"), String.Join(vbLf, alMessages))
+        Dim alRows As List(Of String) = RunReport("Future Projections Report", "READ CW00 FP00 SW01 PW97 FE00", alMessages, "12/31/2026",
+            onScreen:=Sub(f) f.GetType().GetMethod("psubF4", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing))
+        ' Only the screen's own question after each projection: run another report.
+        Assert.True(alMessages.Count = 2 AndAlso alMessages.All(Function(s) s.StartsWith("Run another report?")), String.Join(vbLf, alMessages))
+        Dim alAverages As List(Of String) = alRows.Where(Function(s) s.Contains(" X Term = ")).ToList()
+        ' Two lines a run, the first and the last month (2026 Dec: 7.26 months X Term).
+        Assert.Equal(4, alAverages.Count)
+        Assert.Equal(alAverages.Take(2), alAverages.Skip(2))
         Dim sAll As String = String.Join(vbLf, alRows)
         Assert.Contains("Projection period of 12 months: January 2026 Through December 2026", sAll)
         ' October: the premium (1,000.00 a month), the software (200.00 from July) and the rent
