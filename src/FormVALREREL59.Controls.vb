@@ -57,28 +57,18 @@ Partial Class FormVALREREL59
     Private sPD As String
     Private sScheduleBeginDate As String
 
-    Private bDisplayTheirLoanID As Boolean
     Private bDoingIssueCosts As Boolean
     Private bDoingRowHeaderReport As Boolean
-    Private bIamAfile As Boolean
     Private bIncludeDetail As Boolean
     Private bIncludeTheJournal As Boolean
     Private bInterestAccrualReport As Boolean
     Private bInterestAmoNETreport As Boolean
-    Private bIWasCalledByImport As Boolean
     Private bNewRecordsReport As Boolean
     Private bParAmortizationReport As Boolean
     Private bTakeAllThisMonth As Boolean
     Private bZeroBalanceReport As Boolean
-    Private dOurTerm As Double
-    Private dpaymentsperyear As Double
-    Private dTerm As Double
-    Private dtermballoon As Double = 0.0R
-    Private menuFileCopy As ToolStripMenuItem
-    Private menuFileOpen As ToolStripMenuItem
     Private sAccrualJVisFor As String
     Private sExtraReportTitle As String
-    Private sOriginalPaymentsPerYear As String
     Private sParAmortizeThruDate As String
 
 End Class

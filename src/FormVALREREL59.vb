@@ -6,7 +6,7 @@ Partial Public Class FormVALREREL59
     Friend WithEvents RTB1 As System.Windows.Forms.RichTextBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
 
-    Private dChanges() As Double
+    Private dChanges(5) As Double
 
     'THIS CODE WRITTEN 6/17/2001
     Private iEndingFiscalMonth As Integer
@@ -22,7 +22,7 @@ Partial Public Class FormVALREREL59
     Private sRTB2 As String
     Private alPastedArray As ArrayList
     Private sWasDate As String
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
 
     Private sCalcDate As String
     Private bUseYield As Boolean

@@ -301,6 +301,27 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' V6 (059): one record pasted by Paste F6 as Excel copies it: B59-1, 5,000,000 at 5% bought at
+    ' 98 over 2024-2028 (360 days) yields 5.45796%, so January 2024 earns 22,286.67 on 4,900,000
+    ' against its 20,833.33 coupon and recognizes 1,453.34; Copy Schedule F3 copies the schedule.
+    <Fact>
+    Public Sub OneRecordIsPastedAndItsScheduleCopied()
+        StartVALREREL("59", "59")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL59
+                   f.Show()
+                   Application.DoEvents()
+                   Clipboard.SetDataObject(Join({"ID", "Par", "Purchase", "Maturity", "Rate", "Price", "Days"}, vbTab) & vbCrLf & Join({"B59-1", "5000000", "01/01/2024", "12/31/2028", "5", "98", "360"}, vbTab) & vbCrLf)
+                   Using c As New ScreenCloser(f)
+                       CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F6))
+                       Assert.Equal("5.45796", moddata.samRecord(16))
+                       CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F3))
+                       Assert.Contains(Join({"Jan'2024", "20,833.33", "20,833.33", "1,453.34", "22,286.67", "5,000,000.00", "98,546.66", "4,901,453.34"}, vbTab), Clipboard.GetText())
+                       f.Close()
+                   End Using
+               End Sub)
+    End Sub
+
     ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
     ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted.
     <Fact>
