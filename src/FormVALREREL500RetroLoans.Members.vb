@@ -111,6 +111,22 @@ Partial Class FormVALREREL500RetroLoans
     End Sub
 
 
+    ''' <summary>
+    ''' A double click on a record's row opens its Excel schedule, as Label1 and the import's note
+    ''' offer: the record's worksheet rows (pfunBuildExcelInterface) are written with their
+    ''' formulas, saved and handed to Excel by modExcelVALREREL500 with its display on.
+    ''' </summary>
+    Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles ListView1.DoubleClick
+        qsubGetListViewIndex(ListView1)
+        If qIndex < 0 OrElse qIndex >= alIDindex.Count OrElse Not IsNumeric(alIDindex(qIndex)) Then Exit Sub
+        Cursor = Cursors.WaitCursor
+        modUnpack(almRecords(CInt(alIDindex(qIndex))))
+        Dim alReturn As ArrayList = modExcelVALREREL500(pfunBuildExcelInterface(), True, sWasDate, sParAmortizeThruDate)
+        ModExcelFormulas.modExcelCloseVariables()
+        Cursor = Cursors.Default
+        If UCase(CStr(alReturn(0))) <> "OK" Then qsubOK(Join(alReturn.ToArray(), ""), "Error")
+    End Sub
+
     ' The listing of the screen for the report view, as screen 072's.
     Private Sub psubPrintListViewThread()
 

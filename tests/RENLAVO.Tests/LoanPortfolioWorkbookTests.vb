@@ -206,6 +206,42 @@ Partial Public Class ExcelTests
         RetroLoanWorkbookHoldsTheSchedule("Loans502.txt", True)
     End Sub
 
+    ' 500: Loans500Yields.txt as of December 2026; a double click on T500-1's row (1,200,000 at 5%
+    ' bought at 98) saves its worksheet with the formulas and hands it to Excel: its yield and
+    ' December's recognition (row 49) are the screen's 6.02872% and 339.77.
+    <Fact>
+    Public Sub Retro500WorkbookIsTheScheduleOfTheDoubleClickedLoan()
+        LoanPortfolioScreensTests.StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Dim sBook As String = RetroWorkbookPath()
+        If File.Exists(sBook) Then File.Delete(sBook)
+        Dim sOpened() As String
+        Using excel As New ExcelProgramOnPath
+            Try
+                RunSta(Sub()
+                           Dim f As New FormVALREREL500RetroLoans
+                           LoanPortfolioScreensTests.ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500Yields.txt", New Date(2026, 12, 31))
+                           Using answerer As New MessageAnswerer
+                               OpenSchedule(f, "T500-1")
+                           End Using
+                           f.Close()
+                       End Sub)
+            Finally
+                ModFASB.bmVALREREL72BusinessVersion = False
+                ModFASB.bmVALREREL72IsOmnibus = False
+            End Try
+            sOpened = excel.Opened(1)
+        End Using
+        Assert.Equal({sBook}, sOpened)
+        Using wb As New XLWorkbook(sBook)
+            Dim ws As IXLWorksheet = wb.Worksheet(1)
+            Assert.True(ws.Cell("B1").GetText() = "T500-1", SheetText(ws))
+            Assert.Equal(0.0602872, ws.Cell("B7").GetDouble(), 7)
+            Assert.Equal(339.77, ws.Cell("G49").GetDouble())
+        End Using
+    End Sub
+
     ' 501 imports through File, "Open Excel"; as a demo it offers the sample workbook
     ' RetroRecords.xlsx of the current folder, here a copy of Loans502.txt.
     <Fact>
