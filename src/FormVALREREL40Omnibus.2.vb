@@ -17,7 +17,7 @@ Partial Public Class FormVALREREL40Omnibus
     Private iAmScheduleTotalLines As Integer
     Private sRTB2 As String
     Private sWasDate As String
-    Private bTheyPasted As Boolean
+    Private bTheyPasted As Boolean = True
     Private bUseYield As Boolean
     Private iAmImportErrorCount As Integer
     ' The recap's bucket codes, premium first and discount second, as the bond screens hold them.

@@ -142,6 +142,25 @@ Partial Class FormVALREREL40Omnibus
     End Function
 
 
+    ' The function keys act as on the twin screen FormVALREREL59, each only while its label is
+    ' shown; the form previews the keys, so they reach it while the list has the focus.
+    Private Sub FormVALREREL40Omnibus_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+        smKeyDown = CType(e.KeyCode, String)
+        Select Case e.KeyCode
+            Case Keys.Escape : psubEscape()
+            Case Keys.F1 : psubF1()
+            Case Keys.F3 : If LabelF3.Visible Then btnf3_Click(sender, New System.EventArgs)
+            Case Keys.F4 : If LabelF4.Visible Then psubEscape()
+            Case Keys.F6 : If LabelF6.Visible Then btnf6_Click(sender, New System.EventArgs)
+            Case Keys.F7 : btnf7_Click(sender, New System.EventArgs)
+            Case Keys.F8 : If LabelF8.Visible Then btnf8_Click(sender, New System.EventArgs)
+        End Select
+    End Sub
+
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp
+        If e.Button = MouseButtons.Left Then FormVALREREL40Omnibus_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
+    End Sub
+
     Private Sub btnf6_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         psubF6()
     End Sub
@@ -162,6 +181,8 @@ Partial Class FormVALREREL40Omnibus
             iSecondPeriodMonths = 0
             bIAmLoaded = True
         End If
+        ' Row 2's Start month is read again on each run, for the calendar month now set.
+        sStartDate = ""
         Label1.Visible = False
         Cursor = Cursors.WaitCursor
         LabelF2.Visible = False
@@ -179,6 +200,9 @@ Partial Class FormVALREREL40Omnibus
                 qsubPBarStartoThread(Me, "Importing")
             End If
         End If
+        ' The thread enables the Reports and New Year menus: their labels follow them.
+        LabelF8.Visible = mmenuF8.Enabled
+        LabelF3.Visible = mMenuF3.Enabled
         If bmCancelPBar Then
             bmCancelPBar = False
             qsubOK("All records may not be accounted for.", "Operation canceled")

@@ -30,6 +30,7 @@ Partial Public Class FormVALREREL40Omnibus
         Dim sDone As String = "New Year data has been copied:  " & (alExcelNextMonthOut.Count - 2) & " records plus Rows 1 and 2." & smFeed & smFeed
         sDone &= "In Excel, click cell A1 of the new worksheet and click the Excel Paste icon." & smFeed
         qsubOK(sDone, "Initialize a New Year")
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
     End Sub
 

@@ -23,6 +23,8 @@ Partial Public Class FormVALREREL40Omnibus
         imRVWidthReportNumber = 1
         alGraph = New ArrayList
         If alScreenGraph.Count > 0 Then alGraph.AddRange(alScreenGraph)
+        ' Under Mono the list does not get the keyboard back from a closed report by itself.
+        ListView1.Focus()
     End Sub
 
     ''' <summary>
