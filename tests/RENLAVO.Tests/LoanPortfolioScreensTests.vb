@@ -133,6 +133,8 @@ Public Class LoanPortfolioScreensTests
         Friend ReadOnly Messages As New List(Of String)
         ' The row picked in the report selection (option box); closed unanswered when below 0.
         Friend OptionRow As Integer = -1
+        ' The answer to a question box when not its default (e.g. "Y").
+        Friend Answer As String = ""
 
         Sub New(ByVal fScreen As Form)
             screen = fScreen
@@ -156,10 +158,13 @@ Public Class LoanPortfolioScreensTests
                                   End Sub)
                     Continue For
                 End If
+                ' A value asked for (FormGetOneValue) is given as shown, as after Enter.
+                If TypeOf f Is FormGetOneValue Then f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK) : Continue For
                 If TypeOf f Is FormMessageBox Then Messages.Add(CType(f, FormMessageBox).RTB1.Text)
                 If TypeOf f Is FormError Then Messages.Add(moddata.smHelpDescription)
+                If TypeOf f Is FormReportView Then Messages.Add(String.Join(vbLf, ModListView.MLV.ToArray()))
                 f.BeginInvoke(Sub()
-                                  If TypeOf f Is FormMessageBox Then moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                                  If TypeOf f Is FormMessageBox Then moddata.smMsgBox(1) = Left(Answer & Trim(moddata.smMsgBox(3)) & "Y", 1)
                                   f.Close()
                               End Sub)
             Next
@@ -197,12 +202,12 @@ Public Class LoanPortfolioScreensTests
     End Function
 
     ' The journal voucher of the month (F8): the posting file samCompanies(0, 17) is written.
-    Friend Shared Function PostingFile(f As Form, sRoutine As String, iOptionRow As Integer) As String
+    Friend Shared Function PostingFile(f As Form, sRoutine As String, iOptionRow As Integer, ParamArray args() As Object) As String
         Dim sPosting As String = ModCustomer.samCompanies(0, 17)
         If File.Exists(sPosting) Then File.Delete(sPosting)
         Dim sShown As String
         Using c As New ScreenCloser(f) With {.OptionRow = iOptionRow}
-            CallPrivate(f, sRoutine)
+            CallPrivate(f, sRoutine, args)
             Application.DoEvents()
             sShown = String.Join(" / ", c.Messages)
         End Using
@@ -447,6 +452,57 @@ Public Class LoanPortfolioScreensTests
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus140.txt", New Date(2026, 12, 31))
                    Dim rows = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))).ToList()
                    Assert.True(rows.Any(Function(r) r.StartsWith("P140-1|6.16454|5,000.00|67.95|1,292.94|3,707.06|90,000.00|")), f.RTB2.Text & String.Join(vbLf, rows))
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V6 (040): Omnibus40.txt imported as of December 2026 shows Reports F8 and New Year F3; the
+    ' F8 key's trial balance stream posts the month's 141.69 recognition.
+    <Fact>
+    Public Sub OmnibusReportsKeyPostsTheMonth()
+        StartVALREREL("40", "40")
+        RunSta(Sub()
+                   Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
+                   Dim sPosting As String = PostingFile(f, "OnKeyDown", 1, New KeyEventArgs(Keys.F8))
+                   Assert.Contains(vbTab & "141.69", sPosting)
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V6 (040): the Reports label's cash flow projection (report 7, 12 months asked) pays P40-1's
+    ' 100,000 at 5% off over its 48 remaining months at 2,302.93 a month.
+    <Fact>
+    Public Sub OmnibusReportsLabelProjectsTheCashFlow()
+        StartVALREREL("40", "40")
+        RunSta(Sub()
+                   Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   Using c As New ScreenCloser(f) With {.OptionRow = 7}
+                       CallPrivate(f, "LabelF_MouseUp", f.LabelF8, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                       Application.DoEvents()
+                       Assert.Contains("2,302.93", String.Join(vbLf, c.Messages))
+                   End Using
+                   f.Close()
+               End Sub)
+    End Sub
+
+    ' V6 (040): New Year (F3 label), answered Yes, writes the next worksheet: Start January 2027 in
+    ' A2 and P40-1 with its December book value 95,880.91 as its new Start value.
+    <Fact>
+    Public Sub OmnibusNewYearLabelWritesTheNextWorksheet()
+        StartVALREREL("40", "40")
+        RunSta(Sub()
+                   Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   Using c As New ScreenCloser(f) With {.Answer = "Y"}
+                       CallPrivate(f, "LabelF_MouseUp", f.LabelF3, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                       Application.DoEvents()
+                   End Using
+                   Dim sNext() As String = File.ReadAllLines(moddata.modDataFunGetUserFolder(ModDocVALREREL.smUSCcopyfile, True))
+                   Assert.StartsWith("StartJan2027" & vbTab, sNext(1))
+                   Assert.Equal("95,880.91", Split(sNext.First(Function(r) r.StartsWith("P40-1")), vbTab)(12))
                    f.Close()
                End Sub)
     End Sub
