@@ -94,6 +94,8 @@ Public Class LoanPortfolioScreensTests
         Next
         moddata.smPPQdemoMessageHasBeenDisplayed = True
         Assert.True(Global.RENLAVO.My.MyApplication.pfunStartUp(sWork))
+        ' The System Menu's Load sizes the report dates the posting file reads.
+        ReDim moddata.amCF(14)
         ModListView.alProgressBar = New ArrayList
         ModCustomer.imCompanyNumber = 18
         ModCustomer.psubmodCustomerInitialize()
@@ -177,8 +179,9 @@ Public Class LoanPortfolioScreensTests
     End Class
 
     ' The screen shown, its calendar month set, and the portfolio file sFile (tests data) imported
-    ' by its own F7: the file named in its import dialog is read (ClassOpenAFile) and calculated.
-    Friend Shared Sub ImportThroughF7(f As Form, dp As DateTimePicker, ofd As OpenFileDialog, sFile As String, dMonth As Date)
+    ' by its own F7 (or press, the key or label that runs it): the file named in its import dialog
+    ' is read (ClassOpenAFile) and calculated.
+    Friend Shared Sub ImportThroughF7(f As Form, dp As DateTimePicker, ofd As OpenFileDialog, sFile As String, dMonth As Date, Optional press As Action = Nothing)
         f.Show()
         Application.DoEvents()
         dp.Value = dMonth
@@ -187,7 +190,7 @@ Public Class LoanPortfolioScreensTests
         GetType(MasterForm).GetField("bqAskFileImportOpenQuestion", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, False)
         f.GetType().GetField("sExcelReportFileNameOpened", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, ofd.FileName)
         Using c As New ScreenCloser(f)
-            CallPrivate(f, "psubF7")
+            If press Is Nothing Then CallPrivate(f, "psubF7") Else press()
             Application.DoEvents()
         End Using
     End Sub
@@ -456,14 +459,14 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (040): Omnibus40.txt imported as of December 2026 shows Reports F8 and New Year F3; the
-    ' F8 key's trial balance stream posts the month's 141.69 recognition.
+    ' V6 (040): Omnibus40.txt imported by the Open Excel label (F7) as of December 2026 shows Reports
+    ' F8 and New Year F3; the F8 key's trial balance stream posts the month's 141.69 recognition.
     <Fact>
     Public Sub OmnibusReportsKeyPostsTheMonth()
         StartVALREREL("40", "40")
         RunSta(Sub()
                    Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
-                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31), Sub() CallPrivate(f, "LabelF_MouseUp", f.LabelF7, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
                    Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
                    Dim sPosting As String = PostingFile(f, "OnKeyDown", 1, New KeyEventArgs(Keys.F8))
                    Assert.Contains(vbTab & "141.69", sPosting)
