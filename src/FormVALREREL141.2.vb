@@ -18,7 +18,7 @@ Partial Public Class FormVALREREL141
         Dim dIncome As Double = 0
         Dim l As Integer
 
-        Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
 
         alindex = New ArrayList
 
@@ -95,7 +95,7 @@ Partial Public Class FormVALREREL141
         sCalcDate = ChangeToMDY(DP1.Value.ToShortDateString)
         sWasDate = sCalcDate
 
-        ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate) + " Recognition"
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate) + " Recognition")
         almRecords = New ArrayList
 
         alFASBErrors = New ArrayList
@@ -164,7 +164,7 @@ Partial Public Class FormVALREREL141
 
         'Make the column heading a safe one IN CASE the row 0 column heading has a mistake.
 
-        ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate) + " Recognition"
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate) + " Recognition")
 
         If Not bThisIsSecondPass Then
             alPass1Interest = New ArrayList
@@ -196,7 +196,7 @@ Partial Public Class FormVALREREL141
             ' With a one-month period the single-month heading set earlier stays.
             If iSecondPeriodMonths > 1 Then
 
-                ListView1.Columns.Item(3).Text = siSecondPeriodText + " Recognition"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = siSecondPeriodText + " Recognition")
 
             End If
 
@@ -1224,11 +1224,11 @@ Partial Public Class FormVALREREL141
 
                                 End Try
 
-                                ListView1.Columns.Item(2).Text = smVALREREL10ImportMultipleFeesTitleForColumnZ
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smVALREREL10ImportMultipleFeesTitleForColumnZ)
                                 ' Marketing changes only the heading;
                                 ' smVALREREL10DeferralDescription still gets the computed title.
                                 If ModCustomer.bmMarketing Then
-                                    ListView1.Columns.Item(2).Text = "Deferral"
+                                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = "Deferral")
                                 End If
 
                                 ModDocVALREREL.smVALREREL10DeferralDescription = smVALREREL10ImportMultipleFeesTitleForColumnZ
@@ -1265,13 +1265,17 @@ Partial Public Class FormVALREREL141
 
                             End If
 
-                            Label1.Visible = True
-                            Label1.BringToFront()
-                            Label1.Refresh()
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                Label1.Visible = True
+                                Label1.BringToFront()
+                                Label1.Refresh()
+                            End Sub)
 
                         End If
-                        mMenuF2.Enabled = True
-                        mMenuF3.Enabled = True
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            mMenuF2.Enabled = True
+                            mMenuF3.Enabled = True
+                        End Sub)
 
                     Else
                         sRTB2 += "No records detected." + smFeed

@@ -675,20 +675,22 @@ Partial Public Class FormVALREREL141
 
             qsubPBarEndoThread()
 
-            If Label1.Visible = True Then
-                If bImportFileIsLoanFile = True Then
-                    LabelFileName.Text = "Loan Import file: " & sLabelFileNameText
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                If Label1.Visible = True Then
+                    If bImportFileIsLoanFile = True Then
+                        LabelFileName.Text = "Loan Import file: " & sLabelFileNameText
 
+                    Else
+                        LabelFileName.Text = "Master File: " & sLabelFileNameText
+                    End If
+
+                    If Len(sCalendarRestrictionDate) > 0 AndAlso ModCustomer.bmMarketing = False Then
+                    End If
+                    ModListView.psubListViewSetHorizontalBar(ListView1, LBar2)
                 Else
-                    LabelFileName.Text = "Master File: " & sLabelFileNameText
+                    LabelFileName.Text = ""
                 End If
-
-                If Len(sCalendarRestrictionDate) > 0 AndAlso ModCustomer.bmMarketing = False Then
-                End If
-                ModListView.psubListViewSetHorizontalBar(ListView1, LBar2)
-            Else
-                LabelFileName.Text = ""
-            End If
+            End Sub)
         Catch ex As Exception
             qsubThreadExError(ex.Message, ex.ToString)
         End Try

@@ -6,7 +6,7 @@ Partial Public Class FormVALREREL310
 
         Dim dExpenseIfNegative As Double = 0
         Dim dIncomeIfNegative As Double = 0
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
         alindex = New ArrayList
 
         ' bDoTotalsOnly is reset from the fixed setting on every call, because it is switched off
@@ -71,7 +71,7 @@ Partial Public Class FormVALREREL310
         sCalcDate = ChangeToMDY(DP1.Value.ToShortDateString)
         'Assumes that all records being imported will be in the sheet (if more than one sheet)
         sWasDate = sCalcDate
-        ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
         almRecords = New ArrayList
         alFASBErrors = New ArrayList
         Dim iProgressBarCount As Integer = alPastedArray.Count 'set up progress bar 1
@@ -121,7 +121,7 @@ Partial Public Class FormVALREREL310
 
         Dim alPaydownRecords As ArrayList = New ArrayList
         Dim sCalcDateWas As String = sCalcDate
-        ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
         If bThisIsSecondPass = False Then
             alPass1Interest = New ArrayList
             alFASBPaymentChangeNumbers = New ArrayList
@@ -136,8 +136,8 @@ Partial Public Class FormVALREREL310
             ' When fees are treated as principal, columns 6 and 7 show payment and interest
             ' instead.
             If bmFASBLoanFeesAreInsteadPrincipal = True Then
-                ListView1.Columns.Item(6).Text = "Payment"
-                ListView1.Columns.Item(7).Text = "Interest"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(6).Text = "Payment")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(7).Text = "Interest")
             End If
         Else 'next month ...
             ' Pins the day to the 15th, which exists in every month, then moves forward
@@ -148,11 +148,11 @@ Partial Public Class FormVALREREL310
             Dim sprior As String = modFunGetAlphaMonth(sCalcDateWas) + "-" + modfunGetAlphaMonthTickYear(sCalcDate)
             sprior += "(" & iSecondPeriodMonths & "mos)"
             ' For a one-month second period, the header keeps the month text set above.
-            If iSecondPeriodMonths > 1 Then ListView1.Columns.Item(3).Text = sprior
+            If iSecondPeriodMonths > 1 Then ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = sprior)
             If bmFASBLoanFeesAreInsteadPrincipal = True Then
-                ListView1.Columns.Item(7).Text = "N/A"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(7).Text = "N/A")
                 If iSecondPeriodMonths = 1 Then
-                    ListView1.Columns.Item(7).Text = "Interest"
+                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(7).Text = "Interest")
                 End If
             End If
         End If
@@ -853,10 +853,10 @@ Partial Public Class FormVALREREL310
                                 Catch ex As Exception
 
                                 End Try
-                                ListView1.Columns.Item(2).Text = smustadd
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smustadd)
                                 ' Marketing mode changes only the header;
                                 ' smVALREREL10DeferralDescription still receives the built text.
-                                If bmMarketing = True Then ListView1.Columns.Item(2).Text = "Deferral" '11/17/18
+                                If bmMarketing = True Then ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = "Deferral") '11/17/18
                                 smVALREREL10DeferralDescription = smustadd
                                 lvi = pfunLVNewWHITEFiller(smVALREREL10ImportMultipleFeesTheirColumnHeaders)
                                 With lvi
@@ -883,12 +883,16 @@ Partial Public Class FormVALREREL310
                                 lvi.SubItems(0).BackColor = FColors.LblError.BackColor
                                 ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
                             End If
-                            Label1.Visible = True
-                            Label1.BringToFront()
-                            Label1.Refresh()
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                Label1.Visible = True
+                                Label1.BringToFront()
+                                Label1.Refresh()
+                            End Sub)
                         End If
-                        mMenuF2.Enabled = True
-                        mMenuF3.Enabled = True
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            mMenuF2.Enabled = True
+                            mMenuF3.Enabled = True
+                        End Sub)
                     Else
                         sRTB2 += "No records detected." + smFeed
                     End If

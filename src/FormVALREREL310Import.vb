@@ -720,37 +720,39 @@ Partial Public Class FormVALREREL310
 
             qsubPBarEndoThread()
 
-            If Label1.Visible Then
-                If bImportFileIsLoanFile Then
-                    LabelFileName.Text = "Loan Import file: " & sLabelFileNameText
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                If Label1.Visible Then
+                    If bImportFileIsLoanFile Then
+                        LabelFileName.Text = "Loan Import file: " & sLabelFileNameText
+                    Else
+
+                        LabelFileName.Text = "Master File: " & sLabelFileNameText
+                    End If
+
+                    Dim sHoldDate As String = ""
+                    ' Characters 1-4 are read as the year and 5-6 as the month number. A shorter value
+                    ' adds no suffix, and a bad month is ignored by the Catch.
+                    If Len(sCalendarRestrictionDate) >= 6 Then
+                        Try
+                            sHoldDate = " for " & modFunGetAlphaFullMonth(sCalendarRestrictionDate.Substring(4, 2))
+                            sHoldDate = sHoldDate & ", " & sCalendarRestrictionDate.Substring(0, 4)
+                            LabelFileName.Text &= sHoldDate
+                        Catch
+                        End Try
+                    End If
+                    If bmMarketing = False Then
+                        LabelFileName.Visible = True
+                        LabelFileName.BringToFront()
+                        LabelFileName.Refresh()
+                    End If
+
+                    psubListViewSetHorizontalBar(ListView1, LBar2)
+
                 Else
+                    LabelFileName.Text = ""
 
-                    LabelFileName.Text = "Master File: " & sLabelFileNameText
                 End If
-
-                Dim sHoldDate As String = ""
-                ' Characters 1-4 are read as the year and 5-6 as the month number. A shorter value
-                ' adds no suffix, and a bad month is ignored by the Catch.
-                If Len(sCalendarRestrictionDate) >= 6 Then
-                    Try
-                        sHoldDate = " for " & modFunGetAlphaFullMonth(sCalendarRestrictionDate.Substring(4, 2))
-                        sHoldDate = sHoldDate & ", " & sCalendarRestrictionDate.Substring(0, 4)
-                        LabelFileName.Text &= sHoldDate
-                    Catch
-                    End Try
-                End If
-                If bmMarketing = False Then
-                    LabelFileName.Visible = True
-                    LabelFileName.BringToFront()
-                    LabelFileName.Refresh()
-                End If
-
-                psubListViewSetHorizontalBar(ListView1, LBar2)
-
-            Else
-                LabelFileName.Text = ""
-
-            End If
+            End Sub)
         Catch ex As Exception
             qsubThreadExError(ex.Message, ex.ToString)
         End Try

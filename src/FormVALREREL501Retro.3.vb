@@ -13,7 +13,7 @@ Partial Public Class FormVALREREL501Retro
 
         smVALREREL502ColumnHeader13 = ""
 
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
         alindex = New ArrayList
         If bAlwaysDoTotalsOnly Then
             bDoTotalsOnly = True
@@ -78,7 +78,7 @@ Partial Public Class FormVALREREL501Retro
         sCalcDate = ChangeToMDY(DP1.Value.ToShortDateString)
 
         sWasDate = sCalcDate
-        ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
         almRecords = New ArrayList
         alFASBErrors = New ArrayList
         Dim iOriginalCountOfLines As Integer
@@ -130,10 +130,10 @@ Partial Public Class FormVALREREL501Retro
         Try 'column header
             Dim sCol13() As String
             sCol13 = Split(alPastedArray.Item(0), cmChar, , vbTextCompare)
-            ListView1.Columns(0).Text = Trim(sCol13(0))
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text = Trim(sCol13(0)))
             saFName(30) = Trim(sCol13(0))
             saShortFName(30) = saFName(30)
-            ListView1.Columns(6).Text = Trim(sCol13(5))
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(6).Text = Trim(sCol13(5)))
             sParOrPrincipal = Trim(sCol13(5))
             sPrincipal = sParOrPrincipal
             saFName(4) = Trim(sCol13(3))
@@ -161,7 +161,7 @@ Partial Public Class FormVALREREL501Retro
         ' the end so that shift does not persist.
         sSaveCalcDate = sCalcDate
         sCalcDateRetain = sSaveCalcDate
-        ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
         ' Pass 1 rebuilds the paydown, balance and rate-change lists. A second pass reuses them
         ' along with the stored pass 1 interest.
         If bThisIsSecondPass = False Then
@@ -176,8 +176,8 @@ Partial Public Class FormVALREREL501Retro
                 alPaydownErrorList = pfunCreatePaydownList(alPastedArray)
             End If
             If bmFASBLoanFeesAreInsteadPrincipal Then
-                ListView1.Columns(6).Text = "Payment"
-                ListView1.Columns(7).Text = "Interest"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(6).Text = "Payment")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = "Interest")
             End If
             psubAddBalanceChangesAndPaydownsToRecords()
         Else
@@ -195,12 +195,12 @@ Partial Public Class FormVALREREL501Retro
             sColumnHeader3 = modFunGetAlphaMonth(sSaveCalcDate) & "-" & modfunGetAlphaMonthTickYear(sCalcDate)
             sColumnHeader3 = sColumnHeader3 & "(" & iSecondPeriodMonths & "mos)"
             If iSecondPeriodMonths > 1 Then
-                ListView1.Columns(3).Text = sColumnHeader3
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sColumnHeader3)
             End If
             If bmFASBLoanFeesAreInsteadPrincipal Then
-                ListView1.Columns(7).Text = "N/A"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = "N/A")
                 If iSecondPeriodMonths = 1 Then
-                    ListView1.Columns(7).Text = "Interest"
+                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = "Interest")
                 End If
             End If
         End If
@@ -930,7 +930,7 @@ Partial Public Class FormVALREREL501Retro
                                 Catch ex As Exception
 
                                 End Try
-                                ListView1.Columns(2).Text = sTempHeader
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = sTempHeader)
                                 smVALREREL10DeferralDescription = sTempHeader
                                 lvi = ModListView.pfunLVNewWHITEFiller(smVALREREL10ImportMultipleFeesTheirColumnHeaders)
                                 With lvi
@@ -1023,12 +1023,16 @@ Partial Public Class FormVALREREL501Retro
                                 Next
 
                             End If
-                            Label1.Visible = True
-                            Label1.BringToFront()
-                            Label1.Refresh()
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                Label1.Visible = True
+                                Label1.BringToFront()
+                                Label1.Refresh()
+                            End Sub)
                         End If
-                        mMenuF2.Enabled = True
-                        mMenuF3.Enabled = True
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            mMenuF2.Enabled = True
+                            mMenuF3.Enabled = True
+                        End Sub)
                     Else
                         sRTB2 &= "No records detected." & smFeed
                     End If
@@ -1050,7 +1054,7 @@ Partial Public Class FormVALREREL501Retro
 
         sCalcDate = sSaveCalcDate
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
-        ListView1.Refresh()
+        ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
     End Sub 'Fills Listview
 
 End Class

@@ -771,7 +771,7 @@ CHANGESEndChangeSub:
             Call qsubPBarEndoThread()
 
             ' Screen 501 lists the pasted records only; the list gets its horizontal bar.
-            If Label1.Visible Then Call psubListViewSetHorizontalBar(ListView1, LBar2)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() If Label1.Visible Then Call psubListViewSetHorizontalBar(ListView1, LBar2))
         Catch ex As Exception
 
             Call qsubThreadExError(ex.Message, ex.ToString)

@@ -21,7 +21,7 @@ Partial Public Class FormVALREREL502Retro
         ModFASBUSCLoans501.iRetroViewScheduleShowMaxPaydownsRow = 9999
         bSignsWereReversed = False
         iSignsWereReversed = 0
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
         alindex = New ArrayList()
         ' bDoTotalsOnly is recomputed from bAlwaysDoTotalsOnly on each run.
         If bAlwaysDoTotalsOnly = True Then
@@ -79,7 +79,7 @@ Partial Public Class FormVALREREL502Retro
         bUseYield = False
         sCalcDate = moddata.ChangeToMDY(DP1.Value.ToShortDateString)
         sWasDate = sCalcDate
-        ListView1.Columns.Item(3).text = moddata.modfunGetAlphaMonthTickYear(sCalcDate)
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).text = moddata.modfunGetAlphaMonthTickYear(sCalcDate))
         almRecords = New ArrayList()
         alFASBErrors = New ArrayList()
         Dim iAmFirstPassImportCount As Integer = alPastedArray.Count
@@ -113,10 +113,10 @@ Partial Public Class FormVALREREL502Retro
             ' Column captions and short field names come from the first pasted row. A missing or
             ' short row leaves the earlier captions.
             xList = Split(alPastedArray(0), cmChar, -1, CompareMethod.Text)
-            ListView1.Columns.Item(0).text = Trim(xList(0))
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(0).text = Trim(xList(0)))
             saFName(30) = Trim(xList(0))
             saShortFName(30) = saFName(30)
-            ListView1.Columns.Item(6).text = Trim(xList(5))
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(6).text = Trim(xList(5)))
             sParOrPrincipal = Trim(xList(5))
             sPrincipal = sParOrPrincipal
             saFName(4) = Trim(xList(3))
@@ -136,7 +136,7 @@ Partial Public Class FormVALREREL502Retro
         Dim almPayments As New ArrayList()
         Dim sAsOfDateName As String = sCalcDate
         sCalcDateRetain = sCalcDate
-        ListView1.Columns.Item(3).text = moddata.modfunGetAlphaMonthTickYear(sCalcDate)
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).text = moddata.modfunGetAlphaMonthTickYear(sCalcDate))
         ' The second pass keeps alPass1Interest from the first pass, because the subtraction in
         ' the record loop reads from it.
         If bThisIsSecondPass = False Then
@@ -148,8 +148,8 @@ Partial Public Class FormVALREREL502Retro
 
             If ModFASBClients.bAllowFASBLoanPaydown = True Then almPayments = pfunCreatePaydownList(alPastedArray)
             If ModFASB.bmFASBLoanFeesAreInsteadPrincipal Then
-                ListView1.Columns.Item(6).text = "Payment"
-                ListView1.Columns.Item(7).text = "Interest"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(6).text = "Payment")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(7).text = "Interest")
             End If
         Else
             ' On the second pass the as-of date is set to the 15th and then moved forward
@@ -160,10 +160,10 @@ Partial Public Class FormVALREREL502Retro
             sCalcDateRetain = sCalcDate
             Dim sPeriodType As String = modFunGetAlphaMonth(sAsOfDateName) & "-" & modfunGetAlphaMonthTickYear(sCalcDate)
             sPeriodType &= "(" & iSecondPeriodMonths & "mos)"
-            If iSecondPeriodMonths > 1 Then ListView1.Columns.Item(3).text = sPeriodType
+            If iSecondPeriodMonths > 1 Then ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).text = sPeriodType)
             If ModFASB.bmFASBLoanFeesAreInsteadPrincipal Then
-                ListView1.Columns.Item(7).text = "N/A"
-                If iSecondPeriodMonths = 1 Then ListView1.Columns.Item(7).text = "Interest"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(7).text = "N/A")
+                If iSecondPeriodMonths = 1 Then ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(7).text = "Interest")
             End If
         End If
         If bmCancelPBar = False Then
@@ -798,8 +798,8 @@ Partial Public Class FormVALREREL502Retro
                                 Catch ex As Exception
                                 End Try
 
-                                ListView1.Columns.Item(2).text = sColumnLabel
-                                If bmMarketing = True Then ListView1.Columns.Item(2).text = "Deferral"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).text = sColumnLabel)
+                                If bmMarketing = True Then ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).text = "Deferral")
                                 ModDocVALREREL.smVALREREL10DeferralDescription = sColumnLabel
 
                                 item = ModListView.pfunLVNewWHITEFiller(ModDocVALREREL.smVALREREL10ImportMultipleFeesTheirColumnHeaders)
@@ -878,12 +878,16 @@ Partial Public Class FormVALREREL502Retro
                                     alindex.Add("No")
                                 Next iPointer
                             End If
-                            Label1.Visible = True
-                            Label1.BringToFront()
-                            Label1.Refresh()
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                Label1.Visible = True
+                                Label1.BringToFront()
+                                Label1.Refresh()
+                            End Sub)
                         End If
-                        mMenuF2.Enabled = True
-                        mMenuF3.Enabled = True
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            mMenuF2.Enabled = True
+                            mMenuF3.Enabled = True
+                        End Sub)
                     Else
                         sRTB2 &= "No records detected." & smFeed
                     End If
@@ -906,7 +910,7 @@ Partial Public Class FormVALREREL502Retro
         ' as-of date here.
         sCalcDate = sAsOfDateName
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
-        ListView1.Refresh()
+        ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
     End Sub
 
 End Class

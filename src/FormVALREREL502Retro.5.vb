@@ -666,40 +666,42 @@ Partial Class FormVALREREL502Retro
             ' Runs whether or not the import was canceled, so the progress bar always ends.
             Call qsubPBarEndoThread()
 
-            If Label1.Visible Then
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                If Label1.Visible Then
 
-                If bImportFileIsLoanFile Then
-                    LabelFileName.Text = "Loan Import file: " & sLabelFileNameText
+                    If bImportFileIsLoanFile Then
+                        LabelFileName.Text = "Loan Import file: " & sLabelFileNameText
+                    Else
+                        LabelFileName.Text = "Master File: " & sLabelFileNameText
+                    End If
+
+                    Dim sDate As String = ""
+                    ' sCalendarRestrictionDate is read as YYYYMM: characters 5 and 6 give the
+                    ' month and the first four give the year. If either step throws, the label
+                    ' keeps no date suffix at all, because it is appended only after both succeed.
+                    If Len(sCalendarRestrictionDate) >= 6 Then
+                        Try
+                            sDate = " for " & modFunGetAlphaFullMonth(sCalendarRestrictionDate.Substring(4, 2))
+                            sDate = sDate & ", " & sCalendarRestrictionDate.Substring(0, 4)
+                            LabelFileName.Text += sDate
+                        Catch
+
+                        End Try
+                    End If
+
+
+                    ' When bmMarketing is set, the label text is filled in but never made visible.
+                    If Not bmMarketing Then
+                        LabelFileName.Visible = True
+                        LabelFileName.BringToFront()
+                        LabelFileName.Refresh()
+                    End If
+
+                    Call psubListViewSetHorizontalBar(ListView1, LBar2)
                 Else
-                    LabelFileName.Text = "Master File: " & sLabelFileNameText
+                    LabelFileName.Text = ""
                 End If
-
-                Dim sDate As String = ""
-                ' sCalendarRestrictionDate is read as YYYYMM: characters 5 and 6 give the
-                ' month and the first four give the year. If either step throws, the label
-                ' keeps no date suffix at all, because it is appended only after both succeed.
-                If Len(sCalendarRestrictionDate) >= 6 Then
-                    Try
-                        sDate = " for " & modFunGetAlphaFullMonth(sCalendarRestrictionDate.Substring(4, 2))
-                        sDate = sDate & ", " & sCalendarRestrictionDate.Substring(0, 4)
-                        LabelFileName.Text += sDate
-                    Catch
-
-                    End Try
-                End If
-
-
-                ' When bmMarketing is set, the label text is filled in but never made visible.
-                If Not bmMarketing Then
-                    LabelFileName.Visible = True
-                    LabelFileName.BringToFront()
-                    LabelFileName.Refresh()
-                End If
-
-                Call psubListViewSetHorizontalBar(ListView1, LBar2)
-            Else
-                LabelFileName.Text = ""
-            End If
+            End Sub)
         Catch ex As Exception
 
             Call qsubThreadExError(ex.Message, ex.ToString)

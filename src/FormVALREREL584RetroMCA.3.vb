@@ -91,7 +91,7 @@ Partial Public Class FormVALREREL584RetroMCA
         bSignsWereReversed = False  'display message
         iSignsWereReversed = 0
 
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
 
         alindex = New ArrayList ' save row order for doubleclick event
         If bAlwaysDoTotalsOnly Then bDoTotalsOnly = True Else bDoTotalsOnly = False 'Don't do line by line totals
@@ -269,7 +269,7 @@ Partial Public Class FormVALREREL584RetroMCA
             ' A short header row leaves "UNKNOWN" and the default titles.
             Rows = Split(CStr(alPastedArray(0)), moddata.cmChar, -1, CompareMethod.Text)
 
-            ListView1.Columns(0).Text = Trim(Rows(0)) 'FirstColumn for the ID number
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text = Trim(Rows(0))) 'FirstColumn for the ID number
             moddata.saFName(iPURPOSE_FIELD) = Trim(Rows(0))
 
             ModCustomer.saShortFName(iPURPOSE_FIELD) = moddata.saFName(iPURPOSE_FIELD)
@@ -310,15 +310,15 @@ Partial Public Class FormVALREREL584RetroMCA
         sHoldCalcDate = sCalcDate
         sCalcDateRetain = sCalcDate
         sFileCalculationMonth = moddata.modfunGetAlphaMonthTickYear(sCalcDate)
-        ListView1.Columns(4).Text = "Accumulated"
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(4).Text = "Accumulated")
         ' Pass 1 starts new interest and rate change lists; pass 2 keeps them for the index match.
         If Not bThisIsSecondPass Then
             alPass1Interest = New ArrayList
             ModFASBClients.alFASBLoanRateChangeNumbers = New ArrayList
             ModFASBClients.alFASBLoanRateChangeRates = New ArrayList
             If ModFASB.bmFASBLoanFeesAreInsteadPrincipal Then
-                ListView1.Columns(6).Text = "Payment"
-                ListView1.Columns(7).Text = "Interest"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(6).Text = "Payment")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = "Interest")
             End If
         Else
             ' Day 15 exists in every month, so shifting by months cannot produce an invalid day.
@@ -336,17 +336,17 @@ Partial Public Class FormVALREREL584RetroMCA
                 sFileCalculationMonth = sPeriodDescription
             End If
             If ModFASB.bmFASBLoanFeesAreInsteadPrincipal Then
-                ListView1.Columns(7).Text = "N/A"
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = "N/A")
                 If iSecondPeriodMonths = 1 Then
-                    ListView1.Columns(7).Text = "Interest"
+                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = "Interest")
                 End If
             End If
         End If
 
         If moddata.imVALREREL584FeesToImportTotalCount > 1 Then
-            ListView1.Columns(0).Text = ModVALREREL584.modfunVALREREL584GetFeeDescription() & " " & moddata.modfunGetAlphaMonthTickYear(ModFASBUSCLoans501.smVALREREL502FileImportDate)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text = ModVALREREL584.modfunVALREREL584GetFeeDescription() & " " & moddata.modfunGetAlphaMonthTickYear(ModFASBUSCLoans501.smVALREREL502FileImportDate))
         Else
-            ListView1.Columns(0).Text &= " for File YYYYMM Date: " & moddata.modfunGetAlphaMonthTickYear(ModFASBUSCLoans501.smVALREREL502FileImportDate)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text &= " for File YYYYMM Date: " & moddata.modfunGetAlphaMonthTickYear(ModFASBUSCLoans501.smVALREREL502FileImportDate))
         End If
 
         If Not moddata.bmCancelPBar Then
@@ -1296,8 +1296,8 @@ Partial Public Class FormVALREREL584RetroMCA
                             ' Headers are reset to plain "Deferral" before any multiple-fee title
                             ' replaces them.
                             sDeferralTitle = "Deferral"
-                            ListView1.Columns(3).Text = sDeferralTitle
-                            ListView1.Columns(6).Text = sDeferralTitle & " Balance"
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sDeferralTitle)
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(6).Text = sDeferralTitle & " Balance")
 
                             If ModDocVALREREL.bmVALREREL10ImportMultipleFees Then
                                 sRTB2 &= ModDocVALREREL.smVALREREL10ImportMultipleFeesTheirColumnHeaders & moddata.smFeed
@@ -1334,8 +1334,8 @@ Partial Public Class FormVALREREL584RetroMCA
                                     End If
                                 Catch ex As Exception
                                 End Try
-                                ListView1.Columns(3).Text = sDeferralTitle
-                                ListView1.Columns(6).Text = sDeferralTitle & " Balance"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sDeferralTitle)
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(6).Text = sDeferralTitle & " Balance")
                                 ModDocVALREREL.smVALREREL10DeferralDescription = sDeferralTitle
                             End If
 
@@ -1407,16 +1407,20 @@ Partial Public Class FormVALREREL584RetroMCA
                                 Next
                             End If
 
-                            Label1.Visible = True
-                            Label1.BringToFront()
-                            Label1.Refresh()
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                Label1.Visible = True
+                                Label1.BringToFront()
+                                Label1.Refresh()
+                            End Sub)
                         End If
 
                         ' Menus are enabled whenever records exist, even if none totalled
                         ' successfully.
-                        mMenuF2.Enabled = True
-                        mMenuF3.Enabled = True
-                        menuFileCopy.Enabled = mMenuF3.Enabled
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            mMenuF2.Enabled = True
+                            mMenuF3.Enabled = True
+                            menuFileCopy.Enabled = mMenuF3.Enabled
+                        End Sub)
                     Else
                         sRTB2 &= "No records detected." & moddata.smFeed
                     End If
@@ -1433,10 +1437,10 @@ Partial Public Class FormVALREREL584RetroMCA
         End If
 
         ' The summary is written on every path except the two early exits.
-        ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+        ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
         sCalcDate = sHoldCalcDate
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
-        ListView1.Refresh()
+        ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
 
     End Sub 'Fill listview with loans
 #End Region

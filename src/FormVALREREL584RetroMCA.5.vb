@@ -56,7 +56,7 @@ Partial Public Class FormVALREREL584RetroMCA
             bSignsWereReversed = False
             iSignsWereReversed = 0
 
-            Me.Cursor = Cursors.WaitCursor
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
 
             alindex = New ArrayList
             If bAlwaysDoTotalsOnly Then
@@ -179,7 +179,7 @@ Partial Public Class FormVALREREL584RetroMCA
             Dim sFeeDescription As String = modfunVALREREL584GetFeeDescription()
             If sFeeDescription <> "" Then
                 sRTB2 &= cmBold & "Deferral:  " & sFeeDescription & smFeed
-                ListView1.Columns(3).Text = sFeeDescription
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sFeeDescription)
                 sRTB2 &= "Right click any Deal row to amortize a different Fee." & smFeed
             End If
             sRTB2 &= smFeed
@@ -198,7 +198,7 @@ Partial Public Class FormVALREREL584RetroMCA
                 ' row with 10 fields sets the titles for fields 30, 4, 5 and 19 but leaves
                 ' smVALREREL502ColumnHeader13 as "UNKNOWN".
                 vSplit = Split(alPastedArray(0), cmChar, -1, CompareMethod.Text)
-                ListView1.Columns(0).Text = Trim(vSplit(0))
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text = Trim(vSplit(0)))
                 saFName(30) = Trim(vSplit(0))
                 saShortFName(30) = saFName(30)
 
@@ -265,12 +265,12 @@ Partial Public Class FormVALREREL584RetroMCA
             ' With several fees to import, the column title is rebuilt from the fee
             ' description. With one fee, the month is appended to the title taken from row 0.
             If imVALREREL584FeesToImportTotalCount > 1 Then
-                ListView1.Columns(0).Text = modfunVALREREL584GetFeeDescription() & " " & modfunGetAlphaMonthTickYear(smVALREREL502FileImportDate)
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text = modfunVALREREL584GetFeeDescription() & " " & modfunGetAlphaMonthTickYear(smVALREREL502FileImportDate))
             Else
-                ListView1.Columns(0).Text &= " for File YYYYMM Date: " & modfunGetAlphaMonthTickYear(smVALREREL502FileImportDate)
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(0).Text &= " for File YYYYMM Date: " & modfunGetAlphaMonthTickYear(smVALREREL502FileImportDate))
             End If
 
-            ListView1.Columns(4).Text = modfunGetAlphaMonthTickYear(smVALREREL502FileImportDate) & " Recognition"
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(4).Text = modfunGetAlphaMonthTickYear(smVALREREL502FileImportDate) & " Recognition")
 
             If moddata.bmCancelPBar = False Then
 
@@ -1779,8 +1779,8 @@ Partial Public Class FormVALREREL584RetroMCA
                                 ' gets " Balance".
                                 Dim sEndingStat As String = ListView1.Columns(3).Text
 
-                                ListView1.Columns(3).Text = sEndingStat
-                                ListView1.Columns(7).Text = sEndingStat & " Balance"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sEndingStat)
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = sEndingStat & " Balance")
                                 If bmVALREREL10ImportMultipleFees Then
 
                                     sRTB2 &= smVALREREL10ImportMultipleFeesTheirColumnHeaders & smFeed
@@ -1822,8 +1822,8 @@ Partial Public Class FormVALREREL584RetroMCA
                                     Catch ex As Exception
 
                                     End Try
-                                    ListView1.Columns(3).Text = sEndingStat
-                                    ListView1.Columns(7).Text = sEndingStat & " Balance"
+                                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sEndingStat)
+                                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(7).Text = sEndingStat & " Balance")
 
                                     smVALREREL10DeferralDescription = sEndingStat
                                 End If
@@ -1903,17 +1903,21 @@ Partial Public Class FormVALREREL584RetroMCA
                                     Next
 
                                 End If
-                                Label1.Visible = True
-                                Label1.BringToFront()
-                                Label1.Refresh()
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                    Label1.Visible = True
+                                    Label1.BringToFront()
+                                    Label1.Refresh()
+                                End Sub)
 
                             End If
 
                             ' Menus are enabled whenever the fill finishes with records, even
                             ' if none were counted as imported.
-                            mMenuF2.Enabled = True
-                            mMenuF3.Enabled = True
-                            menuFileCopy.Enabled = mMenuF3.Enabled
+                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                                mMenuF2.Enabled = True
+                                mMenuF3.Enabled = True
+                                menuFileCopy.Enabled = mMenuF3.Enabled
+                            End Sub)
                         Else
                             sRTB2 &= "No records detected." & smFeed
                         End If
@@ -1936,12 +1940,12 @@ Partial Public Class FormVALREREL584RetroMCA
             End If
             ' Runs on every path except the early paydown-error exit and an exception, so the
             ' summary box is refreshed after both a normal and a canceled fill.
-            ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+            ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 
             ' Restores the user's date, which the second pass moved to the period end.
             sCalcDate = sCurrentUserDateforColumn0
             ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
-            ListView1.Refresh()
+            ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
 
 
 

@@ -197,17 +197,19 @@ Partial Class FormVALREREL584RetroMCA
             bmCancelPBar = False
             psubFillListViewForLoans()
             qsubPBarEndoThread()
-            If Label1.Visible Then
-                If bImportFileIsLoanFile Then
-                    LabelFileName.Text = "Deals file: " & sLabelFileNameText
-                Else
-                    LabelFileName.Text = "Master File: " & sLabelFileNameText
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                If Label1.Visible Then
+                    If bImportFileIsLoanFile Then
+                        LabelFileName.Text = "Deals file: " & sLabelFileNameText
+                    Else
+                        LabelFileName.Text = "Master File: " & sLabelFileNameText
+                    End If
+                    If Not bmMarketing Then
+                        LabelFileName.Visible = True
+                        LabelFileName.BringToFront()
+                    End If
                 End If
-                If Not bmMarketing Then
-                    LabelFileName.Visible = True
-                    LabelFileName.BringToFront()
-                End If
-            End If
+            End Sub)
         Catch ex As Exception
             qsubThreadExError(ex.Message, ex.ToString)
             imError = 0

@@ -95,6 +95,18 @@ Module ModInvokeDelegates
     End Sub
 
     ''' <summary>
+    ''' Runs a step that sets a screen's own controls (column headings, labels shown, menus
+    ''' enabled, the cursor) on the thread that owns the screen.
+    ''' </summary>
+    Friend Sub ModInvokeFormStep(ByVal fForm As Form, ByVal aStep As MethodInvoker)
+        If fForm.InvokeRequired Then
+            fForm.Invoke(aStep)
+        Else
+            aStep()
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Sets a progress bar's range and value; a value above the maximum shows as the maximum.
     ''' A maximum below 0 keeps the bar's range and only moves the value.
     ''' </summary>
