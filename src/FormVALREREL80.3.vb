@@ -9,13 +9,15 @@ Partial Public Class FormVALREREL80
         dVALREREL80TrackRunningOriginalAndNewLoanBalances = 0
         dVALREREL80TrackRunningOriginalAndNewProceeds = 0 ' #########################################################################################
 
-        RB1.Checked = True
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+            RB1.Checked = True
 
-        GroupBox2.Visible = False
+            GroupBox2.Visible = False
+        End Sub)
 
         ' #########################################################################################
         ibShortCountOkayToImport = 0
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
         iExcludedRecordsCount = 0
         iTotalRecordsExcluded = 0
 
@@ -98,7 +100,7 @@ Partial Public Class FormVALREREL80
             ' From here on, the saved date is the picker date rather than the value on entry. That
             ' is the value restored at the end.
             sTempCalculationDate = sCalcDate
-            ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
             ' On the first pass the period is a single month, so the end month equals the start.
             If Not bThisIsSecondPass Then
                 sVALREREL80CalendarEndMonth = sCalcDate ' #########################################################################################
@@ -123,7 +125,7 @@ Partial Public Class FormVALREREL80
                     a = modFunGetAlphaMonth(sTempCalculationDate) & "-" & modfunGetAlphaMonthTickYear(sCalcDate)
                     a &= "(" & iSecondPeriodMonths & "mos)"
                     If iSecondPeriodMonths > 1 Then
-                        ListView1.Columns(3).Text = a
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = a)
                     End If
                 Else
                     ' Each inner month is offset from the start month by
@@ -138,7 +140,7 @@ Partial Public Class FormVALREREL80
                     a = modFunGetAlphaMonth(sTempCalculationDate) & "-" & modfunGetAlphaMonthTickYear(sCalcDate)
                     a &= "(" & iSecondPeriodMonths & "mos)"
                     If iSecondPeriodMonths > 1 Then
-                        ListView1.Columns(3).Text = a
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = a)
                     End If
                 End If
             End If
@@ -262,10 +264,10 @@ Partial Public Class FormVALREREL80
             '
             sColumnHeaderError = ""
             Try
-                ListView1.Columns(12).Text = ""
-                ListView1.Columns(13).Text = ""
-                ListView1.Columns(14).Text = ""
-                ListView1.Columns(15).Text = ""
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(12).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(13).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(14).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(15).Text = "")
                 '
                 bField47Active = False '   TRUE IF COLUMN NAME EXISTS
                 ifield47Column = 0 '           LISTVIEW COLUMN NUMBER THAT HOLDS VALUE
@@ -1287,13 +1289,13 @@ Partial Public Class FormVALREREL80
                             End Select
 
                             If bmVALREREL80isVALREREL82 Then
-                                ListView1.Columns(2).Text = sColList
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = sColList)
                                 If bmMarketing Then
-                                    ListView1.Columns(2).Text = "Deferral"
+                                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = "Deferral")
                                 End If
                             Else
-                                ListView1.Columns(2).Text = "Deferral"
-                                ListView1.Columns(10).Text = "Running Deferral"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = "Deferral")
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(10).Text = "Running Deferral")
                             End If
                             ' #########################################################################################
                             smVALREREL10DeferralDescription = sColList
@@ -1354,9 +1356,11 @@ Partial Public Class FormVALREREL80
                                 '
                             End If
                         End If
-                        Label1.Visible = True
-                        Label1.BringToFront()
-                        Label1.Refresh()
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            Label1.Visible = True
+                            Label1.BringToFront()
+                            Label1.Refresh()
+                        End Sub)
 
                         ' #########################################################################################
 
@@ -1403,7 +1407,7 @@ Partial Public Class FormVALREREL80
         Call ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
         '
         If binnermonthsOkayToDisplayListView Then
-            ListView1.Refresh()
+            ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
         End If
 
     End Sub

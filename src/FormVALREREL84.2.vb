@@ -25,13 +25,15 @@ Partial Public Class FormVALREREL84
         dVALREREL80TrackRunningOriginalTotals = 0
         ModFASBClients.dVALREREL80TrackRunningOriginalAndNewLoanBalances = 0
         ModFASBClients.dVALREREL80TrackRunningOriginalAndNewProceeds = 0
-        RB1.Checked = True
-        GroupBox2.Visible = False
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+            RB1.Checked = True
+            GroupBox2.Visible = False
+        End Sub)
         '------------UC80----track recon amounts
 
         'counter for no. of records okay to import this is maximum
         ibShortCountOkayToImport = 0
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
         iExcludedRecordsCount = 0
         iTotalRecordsExcluded = 0
         bColumnFisIssueCosts = False
@@ -107,7 +109,7 @@ Partial Public Class FormVALREREL84
             sParAmortizeThruDate = sCalcDate
             ModFASBClients.sVALREREL80CalendarStartMonth = sCalcDate
             SSaveCalcDate = sCalcDate
-            ListView1.Columns.Item(3).Text = moddata.modfunGetAlphaMonthTickYear(sCalcDate)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = moddata.modfunGetAlphaMonthTickYear(sCalcDate))
             ' On the first pass the period is the single start month. alPass1Interest starts fresh
             ' so it lines up one-to-one with alReDoArray.
             If Not bThisIsSecondPass Then
@@ -132,7 +134,7 @@ Partial Public Class FormVALREREL84
                     sColBegin = sColBegin & "(" & iSecondPeriodMonths & "mos)"
                     ' A single-month period keeps the plain month header set above.
                     If iSecondPeriodMonths > 1 Then
-                        ListView1.Columns.Item(3).Text = sColBegin
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = sColBegin)
                     End If
                 Else
                     ' Same mid-month step as the second pass, but it advances to the inner month
@@ -150,7 +152,7 @@ Partial Public Class FormVALREREL84
                     ' the inner month number.
                     sColBegin = sColBegin & "(" & iSecondPeriodMonths & "mos)"
                     If iSecondPeriodMonths > 1 Then
-                        ListView1.Columns.Item(3).Text = sColBegin
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(3).Text = sColBegin)
                     End If
                 End If
             End If
@@ -271,10 +273,10 @@ Partial Public Class FormVALREREL84
             Try
                 ' The flag resets below sit in the same Try, so they run only when ListView1 has
                 ' at least 16 columns. An exception on these header lines skips them.
-                ListView1.Columns.Item(12).Text = ""
-                ListView1.Columns.Item(13).Text = ""
-                ListView1.Columns.Item(14).Text = ""
-                ListView1.Columns.Item(15).Text = ""
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(12).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(13).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(14).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(15).Text = "")
 
                 bField47Active = False
                 ifield47Column = 0
@@ -1290,32 +1292,32 @@ Partial Public Class FormVALREREL84
 
                             End Select
                             If ModFASBClients.bmVALREREL80isVALREREL82 Then
-                                ListView1.Columns.Item(2).Text = sVALREREL10ColHeader
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = sVALREREL10ColHeader)
                                 If ModCustomer.bmMarketing Then
-                                    ListView1.Columns.Item(2).Text = "Deferral"
+                                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = "Deferral")
                                 End If
                             Else
-                                ListView1.Columns.Item(2).Text = "Deferral"
-                                ListView1.Columns.Item(10).Text = "Running Deferral"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = "Deferral")
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(10).Text = "Running Deferral")
                                 ' A file of fewer columns than a multiple-fee file has no fee headings: the column stays "Deferral".
                                 If smVALREREL10ColumnHeadersPTX IsNot Nothing Then
                                 Select Case imVALREREL10ImportMultipleFeesColumnNumber
                                     Case 0
                                         ' smVALREREL10ColumnHeadersPTX is indexed from 1, hence the +
                                         ' 1.
-                                        ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
+                                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1))
                                         sVALREREL10ColHeader = ListView1.Columns.Item(2).Text
                                     Case 1
-                                        ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
+                                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1))
                                         sVALREREL10ColHeader = ListView1.Columns.Item(2).Text
                                     Case 2
-                                        ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
+                                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1))
                                         sVALREREL10ColHeader = ListView1.Columns.Item(2).Text
                                     Case 3
-                                        ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
+                                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1))
                                         sVALREREL10ColHeader = ListView1.Columns.Item(2).Text
                                     Case 4
-                                        ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
+                                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns.Item(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1))
                                         sVALREREL10ColHeader = ListView1.Columns.Item(2).Text
                                 End Select
                                 End If
@@ -1363,9 +1365,11 @@ Partial Public Class FormVALREREL84
                                 qsubOK(sMessage, "Errors detected")
                             End If
                         End If
-                        Label1.Visible = True
-                        Label1.BringToFront()
-                        Label1.Refresh()
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            Label1.Visible = True
+                            Label1.BringToFront()
+                            Label1.Refresh()
+                        End Sub)
                     Else
 
                         sRTB2 &= "No records detected." & smFeed
@@ -1413,7 +1417,7 @@ Partial Public Class FormVALREREL84
         qsubPBar(alPastedArray.Count + 1, 0, " ")
         ' Pairs with the BeginUpdate near the top.
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
-        If binnermonthsOkayToDisplayListView Then ListView1.Refresh()
+        If binnermonthsOkayToDisplayListView Then ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
     End Sub
 
 End Class

@@ -358,7 +358,7 @@ Partial Public Class FormVALREREL84
             End If
 
             qsubPBarEndoThread()
-            ModListView.psubListViewSetHorizontalBar(ListView1, LBar2)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ModListView.psubListViewSetHorizontalBar(ListView1, LBar2))
 
 
         Catch ex As Exception

@@ -29,12 +29,14 @@ Partial Public Class FormVALREREL84ELTALIO
         dVALREREL80TrackRunningOriginalAndNewLoanBalances = 0
         dVALREREL80TrackRunningOriginalAndNewProceeds = 0
 
-        RB1.Checked = True
-        GroupBox2.Visible = False
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+            RB1.Checked = True
+            GroupBox2.Visible = False
+        End Sub)
 
         ibShortCountOkayToImport = 0
 
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
 
         iExcludedRecordsCount = 0
         iTotalRecordsExcluded = 0
@@ -118,7 +120,7 @@ Partial Public Class FormVALREREL84ELTALIO
             sParAmortizeThruDate = sCalcDate
             sVALREREL80CalendarStartMonth = sCalcDate
             sOriginalCalcDate = sCalcDate
-            ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
             ' On the first pass the period is a single month, and the saved interest list
             ' starts empty.
             If bThisIsSecondPass = False Then
@@ -140,7 +142,7 @@ Partial Public Class FormVALREREL84ELTALIO
                     sTitleDate = sTitleDate + "(" & iSecondPeriodMonths & "mos)"
                     ' The range title is shown only for periods longer than one month.
                     If iSecondPeriodMonths > 1 Then
-                        ListView1.Columns(3).Text = sTitleDate
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sTitleDate)
                     End If
                 Else
                     ' Same date construction as the multi-month case, but offset by the inner
@@ -155,7 +157,7 @@ Partial Public Class FormVALREREL84ELTALIO
                     sTitleDate = modFunGetAlphaMonth(sOriginalCalcDate) + "-" + modfunGetAlphaMonthTickYear(sCalcDate)
                     sTitleDate = sTitleDate + "(" & iSecondPeriodMonths & "mos)"
                     If iSecondPeriodMonths > 1 Then
-                        ListView1.Columns(3).Text = sTitleDate
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = sTitleDate)
                     End If
                 End If
             End If
@@ -291,10 +293,10 @@ Partial Public Class FormVALREREL84ELTALIO
             iField47CashBasisBondWasSoldinaPriorYear = 0
             sColumnHeaderError = ""
             Try
-                ListView1.Columns(12).Text = ""
-                ListView1.Columns(13).Text = ""
-                ListView1.Columns(14).Text = ""
-                ListView1.Columns(15).Text = ""
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(12).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(13).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(14).Text = "")
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(15).Text = "")
                 bField47Active = False
                 ifield47Column = 0
                 bField45Active = False
@@ -1644,16 +1646,16 @@ Partial Public Class FormVALREREL84ELTALIO
                             End Select
 
                             If bmVALREREL80isVALREREL82 = True Then
-                                ListView1.Columns(2).Text = sColumnTitle
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = sColumnTitle)
                                 If bmMarketing = True Then
-                                    ListView1.Columns(2).Text = "Deferral"
+                                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = "Deferral")
 
                                 End If
 
                             Else
-                                ListView1.Columns(2).Text = "Deferral"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = "Deferral")
 
-                                ListView1.Columns(10).Text = "Running Deferral"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(10).Text = "Running Deferral")
 
 
                                 If bImportFileIsEltaLioMasterSheet = True Then
@@ -1663,7 +1665,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                             ' The fee column number is zero-based, while
                                             ' smVALREREL10ColumnHeadersPTX is read one position
                                             ' higher.
-                                            ListView1.Columns(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1)
+                                            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = smVALREREL10ColumnHeadersPTX(imVALREREL10ImportMultipleFeesColumnNumber + 1))
                                             sColumnTitle = ListView1.Columns(2).Text
                                     End Select
                                 End If
@@ -1718,9 +1720,11 @@ Partial Public Class FormVALREREL84ELTALIO
                             End If
 
                         End If
-                        Label1.Visible = True
-                        Label1.BringToFront()
-                        Label1.Refresh()
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            Label1.Visible = True
+                            Label1.BringToFront()
+                            Label1.Refresh()
+                        End Sub)
 
                     Else
                         sRTB2 = sRTB2 & "No records detected." & smFeed
@@ -1780,7 +1784,7 @@ Partial Public Class FormVALREREL84ELTALIO
         qsubPBar(alPastedArray.Count + 1, 0, " ")
         ModInvokeListViewEndUpdate(ListView1)
         If binnermonthsOkayToDisplayListView Then
-            ListView1.Refresh()
+            ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf ListView1.Refresh)
         End If
 
 

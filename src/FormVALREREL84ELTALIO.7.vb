@@ -307,7 +307,7 @@ Partial Public Class FormVALREREL84ELTALIO
       End If
       qsubPBarEndoThread()
 
-      psubListViewSetHorizontalBar(ListView1, LBar2)
+      ModInvokeDelegates.ModInvokeFormStep(Me, Sub() psubListViewSetHorizontalBar(ListView1, LBar2))
 
     Catch ex As Exception
 
