@@ -42,7 +42,7 @@ Partial Public Class FormVALREREL80
 
         salPage = New ArrayList
         bmCancelPBar = False
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
 
 
         'For PPQ purposes we're going to restore the array of phrases
@@ -729,7 +729,7 @@ Partial Public Class FormVALREREL80
                     qsubViewClipboard()
                     smReportViewBigTitle = ""
 
-                    Me.Refresh()
+                    ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf Refresh)
                 End If
             End If
         End If

@@ -52,7 +52,7 @@ Partial Public Class FormVALREREL84
         salPage = New ArrayList
 
         bmCancelPBar = False
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
         ' smAPPU and imMaxFields are switched to "PPQ" and 30 only for psubModCustomerPPQ, then
         ' restored before any record is processed.
         Dim sSaveApp As String = smAPPU
@@ -511,7 +511,7 @@ Partial Public Class FormVALREREL84
                     smReportViewBigTitle = "General Ledger Postings"
                     qsubViewClipboard()
                     smReportViewBigTitle = ""
-                    Me.Refresh()
+                    ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf Refresh)
                 End If
             End If
         End If

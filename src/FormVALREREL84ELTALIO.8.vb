@@ -34,7 +34,7 @@ Partial Public Class FormVALREREL84ELTALIO
         imError = 0
         salPage = New ArrayList
         bmCancelPBar = False
-        Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Cursor = Cursors.WaitCursor)
 
         ' The customer modification must run with smAPPU "PPQ" and 30 fields. Both globals are
         ' restored right after.
@@ -451,7 +451,7 @@ Partial Public Class FormVALREREL84ELTALIO
                     smReportViewBigTitle = "General Ledger Postings"
                     Call qsubViewClipboard()
                     smReportViewBigTitle = ""
-                    Refresh()
+                    ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf Refresh)
                 End If
             End If
         End If
