@@ -20,7 +20,7 @@ Partial Public Class FormVALREREL500RetroLoans
         End If
         bIssueCostsAreGreaterThanZero = False
         ibShortCountOkayToImport = 0
-        Me.Cursor = Cursors.WaitCursor
+        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Me.Cursor = Cursors.WaitCursor)
         iExcludedRecordsCount = 0
         iTotalRecordsExcluded = 0
         bColumnFisIssueCosts = False
@@ -83,7 +83,7 @@ Partial Public Class FormVALREREL500RetroLoans
             amCF(2) = sCalcDate
             sParAmortizeThruDate = sCalcDate
             sBivStartDate = sCalcDate
-            ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = modfunGetAlphaMonthTickYear(sCalcDate))
             sSingleWorksheetName = ""
             If bThisIsSecondPass = False Then
                 alPass1Interest = New ArrayList
@@ -97,7 +97,7 @@ Partial Public Class FormVALREREL500RetroLoans
                 sParAmortizeThruDate = sCalcDate
                 Dim timer0 As String = modFunGetAlphaMonth(sBivStartDate) & "-" & modfunGetAlphaMonthTickYear(sCalcDate)
                 timer0 &= "(" & iSecondPeriodMonths & "mos)"
-                If iSecondPeriodMonths > 1 Then ListView1.Columns(3).Text = timer0
+                If iSecondPeriodMonths > 1 Then ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(3).Text = timer0)
             End If ' If bSecondPass = False Then
 
             str = " "
@@ -828,10 +828,10 @@ Partial Public Class FormVALREREL500RetroLoans
                             Dim jj As Integer = 0
                             Dim bAll As Boolean = bmCostBasisAccounting
                             If bDoingIssueCosts Or bColumnFisIssueCosts Then
-                                ListView1.Columns(2).Text = "Cost/Discount"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = "Cost/Discount")
                             End If
                             If bColumnFisAcquisitionCosts Then
-                                ListView1.Columns(2).Text = "Cost/Premium"
+                                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Columns(2).Text = "Cost/Premium")
                             End If
                             For jj = 1 To 1
                                 Dim sRecap2line As String = ""
@@ -1111,13 +1111,15 @@ Partial Public Class FormVALREREL500RetroLoans
 
                             End With
                         End If 'bThereWereErrors = False
-                        Label1.Visible = True
-                        If bmMarketing = False Then
-                            Label1.BringToFront()
-                            Label1.Refresh()
-                        End If
-                        mMenuF2.Enabled = True
-                        mMenuF3.Enabled = True
+                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
+                            Label1.Visible = True
+                            If bmMarketing = False Then
+                                Label1.BringToFront()
+                                Label1.Refresh()
+                            End If
+                            mMenuF2.Enabled = True
+                            mMenuF3.Enabled = True
+                        End Sub)
                     Else 'i4SUSC < 0
                         sRTB2 &= "No records detected." & smFeed
                     End If 'i4susc > 0, else

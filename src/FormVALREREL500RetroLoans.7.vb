@@ -243,7 +243,7 @@ Partial Public Class FormVALREREL500RetroLoans
             qsubPBarEndoThread()
             ' The horizontal bar is set only after the list is filled and the progress bar is
             ' closed.
-            ModListView.psubListViewSetHorizontalBar(ListView1, LBar2)
+            ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ModListView.psubListViewSetHorizontalBar(ListView1, LBar2))
         Catch ex As Exception
             qsubThreadExError(ex.Message, ex.ToString)
         End Try

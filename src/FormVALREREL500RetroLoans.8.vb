@@ -776,7 +776,7 @@ Partial Public Class FormVALREREL500RetroLoans
                                         smHelpDescription = smPrecedingError & smPrompt & smFeed & cmChar & "Projection terms of 1 to 120 months" & smdot & smPrevious4thNumber
 
                                         Dim bmFormOpened As Boolean = qfunOpenAForm(Me, "GETONEVALUE")
-                                        Refresh()
+                                        ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Refresh())
                                         ' Anything but OK, or the smsquare reply, cancels: the
                                         ' term becomes 0 and the cancel flag is set, which ends
                                         ' the loop with no report.
@@ -1140,7 +1140,7 @@ TheGirlSellsSeashellsAtTheSeaShore:
                 qsubViewClipboard()
 
                 smReportViewBigTitle = ""
-                Refresh()
+                ModInvokeDelegates.ModInvokeFormStep(Me, Sub() Refresh())
             End If
         End If
 
