@@ -149,15 +149,19 @@ Partial Class FormVALREREL40Omnibus
         Select Case e.KeyCode
             Case Keys.Escape : psubEscape()
             Case Keys.F1 : psubF1()
+            Case Keys.F2 : If LabelF2.Visible Then btnf2_Click(sender, New System.EventArgs)
             Case Keys.F3 : If LabelF3.Visible Then btnf3_Click(sender, New System.EventArgs)
             Case Keys.F4 : If LabelF4.Visible Then psubEscape()
             Case Keys.F6 : If LabelF6.Visible Then btnf6_Click(sender, New System.EventArgs)
             Case Keys.F7 : btnf7_Click(sender, New System.EventArgs)
             Case Keys.F8 : If LabelF8.Visible Then btnf8_Click(sender, New System.EventArgs)
+            Case Keys.F11 : btnf11_Click(sender, New System.EventArgs)
+            ' Populate Excel, as on the sibling screens 502 and 584, with this list's column formats.
+            Case Keys.F5 : If LabelF5.Visible Then modLVfunPopulateExcel(Me, samCompanies(0, 15), ListView1, True, 0, 0, "A,R,M,M,M,M,M,M,D,D,R,A,N", lblDark)
         End Select
     End Sub
 
-    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF5.MouseUp, LabelF11.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp
         If e.Button = MouseButtons.Left Then FormVALREREL40Omnibus_KeyDown(sender, New KeyEventArgs(CType([Enum].Parse(GetType(Keys), Mid(CType(sender, Label).Name, 6)), Keys)))
     End Sub
 
@@ -203,6 +207,14 @@ Partial Class FormVALREREL40Omnibus
         ' The thread enables the Reports and New Year menus: their labels follow them.
         LabelF8.Visible = mmenuF8.Enabled
         LabelF3.Visible = mMenuF3.Enabled
+        ' Full View follows its menu; Populate Excel and Graph follow New Year as on 502 and 584
+        ' (Graph only where its menu is built, choices 13 and 40).
+        LabelF2.Visible = mMenuF2.Enabled
+        ' Full View stands on the form, over the list as Label1 does.
+        LabelF2.BringToFront()
+        LabelF5.Visible = LabelF3.Visible
+        LabelF11.Visible = LabelF3.Visible AndAlso mmenuF11 IsNot Nothing
+        If mmenuF11 IsNot Nothing Then mmenuF11.Enabled = LabelF11.Visible
         If bmCancelPBar Then
             bmCancelPBar = False
             qsubOK("All records may not be accounted for.", "Operation canceled")

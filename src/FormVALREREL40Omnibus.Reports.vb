@@ -2,7 +2,8 @@ Partial Public Class FormVALREREL40Omnibus
 
     ' Report selection of the Reports list (F8).
     Private bNewRecordsReport As Boolean
-    Private bZeroBalanceReport As Boolean
+    Private bMaturityReport As Boolean
+    Private sReportFormat As String = "VALREREL40TRIALBALANCE"
     Private bCashFlowReport As Boolean
     Private bIncludeDetail As Boolean = True
     Private bIncludeTheJournal As Boolean = True
@@ -28,16 +29,18 @@ Partial Public Class FormVALREREL40Omnibus
     End Sub
 
     ''' <summary>
-    ''' Asks which report to print (ModReporting's report list for choice 40: 0 the enlarged
-    ''' schedule, then each report as records and subtotals or subtotals only: the monthly stream of
-    ''' trial balance, journal voucher and posting file, new records, zero balance records, the
-    ''' remaining terms + cash flow projection), sets the report flags and runs the report stream
-    ''' under the progress bar.
+    ''' Asks which report to print (ModReporting's report list for choice 40,
+    ''' pfunModReportFASBUSC40Questions: 0 the enlarged schedule, then each report as records and
+    ''' subtotals or subtotals only: the monthly stream of trial balance, journal voucher and posting
+    ''' file, the recognition breakdown, the interest report, new records, the cash flow projection,
+    ''' maturing records, the audit recap), sets the report flags and runs the report stream under
+    ''' the progress bar.
     ''' </summary>
     Private Sub psubF8PrintJournal()
         bNewRecordsReport = False
-        bZeroBalanceReport = False
+        bMaturityReport = False
         bCashFlowReport = False
+        sReportFormat = "VALREREL40TRIALBALANCE"
         bIncludeDetail = True
         bIncludeTheJournal = True
         sExtraReportTitle = ""
@@ -46,7 +49,7 @@ Partial Public Class FormVALREREL40Omnibus
             qsubOK("Reminder ..." & smFeed & "Calculation month is a period spanning " & iSecondPeriodMonths & " months." & smFeed & "Balances are ""as of"" ending month." & smFeed, "Multiple months")
         End If
 
-        Dim sPrompt As String = pfunModReportSetReportQuestions(False)
+        Dim sPrompt As String = pfunModReportFASBUSC40Questions()
         Dim sAns As String = ModForm.qfunOptionBox(Me, sPrompt, "Report Selection", "C", "C", "", True)
         Refresh()
         Dim iChoice As Integer = -1
@@ -62,20 +65,33 @@ Partial Public Class FormVALREREL40Omnibus
             ' Even entries are the subtotals-only version of the report before them.
             If iChoice Mod 2 = 0 Then bIncludeDetail = False
             Dim bGo As Boolean = True
+            If iChoice > 2 Then bIncludeTheJournal = False
             Select Case iChoice
                 Case 1, 2
                     ' Trial balance, journal voucher and posting file.
                 Case 3, 4
-                    bNewRecordsReport = True
-                    bIncludeTheJournal = False
-                    sExtraReportTitle = "New records"
+                    sReportFormat = "VALREREL40PAYDOWNS"
+                    sExtraReportTitle = "Recognition breakdown"
                 Case 5, 6
-                    bZeroBalanceReport = True
-                    bIncludeTheJournal = False
-                    sExtraReportTitle = "Zero deferral balance records"
+                    ' The interest report's routine (psubVALREREL40InterestStream) is not in this source.
+                    qsubOK("The Interest report is not available.", "Report Selection")
+                    bGo = False
+                Case 7, 8
+                    bNewRecordsReport = True
+                    sExtraReportTitle = "New records"
+                Case 11, 12
+                    bMaturityReport = True
+                    sExtraReportTitle = "Maturing records"
+                Case 13, 14
+                    ' The audit recap lists each month calculated, from row 2's Start month to the
+                    ' calendar month.
+                    sReportFormat = "VALREREL40AUDITORREPORT"
+                    iSendToModReportingA = aldays.Count
+                    iSendToModReportingB = aldays.Count
+                    sSendtoModReportingC = sCalcDate
+                    sExtraReportTitle = "Audit recap"
                 Case Else
                     bCashFlowReport = True
-                    bIncludeTheJournal = False
                     bGo = pfunAskCashFlowMonths()
                     sExtraReportTitle = "Remaining Terms + Cash Flow for " & CStr(iCashFlowMonths) & modfunPlural(iCashFlowMonths, " month", " months")
             End Select
@@ -186,7 +202,7 @@ Partial Public Class FormVALREREL40Omnibus
 
         If Not bmCancelPBar Then
             If bNewRecordsReport Then alNewRecords = pfunModReportNewRecordsOnly(alNewRecords, sCalcDate)
-            If bZeroBalanceReport Then alNewRecords = pfunModReportZeroBalanceRecordsOnly(alNewRecords)
+            If bMaturityReport Then alNewRecords = pfunModReportMaturingRecordsOnly(alNewRecords, sCalcDate)
             imRVWidthReportNumber = 2
             Try
                 bmAllowPBarToCancel = True
@@ -195,11 +211,11 @@ Partial Public Class FormVALREREL40Omnibus
                     bmCancelPBar = True
                 ElseIf bCashFlowReport Then
                     alVALREREL80MerchantRenewalKeys = New ArrayList
-                    modReportingSortWork(alNewRecords, "", "", "VALREREL40INTERESTSTREAM", bIncludeDetail, sCalcDate & smdot & CStr(iCashFlowMonths), sExtraReportTitle)
+                    modReportingSortWork(alNewRecords, "", "", "USCOMNIBUSCASHFLOW", bIncludeDetail, sCalcDate & smdot & CStr(iCashFlowMonths), sExtraReportTitle)
                     alVALREREL80MerchantRenewalKeys = New ArrayList
                 Else
                     smPopulateExcelWithColorColumnFormats = "A,M,M,M,M,M,M,D,N,R,R,A"
-                    modReportingSortWork(alNewRecords, "3,9,10,11", "9,10,11", "VALREREL40TRIALBALANCE", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                    modReportingSortWork(alNewRecords, "3,9,10,11", "9,10,11", sReportFormat, bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
                 End If
             Catch exr As Exception
                 qsubThreadExError(exr.Message, exr.ToString)

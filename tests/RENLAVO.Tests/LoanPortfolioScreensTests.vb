@@ -495,7 +495,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (040): the Reports label's cash flow projection (report 7, 12 months asked) pays P40-1's
+    ' V6 (040): the Reports label's cash flow projection (report 9, 12 months asked) pays P40-1's
     ' 100,000 at 5% off over its 48 remaining months at 2,302.93 a month.
     <Fact>
     Public Sub OmnibusReportsLabelProjectsTheCashFlow()
@@ -503,7 +503,7 @@ Public Class LoanPortfolioScreensTests
         RunSta(Sub()
                    Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
-                   Using c As New ScreenCloser(f) With {.OptionRow = 7}
+                   Using c As New ScreenCloser(f) With {.OptionRow = 9}
                        CallPrivate(f, "LabelF_MouseUp", f.LabelF8, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                        Application.DoEvents()
                        Assert.Contains("2,302.93", String.Join(vbLf, c.Messages))
@@ -529,6 +529,50 @@ Public Class LoanPortfolioScreensTests
                    Assert.Equal("95,880.91", Split(sNext.First(Function(r) r.StartsWith("P40-1")), vbTab)(12))
                    f.Close()
                End Sub)
+    End Sub
+
+    ' V6 (040): Omnibus40.txt imported as of December 2026 (Start Jan 2026) and the report run by a
+    ' label's click or its key (sPress, the key's name); the texts shown are returned.
+    Friend Shared Function OmnibusDecemberReport(sPress As String, Optional iOptionRow As Integer = -1) As String
+        Dim sShown As String = ""
+        StartVALREREL("40", "40")
+        RunSta(Sub()
+                   Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   Using c As New ScreenCloser(f) With {.OptionRow = iOptionRow}
+                       Dim lbl As Label = CType(f.GetType().GetProperty("Label" & sPress, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), Label)
+                       Assert.True(lbl.Visible, lbl.Name & " hidden")
+                       If sPress = "F5" Then CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F5)) Else CallPrivate(f, "LabelF_MouseUp", lbl, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                       Application.DoEvents()
+                       If moddata.pThread IsNot Nothing Then moddata.pThread.Join(TimeSpan.FromMinutes(2))
+                       sShown = String.Join(vbLf, c.Messages)
+                   End Using
+                   f.Close()
+               End Sub)
+        Return sShown
+    End Function
+
+    ' V6 (040): Full View (F2 label) shows the list enlarged: P40-2's December 66.19.
+    <Fact>
+    Public Sub OmnibusFullViewLabelShowsTheList()
+        Assert.Contains("P40-2" & moddata.cmChar & "4.44685" & moddata.cmChar & "4,000.00" & moddata.cmChar & "66.19", OmnibusDecemberReport("F2"))
+    End Sub
+
+    ' V6 (040): Graph (F11 label) opens the graph screen on the packages: their premium/discount
+    ' totals -9,000.00.
+    <Fact>
+    Public Sub OmnibusGraphLabelGraphsThePackages()
+        OmnibusDecemberReport("F11")
+        Assert.Contains(ModListView.alGraph.Cast(Of String)(), Function(r) r.StartsWith("T" & moddata.cmChar) AndAlso r.Contains(moddata.cmChar & "-9,000.00"))
+    End Sub
+
+    ' V6 (040): the Reports label's list is the Omnibus one (pfunModReportFASBUSC40Questions): its
+    ' audit recap (report 13) lists P40-1's twelve months of 2026, 880.91 recognized.
+    <Fact>
+    Public Sub OmnibusReportsLabelRecapsTheYear()
+        Dim sShown As String = OmnibusDecemberReport("F8", 13)
+        Assert.Contains("     Month 12  Dec'26", sShown)
+        Assert.Contains("12 Month Total:" & moddata.cmChar & "5,000.04" & moddata.cmChar & "5,880.95" & moddata.cmChar & "880.91", sShown)
     End Sub
 
 End Class

@@ -333,6 +333,19 @@ Partial Public Class ExcelTests
         Return sMasters
     End Function
 
+    ' 040, Populate Excel (F5) once Omnibus40.txt is calculated as of December 2026: the list goes to
+    ' the workbook handed to Excel, P40-2's December 66.19 in its column D.
+    <Fact>
+    Public Sub OmnibusPopulateExcelKeyWritesTheList()
+        Using excel As New ExcelProgramOnPath
+            LoanPortfolioScreensTests.OmnibusDecemberReport("F5")
+            Assert.Equal({RetroWorkbookPath()}, excel.Opened(1))
+        End Using
+        Using wb As New XLWorkbook(RetroWorkbookPath())
+            Assert.Equal(66.19, wb.Worksheet(1).RowsUsed().First(Function(r) r.Cell(1).GetString() = "P40-2").Cell(4).GetDouble())
+        End Using
+    End Sub
+
     ' 141, Reports, "Remaining Terms + Cash Flow Report" (December 2024, the file's month): each pool
     ' but the one paid off early with its original and current pool, their difference, the pool's
     ' P&I (POOL-A's from rate, current pool and term), its term to go and the CPR balance's (60
