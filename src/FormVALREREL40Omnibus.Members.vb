@@ -12,6 +12,7 @@ Partial Class FormVALREREL40Omnibus
         ' F11 does nothing while LabelF11 is hidden.
         If LabelF11.Visible = False Then Exit Sub
         psubF11()
+        ListView1.Focus()
     End Sub
 
     Private Sub btnf1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -29,6 +30,8 @@ Partial Class FormVALREREL40Omnibus
         imRVWidthReportNumber = 1
         alGraph = New ArrayList
         If alScreenGraph.Count > 0 Then alGraph.AddRange(alScreenGraph)
+        ' As after Reports: the list takes the keyboard back from the closed view.
+        ListView1.Focus()
     End Sub
 
     Private Sub psubShowMarketing_click(ByVal sender As Object, ByVal e As System.EventArgs)
