@@ -566,6 +566,13 @@ Public Class LoanPortfolioScreensTests
         Assert.Contains(ModListView.alGraph.Cast(Of String)(), Function(r) r.StartsWith("T" & moddata.cmChar) AndAlso r.Contains(moddata.cmChar & "-9,000.00"))
     End Sub
 
+    ' V6 (040): the Reports label's recognition breakdown (report 3): December's 141.69 all amortized,
+    ' nothing paid down.
+    <Fact>
+    Public Sub OmnibusReportsLabelBreaksDownTheRecognition()
+        Assert.Contains("Total count=2" & moddata.cmChar & "141.69" & moddata.cmChar & "0.00" & moddata.cmChar & "141.69", OmnibusDecemberReport("F8", 3))
+    End Sub
+
     ' V6 (040): the Reports label's list is the Omnibus one (pfunModReportFASBUSC40Questions): its
     ' audit recap (report 13) lists P40-1's twelve months of 2026, 880.91 recognized.
     <Fact>
