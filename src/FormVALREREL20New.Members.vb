@@ -202,6 +202,8 @@ Partial Public Class FormVALREREL20New
         imReportNumber = iReport
         samReports(0, 1) = saReport(0)
         samReports(0, 2) = saReport(1)
+        ' Its printer and screen icons, as the System Menu offers them for a report title with no tags.
+        smPrintOptions = " 1111"
         Dim alMaster As New ArrayList
         alMaster.Add(modfundataReturnADefaultRecord())
         For Each s As String In almRecords
@@ -213,9 +215,15 @@ Partial Public Class FormVALREREL20New
             End Select
         Next
         modDatasubSaveAnyFile(sqFileMaster, "Master File", alMaster, True)
+        ' The screen's cleanup empties almRecords and its Closing clears bEOM (set by the System
+        ' Menu for U04): both are kept for the next report.
+        Dim alPasted As ArrayList = almRecords
+        Dim bEOMHold As Boolean = bEOM
         bmodU04CalculateActualDays = True
         qfunOpenAForm(Me, "REPORTSU04")
         bmodU04CalculateActualDays = False
+        almRecords = alPasted
+        bEOM = bEOMHold
     End Sub
 
     Private Sub psubPrintListView()

@@ -662,11 +662,17 @@ Public Class LedgerTests
 
     ' U04: after a paste, the label Reports F2 offers the report of its Report Options screen
     ' (FormReportU04, the company's Reports file): for the days of 2024 it calculates the pasted
-    ' records again, shows the journal voucher (Totals Only, on screen) and writes the upload file
-    ' (company column 17) with the 12,000.00 both contracts recognized in 2024.
+    ' records again, prints the journal voucher (printer icon Totals Only, OK on the print dialog)
+    ' on the default CUPS PDF printer and writes the upload file (company column 17) with the
+    ' 12,000.00 both contracts recognized in 2024. (Mono prints the amount columns off the page.)
     <Fact>
     Public Sub U04ReportsRunTheReportOptionsScreenOnThePastedRecords()
         Dim sWork As String = StartCompany(14)
+        Dim dStart As Date = Date.Now
+        Dim bPrinterIcon As Boolean = False
+        ' The report picked, last in the company's Reports file, is titled with the test's folder,
+        ' which the printed title names.
+        File.AppendAllText(Path.Combine(sWork, ModCustomer.samCompanies(0, 14)), Path.GetFileName(sWork) & vbTab & "READ CW00 SW01 PW02 UW03" & vbCrLf)
         ModCustomer.psubModCustomerPPQ()
         ModDocVALREREL.smUSCchoice = "1"
         moddata.bmodU04CalculateActualDays = True
@@ -695,10 +701,13 @@ Public Class LedgerTests
                                                                                                          r.Tag = "run"
                                                                                                          r.tboxCalcFrom.Text = "01/01/2024"
                                                                                                          r.tboxCalcThru.Text = "12/31/2024"
-                                                                                                         CallPrivate(r, "LabelCRTTotals_MouseUp", r.LabelCRTTotals, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                                                                                         bPrinterIcon = r.LabelPrintTotals.Visible
+                                                                                                         CallPrivate(r, "LabelPrintTotals_MouseUp", r.LabelPrintTotals, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                                                                                                          r.Close()
                                                                                                      End Sub),
-                                 tmrView As System.Windows.Forms.Timer = WhenShown("PrintPreviewDialog", Sub(o As Form) o.Close())
+                                 tmrPrint As System.Windows.Forms.Timer = WhenShown("DialogForm", Sub(o As Form)
+                                                                                                     If o.Tag Is Nothing Then o.Tag = "OK" : o.BeginInvoke(Sub() CType(o.AcceptButton, Button).PerformClick())
+                                                                                                 End Sub)
                                CallPrivate(f, "LabelF_MouseUp", f.LabelF2, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                            End Using
                        End Using
@@ -711,6 +720,20 @@ Public Class LedgerTests
         Dim sUpload As String = File.ReadAllText(Path.Combine(sWork, ModCustomer.samCompanies(0, 17)))
         Assert.Contains("D00001200000", sUpload)
         Assert.Contains("C00001200000", sUpload)
+        Assert.True(bPrinterIcon)
+        ' The PDF of this test's journal voucher.
+        Dim sPrinted As String = ""
+        For iWait As Integer = 1 To 60
+            For Each sPdf As String In Directory.GetFiles(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "*.pdf")
+                If File.GetLastWriteTime(sPdf) < dStart Then Continue For
+                Dim p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & sPdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim sText As String = p.StandardOutput.ReadToEnd()
+                If sText.Contains(Path.GetFileName(sWork)) Then sPrinted = sText
+            Next
+            If sPrinted <> "" Then Exit For
+            Thread.Sleep(500)
+        Next
+        Assert.Contains("Debits & Credits represent 12 months: January, 2024", sPrinted)
     End Sub
 
 #End Region
