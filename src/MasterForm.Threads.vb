@@ -139,6 +139,9 @@ Partial Public Class MasterForm
     ''' </summary>
     Private Sub psubPBarEndThread(ByVal tThread As Thread)
         If tThread Is Nothing OrElse tqPBarOwnerThread IsNot tThread Then Exit Sub
+        ' A worker that ends twice (020's copy) closes the form once: a second close would come
+        ' after the dialog is over and dispose the form.
+        tqPBarOwnerThread = Nothing
         bmClosePBar = True
         psubCloseAForm(FPBarForm)
     End Sub

@@ -278,7 +278,8 @@ Public Class BondDeferralTests
 
     ' V16: date-to-date recognition (020): each row is recognized from its begin date up to its
     ' calculate-to date; the row ending on 02/30/2024 is refused. Calculated for the days of 2024,
-    ' both rows are recognized within them, so the journal voucher posts them.
+    ' both rows are recognized within them: the label Copy F3 copies the sponsorship's 9,000.00 and
+    ' the label Reports F2's journal voucher (second report) posts them.
     <Fact>
     Public Sub DateToDateRecognition()
         StartScreen("20")
@@ -291,7 +292,8 @@ Public Class BondDeferralTests
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))))
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(24))))
                    Next
-                   AssertPostingFileWritten(f, "2400", "4100")
+                   AssertCopied(f, Sub() Press(f, "LabelF3"), "9000.00")
+                   AssertReportsPostJournal(f, Sub() Press(f, "LabelF2"), 1, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub
