@@ -84,6 +84,8 @@ Public Class BondDeferralTests
         Private ReadOnly screen As Form
         ' The row double-clicked in a report selection (option box); closed unanswered when below 0.
         Friend OptionRow As Integer = -1
+        ' Reads each screen before it is closed.
+        Friend Seen As Action(Of Form)
 
         Sub New(ByVal fScreen As Form)
             screen = fScreen
@@ -104,6 +106,7 @@ Public Class BondDeferralTests
                 If TypeOf f Is FormMessageBox Then
                     moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
                 End If
+                If Seen IsNot Nothing Then Seen(f)
                 f.Close()
             Next
         End Sub
@@ -278,8 +281,9 @@ Public Class BondDeferralTests
 
     ' V16: date-to-date recognition (020): each row is recognized from its begin date up to its
     ' calculate-to date; the row ending on 02/30/2024 is refused. Calculated for the days of 2024,
-    ' both rows are recognized within them: the label Copy F3 copies the sponsorship's 9,000.00 and
-    ' the label Reports F2's journal voucher (second report) posts them.
+    ' both rows are recognized within them: the label Copy F3 copies the sponsorship's 9,000.00, the
+    ' label Reports F2's trial balance (first report) shows it and its journal voucher (second
+    ' report) posts them.
     <Fact>
     Public Sub DateToDateRecognition()
         StartScreen("20")
@@ -293,6 +297,12 @@ Public Class BondDeferralTests
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(24))))
                    Next
                    AssertCopied(f, Sub() Press(f, "LabelF3"), "9000.00")
+                   Dim sTrialBalance As String = ""
+                   Using c As New ScreenCloser(f) With {.OptionRow = 0, .Seen = Sub(o As Form) If TypeOf o Is FormReportView Then sTrialBalance = String.Join(" ", CType(o, FormReportView).ListView1.Items.Cast(Of ListViewItem)().SelectMany(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(t) t.Text))}
+                       Press(f, "LabelF2")
+                       Application.DoEvents()
+                   End Using
+                   Assert.Contains("SD 2400 Deferred revenue Count: 2 12,000.00", sTrialBalance)
                    AssertReportsPostJournal(f, Sub() Press(f, "LabelF2"), 1, "2400", "4100")
                    f.Close()
                End Sub)
