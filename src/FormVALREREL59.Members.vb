@@ -308,7 +308,7 @@ Partial Class FormVALREREL59
         For m As Integer = 0 To Math.Min(UBound(saMonths), aldays.Count - 1)
             Dim sa() As String = Split(saMonths(m), "\", -1, CompareMethod.Text)
             Dim dPar As Double = CDbl(sa(1)) - CDbl(sa(9))
-            alCells.Add(Split(CStr(aldays(m)), cmChar)(0) & cmChar & Format(CDbl(sa(6)) + CDbl(sa(9)), "#,##0.00") & cmChar & sa(6) & cmChar & sa(8) & cmChar & sa(7) & cmChar & Format(dPar, "#,##0.00") & cmChar & Format(Math.Abs(dPar - CDbl(sa(11))), "#,##0.00") & cmChar & sa(11))
+            alCells.Add(Split(CStr(aldays(m)), cmChar)(0) & cmChar & Format(CDbl(sa(15)) + CDbl(sa(9)), "#,##0.00") & cmChar & sa(15) & cmChar & sa(8) & cmChar & sa(16) & cmChar & Format(dPar, "#,##0.00") & cmChar & Format(Math.Abs(dPar - CDbl(sa(11))), "#,##0.00") & cmChar & sa(11))
         Next
         modsubFASBBondFillSchedule(ListView1, {" ", " ", " ", " ", samRecord(42), samRecord(48), samRecord(49)}, alCells, 4, iEndingFiscalMonth, bShowQuarterlyTotals, bShowQuarterlyTotals)
         LabelF2.Visible = alCells.Count > 0

@@ -35,7 +35,9 @@ Module ModFASBbondOmnibus
     ''' value, 26 premium/discount balance, 24 this period's (the last month's) recognition, 25
     ''' accumulated (38 plus the months), 56 recognition of the last month's year, 52/53/55 the
     ''' lifetime coupon, EIR interest and fees (50/51/54 plus the months), 23 paydowns of all months \
-    ''' of the last month, 57 the auditor detail (one group a month, see pfunAuditorMonth).
+    ''' the paydown portion of the last month's recognition (ModReporting's recognition breakdown:
+    ''' 24 less it is the amortized portion), 57 the auditor detail (one group a month, see
+    ''' pfunAuditorMonth).
     ''' Returns "" or the error text for row idorow.
     ''' </summary>
     Friend Function modfunFASBBondPrincipalReductions(ByVal sStartDate As String, ByVal iMonths As Integer, ByVal aldays As ArrayList, ByVal idorow As Integer) As String
@@ -63,7 +65,7 @@ Module ModFASBbondOmnibus
             Dim dTotalFees As Double = 0
             Dim dTotalPaydowns As Double = 0
             Dim dLastRecognized As Double = 0
-            Dim dLastPaydown As Double = 0
+            Dim dLastPaydownShare As Double = 0
             Dim sAuditor As String = ""
             Dim bMatured As Boolean = False
             Dim sLastYear As String = ""
@@ -80,6 +82,10 @@ Module ModFASBbondOmnibus
 
                 Dim dBeginPar As Double = dPar
                 Dim dBeginCarry As Double = dCarry
+                Dim dBeginEIR As Double = dEIR
+                Dim dBeginCoupon As Double = dCoupon
+                Dim sBeginMaturity As String = sMaturity
+                Dim dPaydownShare As Double = 0
                 Dim dRecognized As Double = 0
                 Dim dCouponInterest As Double = 0
                 Dim dEIRInterest As Double = 0
@@ -139,7 +145,8 @@ Module ModFASBbondOmnibus
                         Dim dDeferral As Double = dPar - dCarry
                         Dim dShare As Double = 0
                         If dPar <> 0 Then dShare = modfunFASBRound(dDeferral * dPaydown / dPar)
-                        dRecognized += Math.Abs(dShare)
+                        dPaydownShare = Math.Abs(dShare)
+                        dRecognized += dPaydownShare
                         dPar = modfunFASBRound(dPar - dPaydown)
                         dCarry = modfunFASBRound(dPar - (dDeferral - dShare))
                     End If
@@ -179,9 +186,9 @@ Module ModFASBbondOmnibus
                 dTotalFees += dFees
                 dTotalPaydowns += dPaydown
                 dLastRecognized = dRecognized
-                dLastPaydown = dPaydown
+                dLastPaydownShare = dPaydownShare
                 If sAuditor <> "" Then sAuditor &= smdot
-                sAuditor &= pfunAuditorMonth(dBeginPar, dBeginCarry, dEIR, sMaturity, dCoupon, dCouponInterest, dEIRInterest, dRecognized, dPaydown, dFees, dCarry)
+                sAuditor &= pfunAuditorMonth(dBeginPar, dBeginCarry, dBeginCoupon, sBeginMaturity, dBeginEIR, dRecognized - dPaydownShare, dPaydownShare, dRecognized, dPaydown, dPar, dCarry, sMaturity, dEIR, dCoupon, dCouponInterest, dEIRInterest)
             Next
 
             If sMsg = "" Then
@@ -197,7 +204,7 @@ Module ModFASBbondOmnibus
                 samRecord(52) = Format(CDbl(samRecord(50)) + dTotalCoupon, "#,##0.00")
                 samRecord(53) = Format(CDbl(samRecord(51)) + dTotalEIRInterest, "#,##0.00")
                 samRecord(55) = Format(CDbl(samRecord(54)) + dTotalFees, "#,##0.00")
-                samRecord(23) = Format(dTotalPaydowns, "#,##0.00") & "\" & Format(dLastPaydown, "#,##0.00")
+                samRecord(23) = Format(dTotalPaydowns, "#,##0.00") & "\" & Format(dLastPaydownShare, "#,##0.00")
                 samRecord(57) = sAuditor
             End If
         Catch ex As Exception
@@ -206,27 +213,30 @@ Module ModFASBbondOmnibus
         Return sMsg
     End Function
 
-    ' One month of the auditor detail, "\"-separated as ModReporting's auditor report reads it:
-    ' 0 blank, 1 beginning par, 2 beginning carrying balance, 3 EIR, 4 maturity, 5 coupon rate,
-    ' 6 coupon interest, 7 EIR interest, 8 recognition, 9 paydown, 10 new fees, 11 ending carrying
-    ' balance, 12 maturity, 13 coupon rate, 14 EIR.
-    Private Function pfunAuditorMonth(ByVal dBeginPar As Double, ByVal dBeginCarry As Double, ByVal dEIR As Double, ByVal sMaturity As String, ByVal dCoupon As Double, ByVal dCouponInterest As Double, ByVal dEIRInterest As Double, ByVal dRecognized As Double, ByVal dPaydown As Double, ByVal dFees As Double, ByVal dEndCarry As Double) As String
-        Dim sa(14) As String
+    ' One month of the auditor detail, "\"-separated as ModReporting's audit recap reads it:
+    ' 0 blank, 1 beginning par, 2 beginning carrying balance, 3 coupon rate, 4 maturity, 5 EIR (the
+    ' month's beginning), 6 amortized portion + 7 paydown portion = 8 recognition, 9 par paydown,
+    ' 10 ending par, 11 ending carrying balance, 12 maturity, 13 EIR, 14 coupon rate (after the
+    ' month's changes); 15 coupon interest and 16 EIR interest for 059's schedule.
+    Private Function pfunAuditorMonth(ByVal dBeginPar As Double, ByVal dBeginCarry As Double, ByVal dBeginCoupon As Double, ByVal sBeginMaturity As String, ByVal dBeginEIR As Double, ByVal dAmortized As Double, ByVal dPaydownShare As Double, ByVal dRecognized As Double, ByVal dPaydown As Double, ByVal dEndPar As Double, ByVal dEndCarry As Double, ByVal sMaturity As String, ByVal dEIR As Double, ByVal dCoupon As Double, ByVal dCouponInterest As Double, ByVal dEIRInterest As Double) As String
+        Dim sa(16) As String
         sa(0) = ""
         sa(1) = Format(dBeginPar, "#,##0.00")
         sa(2) = Format(dBeginCarry, "#,##0.00")
-        sa(3) = Format(dEIR, "#0.00000")
-        sa(4) = sMaturity
-        sa(5) = Format(dCoupon, "#0.00000")
-        sa(6) = Format(dCouponInterest, "#,##0.00")
-        sa(7) = Format(dEIRInterest, "#,##0.00")
+        sa(3) = Format(dBeginCoupon, "#0.00000")
+        sa(4) = sBeginMaturity
+        sa(5) = Format(dBeginEIR, "#0.00000")
+        sa(6) = Format(dAmortized, "#,##0.00")
+        sa(7) = Format(dPaydownShare, "#,##0.00")
         sa(8) = Format(dRecognized, "#,##0.00")
         sa(9) = Format(dPaydown, "#,##0.00")
-        sa(10) = Format(dFees, "#,##0.00")
+        sa(10) = Format(dEndPar, "#,##0.00")
         sa(11) = Format(dEndCarry, "#,##0.00")
         sa(12) = sMaturity
-        sa(13) = Format(dCoupon, "#0.00000")
-        sa(14) = Format(dEIR, "#0.00000")
+        sa(13) = Format(dEIR, "#0.00000")
+        sa(14) = Format(dCoupon, "#0.00000")
+        sa(15) = Format(dCouponInterest, "#,##0.00")
+        sa(16) = Format(dEIRInterest, "#,##0.00")
         Return Join(sa, "\")
     End Function
 

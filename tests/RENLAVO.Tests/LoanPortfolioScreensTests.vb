@@ -533,12 +533,12 @@ Public Class LoanPortfolioScreensTests
 
     ' V6 (040): Omnibus40.txt imported as of December 2026 (Start Jan 2026) and the report run by a
     ' label's click or its key (sPress, the key's name); the texts shown are returned.
-    Friend Shared Function OmnibusDecemberReport(sPress As String, Optional iOptionRow As Integer = -1) As String
+    Friend Shared Function OmnibusDecemberReport(sPress As String, Optional iOptionRow As Integer = -1, Optional sFile As String = "Omnibus40.txt") As String
         Dim sShown As String = ""
         StartVALREREL("40", "40")
         RunSta(Sub()
                    Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
-                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, sFile, New Date(2026, 12, 31))
                    Using c As New ScreenCloser(f) With {.OptionRow = iOptionRow}
                        Dim lbl As Label = CType(f.GetType().GetProperty("Label" & sPress, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), Label)
                        Assert.True(lbl.Visible, lbl.Name & " hidden")
@@ -566,20 +566,23 @@ Public Class LoanPortfolioScreensTests
         Assert.Contains(ModListView.alGraph.Cast(Of String)(), Function(r) r.StartsWith("T" & moddata.cmChar) AndAlso r.Contains(moddata.cmChar & "-9,000.00"))
     End Sub
 
-    ' V6 (040): the Reports label's recognition breakdown (report 3): December's 141.69 all amortized,
-    ' nothing paid down.
+    ' V6 (040): the Reports label's recognition breakdown (report 3): December's 141.69 all amortized;
+    ' imported again with P40-1 paid down 10,000 on December 1 (Omnibus40Paydown.txt), its 487.41 is
+    ' 67.95 amortized + 419.46 for the paydown (a tenth of its 4,194.59 discount), the two records
+    ' listed once.
     <Fact>
     Public Sub OmnibusReportsLabelBreaksDownTheRecognition()
         Assert.Contains("Total count=2" & moddata.cmChar & "141.69" & moddata.cmChar & "0.00" & moddata.cmChar & "141.69", OmnibusDecemberReport("F8", 3))
+        Assert.Contains("Total count=2" & moddata.cmChar & "134.14" & moddata.cmChar & "419.46" & moddata.cmChar & "553.60" & moddata.cmChar & "10,000.00", OmnibusDecemberReport("F8", 3, "Omnibus40Paydown.txt"))
     End Sub
 
     ' V6 (040): the Reports label's list is the Omnibus one (pfunModReportFASBUSC40Questions): its
-    ' audit recap (report 13) lists P40-1's twelve months of 2026, 880.91 recognized.
+    ' audit recap (report 13) lists P40-1's twelve months of 2026, 880.91 recognized, all amortized.
     <Fact>
     Public Sub OmnibusReportsLabelRecapsTheYear()
         Dim sShown As String = OmnibusDecemberReport("F8", 13)
         Assert.Contains("     Month 12  Dec'26", sShown)
-        Assert.Contains("12 Month Total:" & moddata.cmChar & "5,000.04" & moddata.cmChar & "5,880.95" & moddata.cmChar & "880.91", sShown)
+        Assert.Contains("12 Month Total:" & moddata.cmChar & "880.91" & moddata.cmChar & "0.00" & moddata.cmChar & "880.91", sShown)
     End Sub
 
 End Class
