@@ -32,6 +32,7 @@ Partial Public Class FormVALREREL40Omnibus
         ModInvokeDelegates.ModInvokeListViewBeginUpdate(ListView1)
         TboxCopyRow.Text = "1"
         alExcelNextMonthOut = New ArrayList
+        almRecords = New ArrayList
         bThereWereErrors = False
         Dim il1 As Integer = 0
         ' increment through array and check validity --------------------
