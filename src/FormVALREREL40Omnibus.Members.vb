@@ -188,10 +188,8 @@ Partial Class FormVALREREL40Omnibus
             iSecondPeriodMonths = 0
             bIAmLoaded = True
         End If
-        ' Row 2's Start month is read again on each run, for the calendar month now set; the
-        ' calculated packages are listed anew (as 084's psubF6 starts its list).
+        ' Row 2's Start month is read again on each run, for the calendar month now set.
         sStartDate = ""
-        almRecords = New ArrayList
         Label1.Visible = False
         Cursor = Cursors.WaitCursor
         LabelF2.Visible = False
