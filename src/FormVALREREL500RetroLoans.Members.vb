@@ -32,6 +32,20 @@ Partial Class FormVALREREL500RetroLoans
         psubF6()
     End Sub
 
+    ' The F-labels run what their menu items run, as 502's labels do: after an import the
+    ' "Reports F8" and "Copy F3" the import's notes name.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        Select Case CType(sender, Label).Name
+            Case "LabelF1" : btnf1_Click(sender, e)
+            Case "LabelF3" : btnf3_Click(sender, e)
+            Case "LabelF4" : btnEscape_Click(sender, e)
+            Case "LabelF6" : btnf6_Click(sender, e)
+            Case "LabelF7" : btnf7_Click(sender, e)
+            Case "LabelF8" : btnf8_Click(sender, e)
+        End Select
+    End Sub
+
     Private Sub btnf7_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         psubF7()
     End Sub

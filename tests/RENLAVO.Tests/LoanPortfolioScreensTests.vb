@@ -388,7 +388,7 @@ Public Class LoanPortfolioScreensTests
 
     ' V2 (500): Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
     ' a month over 2024-2028) yields what its price and its principal and interest give (a monthly
-    ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; Reports and Copy are enabled.
+    ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; its label Copy F3 copies the list.
     <Fact>
     Public Sub RetrospectiveLoanYieldIsThatOfItsPriceAndPayments()
         StartVALREREL("500", "500")
@@ -402,6 +402,11 @@ Public Class LoanPortfolioScreensTests
                        Assert.Equal("6.02872", sa(16))
                        Assert.Equal(339.77D, CDec(sa(24)))
                        Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
+                       Clipboard.SetText("nothing")
+                       Using c As New ScreenCloser(f)
+                           CallPrivate(f.LabelF3, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                       End Using
+                       Assert.Contains("339.77", Clipboard.GetText())
                        f.Close()
                    End Sub)
         Finally
