@@ -268,11 +268,7 @@ Partial Class FormVALREREL48
         imGraphInputLV2Highlight = 4
         Dim iSign As Integer = 1
         If dexpense > dincome Then iSign = -1
-        Dim alCells As New ArrayList
-        For Each s As String In modfunFASBBondStraightLine(dadjustedprincipal)
-            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
-            alCells.Add(sa(0) & cmChar & Format(CDec(sa(1)) + iSign * CDec(sa(2)), "#,##0.00") & cmChar & sa(1) & cmChar & sa(2) & cmChar & Format(dprincipal, "#,##0.00") & cmChar & sa(3) & cmChar & Format(dprincipal - iSign * CDbl(sa(3)), "#,##0.00"))
-        Next
+        Dim alCells As ArrayList = modfunFASBBondStraightLineCells(dadjustedprincipal, dprincipal, iSign)
         modsubFASBBondFillSchedule(ListView1, {" ", " ", " ", Format(dprincipal, "#,##0.00"), Format(ddeferral, "#,##0.00"), Format(dadjustedprincipal, "#,##0.00")}, alCells, 3, iEndingFiscalMonth, bShowQuarterlyTotals, bShowQuarterlyTotals)
         ModInvokeListViewEndUpdate(ListView1)
         qsubDoing(False, "")

@@ -250,6 +250,20 @@ Module ModFASBbondAmortize
         Return alRows
     End Function
 
+    ''' <summary>
+    ''' The rows of the straight-line calculators (042, 048) for modsubFASBBondFillSchedule, from
+    ''' modfunFASBBondStraightLine(dCarry): month, coupon plus or minus (iSign) the month's
+    ''' amortization, coupon, amortization, par, premium or discount left, par less or plus it.
+    ''' </summary>
+    Friend Function modfunFASBBondStraightLineCells(ByVal dCarry As Double, ByVal dPar As Double, ByVal iSign As Integer) As ArrayList
+        Dim alCells As New ArrayList
+        For Each s As String In modfunFASBBondStraightLine(dCarry)
+            Dim sa() As String = Split(s, cmChar, -1, CompareMethod.Text)
+            alCells.Add(sa(0) & cmChar & Format(CDec(sa(1)) + iSign * CDec(sa(2)), "#,##0.00") & cmChar & sa(1) & cmChar & sa(2) & cmChar & Format(dPar, "#,##0.00") & cmChar & sa(3) & cmChar & Format(dPar - iSign * CDbl(sa(3)), "#,##0.00"))
+        Next
+        Return alCells
+    End Function
+
     ' The interest on the par of samRecord at sRate for each month's days from sFrom up to sTo,
     ' added into htCoupon by month.
     Private Sub psubAddCoupon(ByVal htCoupon As Hashtable, ByVal sFrom As String, ByVal sTo As String, ByVal sRate As String)
