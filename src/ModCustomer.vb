@@ -208,8 +208,8 @@ Module ModCustomer
 
     ''' <summary>
     ''' Makes company imCompanyNumber the current one: its row is copied into row 0, and the
-    ''' application code, master file, the word for its calculation (modAmoType) and the
-    ''' Amortization Schedules codes follow it.
+    ''' application code, master file, notes file, the word for its calculation (modAmoType) and
+    ''' the Amortization Schedules codes follow it.
     ''' </summary>
     Friend Sub psubmodCustomerInitialize()
         If imCompanyNumber < 1 Or imCompanyNumber > imCompanyCount Then imCompanyNumber = 1
@@ -220,6 +220,7 @@ Module ModCustomer
         smAPPU = UCase(samCompanies(0, ENUMCUSTOMERINDEX.CoAcronym))
         smAPPSubU = smAPPU
         sqFileMaster = samCompanies(0, 3)
+        smmodIDNotesFileName = "NotesMaster" & imCompanyNumber & ".txt"
         If smAPPU = "VALREREL" Then smVALRERELGroups = samCompanies(0, 6)
         Select Case smAPPU
             Case "FXQ"

@@ -317,28 +317,41 @@ Public Class RecordsTests
     End Sub
 
     ' F2 on the Field Editing screen opens the record's Notes; the note typed there is saved under
-    ' the record's ID.
+    ' the record's ID in the company's own notes file: company 2 (DEQ), chosen on the System Menu,
+    ' shows none on its record of the same ID, and company 1 chosen again shows it.
     <Fact>
     Public Sub NoteOpenedByF2IsSavedUnderTheRecordId()
+        Dim alShown As New List(Of String)
         RunSta(Sub()
                    PpqWorkFolder()
-                   Using d As New ScreenDriver
-                       d.OnScreen(GetType(FormNotes), Sub(n As Form)
-                                                          CType(n, FormNotes).TextBox1.Text = "Renewal due June"
-                                                          CallPrivate(n, "FormNotes_KeyDown", n, New KeyEventArgs(Keys.F4))
-                                                      End Sub)
-                       ' The Notes screen it opens is answered on a later tick.
-                       d.OnScreen(GetType(FieldsABC), Sub(screen As Form) screen.BeginInvoke(Sub()
-                                                                                                 CallPrivate(screen, "FieldsABC_KeyDown", screen, New KeyEventArgs(Keys.F2))
-                                                                                                 CallPrivate(screen, "psubF4")
-                                                                                             End Sub))
-                       Dim f As SetupEdit = OpenRecordListing()
-                       SetPrivate(f, "iRow", 2)
-                       CallPrivate(f, "psubEditSelectedRecord", 1)
-                       CallPrivate(f, "psubF4")
-                   End Using
-                   Assert.Contains("000000000002" & vbTab & "Renewal due June", File.ReadAllLines(ModID.smmodIDNotesFileName))
+                   moddata.smPPQdemoMessageHasBeenDisplayed = True
+                   Dim sys As New FormSystem
+                   sys.Show()
+                   Application.DoEvents()
+                   For Each iCompany As Integer In {1, 2, 1}
+                       sys.ListView1.Items(iCompany - 1).Selected = True
+                       Application.DoEvents()
+                       Using d As New ScreenDriver
+                           d.OnScreen(GetType(FormNotes), Sub(n As Form)
+                                                              alShown.Add(CType(n, FormNotes).TextBox1.Text)
+                                                              If alShown.Count = 1 Then CType(n, FormNotes).TextBox1.Text = "Renewal due June"
+                                                              CallPrivate(n, "FormNotes_KeyDown", n, New KeyEventArgs(Keys.F4))
+                                                          End Sub)
+                           ' The Notes screen it opens is answered on a later tick.
+                           d.OnScreen(GetType(FieldsABC), Sub(screen As Form) screen.BeginInvoke(Sub()
+                                                                                                     CallPrivate(screen, "FieldsABC_KeyDown", screen, New KeyEventArgs(Keys.F2))
+                                                                                                     CallPrivate(screen, "psubF4")
+                                                                                                 End Sub))
+                           Dim f As SetupEdit = OpenRecordListing()
+                           SetPrivate(f, "iRow", 2)
+                           CallPrivate(f, "psubEditSelectedRecord", 1)
+                           CallPrivate(f, "psubF4")
+                       End Using
+                   Next
+                   sys.Close()
                End Sub)
+        Assert.Equal({"", "", "Renewal due June"}, alShown)
+        Assert.Contains("000000000002" & vbTab & "Renewal due June", File.ReadAllLines("NotesMaster1.txt"))
     End Sub
 
     ' F8 adds 600 to a calculated record: it goes on from the month after its Calculated Through
