@@ -324,13 +324,11 @@ Partial Class FormVALREREL76
             For I = 0 To iLVviewCount
                 J = 0
                 Do
-                    ' Every row must have at least eight cells, the item text plus seven subitems.
-                    ' If a row has fewer, SubItems(J) throws and the outer Catch abandons the
-                    ' whole print. The total rows built in psubQuarterlyTotals are padded to meet
-                    ' this.
+                    ' The seven cells of each row (the heading rows and the schedule's fill the
+                    ' columns up to G); the eighth column stays blank.
                     RD(J) = Trim(ListView1.Items(I).SubItems(J).Text)
                     J += 1
-                Loop Until J > 7
+                Loop Until J > 6
                 ModCustomer.salPage.Add(ModListView.modfunListViewJoin("N"))
                 Try
                     ' When the first cell contains "#" and the second cell is blank, the joined

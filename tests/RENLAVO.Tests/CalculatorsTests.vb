@@ -436,13 +436,22 @@ Public Class CalculatorsTests
     End Sub
 
     ' Code 076 (straight line): 49,200.00 at 97 from 01/01/2027 to 01/01/2030 on the 360-day
-    ' basis spreads its 1,476.00 discount at 41.00 a month (F7); File, Copy schedule copies it.
+    ' basis spreads its 1,476.00 discount at 41.00 a month (F7); Print Schedule (F2) sends it to
+    ' the print preview; File, Copy schedule copies it.
     <Fact>
     Public Sub Code76IsStraightLineAndItsFileMenuCopies()
         Using f As Form = ShownCalculator("76", "TboxRate", "4", "TboxPayment", "97", "TboxTerm", "01/01/2027", "TboxIncome", "01/01/2030")
             CType(f.GetType().GetProperty("RB1", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), RadioButton).Checked = True
             Press(f, Keys.F7)
             Assert.Contains("|41.00|", RowText(ListViewOf(f), "Feb'2027"))
+            Dim sPage As String = ""
+            Using a As New ActionAnswerer
+                a.OnScreen = Sub(d As Form) sPage = String.Join(vbLf, ModCustomer.salPage.ToArray())
+                Press(f, Keys.F2)
+                Assert.True(a.Messages.Count = 0, String.Join(vbLf, a.Messages))
+                Assert.Contains("PrintPreviewDialog", a.Screens)
+            End Using
+            Assert.Contains("41.00", sPage)
             Using a As New ActionAnswerer
                 f.Menu.MenuItems(0).MenuItems(3).PerformClick()
                 Assert.Contains("copied to the Clipboard", String.Join(vbLf, a.Messages))
