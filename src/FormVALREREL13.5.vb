@@ -632,6 +632,8 @@ Partial Public Class FormVALREREL13
 				imRVWidthReportNumber = 1
 			End If
 		End If
+		' The posting file of the journal voucher is saved, then copied to the clipboard.
+		If Not bmCancelPBar Then qsubSaveJVPostingFile()
 
 		modsubUSCsetSamRecord(smUSCchoice)
 

@@ -210,7 +210,8 @@ Public Class BondDeferralTests
     End Sub
 
     ' V12: straight-line bond portfolio (012): the same file, straight line; the discount bond
-    ' of 80,000.00 bought at 96 has a 3,200.00 discount to recognize.
+    ' of 80,000.00 bought at 96 has a 3,200.00 discount to recognize. 049 imports it the same
+    ' way, and its Reports (F8) trial balance report (2) writes the posting file.
     <Fact>
     Public Sub StraightLineBondPortfolioIsImportedAndAmortized()
         StartScreen("12")
@@ -224,6 +225,13 @@ Public Class BondDeferralTests
                    SetPrivate(f, "bIncludeTheJournal", True)
                    SetPrivate(f, "bIncludeDetail", True)
                    AssertPostingFileWritten(f, "4100", "1500")
+                   f.Close()
+               End Sub)
+        StartScreen("49")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL49, "Bonds.txt")
+                   Assert.Equal(3, Records().Count)
+                   AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F8), 1, "4100", "1500")
                    f.Close()
                End Sub)
     End Sub
@@ -310,7 +318,8 @@ Public Class BondDeferralTests
 
     ' V17: effective-interest bond import (013): the coupon rate is kept on each bond, so the 5%
     ' discount bond (80,000.00 at 96, yield 5.92633%) recognizes 48.51 in December 2024 (book
-    ' 77,318.18 x 5.92633% / 12 less the 333.33 coupon) and 566.69 in the year.
+    ' 77,318.18 x 5.92633% / 12 less the 333.33 coupon) and 566.69 in the year; its Reports
+    ' (F8) trial balance report (2) writes the posting file.
     <Fact>
     Public Sub EffectiveInterestBondImportKeepsTheCouponRate()
         StartScreen("13")
@@ -322,6 +331,8 @@ Public Class BondDeferralTests
                    Assert.Equal(48.51D, CDec(sa(24)))
                    Assert.Equal(566.69D, CDec(sa(25)))
                    Assert.Contains("Error rows count: 1", ImportErrorRows(f))
+                   ' Reports (F8), the trial balance report (2), writes the posting file.
+                   AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F8), 1, "4100", "1500")
                    f.Close()
                End Sub)
     End Sub
