@@ -1653,6 +1653,8 @@ Partial Public Class FormReportFASBbond
 		
 		lblCalcDate1.Text = modFunGetAlphaMonth(sCalcDate1.Substring(4, 2)) & " " & sCalcDate1.Substring(0, 4)
 		lblCalcDate2.Text = modFunGetAlphaMonth(sCalcDate2.Substring(4, 2)) & " " & sCalcDate2.Substring(0, 4)
+		' Next steps on from the month shown up to the system month, as Prior steps back from it.
+		btnCalcFromNext.Visible = sCalcDate1 < moddata.smDate.Substring(6, 4) & moddata.smDate.Substring(0, 2)
 		
 		tboxCalcFrom.Text = sCalcDate1.Substring(4, 2) & "/01/" & sCalcDate1.Substring(0, 4)
 		
