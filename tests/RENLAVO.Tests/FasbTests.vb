@@ -305,14 +305,13 @@ Public Class FasbTests
     End Function
 
     ' Runs the report tasks sTasks of a FASB Report Options screen for the month of sFrom to
-    ' sThru as a monthly posting (from the import file); every report view that opens is read
-    ' (its rows, cells joined by "|") and closed.
+    ' sThru (typed in its boxes, unless none are given) as a monthly posting (from the import
+    ' file); every report view that opens is read (its rows, cells joined by "|") and closed.
     Private Shared Function RunFasbReport(ByVal tboxFrom As System.Windows.Forms.TextBox, ByVal tboxThru As System.Windows.Forms.TextBox, ByVal sTasks As String, ByVal sFrom As String, ByVal sThru As String, ByVal doReports As Action) As String
         Dim alRows As New List(Of String)
         ModCustomer.samReports(0, 1) = "Monthly Posting"
         ModCustomer.samReports(0, 2) = sTasks
-        tboxFrom.Text = sFrom
-        tboxThru.Text = sThru
+        If tboxFrom IsNot Nothing Then tboxFrom.Text = sFrom : tboxThru.Text = sThru
         Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each o As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
@@ -343,17 +342,33 @@ Public Class FasbTests
     End Function
 
     ' The bond Report Options screen of company 10 (ABQ) run on the tasks sTasks for November 2024
-    ' as a monthly posting of the import file; returns the report views' rows.
-    Private Shared Function RunBondReportOptions(ByVal sTasks As String, Optional ByVal sFrom As String = "11/01/2024", Optional ByVal sThru As String = "11/30/2024") As String
+    ' (or sFrom to sThru) as a monthly posting of the import file; returns the report views' rows.
+    ' With bNext the user's way: the month after the one the screen opens on, chosen by its Next
+    ' button, run through its Records & Totals screen label.
+    Private Shared Function RunBondReportOptions(ByVal sTasks As String, Optional ByVal sFrom As String = "11/01/2024", Optional ByVal sThru As String = "11/30/2024", Optional ByVal bNext As Boolean = False) As String
         ModFASB.sFASBImportFileName = "FASBabq10.txt"
         ModFASB.sFASBGLTableName = "GLTABLE.txt"
         ModFASB.sFASBImportTableName = "BCOMMON"
         bmUpload = True
+        ' The report chosen on the System Menu, which the screen reads as it opens.
+        ModCustomer.samReports(0, 1) = "Monthly Posting"
+        ModCustomer.samReports(0, 2) = sTasks
         Dim f As New FormReportFASBbond
         Try
-            f.Show()
-            System.Windows.Forms.Application.DoEvents()
-            Return RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, sTasks, sFrom, sThru, AddressOf f.psubDoReports)
+            If Not bNext Then
+                f.Show()
+                System.Windows.Forms.Application.DoEvents()
+                Return RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, sTasks, sFrom, sThru, AddressOf f.psubDoReports)
+            End If
+            ' Opened modally, as the System Menu opens it; once shown, Next, then the label.
+            Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   t.Dispose()
+                                   f.btnCalcFromNext.PerformClick()
+                                   LoanPortfolioScreensTests.CallPrivate(f, "LabelCRTRecords_MouseUp", f.LabelCRTRecords, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
+                               End Sub
+            t.Start()
+            Return RunFasbReport(Nothing, Nothing, sTasks, Nothing, Nothing, Sub() f.ShowDialog())
         Finally
             f.Close()
         End Try
@@ -385,17 +400,26 @@ Public Class FasbTests
         Next
     End Sub
 
-    ' B1 a month on: the monthly posting of December 2024 on the Report Options screen goes on
-    ' from November's history (data/EOM2024File10, the month before the screen's month): the
-    ' premium bond B1002 amortizes one month, 15.72, to 495.99 accumulated, as its schedule does.
+    ' B1 month after month, the user's way: the Report Options screen, reopened on October 2024
+    ' (the month an earlier posting saved in FutureOptions10.txt), steps on to November by Next and
+    ' posts it; reopened on November, it steps on to December and posts it from November's history
+    ' (the month before the screen's month): the premium bond B1002 amortizes one month, 15.72, to
+    ' 495.99 accumulated, as its schedule does.
     <Fact>
     Public Sub BondMonthlyPostingGoesOnFromThePriorMonthsHistory()
         Dim sWork As String = StartFasbCompany(10)
-        File.WriteAllLines(Path.Combine(sWork, "FutureOptions10.txt"), {"12/01/2024", "12/31/2024"})
-        Directory.CreateDirectory(Path.Combine(sWork, "EOM2024File10"))
-        ' Bond B0999, matured, is left out: the bonds of the history are those of the import file.
-        File.WriteAllLines(Path.Combine(sWork, "EOM2024File10", "202411Bonds10.txt"), File.ReadAllLines(Path.Combine(DataFolder(), "EOM2024File10", "202411Bonds10.txt")).Where(Function(s) Not s.Contains("B0999")))
-        Dim sAll As String = RunBondReportOptions("RE00 CW00 SW01 PW01", "12/01/2024", "12/31/2024")
+        File.WriteAllLines(Path.Combine(sWork, "FutureOptions10.txt"), {"10/01/2024", "10/31/2024"})
+        Dim alMessages As New List(Of String)
+        Dim t As System.Windows.Forms.Timer = AnswerMessageBoxes(alMessages)
+        Dim sAll As String
+        Try
+            RunBondReportOptions("RE00 CW00 SW01 PW01", bNext:=True)
+            Assert.True(File.Exists(Path.Combine(sWork, "EOM2024File10", "202411" & ModCustomer.sqFileMaster)), String.Join(" // ", alMessages))
+            sAll = RunBondReportOptions("RE00 CW00 SW01 PW01", bNext:=True)
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
         Assert.Contains("B1002|", sAll)
         Dim b2 As String() = File.ReadAllLines(Path.Combine(sWork, "EOM2024File10", "202412" & ModCustomer.sqFileMaster)).Select(Function(s) Split(" " & vbTab & s, vbTab)).First(Function(a) a(30) = "B1002")
         Assert.Equal({"15.72", "495.99"}, {b2(24), b2(25)})
@@ -514,7 +538,8 @@ Public Class FasbTests
     End Sub
 
     ' The bond and loan Report Options screens reopen on the months saved in FutureOptions<n>.txt,
-    ' the months they calculate, and show them, not the system month.
+    ' the months they calculate, and show them, not the system month; Next steps on to the month
+    ' after, up to the system month.
     <Theory>
     <InlineData(10)>
     <InlineData(11)>
@@ -522,11 +547,19 @@ Public Class FasbTests
         Dim sWork As String = StartFasbCompany(iCompany)
         File.WriteAllLines(Path.Combine(sWork, "FutureOptions" & iCompany & ".txt"), {"11/01/2024", "11/30/2024"})
         Dim f As System.Windows.Forms.Form = If(iCompany = 10, CType(New FormReportFASBbond, System.Windows.Forms.Form), New FormReportFASB)
+        Dim sWasDate As String = moddata.smDate
         Try
             f.Show()
             System.Windows.Forms.Application.DoEvents()
             Assert.Equal({"Nov 2024", "Nov 2024", "11/01/2024"}, {"lblCalcDate1", "lblCalcDate2", "tboxCalcFrom"}.Select(Function(n) f.Controls.Find(n, True)(0).Text))
+            ' December 2024 the system month: Next reaches it, and no further.
+            moddata.smDate = "12/15/2024"
+            Dim btnNext As System.Windows.Forms.Button = CType(f.Controls.Find("btnCalcFromNext", True)(0), System.Windows.Forms.Button)
+            btnNext.PerformClick()
+            Assert.Equal({"Dec 2024", "Dec 2024", "12/01/2024"}, {"lblCalcDate1", "lblCalcDate2", "tboxCalcFrom"}.Select(Function(n) f.Controls.Find(n, True)(0).Text))
+            Assert.False(btnNext.Visible)
         Finally
+            moddata.smDate = sWasDate
             f.Close()
         End Try
     End Sub
