@@ -32,6 +32,13 @@ Partial Class FormVALREREL310
         psubCopyListView()
     End Sub
 
+    ' The labels shown after an import run what their menu items run: Reports F8 the reports list
+    ' (trial balance, journal voucher and posting file), Copy F3 the list to the clipboard.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF8.MouseUp
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If sender Is LabelF8 Then btnf8_Click(sender, e) Else btnf3_Click(sender, e)
+    End Sub
+
     Private Sub btnf4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Close()
     End Sub

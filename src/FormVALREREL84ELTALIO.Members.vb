@@ -34,6 +34,13 @@ Partial Class FormVALREREL84ELTALIO
         psubCopyListView()
     End Sub
 
+    ' The labels shown after an import run what their menu items run: Reports F8 the reports list
+    ' (trial balance, journal voucher and posting file), Copy F3 the list to the clipboard.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF8.MouseUp
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If sender Is LabelF8 Then btnf8_Click(sender, e) Else btnf3_Click(sender, e)
+    End Sub
+
     Private Sub btnF7_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         psubF7()
     End Sub
@@ -148,6 +155,11 @@ Partial Class FormVALREREL84ELTALIO
                 oThread = New System.Threading.Thread(AddressOf psubF6ThreadForBonds)
                 qsubPBarStartoThread(Me, "Importing")
             End If
+        End If
+        ' The thread showed Label1, which enables the report menus: its reports and copy follow.
+        If mMenuF2.Enabled Then
+            LabelF8.Visible = True
+            LabelF3.Visible = True
         End If
         ' The rows are dropped after each run; a recalculation takes them from alReDoArray.
         alPastedArray = New ArrayList

@@ -257,7 +257,8 @@ Public Class LoanPortfolioScreensTests
     End Sub
 
     ' V4 (084): the indexed-rate screen solves each loan's effective rate from its proceeds: the
-    ' same portfolio is amortized and posted as on screen 080.
+    ' same portfolio is amortized and posted as on screen 080, through the labels the import
+    ' shows: Reports F8 (trial balance, journal voucher, posting file) and Copy F3.
     <Fact>
     Public Sub IndexedRatePortfolioIsImportedAndPosted()
         StartVALREREL("84", "44")
@@ -266,8 +267,14 @@ Public Class LoanPortfolioScreensTests
                    ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
                    Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
-                   Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
+                   Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)
+                   Dim sPosting As String = PostingFile(f, "LabelF_MouseUp", 1, f.LabelF8, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                    Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
+                   Clipboard.SetText("nothing")
+                   Using c As New ScreenCloser(f)
+                       CallPrivate(f.LabelF3, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                   End Using
+                   Assert.Contains(Records()(0)(30), Clipboard.GetText())
                    f.Close()
                End Sub)
     End Sub
@@ -331,7 +338,8 @@ Public Class LoanPortfolioScreensTests
     End Sub
 
     ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
-    ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted.
+    ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted by the
+    ' Reports F8 label the import shows.
     <Fact>
     Public Sub EltaLioPortfolioIsTakenAtTheShareOwned()
         Dim sHold As String = ModFASBClients.sFASBClientCode
@@ -345,7 +353,7 @@ Public Class LoanPortfolioScreensTests
                        Dim sa() As String = Records().First(Function(r) r(30) = "E84-2")
                        Assert.Equal(80000D, CDec(sa(2)))
                        Assert.Equal(77600D, CDec(sa(27)))
-                       Dim sPosting As String = PostingFile(f, "psubF8PrintJournal", 1)
+                       Dim sPosting As String = PostingFile(f, "LabelF_MouseUp", 1, f.LabelF8, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                        Assert.Contains(vbTab & Format(dMonth, "#,##0.00"), sPosting)
                        f.Close()
                    End Sub)

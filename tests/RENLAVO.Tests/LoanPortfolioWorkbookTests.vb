@@ -251,13 +251,13 @@ Partial Public Class ExcelTests
 
     ' 310: Loans310.txt imported by "Import a Loan File" as of December 2024: L310-1 (100,000 at
     ' 6%, fee income 720, 36 payments of 3,042.19) gets its effective rate, the loan whose rate is
-    ' "five" is an error row.
+    ' "five" is an error row; the Reports F8 label the import shows posts L310-1's December income.
     <Fact>
     Public Sub CurrentBalanceLoansAreImportedWithTheirErrorRows()
         PortfolioWorkFolder("Loans310.txt", "Loans310.txt")
         ' The calculator menu leaves no fee-column headings before it opens the screen.
         ReDim ModDocVALREREL.smVALREREL10GeneralLedgerColumnHeaderNames(1)
-        Dim sRow As String = "", sRtb As String = ""
+        Dim sRow As String = "", sRtb As String = "", sPosting As String = ""
         RunSta(Sub()
                    Dim answerer As New MessageAnswerer
                    Dim f As Form = ImportThroughScreen("310", Path.Combine(Directory.GetCurrentDirectory(), "Loans310.txt"), New Date(2024, 12, 31))
@@ -265,10 +265,12 @@ Partial Public Class ExcelTests
                    Dim lv As ListView = CType(Member(f, "ListView1"), ListView)
                    sRow = String.Join("|", lv.Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "L310-1").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
                    sRtb = CType(Member(f, "RTB2"), RichTextBox).Text
+                   sPosting = LoanPortfolioScreensTests.PostingFile(f, "LabelF_MouseUp", 1, Member(f, "LabelF8"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                    f.Close() : f.Dispose()
                End Sub)
         Assert.StartsWith("L310-1|6.4858", sRow)
         Assert.Contains("Invalid Rate: five", sRtb)
+        Assert.True(sPosting.Contains(vbTab & Split(sRow, "|")(3)), sPosting)
     End Sub
 
     ' 141: the pools of Pools141.txt (columns A to G a loan's, H the CPR rate, I the current pool, J
