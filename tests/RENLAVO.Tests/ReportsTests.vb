@@ -387,7 +387,8 @@ Public Class ReportsTests
     ' Future Projections (System Menu "Future Projections": report 97 and its own task stream)
     ' for January through December 2026: the summary page on the print preview, one row a month,
     ' and the same rows saved to the export file. The projection is run twice from the screen
-    ' (Yes to run another report): the second shows the same dollar weighted averages.
+    ' (Yes to run another report), first with its F4 key: the second shows the same dollar
+    ' weighted averages.
     <Fact>
     Public Sub FutureProjectionsShowEachMonthAndSaveTheExportFile()
         RequirePrinter()
@@ -398,7 +399,7 @@ Public Class ReportsTests
         bmUseReportView = True
         Dim alMessages As New List(Of String)
         Dim alRows As List(Of String) = RunReport("Future Projections Report", "READ CW00 FP00 SW01 PW97 FE00", alMessages, "12/31/2026",
-            onScreen:=Sub(f) f.GetType().GetMethod("psubF4", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing))
+            onScreen:=Sub(f) f.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.F4)}))
         ' Only the screen's own question after each projection: run another report.
         Assert.True(alMessages.Count = 2 AndAlso alMessages.All(Function(s) s.StartsWith("Run another report?")), String.Join(vbLf, alMessages))
         Dim alAverages As List(Of String) = alRows.Where(Function(s) s.Contains(" X Term = ")).ToList()
