@@ -496,7 +496,9 @@ field_found:
                     If alPastedArray.Count > 0 Then
                         psubmodLVUpdatePbar(1, "Building display", 1, alPastedArray.Count)
                     End If
-                    ListView1 = pfunBuildListViewUsingArray(Me, ListView1, alPastedArray, bGetLastRecord, bAllowRepeatFields)
+                    ' The list is filled on the screen's thread, which answers while the Please wait
+                    ' box is shown.
+                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1 = pfunBuildListViewUsingArray(Me, ListView1, alPastedArray, bGetLastRecord, bAllowRepeatFields))
                     ' After a cancel the list holds a single "Canceled" row, and
                     ' sRetainThisFileName keeps its earlier value, so OK still uses the last fully
                     ' displayed data.

@@ -481,7 +481,9 @@ Public Class FormVALREREL65
 			imError = 0
 			bmCancelPBar = False
 			bmClipboardOutputIsAJournalVoucher = True
-            psubThreadPaste()
+            ' The clipboard is read and the list filled on the screen's thread, which answers
+            ' while the Please wait box is shown.
+            ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf psubThreadPaste)
             bmClipboardOutputIsAJournalVoucher = False
 		Catch ex As Exception
 			qsubThreadExError(ex.Message, ex.ToString)
