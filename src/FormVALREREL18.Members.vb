@@ -481,6 +481,9 @@ Partial Public Class FormVALREREL18
                     ' The opened form can change ibShortCount, so it is saved and restored.
                     Dim iShortCount As Integer = ibShortCount
                     bCont = qfunOpenAForm(Me, "VALREREL")
+                    ' As after the import and Reports: the list takes the keyboard back from the closed
+                    ' schedule, so F2 and F3 are heard again.
+                    ListView1.Focus()
 
                     ibShortCount = iShortCount
 

@@ -546,6 +546,9 @@ TopOfQLoop:
         salPage = New ArrayList
 
         ModForm.qsubMoveCursor(alMoveCursorArray)
+        ' As after the import and Reports: the list takes the keyboard back from the closed
+        ' question and note, so F2 and F3 are heard again.
+        ListView1.Focus()
 
         Cursor = Cursors.Default
 
@@ -738,6 +741,9 @@ TopOfQLoop:
         ModColor.psubModColorSetFontSizes()
 
         ModForm.qsubMoveCursor(alMoveCursorArray)
+        ' The import's notes above take the keyboard when shown: the list gets it back, so F2 and
+        ' F3 are heard after the note is answered.
+        ListView1.Focus()
 
         Cursor = Cursors.Default
 

@@ -461,6 +461,7 @@ SkipIt:
                 Me.Cursor = Cursors.Default
 
         End Select
+        ListView1.Focus()
 
     End Sub
     ''' <summary>

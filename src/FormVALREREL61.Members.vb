@@ -412,6 +412,9 @@ Partial Class FormVALREREL61
         ' Reports and Copy are offered once the import has results, as their menu items are.
         LabelF2.Visible = mMenuF2.Enabled
         LabelF3.Visible = mMenuF3.Enabled
+        ' Under Mono the list does not get the keyboard back from a closed dialog by itself, so
+        ' F2 and F3 would go unheard; it is given focus again.
+        ListView1.Focus()
         bTheyPasted = False
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
