@@ -281,9 +281,10 @@ Public Class BondDeferralTests
 
     ' V16: date-to-date recognition (020): each row is recognized from its begin date up to its
     ' calculate-to date; the row ending on 02/30/2024 is refused. Calculated for the days of 2024,
-    ' both rows are recognized within them: the label Copy F3 copies the sponsorship's 9,000.00, the
-    ' label Reports F2's trial balance (first report) shows it and its journal voucher (second
-    ' report) posts them.
+    ' both rows are recognized within them: Copy F3, typed once the import's note is answered,
+    ' copies the sponsorship's 9,000.00, Reports F2 after the copy's question and note gives the
+    ' trial balance (first report) showing it, and after a row's schedule its journal voucher
+    ' (second report) posts them.
     <Fact>
     Public Sub DateToDateRecognition()
         StartScreen("20")
@@ -296,14 +297,15 @@ Public Class BondDeferralTests
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))))
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(24))))
                    Next
-                   AssertCopied(f, Sub() Press(f, "LabelF3"), "9000.00")
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "9000.00")
                    Dim sTrialBalance As String = ""
                    Using c As New ScreenCloser(f) With {.OptionRow = 0, .Seen = Sub(o As Form) If TypeOf o Is FormReportView Then sTrialBalance = String.Join(" ", CType(o, FormReportView).ListView1.Items.Cast(Of ListViewItem)().SelectMany(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(t) t.Text))}
-                       Press(f, "LabelF2")
+                       TypeKey(Keys.F2)
                        Application.DoEvents()
                    End Using
                    Assert.Contains("SD 2400 Deferred revenue Count: 2 12,000.00", sTrialBalance)
-                   AssertReportsPostJournal(f, Sub() Press(f, "LabelF2"), 1, "2400", "4100")
+                   OpenRowSchedule(f, 0)
+                   AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 1, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub
@@ -353,8 +355,29 @@ Public Class BondDeferralTests
         CallPrivate(lbl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
     End Sub
 
-    Private Shared Sub PressKey(f As Form, ByVal k As Keys)
-        CallPrivate(f, "OnKeyDown", New KeyEventArgs(k))
+    ' A key typed as the user types it: the window system hands it to the control that has the
+    ' keyboard, so it reaches the screen only when the screen's list (or another of its controls)
+    ' has it.
+    Friend Shared Sub TypeKey(ByVal k As Keys)
+        Dim tXplatUI As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim h As IntPtr = CType(tXplatUI.GetMethod("GetFocus", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, Nothing), IntPtr)
+        Dim c As Control = Control.FromHandle(h)
+        Assert.True(c IsNot Nothing, "no control has the keyboard")
+        CallPrivate(c, "WndProc", Message.Create(h, &H100, New IntPtr(k), IntPtr.Zero))
+        Application.DoEvents()
+    End Sub
+
+    ' Row iRow double-clicked as the user does: its schedule screen opens and is closed, as with
+    ' its Finished F4.
+    Friend Shared Sub OpenRowSchedule(f As Form, ByVal iRow As Integer)
+        Dim lv As ListView = CType(f.GetType().GetProperty("ListView1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), ListView)
+        lv.Items(iRow).Selected = True
+        Dim bOpened As Boolean = False
+        Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) bOpened = bOpened OrElse Not TypeOf o Is FormMessageBox}
+            CallPrivate(lv, "OnDoubleClick", EventArgs.Empty)
+            Application.DoEvents()
+        End Using
+        Assert.True(bOpened, "no schedule screen opened")
     End Sub
 
     ' Reports (press) with the journal voucher (row iRow of the report selection) writes the
@@ -383,32 +406,36 @@ Public Class BondDeferralTests
     End Sub
 
     ' 015 (also 014, 016 and U02): F3 copies the schedule, the annual contract's 1,000.00 of
-    ' December 2024 among it; F2's journal voucher writes the posting file.
+    ' December 2024 among it; F2's journal voucher writes the posting file. The keys are heard
+    ' after a row's schedule screen is opened and closed.
     <Fact>
     Public Sub MonthlyRecognitionKeysCopyAndPost()
         StartScreen("15")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL15, "Deferrals.txt")
-                   AssertCopied(f, Sub() PressKey(f, Keys.F3), "1000.00")
-                   AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F2), 1, "2400", "4100")
+                   OpenRowSchedule(f, 0)
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "1000.00")
+                   AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 1, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub
 
-    ' 018: the same keys.
+    ' 018: the same keys, after a row's schedule.
     <Fact>
     Public Sub StraightLineRecognitionKeysCopyAndPost()
         StartScreen("18")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL18, "Deferrals.txt")
-                   AssertCopied(f, Sub() PressKey(f, Keys.F3), "1000.00")
-                   AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F2), 1, "2400", "4100")
+                   OpenRowSchedule(f, 0)
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "1000.00")
+                   AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 1, "2400", "4100")
                    f.Close()
                End Sub)
     End Sub
 
-    ' 061: Paste F6 imports, then Copy F3 and Reports F2 show: the truck's 500.00 a month is
-    ' copied and the journal voucher (third report) posts.
+    ' 061: Paste F6 imports, then Copy F3 and Reports F2 show and their keys are heard: the truck's
+    ' 500.00 a month is copied and the journal voucher (third report) posts; F3 is heard again
+    ' after the report.
     <Fact>
     Public Sub DepreciationLabelsPasteCopyAndPost()
         StartScreen("61")
@@ -420,8 +447,9 @@ Public Class BondDeferralTests
                        Application.DoEvents()
                    End Using
                    Assert.Equal(2, ContractRecords().Count)
-                   AssertCopied(f, Sub() Press(f, "LabelF3"), "500.00")
-                   AssertReportsPostJournal(f, Sub() Press(f, "LabelF2"), 2, "6100", "1590")
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "500.00")
+                   AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 2, "6100", "1590")
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "500.00")
                    f.Close()
                End Sub)
     End Sub
