@@ -622,8 +622,9 @@ Public Class LedgerTests
 
 #Region "U02 and U04 after a paste: keys, labels and the Report Options screen (issue 21)"
 
-    ' U02: after a paste, F2's journal voucher (second report) writes the posting file with the
-    ' SD and SC accounts.
+    ' U02: after a paste and a row's schedule screen (opened and closed), F2, typed where the
+    ' keyboard is, gives the journal voucher (second report), which writes the posting file with
+    ' the SD and SC accounts.
     <Fact>
     Public Sub U02ReportsKeyPostsTheJournalVoucher()
         StartCompany(13)
@@ -639,10 +640,11 @@ Public Class LedgerTests
                        Using tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
                            CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F6))
                        End Using
+                       BondDeferralTests.OpenRowSchedule(f, 0)
                        If File.Exists(ModDocVALREREL.smUSCcopyfile) Then File.Delete(ModDocVALREREL.smUSCcopyfile)
                        Using tmrOption As System.Windows.Forms.Timer = WhenShown("FormOptionBox", AddressOf PickSecondRow),
                              tmr As System.Windows.Forms.Timer = WhenShown("FormReportView", Sub(o As Form) o.Close())
-                           CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.F2))
+                           BondDeferralTests.TypeKey(Keys.F2)
                        End Using
                        sPosting = File.ReadAllText(ModDocVALREREL.smUSCcopyfile)
                    End Using
