@@ -177,9 +177,6 @@ Partial Public Class FormVALREREL15NorraTra
             oThread = New System.Threading.Thread(AddressOf psubF6ThreadForPPQ)
             qsubPBarStartoThread(Me, "Importing a file")
         End If
-        ' Under Mono the list does not get the keyboard back from a closed dialog by itself, so
-        ' F2 and F3 would go unheard; it is given focus again.
-        ListView1.Focus()
         bTheyPasted = False
         bTheFileWasImported = False
         Me.Cursor = Cursors.Default
@@ -246,7 +243,6 @@ Partial Public Class FormVALREREL15NorraTra
         alGraph = New ArrayList
         If alGraphTemp.Count > 0 Then alGraph.AddRange(alGraphTemp)
         imRVWidthReportNumber = 1
-        ListView1.Focus()
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -460,9 +456,6 @@ Partial Public Class FormVALREREL15NorraTra
                     ' The opened form can change ibShortCount, so it is saved and restored.
                     Dim iShortCount As Integer = ibShortCount
                     bCont = qfunOpenAForm(Me, "VALREREL")
-                    ' As after the import and Reports: the list takes the keyboard back from the closed
-                    ' schedule, so F2 and F3 are heard again.
-                    ListView1.Focus()
 
                     ibShortCount = iShortCount
 
