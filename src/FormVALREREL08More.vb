@@ -428,12 +428,13 @@ Public Class FormVALREREL08More
 		Next i
 
 		Dim sCaption As String = "Total Days:" & Format(dTotalDays, "#,##0")
-		' Choices 6 and 7 caption by months and bound the loop by the term instead of the list
-		' length.
+		' Choices 6 and 7 caption by months and bound the loop by the term's months instead of the
+		' list length: a record with a salvage value never reaches a zero balance, so its last
+		' month ends the loop.
 		Select Case ModDocVALREREL.smUSCchoice
 			Case "6", "7"
 				sCaption = "Months:" & samRecord(7)
-				iLastMonth = CInt(samRecord(7))
+				iLastMonth = CInt(samRecord(7)) - 1
 		End Select
 
 		psubSetLV1ColumnNames()

@@ -753,4 +753,35 @@ Partial Class FormVALREREL61
         salPage = New ArrayList
     End Sub
 
+    ' A double click on a record row opens the calculator with that record and its full schedule, as
+    ' 015's does: 061's straight line in 30-day months, less salvage, is the calculator's code 7.
+    Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs) Handles ListView1.DoubleClick
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        ' SD and SC rows are kept in almRecords but not listed, so the record is found by its row text.
+        Dim bFound As Boolean = False
+        For Each sRecord As String In almRecords
+            modUnpack(sRecord)
+            bFound = samRecord(30) = ListView1.SelectedItems(0).Text AndAlso UCase(samRecord(1)) = "OK"
+            If bFound Then Exit For
+        Next
+        If Not bFound Then Exit Sub
+        Dim sOldVALRERELChoice As String = smUSCchoice
+        Dim iShortCount As Integer = ibShortCount
+        Dim alKeepGraph As New ArrayList(alGraph)
+        smUSCchoice = "7"
+        modsetVALRERELWorkingFileNames(smUSCchoice)
+        bmUSCcrossapp = True
+        qfunOpenAForm(Me, "VALREREL")
+        bmUSCcrossapp = False
+        ' The list takes the keyboard back from the closed schedule, so F2 and F3 are heard again.
+        ListView1.Focus()
+        ibShortCount = iShortCount
+        alGraph = alKeepGraph
+        imRVWidthReportNumber = 1
+        alModColorChangeFontsForTheseForms = New ArrayList From {ListView1}
+        psubModColorSetFontSizes()
+        smUSCchoice = sOldVALRERELChoice
+        modsetVALRERELWorkingFileNames(smUSCchoice)
+    End Sub
+
 End Class

@@ -379,16 +379,21 @@ Public Class BondDeferralTests
     End Sub
 
     ' Row iRow double-clicked as the user does: its schedule screen opens and is closed, as with
-    ' its Finished F4.
-    Friend Shared Sub OpenRowSchedule(f As Form, ByVal iRow As Integer)
+    ' its Finished F4; sFigure, when given, is among the schedule's months.
+    Friend Shared Sub OpenRowSchedule(f As Form, ByVal iRow As Integer, Optional ByVal sFigure As String = "")
         Dim lv As ListView = CType(f.GetType().GetProperty("ListView1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), ListView)
         lv.Items(iRow).Selected = True
         Dim bOpened As Boolean = False
-        Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) bOpened = bOpened OrElse Not TypeOf o Is FormMessageBox}
+        Dim sSchedule As String = ""
+        Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form)
+                                                         bOpened = bOpened OrElse Not TypeOf o Is FormMessageBox
+                                                         If TypeOf o Is FormVALREREL08More Then sSchedule = String.Join(" ", CType(o, FormVALREREL08More).ListView1.Items.Cast(Of ListViewItem)().SelectMany(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(t) t.Text))
+                                                     End Sub}
             CallPrivate(lv, "OnDoubleClick", EventArgs.Empty)
             Application.DoEvents()
         End Using
         Assert.True(bOpened, "no schedule screen opened")
+        Assert.Contains(sFigure, sSchedule)
     End Sub
 
     ' Reports (press) with the journal voucher (row iRow of the report selection) writes the
@@ -458,6 +463,7 @@ Public Class BondDeferralTests
                        Application.DoEvents()
                    End Using
                    Assert.Equal(2, ContractRecords().Count)
+                   OpenRowSchedule(f, 0, "500.00")
                    AssertCopied(f, Sub() TypeKey(Keys.F3), "500.00")
                    AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 2, "6100", "1590")
                    AssertCopied(f, Sub() TypeKey(Keys.F3), "500.00")
