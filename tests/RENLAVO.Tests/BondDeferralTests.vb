@@ -366,6 +366,10 @@ Public Class BondDeferralTests
         CallPrivate(lbl, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
     End Sub
 
+    Private Shared Sub PressKey(f As Form, ByVal k As Keys)
+        CallPrivate(f, "OnKeyDown", New KeyEventArgs(k))
+    End Sub
+
     ' A key typed as the user types it: the window system hands it to the control that has the
     ' keyboard, so it reaches the screen only when the screen's list (or another of its controls)
     ' has it.
