@@ -156,6 +156,8 @@ Partial Public Class FormVALREREL12
             alGraph = New ArrayList
         End If
         psubF8PrintJournal() : imRVWidthReportNumber = 1
+        ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+        ListView1.Focus()
         alGraph = New ArrayList
         If alGraphSave.Count > 0 Then alGraph.AddRange(alGraphSave)
     End Sub
@@ -223,6 +225,8 @@ Partial Public Class FormVALREREL12
             Dim alGraphSave As New ArrayList
             If alGraph.Count > 0 Then alGraphSave.AddRange(alGraph) : alGraph = New ArrayList
             qfunOpenAForm(Me, "VALREREL")
+            ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+            ListView1.Focus()
             alGraph = New ArrayList
             If alGraphSave.Count > 0 Then alGraph.AddRange(alGraphSave)
             smUSCchoice = sPriorID

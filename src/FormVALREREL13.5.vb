@@ -280,6 +280,8 @@ Partial Public Class FormVALREREL13
 			End If
 		End If
 
+		' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+		ListView1.Focus()
 		moddata.ModForm.qsubMoveCursor(alMoveCursorArray)
 		Me.Cursor = System.Windows.Forms.Cursors.Default
 

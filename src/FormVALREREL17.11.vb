@@ -84,6 +84,8 @@ Partial Public Class FormVALREREL17
     End Sub
     Private Sub btnf2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         psubF2PrintAReport()
+        ' The list takes the keyboard back from the closed reports, so F2 and F3 are heard again.
+        ListView1.Focus()
     End Sub
     Private Sub LabelF2_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
@@ -218,6 +220,8 @@ Partial Public Class FormVALREREL17
                 Catch
                 End Try
             End If
+            ' The list takes the keyboard back from the closed schedule, so F2 and F3 are heard again.
+            ListView1.Focus()
             moddata.ModForm.qsubMoveCursor(Me.alMoveCursorArray)
             Me.Cursor = Cursors.Default
         Catch

@@ -326,6 +326,8 @@ Partial Public Class FormVALREREL17
         alModColorChangeFontsForTheseForms = New ArrayList
         alModColorChangeFontsForTheseForms.Add(ListView1)
         psubModColorSetFontSizes()
+        ' The list takes the keyboard back from the import's notes, so F2 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = Cursors.Default
     End Sub

@@ -489,6 +489,8 @@ Partial Public Class FormVALREREL44
          alGraph = New ArrayList
       End If
       psubF8PrintJournal()
+      ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+      ListView1.Focus()
       ' The width report number is reset to 1 after the journal report, as it is after the F2
       ' print.
       imRVWidthReportNumber = 1

@@ -65,6 +65,8 @@ Partial Public Class FormVALREREL44
                     alGraph = New ArrayList
                 End If
                 qfunOpenAForm(Me, "VALREREL")
+                ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+                ListView1.Focus()
                 If alTemp.Count > 0 Then
                     alGraph = New ArrayList : alGraph.AddRange(alTemp)
                 Else

@@ -341,6 +341,8 @@ Partial Public Class FormVALREREL44
         End If
 
         ' Runs on every path, including a canceled one, before the normal cursor is restored.
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
 
         Me.Cursor = Cursors.Default

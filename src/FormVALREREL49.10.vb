@@ -70,6 +70,8 @@ Partial Public Class FormVALREREL49
             ' aside and restored afterwards.
             If ModListView.alGraph.Count > 0 Then alGraph.AddRange(ModListView.alGraph) : ModListView.alGraph = New ArrayList
             qfunOpenAForm(Me, "VALREREL")
+            ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+            ListView1.Focus()
             If alGraph.Count > 0 Then
                 ModListView.alGraph = New ArrayList : ModListView.alGraph.AddRange(alGraph)
             Else

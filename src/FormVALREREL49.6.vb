@@ -283,6 +283,8 @@ Partial Public Class FormVALREREL49
                 End If
             End If
         End If
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Cursor = Cursors.Default
     End Sub

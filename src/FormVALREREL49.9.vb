@@ -482,6 +482,8 @@ Partial Public Class FormVALREREL49
         End If
 
         psubF8PrintJournal() : imRVWidthReportNumber = 1
+        ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+        ListView1.Focus()
 
         If alGraphSave.Count > 0 Then
             alGraph = New ArrayList : alGraph.AddRange(alGraphSave)

@@ -528,6 +528,8 @@ Partial Public Class FormVALREREL72Bonds
         ' This month count is remembered for the next import, which restores it through
         ' CBFontSize.
         iWasNumberOfCalendarMonthsToCalculate = iSecondPeriodMonths
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = Cursors.Default
     End Sub

@@ -182,6 +182,8 @@ Partial Public Class FormVALREREL72Bonds
 
         iSelectedReport = 0
         psubF8PrintJournal()
+        ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModListView.imRVWidthReportNumber = 1
 
         If alChartArgument.Count > 0 Then
@@ -471,6 +473,8 @@ Partial Public Class FormVALREREL72Bonds
                 ' open.
                 Dim iLines As Integer = ibShortCount
                 qfunOpenAForm(Me, "VALREREL")
+                ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+                ListView1.Focus()
                 ibShortCount = iLines
                 smOIDscheduleActualBeginDate = ""   'to override all other actual dates
 

@@ -618,6 +618,8 @@ Partial Public Class FormVALREREL72IssueCosts
         iWasNumberOfCalendarMonthsToCalculate = iSecondPeriodMonths
 
 
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray) 'leave this at end of import so we can backtrack
 
         Me.Cursor = Cursors.Default

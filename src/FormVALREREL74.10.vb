@@ -210,6 +210,8 @@ Partial Public Class FormVALREREL74
                 ' The child screen may change ibShortCount; the value is put back afterwards.
                 Dim iwas As Integer = ibShortCount
                 qfunOpenAForm(Me, "VALREREL")
+                ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+                ListView1.Focus()
                 ibShortCount = iwas
                 saFName(47) = sRecapcap
                 If alKeepGraph.Count > 0 Then

@@ -540,6 +540,8 @@ Partial Public Class FormVALREREL74
         ' on the next successful paste.
         iWasNumberOfCalendarMonthsToCalculate = iSecondPeriodMonths
 
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = Cursors.Default
     End Sub

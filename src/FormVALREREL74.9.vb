@@ -565,6 +565,8 @@ Partial Public Class FormVALREREL74
             alGraph = New ArrayList
         End If
         Call psubF8PrintJournal()
+        ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+        ListView1.Focus()
         imRVWidthReportNumber = 1
         If alCopygraph.Count > 0 Then
             alGraph = New ArrayList : alGraph.AddRange(alCopygraph)

@@ -562,6 +562,8 @@ Partial Public Class FormVALREREL78
         ' This is recorded so the next import can restore the same number of months.
         iWasNumberOfCalendarMonthsToCalculate = iSecondPeriodMonths
 
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Cursor = Cursors.Default
 

@@ -557,6 +557,8 @@ Partial Public Class FormVALREREL78
         End If
 
         psubF8PrintJournal()
+        ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+        ListView1.Focus()
 
         imRVWidthReportNumber = 1 '7/13/2023
 

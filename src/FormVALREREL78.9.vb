@@ -196,6 +196,8 @@ Partial Public Class FormVALREREL78
 
                     'for any calculation set column (and maybe other) headers per bookid
                     qfunOpenAForm(Me, "VALREREL")
+                    ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+                    ListView1.Focus()
 
                     ibShortCount = iSaveCount
                     'set Filename back
