@@ -231,6 +231,8 @@ Public Class BondDeferralTests
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL49, "Bonds.txt")
                    Assert.Equal(3, Records().Count)
+                   ' The list has the keyboard back once the import's notes are answered.
+                   Assert.True(CType(f.Controls.Find("ListView1", True)(0), ListView).Focused, "the list does not have the keyboard")
                    AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F8), 1, "4100", "1500")
                    f.Close()
                End Sub)
