@@ -252,6 +252,7 @@ Private Sub psubFillListViewForBonds()
                 ' whenever the run had errors, so a failed run starts clean next time.
                 If bPRamountsHaveBeenCreated = False Then
                     'ALL SHEETS OR FILES GO INTO THIS....
+                    alMasterRecordNumber = New ArrayList
                     alVALREREL574AccrualAdjustmentsKeyFile = New ArrayList
 
                     alVALREREL574AccrualAdjustmentsAmounts = New ArrayList

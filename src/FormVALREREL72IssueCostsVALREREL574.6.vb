@@ -26,4 +26,14 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
 
     End Sub
 
+    ' The menus of the import's reports and copies follow Label1, shown once an import has rows.
+    Private Sub Label1_VisibleChanged(sender As Object, e As EventArgs) Handles Label1.VisibleChanged
+        mMenuF2.Enabled = Label1.Visible
+        mmenuF11.Enabled = Label1.Visible
+        mMenuNETReport.Enabled = Label1.Visible
+        mMenuNETReport2.Enabled = Label1.Visible
+        mMenuF3.Enabled = Label1.Visible
+        mMenuFP.Enabled = Label1.Visible
+    End Sub
+
 End Class

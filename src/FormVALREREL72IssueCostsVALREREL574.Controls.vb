@@ -165,14 +165,14 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
     Dim iMaturedEarly As Integer
     Dim iMaxImportColumns As Integer
     Dim iTotalRecordsExcluded As Integer
-    Dim mmenuF11 As MenuItem
-    Dim mMenuF2 As MenuItem
-    Dim mMenuF3 As MenuItem
+    Dim mmenuF11 As New MenuItem("Assigned")
+    Dim mMenuF2 As New MenuItem("Assigned")
+    Dim mMenuF3 As New MenuItem("Assigned")
     Dim mMenuF5 As System.Windows.Forms.MenuItem
     Dim mmenuF8 As MenuItem
-    Dim mMenuFP As MenuItem
-    Dim mMenuNETReport As MenuItem
-    Dim mMenuNETReport2 As MenuItem
+    Dim mMenuFP As New MenuItem("Assigned")
+    Dim mMenuNETReport As New MenuItem("Assigned")
+    Dim mMenuNETReport2 As New MenuItem("Assigned")
     Dim sAccrualJVisFor As String
     Dim sExcelReportFileName As String
     Dim sExcelReportFileNameOpened As String

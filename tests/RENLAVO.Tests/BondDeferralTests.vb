@@ -569,6 +569,30 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
+    ' Issue costs (574), opened as the menu opens it (572's screen 72 with the 574 settings): a
+    ' file of D rows pasted twice is imported both times (the second paste reads the master
+    ' numbers the first one kept) and Reports (F8) is shown; 12,000,000.00 at 5% earns 50,000.00
+    ' in December 2024.
+    <Fact>
+    Public Sub IssueCostDebtIsImportedAgainAndShowsReports()
+        StartScreen("44")
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("72")
+        ModDocVALREREL.smUSCchoice = "72"
+        bmVALREREL574 = True : bmVALRERELPar2 = True : bmVALREREL72BusinessVersion = True : bmVALREREL72DoingIssueCosts = True
+        Try
+            RunSta(Sub()
+                       Dim f As Form = ImportFile(ImportFile(New FormVALREREL72IssueCostsVALREREL574, "IssueCosts574.txt"), "IssueCosts574.txt")
+                       Assert.DoesNotContain("ERROR", ImportErrorRows(f))
+                       Dim lv As ListView = CType(f.GetType().GetProperty("ListView1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), ListView)
+                       Assert.Contains("50,000.00", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "Term loan").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
+                       Assert.True(CType(f.GetType().GetProperty("LabelF8", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Label).Visible)
+                       f.Close()
+                   End Sub)
+        Finally
+            bmVALREREL574 = False : bmVALRERELPar2 = False : bmVALREREL72BusinessVersion = False : bmVALREREL72DoingIssueCosts = False
+        End Try
+    End Sub
+
     ' Issue costs (574): a "C" row is a credit, its amounts are made negative before they are
     ' added to the totals; a blank amount stays blank.
     <Fact>
