@@ -391,6 +391,8 @@ KeepGoing:
 ' restored.
 CheckAgain:
         salPage = New ArrayList
+        ' The list takes the keyboard back from the copy's question and note, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub

@@ -176,6 +176,8 @@ Partial Public Class FormVALREREL17
         qsubDoing(False, "")
         ' salPage is emptied so a later report does not pick up the copied rows.
         salPage = New ArrayList
+        ' The list takes the keyboard back from the copy's question and note, so F2 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = Cursors.Default
     End Sub

@@ -384,6 +384,8 @@ Partial Public Class FormVALREREL44
         End If
         ' The page list is cleared on every path, including cancel.
         ModCustomer.salPage = New ArrayList
+        ' The list takes the keyboard back from the copy's question and note, so F8 and F3 are heard again.
+        ListView1.Focus()
         moddata.ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = Cursors.Default
     End Sub

@@ -364,6 +364,8 @@ Partial Public Class FormVALREREL49
             qsubDoing(False, "")
         End If
         salPage = New ArrayList
+        ' The list takes the keyboard back from the copy's question and note, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub

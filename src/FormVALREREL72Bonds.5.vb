@@ -83,6 +83,8 @@ Partial Public Class FormVALREREL72Bonds
         End If
         ' The copied page is discarded once the Clipboard and file hold it.
         salPage = New ArrayList
+        ' The list takes the keyboard back from the copy's note, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Me.Cursor = Cursors.Default
     End Sub

@@ -87,6 +87,8 @@ Partial Public Class FormVALREREL72IssueCosts
 
         salPage = New ArrayList 'clear this as we can consume a lot of memory
 
+        ' The list takes the keyboard back from the copy's note, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
 
         Me.Cursor = Cursors.Default

@@ -648,6 +648,8 @@ NextPrintReportAskHowManyDigits:
         ' Cleared on every path, including cancel, so the shared buffer does not keep the copied
         ' schedule.
         salPage = New ArrayList
+        ' The list takes the keyboard back from the copy's question and note, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
         Cursor = Cursors.Default
     End Sub
