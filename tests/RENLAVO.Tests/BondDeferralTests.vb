@@ -233,6 +233,10 @@ Public Class BondDeferralTests
                    Assert.Equal(3, Records().Count)
                    ' The list has the keyboard back once the import's notes are answered.
                    Assert.True(CType(f.Controls.Find("ListView1", True)(0), ListView).Focused, "the list does not have the keyboard")
+                   ' Copy F3 copies the discount bond's 3,200.00; the list has the keyboard back once its
+                   ' question and "Copy complete" note are answered.
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "3,200.00")
+                   Assert.True(CType(f.Controls.Find("ListView1", True)(0), ListView).Focused, "the list does not have the keyboard after Copy")
                    AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F8), 1, "4100", "1500")
                    f.Close()
                End Sub)
