@@ -161,6 +161,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             alGraph = New ArrayList
         End If
         psubF8PrintJournal() : imRVWidthReportNumber = 1
+        ' The list takes the keyboard back from the closed reports, so F8 and F3 are heard again.
+        ListView1.Focus()
         alGraph = New ArrayList
         If alGraphSave.Count > 0 Then alGraph.AddRange(alGraphSave)
     End Sub
@@ -223,6 +225,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             Dim alGraphSave As New ArrayList
             If alGraph.Count > 0 Then alGraphSave.AddRange(alGraph) : alGraph = New ArrayList
             qfunOpenAForm(Me, "VALREREL")
+            ' The list takes the keyboard back from the closed schedule, so F8 and F3 are heard again.
+            ListView1.Focus()
             alGraph = New ArrayList
             If alGraphSave.Count > 0 Then alGraph.AddRange(alGraphSave)
             smUSCchoice = sPriorID
@@ -572,6 +576,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
 
         salPage = New ArrayList 'clear this as we can consume a lot of memory
 
+        ' The list takes the keyboard back from the copy's note, so F8 and F3 are heard again.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray)
 
         Me.Cursor = Cursors.Default
@@ -1439,6 +1445,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
         iWasNumberOfCalendarMonthsToCalculate = iSecondPeriodMonths
 
 
+        ' The list takes the keyboard back from the import's notes, so F8 and F3 are heard.
+        ListView1.Focus()
         ModForm.qsubMoveCursor(alMoveCursorArray) 'leave this at end of import so we can backtrack
 
         Me.Cursor = Cursors.Default
