@@ -33,10 +33,17 @@ Partial Class FormVALREREL310
     End Sub
 
     ' The labels shown after an import run what their menu items run: Reports F8 the reports list
-    ' (trial balance, journal voucher and posting file), Copy F3 the list to the clipboard.
-    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF8.MouseUp
+    ' (trial balance, journal voucher and posting file), Copy F3 the list to the clipboard;
+    ' Populate Excel F5 writes the list to a workbook with the formats of its report view.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF5.MouseUp, LabelF8.MouseUp
         If e.Button <> MouseButtons.Left Then Exit Sub
-        If sender Is LabelF8 Then btnf8_Click(sender, e) Else btnf3_Click(sender, e)
+        If sender Is LabelF8 Then
+            btnf8_Click(sender, e)
+        ElseIf sender Is LabelF5 Then
+            modLVfunPopulateExcel(Me, samCompanies(0, 15), ListView1, True, 0, 0, "A,R,M,M,M,M,M,M,D,N,R,A,N", lblDark)
+        Else
+            btnf3_Click(sender, e)
+        End If
     End Sub
 
     Private Sub btnf4_Click(ByVal sender As Object, ByVal e As System.EventArgs)

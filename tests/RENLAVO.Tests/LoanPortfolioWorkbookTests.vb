@@ -266,8 +266,16 @@ Partial Public Class ExcelTests
                    sRow = String.Join("|", lv.Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "L310-1").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
                    sRtb = CType(Member(f, "RTB2"), RichTextBox).Text
                    sPosting = LoanPortfolioScreensTests.PostingFile(f, "LabelF_MouseUp", 1, Member(f, "LabelF8"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                   ' Populate Excel F5 writes the list to the workbook and hands it to Excel.
+                   Using excel As New ExcelProgramOnPath
+                       LoanPortfolioScreensTests.CallPrivate(f, "LabelF_MouseUp", Member(f, "LabelF5"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                       Assert.Equal({RetroWorkbookPath()}, excel.Opened(1))
+                   End Using
                    f.Close() : f.Dispose()
                End Sub)
+        Using wb As New XLWorkbook(RetroWorkbookPath())
+            Assert.Equal(CDbl(Split(sRow, "|")(3)), wb.Worksheet(1).RowsUsed().First(Function(r) r.Cell(1).GetString().Trim() = "L310-1").Cell(4).GetDouble())
+        End Using
         Assert.StartsWith("L310-1|6.4858", sRow)
         Assert.Contains("Invalid Rate: five", sRtb)
         Assert.True(sPosting.Contains(vbTab & Split(sRow, "|")(3)), sPosting)
