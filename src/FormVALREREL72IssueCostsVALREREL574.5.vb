@@ -595,11 +595,11 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                 End If
                             End If
                             ' Example with a master balance of 1,000,000.00. C amount 50,000.00
-                            ' gives samRecord(5) 50,000.00, samRecord(29) 1,050,000.00 and a ratio
-                            ' of 1.05000. C amount -50,000.00 gives samRecord(4) 50,000.00,
-                            ' samRecord(29) 950,000.00 and a ratio of 1,000,000 / 950,000 =
-                            ' 1.05263. An N amount has its sign flipped first, so its samRecord(6)
-                            ' type is swapped back.
+                            ' gives samRecord(5) 50,000.00, samRecord(29) 1,050,000.00 and a price
+                            ' of 105.00000 (percent of par, as the rate calculation reads it). C
+                            ' amount -50,000.00 gives samRecord(4) 50,000.00, samRecord(29)
+                            ' 950,000.00 and a price of 95.00000. An N amount has its sign flipped
+                            ' first, so its samRecord(6) type is swapped back.
                             If dOriginalBalance > 0 Then
                                 samRecord(14) = "1"
                                 samRecord(4) = "0.00"
@@ -612,7 +612,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     samRecord(6) = "D"
                                 End If
                                 samRecord(27) = samRecord(29)
-                                samRecord(28) = Format(CDbl(samRecord(29)) / CDbl(samRecord(2)), "#0.00000")
+                                samRecord(28) = Format(CDbl(samRecord(29)) / CDbl(samRecord(2)) * 100, "#0.00000")
                             Else
                                 If dOriginalBalance < 0 Then
                                     dOriginalBalance *= -1
@@ -628,7 +628,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     samRecord(6) = "P"
                                 End If
                                 samRecord(27) = samRecord(29)
-                                samRecord(28) = Format(CDbl(samRecord(2)) / CDbl(samRecord(29)), "#0.00000")
+                                samRecord(28) = Format(CDbl(samRecord(29)) / CDbl(samRecord(2)) * 100, "#0.00000")
                             End If
                             ' C and N rows carry the master's rate, or the rate rebuilt for a
                             ' write-off date.
@@ -1054,6 +1054,14 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                         bmCalculatingBondInterestAccrual = True
                         alPar2Results = ModVALRERELPar2.modfunVALRERELPar2(bUseYield, sCalcDate, sPayoffForPar2)
                         bmCalculatingBondInterestAccrual = False
+                        ' A C or N row keeps the calculation month's recognition (24, none once the
+                        ' schedule has ended) and the recognition to date (25), as the list, totals
+                        ' and reports read them.
+                        If sMCPRCode <> "D" AndAlso alPar2Results.Count > 0 Then
+                            Dim sLastRow() As String = Split(alPar2Results(alPar2Results.Count - 1), cmChar, -1, CompareMethod.Text)
+                            If modDateYYMM(sLastRow(0)) = modDateYYMM(sCalcDate) Then samRecord(24) = sLastRow(3)
+                            samRecord(25) = sLastRow(17)
+                        End If
                         If Trim(smRecalculatingCostBasisEIRerrormessage) <> "" Then
                             sError &= smRecalculatingCostBasisEIRerrormessage
                             smRecalculatingCostBasisEIRerrormessage = ""

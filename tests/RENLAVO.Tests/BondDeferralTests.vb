@@ -589,6 +589,8 @@ Public Class BondDeferralTests
                        Assert.DoesNotContain("ERROR", ImportErrorRows(f))
                        Dim lv As ListView = CType(f.GetType().GetProperty("ListView1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), ListView)
                        Assert.Contains("50,000.00", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "Term loan").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
+                       ' The C row under it (issue costs) is amortized: December 2024's reduction.
+                       Assert.Contains("(1,840.25)", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text.Trim() = "Loan issue costs").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
                        Assert.True(CType(f.GetType().GetProperty("LabelF8", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Label).Visible)
                        f.Close()
                    End Sub)
