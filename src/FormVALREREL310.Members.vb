@@ -32,18 +32,23 @@ Partial Class FormVALREREL310
         psubCopyListView()
     End Sub
 
-    ' The labels shown after an import run what their menu items run: Reports F8 the reports list
-    ' (trial balance, journal voucher and posting file), Copy F3 the list to the clipboard;
-    ' Populate Excel F5 writes the list to a workbook with the formats of its report view.
-    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF5.MouseUp, LabelF8.MouseUp
+    ' The labels run what their menu items run: Import a Loan File F7 and Import a Master File F6,
+    ' Reports F8 the reports list (trial balance, journal voucher and posting file), Copy F3 the
+    ' list to the clipboard, Full View F2, Methods F9, Enlarge Help F1 and Finished F4; Populate
+    ' Excel F5 writes the list to a workbook with the formats of its report view.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF5.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp, LabelF9.MouseUp
         If e.Button <> MouseButtons.Left Then Exit Sub
-        If sender Is LabelF8 Then
-            btnf8_Click(sender, e)
-        ElseIf sender Is LabelF5 Then
-            modLVfunPopulateExcel(Me, samCompanies(0, 15), ListView1, True, 0, 0, "A,R,M,M,M,M,M,M,D,N,R,A,N", lblDark)
-        Else
-            btnf3_Click(sender, e)
-        End If
+        Select Case True
+            Case sender Is LabelF1 : btnf1_Click(sender, e)
+            Case sender Is LabelF2 : btnf2_Click(sender, e)
+            Case sender Is LabelF3 : btnf3_Click(sender, e)
+            Case sender Is LabelF4 : btnf4_Click(sender, e)
+            Case sender Is LabelF5 : modLVfunPopulateExcel(Me, samCompanies(0, 15), ListView1, True, 0, 0, "A,R,M,M,M,M,M,M,D,N,R,A,N", lblDark)
+            Case sender Is LabelF6 : btnf6_Click(sender, e)
+            Case sender Is LabelF7 : btnf7_Click(sender, e)
+            Case sender Is LabelF8 : btnf8_Click(sender, e)
+            Case sender Is LabelF9 : psubF9LoadSetupEditPMethods()
+        End Select
     End Sub
 
     Private Sub btnf4_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -38,11 +38,22 @@ Partial Class FormVALREREL84
         psubCopyListView()
     End Sub
 
-    ' The labels shown after an import run what their menu items run: Reports F8 the reports list
-    ' (trial balance, journal voucher and posting file), Copy F3 the list to the clipboard.
-    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF8.MouseUp
+    ' The labels run what their menu items run: Open Excel F7 and Paste F6 the import, Reports F8
+    ' the reports list (trial balance, journal voucher and posting file), Copy F3 the list to the
+    ' clipboard, Full View F2, Graph F11, Methods F9, Enlarge Help F1 and Finished F4.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF2.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp, LabelF9.MouseUp, LabelF11.MouseUp
         If e.Button <> MouseButtons.Left Then Exit Sub
-        If sender Is LabelF8 Then btnf8_Click(sender, e) Else btnf3_Click(sender, e)
+        Select Case True
+            Case sender Is LabelF1 : btnf1_Click(sender, e)
+            Case sender Is LabelF2 : btnf2_Click(sender, e)
+            Case sender Is LabelF3 : btnf3_Click(sender, e)
+            Case sender Is LabelF4 : btnEscape_Click(sender, e)
+            Case sender Is LabelF6 : btnf6_Click(sender, e)
+            Case sender Is LabelF7 : btnf7_Click(sender, e)
+            Case sender Is LabelF8 : btnf8_Click(sender, e)
+            Case sender Is LabelF9 : psubF9LoadSetupEditPMethods()
+            Case sender Is LabelF11 : btnf11_Click(sender, e)
+        End Select
     End Sub
 
     Private Sub btnf7_Click(ByVal sender As Object, ByVal e As System.EventArgs)

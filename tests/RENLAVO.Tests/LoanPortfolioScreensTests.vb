@@ -264,7 +264,8 @@ Public Class LoanPortfolioScreensTests
         StartVALREREL("84", "44")
         RunSta(Sub()
                    Dim f As New FormVALREREL84
-                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31),
+                                   Sub() CallPrivate(f.LabelF7, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
                    Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
                    Assert.True(f.LabelF8.Visible AndAlso f.LabelF3.Visible)

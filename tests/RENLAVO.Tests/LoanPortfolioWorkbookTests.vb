@@ -89,7 +89,7 @@ Partial Public Class ExcelTests
     ' The screen the calculator menu opens for the code (with the working files and record layout
     ' the menu sets, 584 taking screen 10's), shown, its calendar set to the month, and the file
     ' imported through its File menu ("Import a file"), the file chosen already.
-    Private Shared Function ImportThroughScreen(sCode As String, sFile As String, dMonth As Date) As Form
+    Private Shared Function ImportThroughScreen(sCode As String, sFile As String, dMonth As Date, Optional sLabel As String = Nothing) As Form
         ModDocVALREREL.modsetVALRERELWorkingFileNames(sCode)
         ModDocVALREREL.modsubUSCsetSamRecord(If(sCode = "584", "10", sCode))
         ModDocVALREREL.smUSCchoice = sCode
@@ -103,7 +103,11 @@ Partial Public Class ExcelTests
         CType(Member(f, "DP1"), DateTimePicker).Value = dMonth
         FindField(GetType(MasterForm), "bqAskFileImportOpenQuestion").SetValue(f, False)
         CType(Member(f, "OpenFileDialog1"), OpenFileDialog).FileName = sFile
-        FindMethod(f.GetType(), "btnf7_Click").Invoke(f, {Nothing, EventArgs.Empty})
+        If sLabel Is Nothing Then
+            FindMethod(f.GetType(), "btnf7_Click").Invoke(f, {Nothing, EventArgs.Empty})
+        Else
+            FindMethod(Member(f, sLabel).GetType(), "OnMouseUp").Invoke(Member(f, sLabel), {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+        End If
         Application.DoEvents()
         Return f
     End Function
@@ -260,7 +264,7 @@ Partial Public Class ExcelTests
         Dim sRow As String = "", sRtb As String = "", sPosting As String = ""
         RunSta(Sub()
                    Dim answerer As New MessageAnswerer
-                   Dim f As Form = ImportThroughScreen("310", Path.Combine(Directory.GetCurrentDirectory(), "Loans310.txt"), New Date(2024, 12, 31))
+                   Dim f As Form = ImportThroughScreen("310", Path.Combine(Directory.GetCurrentDirectory(), "Loans310.txt"), New Date(2024, 12, 31), "LabelF7")
                    answerer.Dispose()
                    Dim lv As ListView = CType(Member(f, "ListView1"), ListView)
                    sRow = String.Join("|", lv.Items.Cast(Of ListViewItem)().First(Function(r) r.Text.Trim() = "L310-1").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
