@@ -36,6 +36,21 @@ Partial Class FormVALREREL501Retro
         psubF7()
     End Sub
 
+    ' The F-labels run what their menu items run, as 500's and 502's do; Methods F9 (shown with
+    ' Allocate) the allocation methods setup.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF1.MouseUp, LabelF3.MouseUp, LabelF4.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF8.MouseUp, LabelF9.MouseUp
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        Select Case True
+            Case sender Is LabelF1 : btnf1_Click(sender, e)
+            Case sender Is LabelF3 : btnf3_Click(sender, e)
+            Case sender Is LabelF4 : btnf4_Click(sender, e)
+            Case sender Is LabelF6 : btnf6_Click(sender, e)
+            Case sender Is LabelF7 : btnf7_Click(sender, e)
+            Case sender Is LabelF8 : btnf8_Click(sender, e)
+            Case sender Is LabelF9 : psubF9LoadSetupEditPMethods()
+        End Select
+    End Sub
+
     Private Sub psubShowMarketing_click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim frm As New FormMarketingRTB
         frm.ShowDialog(Me)

@@ -203,6 +203,12 @@ Partial Public Class FormVALREREL502Retro
 
     End Sub
 
+    ' Enlarge Help F1, Finished F4 and Import a Source File F7 run what their menu items run.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp, LabelF4.MouseUp, LabelF7.MouseUp
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If sender Is LabelF1 Then btnf1_Click(sender, e) Else If sender Is LabelF4 Then btnf4_Click(sender, e) Else btnf7_Click(sender, e)
+    End Sub
+
     Private Sub psubShowMarketing_click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim loForm As New FormMarketingRTB

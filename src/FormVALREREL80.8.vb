@@ -212,6 +212,12 @@ Partial Public Class FormVALREREL80
         btnf3_Click(sender, eee)
     End Sub
 
+    ' Enlarge Help F1, Finished F4 and Open Excel F7 run what their menu items run.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF1.MouseUp, LabelF4.MouseUp, LabelF7.MouseUp
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+        If sender Is LabelF1 Then btnF1_Click(sender, e) Else If sender Is LabelF4 Then btnEscape_Click(sender, e) Else btnf7_Click(sender, e)
+    End Sub
+
     Private Sub psubShowMarketing_click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim MarketingScreen As New FormMarketingRTB

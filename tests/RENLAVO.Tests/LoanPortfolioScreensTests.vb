@@ -236,7 +236,7 @@ Public Class LoanPortfolioScreensTests
         Return dMonth
     End Function
 
-    ' V4 (080): the discounted-proceeds portfolio Loans80.txt imported by F7 as of December 2024:
+    ' V4 (080): the discounted-proceeds portfolio Loans80.txt imported by the Open Excel F7 label as of December 2024:
     ' the three loans are amortized, the row whose maturity is no date is reported and left out;
     ' the trial balance's journal voucher (report 2) writes the month's recognition to the posting
     ' file.
@@ -245,7 +245,8 @@ Public Class LoanPortfolioScreensTests
         StartVALREREL("80", "44")
         RunSta(Sub()
                    Dim f As New FormVALREREL80
-                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31))
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80.txt", New Date(2024, 12, 31),
+                                   Sub() CallPrivate(f.LabelF7, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
                    Dim dMonth As Decimal = AssertDiscountsAmortized(3, f.RTB2.Text)
                    Assert.Contains("Invalid Maturity date: not a date", f.RTB2.Text)
                    ' Reports F8 and Copy F3 are offered once the file is calculated.
