@@ -839,13 +839,13 @@ Partial Public Class FormVALREREL61
 		End If
 		
 		' The summary is written even after a cancel or an empty paste.
-		psubModDocCreateRichTextBox(RTB2, True, sRTB2)
+		ModInvokeDelegates.ModInvokeCreateRichTextBox(RTB2, True, sRTB2)
 		
 		sCalcDate = s
 		amCF(1) = s
 		amCF(2) = s
 		
 		ModInvokeDelegates.ModInvokeListViewEndUpdate(Me.ListView1)
-		Me.ListView1.Refresh()
+		ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf Me.ListView1.Refresh)
 	End Sub
 End Class
