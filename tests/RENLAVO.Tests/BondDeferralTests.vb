@@ -459,20 +459,26 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' 061: Paste F6 imports, then Copy F3 and Reports F2 show and their keys are heard: the truck's
-    ' 500.00 a month is copied and the journal voucher (third report) posts; F3 is heard again
-    ' after the report.
+    ' 061: Paste F6 imports, writing its results box on the screen's thread (written from the
+    ' paste's worker, it raced the box's painting and ended the program), then Copy F3 and Reports
+    ' F2 show and their keys are heard: the truck's 500.00 a month is copied and the journal voucher
+    ' (third report) posts; F3 is heard again after the report.
     <Fact>
     Public Sub DepreciationLabelsPasteCopyAndPost()
         StartScreen("61")
         RunSta(Sub()
                    Dim f As Form = ImportFile(New FormVALREREL61, "Depreciation.txt")
                    moddata.almRecords = New ArrayList
+                   Dim rtb As RichTextBox = CType(f, FormVALREREL61).RTB2
+                   Dim iWorkerWrites As Integer = 0
+                   AddHandler rtb.TextChanged, Sub() If rtb.InvokeRequired Then iWorkerWrites += 1
                    Using c As New ScreenCloser(f)
                        Press(f, "LabelF6")
                        Application.DoEvents()
                    End Using
                    Assert.Equal(2, ContractRecords().Count)
+                   Assert.Contains("Total OK Records Count: 2", rtb.Text)
+                   Assert.Equal(0, iWorkerWrites)
                    OpenRowSchedule(f, 0, "500.00")
                    AssertCopied(f, Sub() TypeKey(Keys.F3), "500.00")
                    AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 2, "6100", "1590")
