@@ -461,6 +461,7 @@ Partial Public Class FormVALREREL20New
     Dim sbeg As String = iMonth1 + "/" + iYear1 + "/" + sd1.Substring(8, 2)
     Dim send As String = iMonth2 + "/" + iYear2 + "/" + sd2.Substring(8, 2)
     pfunAssignDays()
+    iCalcCounter = 0            'Initialize Counter for Form Clear
 
     bFASBZERORATEOKAY = False
     With ListView1

@@ -320,6 +320,11 @@ Public Class BondDeferralTests
                    Assert.Contains("SD 2400 Deferred revenue Count: 2 12,000.00", sTrialBalance)
                    OpenRowSchedule(f, 0)
                    AssertReportsPostJournal(f, Sub() TypeKey(Keys.F2), 1, "2400", "4100")
+                   ' Pasted again for March 2024 on the same screen: the subscription (3,000.00 over
+                   ' 90 days, 33.33 a day) recognizes its 31 days, 60 days accumulated to April 1.
+                   ImportFile(f, "DateToDate.txt", #3/1/2024#, #4/1/2024#)
+                   Dim sa2() As String = ContractRecords().First(Function(r) r(30).Contains("Quarter"))
+                   Assert.Equal({1033.23D, 1999.8D, 1000.2D}, {CDec(sa2(24)), CDec(sa2(25)), CDec(sa2(26))})
                    f.Close()
                End Sub)
     End Sub
