@@ -351,9 +351,9 @@ Partial Public Class FormVALREREL20New
     Private Function pfunRTB1Text() As String
         Dim str As String = cmBold & cmGreen & "File import screen for " & modfunUSCname(smUSCchoice) & smFeed
         str = str & cmItalic & cmFont08 & "(click F1 to enlarge this area)" & smFeed & smFeed
-        str = str & cmBold & "Calculate month" & smFeed
-        str = str & "Set to the month for which recognition, accumulated and balances should be calculated." & smFeed
-        str = str & "     After importing, the date can be changed and records are recalculated for the newly selected month, or for several months (Months to Calculate)." & smFeed & smFeed
+        str = str & cmBold & "Calculate from (include) date, Calculate TO (exclude) date" & smFeed
+        str = str & "Set to the period for which recognition, accumulated and balances should be calculated; Days to calculate shows its days." & smFeed
+        str = str & "     Records are calculated for the dates set when they are pasted or imported: after changing a date, paste or import them again." & smFeed & smFeed
         str = str & cmBold & "File, Open Excel" & smFeed
         str = str & "Browse for a worksheet or a tab-delimited text file and import its records." & smFeed & smFeed
         str = str & cmBold & "PasteExcel, Paste worksheet records" & smFeed
