@@ -71,9 +71,10 @@ Partial Public Class FormVALREREL17
             sDoAllText = qfunMsgBox(sDoCopy, "Copy all rows?", "YNC", "Y", "")
             Me.Refresh()
 
-            ' Cancel leaves salPage, the copy file and the clipboard untouched.
+            ' Cancel leaves salPage, the copy file and the clipboard untouched; the list takes the keyboard back.
             If sDoAllText = "C" Then
                 Me.Cursor = Cursors.Default
+                ListView1.Focus()
                 Exit Sub
             ElseIf sDoAllText = "N" Then
                 bDoAllCopying = False

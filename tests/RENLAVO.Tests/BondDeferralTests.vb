@@ -271,6 +271,13 @@ Public Class BondDeferralTests
                    Dim l = ContractRecords()
                    Assert.Equal(3, l.Count)
                    Assert.True(l.All(Function(r) Math.Abs(CDec(r(25))) > 0D))
+                   ' A row selected, Copy F3's question answered Cancel: the list has the keyboard back, so F3 is heard again.
+                   CType(f.Controls.Find("ListView1", True)(0), ListView).Items(0).Selected = True
+                   Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) moddata.smMsgBox(1) = "C"}
+                       TypeKey(Keys.F3)
+                       Application.DoEvents()
+                   End Using
+                   AssertCopied(f, Sub() TypeKey(Keys.F3), "12,000.00")
                    AssertPostingFileWritten(f, "2400", "4100")
                    f.Close()
                End Sub)
