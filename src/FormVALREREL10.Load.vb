@@ -585,13 +585,32 @@ Partial Public Class FormVALREREL10
         Me.Cursor = Cursors.Default
     End Sub
 
-    ' Labels F3, F6 and F7 do what their menu items do.
-    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF1.MouseUp, LabelF4.MouseUp
+    ' Labels F3, F6 and F7 do what their menu items do; Methods F9 (shown with allocation) opens
+    ' the allocation methods setup, as on 141 and 501.
+    Private Sub LabelF_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LabelF3.MouseUp, LabelF6.MouseUp, LabelF7.MouseUp, LabelF1.MouseUp, LabelF4.MouseUp, LabelF9.MouseUp
         If sender Is LabelF1 Then btnf1_Click(sender, e)
         If sender Is LabelF3 Then btnf3_Click(sender, e)
         If sender Is LabelF4 Then btnEscape_Click(sender, e)
         If sender Is LabelF6 Then btnf6_Click(sender, e)
         If sender Is LabelF7 Then btnf7_Click(sender, e)
+        If sender Is LabelF9 Then psubF9LoadSetupEditPMethods()
+    End Sub
+
+    Private Sub psubF9LoadSetupEditPMethods()
+        Cursor = Cursors.WaitCursor
+        qsubLock("T")
+        If imError = 0 Then
+            Dim f As New SetupEditPMethods
+            Try
+                f.ShowDialog(Me)
+            Finally
+                f.Dispose()
+                qsubUnLock("T")
+            End Try
+        End If
+        imError = 0
+        ModForm.qsubMoveCursor(alMoveCursorArray)
+        Cursor = Cursors.Default
     End Sub
 
 End Class

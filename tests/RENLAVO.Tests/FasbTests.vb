@@ -618,7 +618,8 @@ Public Class FasbTests
 
     ' B2 on the calculator's loan fee screen (menu code 10 → FormVALREREL10): opened as the menu
     ' opens it, its File menu's "Import a file" reads the chosen loan file, lists every loan and
-    ' the file total, the copy item follows the list, and a loan's row opens its schedule (the
+    ' the file total, the copy item follows the list, its Methods F9 label opens the allocation
+    ' methods setup, and a loan's row opens its schedule (the
     ' rows end at column H: no column I, so monthly payments, as the import reads them).
     <Fact>
     Public Sub LoanFeeScreenImportsAFileFromItsFileMenu()
@@ -662,6 +663,17 @@ Public Class FasbTests
             ' The loan with a 1,200.00 fee: recognized to date plus still deferred is the fee.
             Dim l2 As String() = RecordsById(False)("L2002")
             Assert.Equal(1200D, CDec(l2(25)) + CDec(l2(26)))
+            Dim bMethods As Boolean = False
+            Dim tMethods As New System.Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            AddHandler tMethods.Tick, Sub()
+                                          For Each m As SetupEditPMethods In System.Windows.Forms.Application.OpenForms.OfType(Of SetupEditPMethods)().ToList()
+                                              bMethods = True
+                                              m.Close()
+                                          Next
+                                      End Sub
+            GetType(System.Windows.Forms.Label).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f10.LabelF9, {New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0)})
+            tMethods.Dispose()
+            Assert.True(bMethods)
 
             ' Double-clicking the loan opens its schedule on the one-loan calculator: a row a
             ' payment of its 60; the screen's own choice is back after.
