@@ -612,7 +612,6 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     samRecord(6) = "D"
                                 End If
                                 samRecord(27) = samRecord(29)
-                                samRecord(28) = Format(CDbl(samRecord(29)) / CDbl(samRecord(2)) * 100, "#0.00000")
                             Else
                                 If dOriginalBalance < 0 Then
                                     dOriginalBalance *= -1
@@ -628,8 +627,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     samRecord(6) = "P"
                                 End If
                                 samRecord(27) = samRecord(29)
-                                samRecord(28) = Format(CDbl(samRecord(29)) / CDbl(samRecord(2)) * 100, "#0.00000")
                             End If
+                            samRecord(28) = Format(CDbl(samRecord(29)) / CDbl(samRecord(2)) * 100, "#0.00000")
                             ' C and N rows carry the master's rate, or the rate rebuilt for a
                             ' write-off date.
                             dIR = CDbl(samRecord(1))
