@@ -325,6 +325,11 @@ Public Class RecordsTests
         RunSta(Sub()
                    PpqWorkFolder()
                    moddata.smPPQdemoMessageHasBeenDisplayed = True
+                   ' The System Menu's Load sets print settings for the session; they are put back
+                   ' after it closes, as the other tests find them (with its bmMultipleScreens a
+                   ' print preview closed before its pages are drawn cancels the report).
+                   Dim bMultipleScreens As Boolean = moddata.bmMultipleScreens
+                   Dim bBlankLine As Boolean = moddata.bmPrintBlankLineAfterBoxedTitle
                    Dim sys As New FormSystem
                    sys.Show()
                    Application.DoEvents()
@@ -349,6 +354,8 @@ Public Class RecordsTests
                        End Using
                    Next
                    sys.Close()
+                   moddata.bmMultipleScreens = bMultipleScreens
+                   moddata.bmPrintBlankLineAfterBoxedTitle = bBlankLine
                End Sub)
         Assert.Equal({"", "", "Renewal due June"}, alShown)
         Assert.Contains("000000000002" & vbTab & "Renewal due June", File.ReadAllLines("NotesMaster1.txt"))
