@@ -320,7 +320,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                 "      The demo is a live version of the software restricted to an import maximum of " & _
                 moddata.ibShortCount & " bonds." & moddata.smFeed & _
                 "      Additional bonds may be added to a worksheet." & moddata.smFeed & _
-                "      Par must range between $100,000 and $250,000." & moddata.smFeed
+                "      Par must range between $10,000,000 and $15,000,000." & moddata.smFeed
 
 
             If moddata.bmAllocate = True Then
@@ -2274,14 +2274,14 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                         '///////////////////////////////////////////////////////////////////////////////////////////////////////////////////////////
                         If bParAmortizationReport Then
                             imRVWidthReportNumber = 3
-                            modReportingSortWork(almNewRecords, "3,9,10", "9,10", "USCPARAMORTIZATION", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                            modReportingSortWork(almNewRecords, "3,9,10", "9,10", "USCPARAMORTIZATION", bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                         Else
                             If bFinalizedReport Then
                                 'Report 41 is the J.E. listing
                                 bmMoreReportsAreComing = False
                                 smPopulateExcelWithColorColumnFormats = "A,D,M,M,M,M,M,M,A"
                                 bIncludeTheJournal = False
-                                modReportingSortWork(almNewRecords, "", "41", "VALREREL72FINALIZEDREPORT", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                modReportingSortWork(almNewRecords, "", "41", "VALREREL72FINALIZEDREPORT", bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                                 imRVWidthReportNumber = 16
                             End If
 
@@ -2301,7 +2301,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                         smPopulateExcelWithColorColumnFormats = "A,M,M,M,M,M,M,D,D,R,A"
                                         bmVALREREL72DoingIssueCostsAndImportingIssueCostsOnly = True
                                         modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, _
-                                                             ListView1.Columns(3).Text, sExtraReportTitle)
+                                                             ListView1.Columns(2).Text, sExtraReportTitle)
                                         imRVWidthReportNumber = 17
                                 End Select
                             Else
@@ -2310,27 +2310,27 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     bmMoreReportsAreComing = False
                                     smPopulateExcelWithColorColumnFormats = "A,D,M,M,M,M,M,M,D,D,D,A"
                                     bIncludeTheJournal = False
-                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72COUPONSTATUSREPORT", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72COUPONSTATUSREPORT", bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                                     imRVWidthReportNumber = 15
                                 End If
                                 If bCashDueReport Then
                                     bmMoreReportsAreComing = False
                                     smPopulateExcelWithColorColumnFormats = "A,D,D,M,M,M,M,M,M,M,D,D,D,D,A"
                                     bIncludeTheJournal = False
-                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72CASHDUEREPORT", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72CASHDUEREPORT", bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                                     imRVWidthReportNumber = 14
                                 End If
                                 If bInterestAccrualActualReport Then
                                     bmMoreReportsAreComing = True
                                     smPopulateExcelWithColorColumnFormats = "A,D,M,M,M,M,D,D,D,M,M,A"
-                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72INTERESTACCRUAL", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72INTERESTACCRUAL", bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                                     imRVWidthReportNumber = 12
                                     bIncludeTheJournal = True
                                 End If
                                 If bInterestAccrualReversal Then
                                     bmMoreReportsAreComing = True
                                     smPopulateExcelWithColorColumnFormats = "A,D,M,M,M,D,D,D,D,A"
-                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72INTERESTACCRUALREVERSAL", bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                    modReportingSortWork(almNewRecords, "9,10", "9,10", "VALREREL72INTERESTACCRUALREVERSAL", bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                                     bIncludeTheJournal = True
                                     imRVWidthReportNumber = 13
                                 End If
@@ -2368,7 +2368,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                 smReportViewBigTitle = "Reconciliation Report for the selected period"
                                 Dim sResponse As String
                                 Dim sMsg As String = smFeed
-                                sMsg &= "Report Period: " & ListView1.Columns(3).Text & smFeed
+                                sMsg &= "Report Period: " & ListView1.Columns(2).Text & smFeed
                                 sMsg &= cmItalic & cmFont08 & "(period can be from any calendar month for 1 to 60 months)" & smFeed
                                 sMsg &= smFeed
                                 sMsg &= "The Reconciliation Report can be run with or without subtotals" & smFeed
@@ -2397,7 +2397,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     sTotalsColumns = "3,9,10"
                                     sSubtotalColumns = "9,10"
                                 End If
-                                modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                             Else
                                 'INTEREST OUTPUT AND TRIAL BALANCES
                                 smPopulateExcelWithColorColumnFormats = "A,M,M,M,M,M,M,D,D,R,A"
@@ -2421,7 +2421,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                     sTotalsColumns = "9,10"
                                     sSubtotalColumns = "9,10"
                                 End If
-                                modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                                modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                             End If
                             '/////////////////////////////////////////////////////////////////////////////////////////////////////////////
                         Else
@@ -2437,7 +2437,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                             smPopulateExcelWithColorColumnFormats = "A,M,M,M,M,M,M,D,D,R,A"
                             Dim sProgramName As String = "USCFASBTB"
                             If Not bmVALREREL72BusinessVersion Then sProgramName = "VALREREL72TRIALBALANCE"
-                            modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, ListView1.Columns(3).Text, sExtraReportTitle)
+                            modReportingSortWork(almNewRecords, sTotalsColumns, sSubtotalColumns, sProgramName, bIncludeDetail, ListView1.Columns(2).Text, sExtraReportTitle)
                             bIncludeTheJournal = False
                             '/////////////////////////////////////////////////////////////////////////////////////////////////////////////
                         End If
@@ -3415,20 +3415,20 @@ M00:
         samRecord(14) = "1"
         bFASBZERORATEOKAY = False
 
-        ' Headings use the letters B through L in their formulas, so the letters must stay in step
-        ' with the column order; index 12 needs a 13th column.
+        ' The headings of what the fill writes in each column; the fill names column 2 by the
+        ' calculated month ("Dec'2026 Reduction"). Index 12 needs a 13th column.
         With ListView1
-            .Columns.Item(1).Text = "B=Par Interest(H*L)"
-            .Columns.Item(2).Text = "C=D-B"
-            .Columns.Item(3).Text = "D=(G*L)"
-            .Columns.Item(4).Text = "E=To Add To G"
-            .Columns.Item(5).Text = "F=Added to G"
-            .Columns.Item(6).Text = "G=Par+Compounded"
-            .Columns.Item(7).Text = "H=Par"
-            .Columns.Item(8).Text = "I=Code"
-            .Columns.Item(9).Text = "J=Begin"
-            .Columns.Item(10).Text = "K=Maturity"
-            .Columns.Item(11).Text = "L=Rate"
+            .Columns.Item(1).Text = "Prem/Disc"
+            .Columns.Item(2).Text = "Reduction"
+            .Columns.Item(3).Text = "Accumulated"
+            .Columns.Item(4).Text = "P/D Balance"
+            .Columns.Item(5).Text = "Code"
+            .Columns.Item(6).Text = "EIR"
+            .Columns.Item(7).Text = "Coupon"
+            .Columns.Item(8).Text = "Coupon Interest"
+            .Columns.Item(9).Text = "Begin Date"
+            .Columns.Item(10).Text = "Action Date"
+            .Columns.Item(11).Text = "Maturity"
             .Columns.Item(12).Text = ""
             ModInvokeDelegates.ModInvokeListViewItemsClear(ListView1)
         End With
@@ -3607,6 +3607,7 @@ M00:
         modLVAdd(ListView1, pfunLVNewWHITEFiller(""))
         alIDindex.Add("Group")
         psubDisplayTotalsTable("File Total:", dtotals, dTotalNPVisDebt)
+        modLVDone(ListView1)
     End Sub
 
     Private Sub psubPrintListViewThreadStart()
@@ -3640,7 +3641,7 @@ M00:
 
         MLVText = modfunUSCname(smUSCchoice) & smFeed
 
-        MLVText = MLVText & "Calculation and Balances as of " & ListView1.Columns(3).Text & smFeed
+        MLVText = MLVText & "Calculation and Balances as of " & ListView1.Columns(2).Text & smFeed
 
         salPage = New ArrayList
         salPage.Add(cmLineOne)

@@ -591,29 +591,42 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' Issue costs (574), opened as the menu opens it (572's screen 72 with the 574 settings): a
+    ' Issue costs (574), opened as the menu opens it (572's screen 72 with the 574 settings, the
+    ' screen picked by the menu's modTHRIFTYGetForm, which goes on as 44): a
     ' file of D rows pasted twice is imported both times (the second paste reads the master
     ' numbers the first one kept) and Reports (F8) is shown; 12,000,000.00 at 5% earns 50,000.00
-    ' in December 2024.
+    ' in December 2024. The file's totals follow the rows, the headings name 574's columns and the
+    ' trial balance is titled with the month.
     <Fact>
     Public Sub IssueCostDebtIsImportedAgainAndShowsReports()
         StartScreen("44")
         ModDocVALREREL.modsetVALRERELWorkingFileNames("72")
         ModDocVALREREL.smUSCchoice = "72"
-        bmVALREREL574 = True : bmVALRERELPar2 = True : bmVALREREL72BusinessVersion = True : bmVALREREL72DoingIssueCosts = True
+        bmVALREREL574 = True : bmVALRERELPar2 = True : bmVALREREL72BusinessVersion = True : bmVALREREL72DoingIssueCosts = True : bmVALREREL72isVALREREL72 = True
         Try
             RunSta(Sub()
-                       Dim f As Form = ImportFile(ImportFile(New FormVALREREL72IssueCostsVALREREL574, "IssueCosts574.txt"), "IssueCosts574.txt")
+                       Dim f As Form = ImportFile(ImportFile(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), "IssueCosts574.txt"), "IssueCosts574.txt")
                        Assert.DoesNotContain("ERROR", ImportErrorRows(f))
                        Dim lv As ListView = CType(f.GetType().GetProperty("ListView1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), ListView)
                        Assert.Contains("50,000.00", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "Term loan").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
                        ' The C row under it (issue costs) is amortized: December 2024's reduction.
                        Assert.Contains("(1,840.25)", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text.Trim() = "Loan issue costs").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
+                       ' Under the rows, the file's totals; each heading names the figures under it.
+                       Assert.Contains("23,000,000.00", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text.StartsWith("File Total: Debt")).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
+                       Assert.Equal({"Prem/Disc", "Dec'2024 Reduction", "Accumulated", "P/D Balance", "Code", "EIR", "Coupon", "Coupon Interest", "Begin Date"}, lv.Columns.Cast(Of ColumnHeader)().Skip(1).Take(9).Select(Function(c) c.Text))
                        Assert.True(CType(f.GetType().GetProperty("LabelF8", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Label).Visible)
+                       ' Reports F8's trial balance (second row) is titled with the month.
+                       Dim sTitle As String = ""
+                       Using c As New ScreenCloser(f) With {.OptionRow = 1, .Seen = Sub(o As Form) If TypeOf o Is FormReportView AndAlso sTitle = "" Then sTitle = CType(o, FormReportView).ListView1.Columns(0).Text}
+                           TypeKey(Keys.F8)
+                           Application.DoEvents()
+                       End Using
+                       Assert.Equal("Reporting for: Dec'2024 Reduction", sTitle)
                        f.Close()
                    End Sub)
         Finally
-            bmVALREREL574 = False : bmVALRERELPar2 = False : bmVALREREL72BusinessVersion = False : bmVALREREL72DoingIssueCosts = False
+            bmVALREREL574 = False : bmVALRERELPar2 = False : bmVALREREL72BusinessVersion = False : bmVALREREL72DoingIssueCosts = False : bmVALREREL72isVALREREL72 = False
+            bmVALREREL53IsActive = False : bmCostBasisRateChangeOkay = False : moddata.bmUseCostBasis = False
         End Try
     End Sub
 
