@@ -684,6 +684,9 @@ Public Class ReportsTests
                                Next
                            End Sub
         moddata.bmAlwaysUseDefaultPrinter = True
+        ' The System Menu's Load sets bmMultipleScreens for the session; it is put back after it
+        ' closes, as the other tests find it (a print preview closed at once then cancels a report).
+        Dim bMultipleScreens As Boolean = moddata.bmMultipleScreens
         Dim f As New FormSystem
         Try
             f.Show()
@@ -698,6 +701,7 @@ Public Class ReportsTests
             t.Stop()
             t.Dispose()
             f.Close()
+            moddata.bmMultipleScreens = bMultipleScreens
         End Try
         Assert.True(bPrinterIcon)
         Dim sText As String = PostScriptText(File.ReadAllText(sPrintFile))
