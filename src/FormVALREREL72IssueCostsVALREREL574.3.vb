@@ -918,6 +918,7 @@ Private Sub psubFillListViewForBonds()
             ' The message box is shown once for the whole run, not once per row.
             If bThereWereErrors = True Or iAmImportErrorCount > 0 Then
                 lvwAddme = pfunLVNewWHITEFiller("Error(s):  Please see message box in upper left corner for details.")
+                lvwAddme.SubItems.AddRange({"", "", "", "", "", "", "", "", "", "", "", "", "", "", ""})
                 lvwAddme.BackColor = FColors.LblError.BackColor
                 lvwAddme.UseItemStyleForSubItems = False
                 ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwAddme)
@@ -935,6 +936,7 @@ Private Sub psubFillListViewForBonds()
             ' Errors from the earlier import step are shown even when this pass found none.
             If bThereWereErrors = False And bErrorWithImport = True Then
                 lvwAddme = pfunLVNewWHITEFiller("Errors during initial import. All records may not be included.")
+                lvwAddme.SubItems.AddRange({"", "", "", "", "", "", "", "", "", "", "", "", "", "", ""})
                 lvwAddme.BackColor = FColors.LblError.BackColor
                 lvwAddme.UseItemStyleForSubItems = False
                 ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwAddme)
@@ -1056,9 +1058,10 @@ Private Sub psubFillListViewForBonds()
         sCalcDate = sWasCalcdate
 
         Dim ix As Integer
-        ' Five blank rows pad the end of the list.
+        ' Five blank rows pad the end of the list, each with every cell the list print reads.
         For ix = 1 To 5
             lvwAddme = pfunLVNewWHITEFiller("")
+            lvwAddme.SubItems.AddRange({"", "", "", "", "", "", "", "", "", "", "", "", "", "", ""})
             ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwAddme)
         Next
 

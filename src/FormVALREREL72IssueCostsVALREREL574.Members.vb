@@ -3604,7 +3604,9 @@ M00:
     ''' The file totals, shown after the last record.
     ''' </summary>
     Private Sub psubdoFileTotals()
-        modLVAdd(ListView1, pfunLVNewWHITEFiller(""))
+        Dim lviBlank As ListViewItem = pfunLVNewWHITEFiller("")
+        lviBlank.SubItems.AddRange({"", "", "", "", "", "", "", "", "", "", "", "", "", "", ""})
+        modLVAdd(ListView1, lviBlank)
         alIDindex.Add("Group")
         psubDisplayTotalsTable("File Total:", dtotals, dTotalNPVisDebt)
         modLVDone(ListView1)

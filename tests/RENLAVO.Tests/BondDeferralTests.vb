@@ -622,6 +622,13 @@ Public Class BondDeferralTests
                            Application.DoEvents()
                        End Using
                        Assert.Equal("Reporting for: Dec'2024 Reduction", sTitle)
+                       ' Option 1, the enlarged list, lists the rows (a blank row with one cell threw).
+                       Dim saListed As New List(Of String)
+                       Using c As New ScreenCloser(f) With {.OptionRow = 0, .Seen = Sub(o As Form) If TypeOf o Is FormReportView Then saListed.AddRange(CType(o, FormReportView).ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))}
+                           TypeKey(Keys.F8)
+                           Application.DoEvents()
+                       End Using
+                       Assert.Contains("File Total: Debt Count: 2", saListed)
                        f.Close()
                    End Sub)
         Finally
