@@ -646,18 +646,18 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                     smText = smText & "\" & "Group"
                     smText = smText & "\" & "Maturity year"
                     smText = smText & cmChar & "Desc" & cmChar & "Count"
-                    smText = smText & cmChar & ListView1.Columns(2).Text
-                    ' The heading of column 3 must be at least 6 characters long or Substring
-                    ' throws. Its first 6 characters prefix several headings below.
-                    Dim sPText As String = ListView1.Columns(3).Text.Substring(0, 6)
+                    smText = smText & cmChar & ListView1.Columns(1).Text
+                    ' The heading of column 2 (the month) must be at least 6 characters long or
+                    ' Substring throws. Its first 6 characters prefix several headings below.
+                    Dim sPText As String = ListView1.Columns(2).Text.Substring(0, 6)
                     If iSecondPeriodMonths > 1 Then
-                        smText = smText & cmChar & ListView1.Columns(3).Text
+                        smText = smText & cmChar & ListView1.Columns(2).Text
                     Else
                         smText = smText & cmChar & sPText & " Inc/Exp"
                     End If
                     smText = smText & cmChar & sPText & " Accumulated"
                     smText = smText & cmChar & sPText & saFName(26)
-                    smText = smText & cmChar & ListView1.Columns(6).Text
+                    smText = smText & cmChar & ListView1.Columns(4).Text
                     smText = smText & cmChar & sPText & "CostBasis"
                     smText = smText & cmChar & "$Weighted Coupon Rate"
                     smText = smText & cmChar & "$Weighted EIR"

@@ -629,6 +629,13 @@ Public Class BondDeferralTests
                            Application.DoEvents()
                        End Using
                        Assert.Contains("File Total: Debt Count: 2", saListed)
+                       ' Graph F11 heads its amounts by 574's columns: the amount (1), then the month's (2).
+                       Dim saGraphed As New List(Of String)
+                       Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) If TypeOf o Is FormGraphInput Then saGraphed.AddRange(CType(o, FormGraphInput).ComboBoxColumn.Items.Cast(Of String)())}
+                           TypeKey(Keys.F11)
+                           Application.DoEvents()
+                       End Using
+                       Assert.Equal({"Prem/Disc", "Dec'20 Inc/Exp", "Dec'20 Accumulated", "Dec'20P/D Balance", "P/D Balance"}, saGraphed.Take(5))
                        f.Close()
                    End Sub)
         Finally
