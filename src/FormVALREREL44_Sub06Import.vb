@@ -191,6 +191,8 @@ Partial Public Class FormVALREREL44
             If Not moddata.bmCancelPBar Then
                 oThread = New System.Threading.Thread(AddressOf psubF6ThreadForBonds)
                 qsubPBarStartoThread(Me, "Import")
+                ' The import names column 6 (sPrincipal) after psubSetLV1ColumnNames headed it.
+                ListView1.Columns(6).Text = sPrincipal
             End If
 
         Else

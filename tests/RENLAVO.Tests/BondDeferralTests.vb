@@ -201,6 +201,8 @@ Public Class BondDeferralTests
                    Dim f As Form = ImportFile(New FormVALREREL44, "Bonds.txt")
                    AssertBondsAmortized(3, 8)
                    Assert.Contains("Error rows count: 1", ImportErrorRows(f))
+                   ' The par outstanding in the month is headed "Balance", as the import's summary names it, from the first paste on.
+                   Assert.Equal("Balance", CType(f.GetType().GetProperty("ListView1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), ListView).Columns(6).Text)
                    ' The trial balance, journal voucher and posting file report (2), as F8 sets it.
                    SetPrivate(f, "bIncludeTheJournal", True)
                    SetPrivate(f, "bIncludeDetail", True)
