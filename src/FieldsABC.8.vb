@@ -12,6 +12,13 @@ Partial Public Class FieldsABC
 
     Private Sub FieldsABC_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         qsubSetFormSizes(Me)
+        ' The function labels' panel goes to the top, over the base form's button bar, as on
+        ' FieldsGL and FieldsMyReports (the panels below are moved down for it).
+        With PanelScreens
+            .Top = 0
+            .Left = 0
+        End With
+        psubModColorBlueFade(Me, PanelScreens)
         KeyPreview = True
         bIAmDefault = (imListBoxNumber = 0 And imWhat = 2)
         bmChanged = False

@@ -212,20 +212,29 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' F7: the selected record's changed field is saved, and its amounts are calculated again.
+    ' F7: the selected record's changed field is saved by a click on Finished F4, and its amounts
+    ' are calculated again. The screen's labels show at the top over the base form's button bar,
+    ' whose buttons (Escape, F4) answer no click.
     <Fact>
     Public Sub EditedRecordIsSavedAndRecalculated()
         RunSta(Sub()
                    PpqWorkFolder()
                    Dim iBefore As Integer = MasterLines().Count
+                   Dim bBarShows As Boolean = True
                    Using d As New ScreenDriver
-                       d.OnScreen(GetType(FieldsABC), FinishWithDescription("Edited by test"))
+                       d.OnScreen(GetType(FieldsABC), Sub(screen As Form)
+                                                          Dim fields As FieldsABC = CType(screen, FieldsABC)
+                                                          bBarShows = fields.GetChildAtPoint(New System.Drawing.Point(fields.btnEscape.Left + 2, fields.btnEscape.Top + 2), GetChildAtPointSkip.Invisible) Is fields.PanelHelp
+                                                          fields.tboxDesc.Text = "Edited by test"
+                                                          CallPrivate(fields, "LabelF4_MouseUp", fields.LabelF4, New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
+                                                      End Sub)
                        Dim f As SetupEdit = OpenRecordListing()
                        SetPrivate(f, "iRow", 1)
                        CallPrivate(f, "psubEditSelectedRecord", 1)
                        CallPrivate(f, "psubF4")
                    End Using
                    Dim l As List(Of String()) = MasterLines()
+                   Assert.False(bBarShows)
                    Assert.Equal(iBefore, l.Count)
                    Assert.Equal("Edited by test", l(1)(1))
                    Assert.Equal(moddata.smDate, l(1)(23))
