@@ -11,6 +11,13 @@ Partial Public Class FormVALREREL20New
     Private Sub FormVALREREL20New_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = samCompanies(imCompanyNumber, 4)
         qsubSetFormSizes(Me)
+        ' The function labels' panel goes to the top, over the base form's button bar, as 017's
+        ' Load places its own.
+        With PanelScreens
+            .Top = 0
+            .Left = 0
+        End With
+        psubModColorBlueFade(Me, PanelScreens)
         ' Opened for U02 or U04 from the System Menu, the screen names its working files (copy and
         ' posting file) as the Amortization Schedules menu names them before it opens the screen.
         If smAPPU <> "VALREREL" Then modsetVALRERELWorkingFileNames(smUSCchoice)

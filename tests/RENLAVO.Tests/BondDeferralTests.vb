@@ -313,6 +313,10 @@ Public Class BondDeferralTests
                    Dim f As Form = ImportFile(New FormVALREREL20New, "DateToDate.txt", #1/1/2024#, #1/1/2025#)
                    Dim l = ContractRecords()
                    Assert.Equal(2, l.Count)
+                   ' The function labels show at the top, over the base form's button bar (its
+                   ' Escape and F4 answer no click).
+                   Dim m As MasterForm = CType(f, MasterForm)
+                   Assert.NotSame(m.PanelHelp, f.GetChildAtPoint(New System.Drawing.Point(m.btnEscape.Left + 2, m.btnEscape.Top + 2), GetChildAtPointSkip.Invisible))
                    ' Both ended within 2024: recognized in full, all of it in the days calculated.
                    For Each sa In l
                        Assert.Equal(CDec(sa(4)), Math.Abs(CDec(sa(25))))
