@@ -12,6 +12,10 @@ Partial Class FormReportView
     Inherits MasterForm
 
     Private Sub FormReportView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The view has its own buttons below the rows: the base form's button bar, whose buttons
+        ' answer no click, would lie over the report's title lines; it goes as on the menu-strip
+        ' screens.
+        PanelHelp.Dispose()
         If Trim(smReportViewBigTitle) <> "" Then
             Me.Text = smReportViewBigTitle
         ElseIf Trim(smReportTitle) <> "" Then

@@ -527,6 +527,8 @@ Public Class ReportsTests
             v.Show()
             Application.DoEvents()
             Dim rv As FormReportView = CType(v, FormReportView)
+            ' The title lines show at the top, not under the base form's button bar.
+            Assert.Same(rv.RTB1, rv.GetChildAtPoint(New System.Drawing.Point(rv.RTB1.Left + 2, rv.RTB1.Top + 2), GetChildAtPointSkip.Invisible))
             Assert.Equal(2, rv.ListView1.Items.Count)
             Assert.Equal("Report Total", rv.ListView1.Items(1).Text)
             Assert.Equal("23,400.00", rv.ListView1.Items(1).SubItems(1).Text)
