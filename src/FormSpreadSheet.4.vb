@@ -98,6 +98,9 @@ Partial Public Class FormSpreadSheet
             .Left = 2
             .Top = 0
         End With
+        ' Its picture box (the resize keeps it as wide as the panel) covers the base form's button
+        ' bar, whose F4 showed beside the panel and answered no click.
+        psubModColorBlueFade(Me, PanelScreens)
         For Each lbl As Label In New Label() {LabelF1, LabelF2, LabelF3, LabelEsc, LabelStep1, LabelStep2, LabelStep3}
             modLabelInit(lbl, 0, True, Trim(lbl.Text), "", True)
         Next

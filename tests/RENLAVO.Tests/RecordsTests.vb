@@ -472,6 +472,9 @@ Public Class RecordsTests
                        Dim f As New FormSpreadSheet
                        f.Show()
                        Application.DoEvents()
+                       ' Its Escape label shows, not the base form's button bar (whose F4 answers no click).
+                       Dim pEsc As System.Drawing.Point = f.PointToClient(f.LabelEsc.PointToScreen(New System.Drawing.Point(f.LabelEsc.Width \ 2, f.LabelEsc.Height \ 2)))
+                       Assert.NotSame(f.PanelHelp, f.GetChildAtPoint(pEsc, GetChildAtPointSkip.Invisible))
                        CallPrivate(f, "psubStepOne")
                        Dim rows As New ArrayList
                        For Each sLine As String In Clipboard.GetText().Replace(vbCrLf, vbLf).Split(CChar(vbLf))
