@@ -686,9 +686,11 @@ Public Class ReportsTests
                                Next
                            End Sub
         moddata.bmAlwaysUseDefaultPrinter = True
-        ' The System Menu's Load sets bmMultipleScreens for the session; it is put back after it
-        ' closes, as the other tests find it (a print preview closed at once then cancels a report).
+        ' The System Menu's Load sets print settings for the session; they are put back after it
+        ' closes, as the other tests find them (with its bmMultipleScreens a print preview closed
+        ' at once cancels a report).
         Dim bMultipleScreens As Boolean = moddata.bmMultipleScreens
+        Dim bBlankLine As Boolean = moddata.bmPrintBlankLineAfterBoxedTitle
         Dim f As New FormSystem
         Try
             f.Show()
@@ -704,6 +706,7 @@ Public Class ReportsTests
             t.Dispose()
             f.Close()
             moddata.bmMultipleScreens = bMultipleScreens
+            moddata.bmPrintBlankLineAfterBoxedTitle = bBlankLine
         End Try
         Assert.True(bPrinterIcon)
         Dim sText As String = PostScriptText(File.ReadAllText(sPrintFile))
