@@ -418,7 +418,7 @@ Partial Public Class FormSpreadImport
 		With PanelFields
 			' The field panel starts under the heading and fills the rest of the form height.
 			.Top = lblHeading.Top + lblHeading.Height + 2
-			.Height = iMyFormHeight - (PanelFields.Top - 4)
+			.Height = iMyFormHeight - (PanelFields.Top + 4)
 		End With
     End Sub
 
@@ -591,7 +591,7 @@ Partial Public Class FormSpreadImport
 	End Sub
 
 	Private Sub psubLoadColumnChoices() 'sleeping 9/4/24
-		Dim alsub As StreamReader
+		Dim alsub As StreamReader = Nothing
 		almColumnLetters = New ArrayList
 		Try
 			alsub = File.OpenText(sDiskFileNameToUse)
@@ -599,7 +599,9 @@ Partial Public Class FormSpreadImport
 				almColumnLetters.Add(alsub.ReadLine)
 			Loop
 			alsub.Close()
+			If almColumnLetters.Count = 0 Then Throw New EndOfStreamException()
 		Catch
+			If alsub IsNot Nothing Then alsub.Close()
 			' If the saved choices can't be read, the defaults are: append ("F"), all boxes blank,
 			' and columns A, B, C and D for fields 1, 3, 4 and 7. This assumes imMaxFields is at
 			' least 7.
