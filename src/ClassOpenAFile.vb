@@ -579,7 +579,7 @@ GETOUT:
                 End Try
                 iColumnCount = ds.Tables(0).Columns.Count
 
-                If iColumnCount > 0 Then
+                If iColumnCount > 0 And bSetColumnNames Then
                     For der As Integer = 0 To iColumnCount - 1
                         ' Names are appended, not replaced. They are cleared only by
                         ' ClassOpenAFileReadAFile.
@@ -591,6 +591,7 @@ GETOUT:
                 alphaError = ClassOpenAFileChangeDataSetToArrayList(ds, iFoundSheetWanted.Replace("$", "") & " " & sLoopnumber, bSetColumnNames)
 
             Else
+                sClassOpenSheetRead = ""
                 Try
                     ' Lines are kept as read. Tab-delimited text is assumed to be already
                     ' separated by cmChar.
