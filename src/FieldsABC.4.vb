@@ -135,7 +135,7 @@ Partial Public Class FieldsABC : Inherits MasterForm
                 Else
                     Try
                         Dim s() As String
-                        ' 1 = total units, 2 = units used, 3 total units left
+                        ' 0 = total units, 1 = last month's units, 2 = units used, 3 = units left
                         s = Split(modDailyfunMethod6GetTotalandUsedandRemainingUnits(samRecord(6), samRecord(27), samRecord(28), samRecord(29)), "\", -1, CompareMethod.Text)
                         sIncomingUnitsTotal = Trim(s(0))
                         If UBound(s) > 1 Then sIncomingUnitsUsed = Trim(s(2))
@@ -205,7 +205,7 @@ Partial Public Class FieldsABC : Inherits MasterForm
         Try
             Dim iTerm As Double = 0
             Try
-                iTerm = tboxTerm.Text
+                If Trim(tboxTerm.Text) <> "" Then iTerm = tboxTerm.Text
             Catch
                 LblRTB7RemainingUnits.Text &= "Invalid Term"
                 bUnitsError = True
