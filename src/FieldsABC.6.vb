@@ -300,7 +300,7 @@ Partial Public Class FieldsABC
         End Select
 
         ' Any other key is left to the normal key handling.
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
 
@@ -368,8 +368,8 @@ Partial Public Class FieldsABC
                                 sValueToPut = saAutoPasteFieldAndValue(1)
                             End If
                             ' Hidden boxes are neither pasted nor saved, so their restore slot
-                            ' stays Nothing. Undo checks visibility again, so a box that became
-                            ' visible in between would be set to Nothing, which clears it.
+                            ' stays Nothing. Undo skips any box whose restore slot is Nothing,
+                            ' so a box that became visible in between keeps its text.
                             If CType(alBoxes(iBoxNumber), TextBox).Visible Then
                                 sAutoPasteRestoreValues(iarraycount) = CType(alBoxes(iBoxNumber), TextBox).Text
                                 psubTextBoxFocus(iBoxNumber)
@@ -398,7 +398,7 @@ Partial Public Class FieldsABC
                             Dim saAutoPasteFieldAndValue() As String = Split(alSetupEditAutoPasteFields(iarraycount), cmChar, -1, CompareMethod.Text)
                             Dim iBoxNumber As Integer = CInt(saAutoPasteFieldAndValue(0))
                             Dim sValueToPut As String = sAutoPasteRestoreValues(iarraycount)
-                            If CType(alBoxes(iBoxNumber), TextBox).Visible Then
+                            If CType(alBoxes(iBoxNumber), TextBox).Visible AndAlso sValueToPut IsNot Nothing Then
                                 psubTextBoxFocus(iBoxNumber)
                                 CType(alBoxes(iBoxNumber), TextBox).Text = sValueToPut
                                 psubGetXAPP(iBoxNumber, CType(alBoxes(iBoxNumber), TextBox).Text)
