@@ -152,7 +152,7 @@ Partial Public Class FieldsABC
 
 	Private Sub CopyAmoSchedule_click(ByVal sender As Object, ByVal e As System.EventArgs)
 		If MenuFileCopy.Enabled = True Then
-			' Any failure while copying is swallowed, and no confirmation appears.
+			' Any failure while copying is reported to the user instead of the confirmation.
 			Try
 				Dim AryOne As New ArrayList
 				' The copy covers every column of LV1, from index 0 to Count - 1.
@@ -168,7 +168,8 @@ Partial Public Class FieldsABC
 				sMsg = sMsg & modDocfunHowToPaste()
 				sMsg = sMsg & smFeed
 				qsubOK(sMsg, "Copy complete")
-			Catch
+			Catch ex As Exception
+				qsubOK("The " & modAmoType & " schedule could not be copied to the Clipboard." & smFeed & smFeed & ex.Message, "Copy failed")
 			End Try
 		End If
 	End Sub
