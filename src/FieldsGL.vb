@@ -315,7 +315,8 @@ Public Class FieldsGL
         If sError <> "" Then
             bAreFieldsOkay = False
             modUnpack(s)
-            Dim iI As Integer = CType(smHelpDescription, Integer)
+            Dim iI As Integer = imCurrent
+            If smHelpDescription <> "" Then iI = CType(smHelpDescription, Integer)
             qfunMsgBox(sError & qfunPadForBiggerMsgBox(200), "Field Errors", "O", "O", "1")
             imCurrent = iI
         Else
@@ -341,9 +342,9 @@ Public Class FieldsGL
         Dim sS As String = ""
         Dim s As String
         Dim i As Integer
+        LabelWrongYear.Visible = False
         For i = 1 To imMaxFields
             s = samRecord(i)
-            LabelWrongYear.Visible = False
             Select Case saFType(i)
                 Case "D"
                     If s <> "" Then
