@@ -108,7 +108,7 @@ Public Class FieldsMyReports
                     For igo = 0 To UBound(sarray, 1)
                         ' The limit is ilocalMaxSTFields: 5 by default, or imMaxSubtotals for the
                         ' four APPU codes set in psubInitialize.
-                        If igo > ilocalMaxSTFields Then
+                        If igo >= ilocalMaxSTFields Then
                             bOkay = False
                             smsgtext = "Too many Subtotal Fields." & smFeed & "Maximum = " & ilocalMaxSTFields & "."
                             Exit For
