@@ -136,8 +136,7 @@ Public Class FormCustomTrinity
             sDescription = ""
             bThisIsARewrite = False
 
-            Dim stype As String
-            Dim sstart As String = Trim(sarray(8))
+            Dim sstart As String = Trim(sarray(8).Replace(cmCharQuote, ""))
             Dim schd As String
 
             If sstart = "2" Then
@@ -156,13 +155,13 @@ Public Class FormCustomTrinity
                     sDescription &= "New"
                 End If
             End If
-            stype = Trim(sarray(8))
+            stype = Trim(sarray(8).Replace(cmCharQuote, ""))
             If stype = "2" Then
                 psubVerifyData(sinput.Replace("$", "").Replace("%", "").Replace(cmCharQuote, ""), "2")
             Else
                 psubVerifyData(sinput.Replace("$", "").Replace("%", "").Replace(cmCharQuote, ""), "1")
             End If
-            schd = Trim(sarray(8))
+            schd = Trim(sarray(8).Replace(cmCharQuote, ""))
             ' Only leases with odd days and a calculated coupon get the iterative rate, which
             ' replaces the IRR estimate using the finished schedule's day counts.
             If schd = "2" Then
@@ -201,7 +200,7 @@ Public Class FormCustomTrinity
                 sdisc = "Premium Balance"
             End If
             ssubfunc &= sdisc & cmChar & "Coupon Days in month" & cmChar & "Coupon Days in year"
-            ssubfunc &= cmChar & "EIR Days in month" & cmChar & "EIR Days in month"
+            ssubfunc &= cmChar & "EIR Days in month" & cmChar & "EIR Days in year"
             ssubfunc &= cmChar & "Fee Income" & cmChar & "Fee Expense"
             alinput.Add(ssubfunc)
             ' The rates are now in the header, so row 0 reuses these cells: the coupon column
@@ -555,7 +554,7 @@ Public Class FormCustomTrinity
             ' payment dates in the same month.
             If bThisIsARewrite Then
                 If dRewriteMonthInterest = 0 Then
-                    ssubfunc = "Request is for a Rewrite but Rewrite Month's Interest amount is zero: " & sarray(9)
+                    ssubfunc = "Request is for a Rewrite but Rewrite Month's Interest amount is zero: " & dRewriteMonthInterest
                     psubTrinityErrorAndExit(ssubfunc, "")
                 End If
                 If modDateYYMM(scontractdate) <> modDateYYMM(sfirstpaydate) Then
@@ -856,7 +855,7 @@ Public Class FormCustomTrinity
                         If sLoanType = "2" Then
                             ' Example: a computed final lease payment of 500.40 against a
                             ' scheduled 500 is shown as 500.
-                            If Math.Abs(dR(x, 2)) - Math.Abs(dpayment) < 1 Then
+                            If Math.Abs(Math.Abs(dR(x, 2)) - Math.Abs(dpayment)) < 1 Then
                                 dR(x, 2) = dpayment
                             End If
                         End If
