@@ -387,11 +387,12 @@ Partial Public Class FormDescriptions
 
             Try
 
-                Dim SalesInvoiceStreamWriter As System.IO.StreamWriter = _
+                Using SalesInvoiceStreamWriter As System.IO.StreamWriter = _
                     New System.IO.StreamWriter(sFileName, False)
-                SalesInvoiceStreamWriter.WriteLine(sList)
-                SalesInvoiceStreamWriter.Flush()
-                SalesInvoiceStreamWriter.Close()
+                    SalesInvoiceStreamWriter.WriteLine(sList)
+                    SalesInvoiceStreamWriter.Flush()
+                    SalesInvoiceStreamWriter.Close()
+                End Using
             Catch ex As Exception
                 sAns &= "===========  Windows Error Message ==============" & smFeed
                 sAns &= ex.ToString & smFeed
