@@ -113,7 +113,7 @@ Public Class FormExport
                         TBox1.Text = ModCustomer.samCompanies(0, 16)
                     End If
                 End If
-                If alFileInput.Count >= 2 Then
+                If alFileInput.Count >= 3 Then
                     'Notes option:
                     If CStr(alFileInput(2)) = "TRUE" Then
                         CBNotes.Checked = True
@@ -257,7 +257,7 @@ Public Class FormExport
             Dim alSaveList As New ArrayList
 
             ' save to field and data table
-            sSaveField = ModCustomer.samCompanies(0, 16).Replace(" ", "")
+            sSaveField = TBox1.Text.Replace(" ", "")
             ModCustomer.samCompanies(0, 16) = sSaveField
 
             ' save whether field name is exported
