@@ -99,7 +99,7 @@ Public Class FormFind
             Case "ENTER", "RETURN"
 
                 If Me.ActiveControl Is TextBox1 Then
-                    SendKeys.Send("{Tab}")
+                    SendKeys.SendWait("{Tab}")
                     BtnNext.PerformClick()
                     BtnNext.Focus()
                     Return True
@@ -129,7 +129,7 @@ Public Class FormFind
 
     Private Sub ButtonPrevious_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnPrevious.Click
         ' Row 0 has nothing before it.
-        If iAmOnRow = 0 Then
+        If iAmOnRow = 0 And Not bTextWasChanged Then
             psubDidNotFind()
             Exit Sub
         End If
@@ -255,7 +255,7 @@ Public Class FormFind
                 End If
                 ' Messages are pumped only on rows 0, 200, 400 and so on, so a Stop click is seen
                 ' only there. This may be why Stop can need two clicks.
-                If ii Mod 200 = 0 Then
+                If ii Mod 200 = 0 AndAlso ikk = iEndColumn Then
                     Call Application.DoEvents()
                     If mycancel Then Exit For
                 End If
