@@ -126,7 +126,7 @@ Public Class FormGetOneValue
         '
     End Sub
     Private Sub LabelEsc_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelEsc.MouseUp
-        ' Only a left click cancels, but any button on the F4 label finishes.
+        ' Only a left click cancels, and only a left click on the F4 label finishes.
         If e.Button = MouseButtons.Left Then
             Dim ButtonEscape As New Button()
             Call ButtonEscape_Click(ButtonEscape, System.EventArgs.Empty)
@@ -134,8 +134,10 @@ Public Class FormGetOneValue
     End Sub
 
     Private Sub LabelF4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF4.MouseUp
-        Dim ButtonF4 As New Button()
-        Call ButtonF4_Click(ButtonF4, System.EventArgs.Empty)
+        If e.Button = MouseButtons.Left Then
+            Dim ButtonF4 As New Button()
+            Call ButtonF4_Click(ButtonF4, System.EventArgs.Empty)
+        End If
     End Sub
     Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
         Dim cControl As Control = ContextMenu1.SourceControl
