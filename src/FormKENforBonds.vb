@@ -76,6 +76,7 @@ Public Class FormKENforBonds
 
         ' stop drawing of ListView 
         ModInvokeDelegates.ModInvokeListViewBeginUpdate(ListView1)
+        Try
 
         ' The ListView stays in BeginUpdate until the matching EndUpdate after the loop.
         qsubDoing(True, "Calculating")
@@ -198,11 +199,13 @@ Public Class FormKENforBonds
                 sBeginDate = ChangeDateToMDY(modAddTime(modGetDate(sBeginDate, True), 1, 1)) ' add one month, get MM/DD/CCYY
 
             Catch
-                ' skip over blank records
+                ' stop at a blank or unreadable record
+                Exit For
             End Try
 
         Next nLineCount
 
+        Finally
         ' start drawing of ListView
         ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
         ListView1.Refresh()
@@ -212,6 +215,7 @@ Public Class FormKENforBonds
         ModForm.qsubMoveCursor(alMoveCursorArray)
 
         Cursor = Cursors.Default
+        End Try
 
     End Sub
 
