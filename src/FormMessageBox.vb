@@ -326,7 +326,8 @@ Public Class FormMessageBox
     End Sub
     Private Sub FormMessageBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         smKeyDown = e.KeyCode
-        Select Case smKeyDown
+        ' A set caption's first letter that no standard letter key takes goes to the caption routine.
+        Select Case If(pfunIsCaptionKey(e), Keys.None, e.KeyCode)
             ' Alt alone does nothing here.
             Case 18 'alt button
             Case Keys.Y
@@ -378,6 +379,22 @@ Public Class FormMessageBox
         End Select
 
     End Sub
+    Private Function pfunIsCaptionKey(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
+        ' True when the key is the first letter of a set Yes or No caption and the standard
+        ' letter key would do nothing, so a shown Cancel or OK button keeps its letter.
+        Select Case e.KeyCode
+            Case Keys.Y
+                If btnYes.Visible = True And sOtherYes = "" Then Return False
+            Case Keys.N
+                If btnNo.Visible = True And sOtherNo = "" Then Return False
+            Case Keys.O
+                If bIsOKinuse Then Return False
+            Case Keys.C
+                If btnCancel.Visible Then Return False
+        End Select
+        Return (sOtherYes <> "" AndAlso UCase(e.KeyCode.ToString) = UCase(sOtherYes.Substring(0, 1))) OrElse
+               (sOtherNo <> "" AndAlso UCase(e.KeyCode.ToString) = UCase(sOtherNo.Substring(0, 1)))
+    End Function
     Private Sub btnYes_Click(ByVal sender As Object,
     ByVal e As System.EventArgs) Handles btnYes.Click
         smMsgBox(1) = "Y"
