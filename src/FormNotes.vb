@@ -194,9 +194,11 @@ Partial Public Class FormNotes
                 Dim bSaveReportPrinter As Boolean = bmReportPrinter
                 bmReportPrinter = False
 
-                Call ModForm.qsubPrintDocument(iTitleLines, "Help", False)
-
-                bmReportPrinter = bSaveReportPrinter
+                Try
+                    Call ModForm.qsubPrintDocument(iTitleLines, "Help", False)
+                Finally
+                    bmReportPrinter = bSaveReportPrinter
+                End Try
 
             End If
 
@@ -594,7 +596,7 @@ ByVal e As System.EventArgs) Handles ContextMenu1.Popup
     End Sub
 
     Private Sub LabelF4_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF4.MouseUp
-        Call psubClose()
+        If e.Button = Windows.Forms.MouseButtons.Left Then Call psubClose()
     End Sub
 
 #Region " << 8/9/2010 - NotesForm_Closing for forced user exit from 1st screen, must call >>"
