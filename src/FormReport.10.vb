@@ -135,6 +135,7 @@ Partial Public Class FormReport
                         scolorColumn = ",,,"
                     Else
                         sHDR = "1,30,3"
+                        scolorColumn = ",,"
                     End If
 
 
