@@ -8,6 +8,8 @@ Imports System.Data.Common
 Partial Public Class FormReport
     Inherits MasterForm
 
+    Private smHRCRecordID As String = ""
+
 #Region "QUANTA REPORTS"
 
     Private Sub psubMonthlyReconQUANTA(iAmSection As Integer)
@@ -150,10 +152,6 @@ Partial Public Class FormReport
 
                     psubFillIDColumnDataAuditReconQUANTA()
                     sSaveIDName = samRecord(1)
-                    Dim dCurrentRBucketDate As Date = modGetDate(amCF(2), True)
-                    dCurrentRBucketDate = modAddTime(dCurrentRBucketDate, iMatrixCounter - 1, 1)
-                    modDateR = ChangeDateToString(dCurrentRBucketDate, True)
-                    Dim sHeaderMonthYear As String = modfunMonthYearDate(modDateR)
 
                     ' Month offset of the entry date (field 23) from the report start amCF(2),
                     ' counted from 1. Both dates must be MM/dd/yyyy strings, or Substring fails.
@@ -161,6 +159,10 @@ Partial Public Class FormReport
                     iMatrixCounter = (CInt(samRecord(23).Substring(6, 4)) - 2000) * 12 + CInt(samRecord(23).Substring(0, 2))
                     iMatrixCounter -= (CInt(amCF(2).Substring(6, 4)) - 2000) * 12 + CInt(amCF(2).Substring(0, 2))
                     iMatrixCounter += 1
+                    Dim dCurrentRBucketDate As Date = modGetDate(amCF(2), True)
+                    dCurrentRBucketDate = modAddTime(dCurrentRBucketDate, iMatrixCounter - 1, 1)
+                    modDateR = ChangeDateToString(dCurrentRBucketDate, True)
+                    Dim sHeaderMonthYear As String = modfunMonthYearDate(modDateR)
                     ' Each month owns three cells: New, amortized, balance. Month 5 gives iCol 13,
                     ' 14 and 15. The offset must stay within 1..iExportCalculateMonths, or the
                     ' array index fails.
@@ -190,9 +192,10 @@ Partial Public Class FormReport
                         End If
                     End If
                     Dim iField As Integer
-                    ' An empty field 3 means no previous row is held yet. The first row only seeds
-                    ' sHRC and reports no changes.
-                    If sHRC(3) = "" Then
+                    ' An empty field 3 means no previous row is held yet. The first row, and the
+                    ' first row of each other ID, only seeds sHRC and reports no changes.
+                    If sHRC(3) = "" OrElse smHRCRecordID <> samRecord(30) Then
+                        smHRCRecordID = samRecord(30)
                         For iField = 1 To UBound(sHRC)
                             sHRC(iField) = samRecord(iField)
                         Next
