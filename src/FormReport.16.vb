@@ -161,7 +161,7 @@ Partial Public Class FormReport
             Next
         Else
             alj.Add(saThisPeriodName)
-            sUPColumn &= "M,"
+            sUPColumn &= ",M"
         End If
 
         ' Only section 1 sets the Excel formats and colours and writes the "C" row. Other sections
