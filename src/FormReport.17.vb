@@ -177,8 +177,10 @@ Partial Public Class FormReport
                         End If
                     End If
                     ' An empty field 3 in sHRC means no record has been stored since section 1.
-                    ' The first record is copied without comparison, starting at index 1.
-                    If sHRC(3) = "" Then
+                    ' The first record, and the first of each other ID, is copied without
+                    ' comparison, starting at index 1.
+                    If sHRC(3) = "" OrElse smHRCRecordID <> samRecord(30) Then
+                        smHRCRecordID = samRecord(30)
                         Dim i2 As Integer = 0
                         For i2 = 1 To UBound(sHRC)
                             sHRC(i2) = samRecord(i2)
@@ -187,7 +189,7 @@ Partial Public Class FormReport
                         sTest = ""
                         Dim i2 As Integer = 0
                         ' Compares against the fields of the record processed just before this
-                        ' one, and nothing here checks that it has the same ID. Every field 0 to
+                        ' one, which has the same ID. Every field 0 to
                         ' 20 is overwritten at the end of the pass, including fields that are
                         ' never reported.
                         For i2 = 0 To UBound(sHRC)
