@@ -541,9 +541,9 @@ Partial Public Class FormReport
                             sTrimmedName = saLine(UBound(saLine))
                             If Len(sTrimmedName) > 3 Then
                                 If UCase(sTrimmedName.Substring(0, 3)) = "EOM" Then
-                                    If sTrimmedName.Substring(Len(sTrimmedName) - Len(CompNum), Len(CompNum)) = CompNum Then
-                                        Dim sFiles() As String = Directory.GetFiles(Path.GetFullPath(HistoriesFound(iCurrentLine)), "*.*")
+                                    If Len(sTrimmedName) >= Len(CompNum) AndAlso sTrimmedName.Substring(Len(sTrimmedName) - Len(CompNum), Len(CompNum)) = CompNum Then
                                         Try
+                                            Dim sFiles() As String = Directory.GetFiles(Path.GetFullPath(HistoriesFound(iCurrentLine)), "*.*")
                                             ' Reusing i here does not change how many folders the
                                             ' outer loop scans. A VB For loop fixes its end value
                                             ' when the loop starts.
