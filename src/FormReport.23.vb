@@ -78,7 +78,7 @@ Partial Public Class FormReport
 
                                         End If
                                     Else
-                                        dAuditReconTotals(2, 1) = samRecord(26)
+                                        dAuditReconTotals(2, 1) += CDec(samRecord(26))
 
                                     End If
                                 Case Else
