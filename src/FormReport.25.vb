@@ -25,9 +25,9 @@ Partial Public Class FormReport
                 ' and -5 becomes 0.95. Zero stays 0, which later means no scaling.
                 dRolloverInflation = 1 + dRolloverInflation / 100
             ElseIf dRolloverInflation < 0 Then
-                ' Caps a cut of more than 100% at -99.99 so the multiplier becomes 0.0001 and
+                ' Caps a cut of 100% or more at -99.99 so the multiplier becomes 0.0001 and
                 ' never goes to zero or below.
-                If dRolloverInflation < -100 Then dRolloverInflation = -99.99D
+                If dRolloverInflation <= -100 Then dRolloverInflation = -99.99D
                 dRolloverInflation = 1 - ((dRolloverInflation * -1) / 100)
             End If
             j = 1 'record key
@@ -385,7 +385,9 @@ Partial Public Class FormReport
                         ' iSubTotal keep only their diamond.
                         If iTbox >= iSubTotal Then
                             If iSubs(iTbox) <> 0 Then
-                                sKey &= Trim(UCase(modDataFunGetField(iSubs(iTbox))))
+                                sDummy = Trim(UCase(modDataFunGetField(iSubs(iTbox))))
+                                If sDummy = "" Then sDummy = "<blank value>"
+                                sKey &= sDummy
                             Else
                                 sKey &= "<blank value>"
                             End If
