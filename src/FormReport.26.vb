@@ -288,16 +288,17 @@ Partial Public Class FormReport
                     For i As Integer = 0 To iC - 1
                         dCounter += 1
                         ' The progress bar and the cancel check are updated only every
-                        ' qfunBumpPbar(iC) records. Exit Sub on cancel returns before the dates
-                        ' and title are restored.
+                        ' qfunBumpPbar(iC) records. A cancel leaves both loops, so the dates
+                        ' and title are still restored.
                         If dCounter Mod ModForm.qfunBumpPbar(iC) = 0 Then
                             ModForm.qsubPBar(CInt(dCounter), 0, " ")
                             If bmCancelPBar Then
-                                Exit Sub
+                                Exit For
                             End If
                         End If
                         alWork.Add(almRecords.Item(i))
                     Next i
+                    If bmCancelPBar Then Exit For
                     ' Passing iC + 1 moves the bar past the last record count.
                     ModForm.qsubPBar(iC + 1, 0, " ")
                     almRecords = New ArrayList
