@@ -125,13 +125,13 @@ Partial Public Class FormReport
                     sMatrixGraphHeadings(lMonths + 1) = modfunCalendarMonthShort(23, sDate.Substring(6, 4) & sDate.Substring(0, 2) & sDate.Substring(2, 2))
                 End If
 
-                If bmAllocate And lMonthsSpanned < 0 AndAlso RBExpandYes.Checked Then
+                If bmAllocate And lMonths < lMonthsSpanned AndAlso RBExpandYes.Checked Then
                     If File.Exists(modDataFunFullHistoryFilePath("M", sDate)) = False Then
                         sProblemMessage = sProblemMessage & "Allocation Methods for " & sDate & "." & smFeed
                         bProblem = True
                     End If
 
-                    If File.Exists(modDataFunFullHistoryFilePath("M", sDate)) = False Then
+                    If File.Exists(modDataFunFullHistoryFilePath("R", sDate)) = False Then
                         sProblemMessage = sProblemMessage & "Recipients for " & sDate & "." & smFeed
                         bProblem = True
                     End If
@@ -162,7 +162,7 @@ Partial Public Class FormReport
                             ' the same record in each.
                             alHistoryRecapAmounts.Add(samRecord(4))        'Most versatile .. to use CF total
                             alHistoryReconMethod5BegBalances.Add(samRecord(26))
-                            If alHistoryFirstDateDates.IndexOf(samRecord(30)) < 0 Then
+                            If alHistoryFirstDateIDs.IndexOf(samRecord(30)) < 0 Then
                                 alHistoryFirstDateIDs.Add(samRecord(30))
                                 alHistoryFirstDateDates.Add(sFileMonth)
                             End If
@@ -170,6 +170,7 @@ Partial Public Class FormReport
 
                     End If
                 Catch
+                    alHistoryRecapIDs = New ArrayList
                     alHistoryRecapAmounts = New ArrayList
                     almRecords = New ArrayList
                     alHistoryReconMethod5BegBalances = New ArrayList
@@ -278,7 +279,7 @@ Partial Public Class FormReport
                     Dim iWorks As Integer = 0
                     For iWorks = 0 To alWork.Count - 1
                         modUnpack(alWork(iWorks))
-                        If alHistoryFirstDateDates.IndexOf(samRecord(30)) < 0 Then
+                        If alHistoryFirstDateIDs.IndexOf(samRecord(30)) < 0 Then
                             alHistoryFirstDateIDs.Add(samRecord(30))
                             alHistoryFirstDateDates.Add(sDate)
                         End If
@@ -314,7 +315,7 @@ Partial Public Class FormReport
                                 If CInt(samRecord(29)) > 0 Then
                                     If alHistoryReconDuplicateRecords.IndexOf(samRecord(30)) < 0 Then alHistoryReconDuplicateRecords.Add(samRecord(30))
                                 Else
-                                    If alHistoryFirstDateDates.IndexOf(samRecord(30)) < 0 Then
+                                    If alHistoryFirstDateIDs.IndexOf(samRecord(30)) < 0 Then
                                         alHistoryFirstDateIDs.Add(samRecord(30))
                                         alHistoryFirstDateDates.Add(sDate)
                                     End If
@@ -357,7 +358,7 @@ Partial Public Class FormReport
                                 End If
                                 modUnpack(almRecords(iDup))
                                 If alHistoryReconDuplicateRecords.IndexOf(samRecord(30)) < 0 Then
-                                    If alHistoryFirstDateDates.IndexOf(samRecord(30)) < 0 Then
+                                    If alHistoryFirstDateIDs.IndexOf(samRecord(30)) < 0 Then
                                         alHistoryFirstDateIDs.Add(samRecord(30))
                                         alHistoryFirstDateDates.Add(sDate)
                                     End If
@@ -425,15 +426,15 @@ Partial Public Class FormReport
                                         End If
                                     End If
                                 Next iDup
-                                ' When nothing is kept, alHISTORY and almRecords are left as they
-                                ' were rather than emptied.
+                                ' When nothing is kept, alHISTORY and almRecords are left
+                                ' empty.
+                                alHISTORY = New ArrayList
                                 If alDupWork0.Count > 0 Then
-                                    alHISTORY = New ArrayList
                                     alHISTORY.AddRange(alDupWork0)
                                     alDupWork0 = New ArrayList
                                 End If
+                                almRecords = New ArrayList
                                 If alDupWork.Count > 0 Then
-                                    almRecords = New ArrayList
                                     almRecords.AddRange(alDupWork)
                                     alDupWork = New ArrayList
                                 End If
