@@ -14,6 +14,7 @@ Partial Public Class FormReport
         Dim myCrtN As Boolean
         qsubSetFormSizes(Me)
         If smPrintOptions = "" Then smPrintOptions = "00000"
+        If Len(smPrintOptions) < 5 Then smPrintOptions = " 0001"
         ' Positions 1 to 4 of smPrintOptions are flags: print detail, print totals, screen detail,
         ' screen totals; position 0 is not read. The Substring calls need at least five
         ' characters, which the "00000" default gives an empty value.
