@@ -21,6 +21,8 @@ Partial Public Class FormReport
                     qBox = qRTBTemp
                 End If
             End If
+        ElseIf qBox Is Nothing Then
+            qBox = Me
         End If
         If qBox.Name() = qRTBTemp.Name Then
         End If
@@ -387,7 +389,7 @@ Partial Public Class FormReport
                 End Try
 
         End Select
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
     '****************************************************************************
     Private Sub LabelPrintRecords_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelPrintRecords.MouseUp
