@@ -311,7 +311,7 @@ PrintPrefsExit:
         length = 0
         length = InStr(1, sthis, smdot, vbTextCompare)
         ' Cuts off an earlier Filter marker so it is not appended twice when a value is changed.
-        If length > 0 Then sthis = sTemp.Substring(0, length - 2)
+        If length > 0 Then sthis = sTemp.Substring(0, length - 5)
         If Trim(saFValues(ifld)) <> Nothing Then
             sthis = sthis & "    " & smdot & "  Filter  " & smdot
         End If
@@ -518,7 +518,7 @@ PrintPrefsExit:
                 bDisplayingDateHelp = True
                 ' Returns focus and the saved selection to the date box so typing can continue
                 ' with the help showing.
-                If Me.ActiveControl.Name <> bTempHelpBox.Name Then
+                If iHelpbox > 2 AndAlso Me.ActiveControl.Name <> bTempHelpBox.Name Then
                     bTempHelpBox.Focus()
                     bTempHelpBox.SelectionStart = iBoxSelectionStartHelp
                     bTempHelpBox.SelectionLength = iboxSelectionLengthHelp
