@@ -946,8 +946,9 @@ Partial Public Class FormReport
                                     ' Without detail, the "no subtotals" rows are never added to
                                     ' the list. The second multi-column choice therefore sits at
                                     ' row 3 instead of row 4, and is moved to 4 so it reaches the
-                                    ' book-value case.
+                                    ' book-value case; the all-columns choice at row 4 moves to 6.
                                     If Not bmReportDetail Then
+                                        If iOpt = 4 Then iOpt = 6
                                         If iOpt = 3 Then iOpt = 4
                                     End If
                                     ' Row numbers must match the order in which alFormOptionArray
