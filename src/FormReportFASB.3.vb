@@ -379,20 +379,21 @@ Partial Public Class FormReportFASB
                 moddata.ModForm.qsubArchive(sqFullFileName, 0)
                 imError = 0 'this may not need to be done
 
-                Dim oWriter As IO.StreamWriter = IO.File.CreateText(sqFullFileName)
+                Using oWriter As IO.StreamWriter = IO.File.CreateText(sqFullFileName)
 
-                For esl As Integer = 0 To almRecords.Count - 1
-                    oWriter.WriteLine(almRecords(esl))
+                    For esl As Integer = 0 To almRecords.Count - 1
+                        oWriter.WriteLine(almRecords(esl))
 
-                    iProgress += 1
-                    ' The progress bar is refreshed every 200 records to keep large files fast.
-                    If iProgress Mod 200 = 0 Then
-                        qsubPBar(iProgress, 0, " ")
-                    End If
-                Next esl
+                        iProgress += 1
+                        ' The progress bar is refreshed every 200 records to keep large files fast.
+                        If iProgress Mod 200 = 0 Then
+                            qsubPBar(iProgress, 0, " ")
+                        End If
+                    Next esl
 
-                oWriter.Flush()
-                oWriter.Close()
+                    oWriter.Flush()
+                    oWriter.Close()
+                End Using
 
                 qsubPBar(almRecords.Count + 1, 0, " ")
 
