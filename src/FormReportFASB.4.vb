@@ -150,7 +150,7 @@ Partial Public Class FormReportFASB
 						MLV.Add(sxAppCodeReduced)
 					End If
 				End If
-				' Only an exact "E" or "I" counts as a loan. Anything else adds to the reversal
+				' Only an exact "E" or "I" counts as a loan. Only "ER" or "IR" adds to the reversal
 				' count used for the net count footnote.
 				If samRecord(6) = "E" Or samRecord(6) = "I" Then
 					'Maturity loans
@@ -173,7 +173,7 @@ Partial Public Class FormReportFASB
 									End Select
 							End Select
 					End Select
-				Else
+				ElseIf samRecord(6) = "ER" Or samRecord(6) = "IR" Then
 					iActualReversalRecordCount += 1 'These are just income or expense reversal records
 				End If
 			Case 4 To 8 'Four subtotals possible - Forced of EXPEnse - Forced of Income - The Subtotalby, Finalize, Begin
@@ -437,11 +437,11 @@ Partial Public Class FormReportFASB
 					If bmReportDetail Then
 						sTabView = CStr(iSection - 3) & sFullRow & sDesc
 					Else
-						' On summary reports, every row takes sDesc with no level prefix.
-						If iSection = 4 Or Not bmReportDetail Then
+						' On summary reports, only section 4 rows take sDesc with no level prefix.
+						If iSection = 4 Then
 							sTabView = sDesc
 						ElseIf Not bmReportDetail Then
-							sTabView = CStr(iSection - 5) & cmfullRow & sDesc
+							sTabView = CStr(iSection - 4) & cmfullRow & sDesc
 						Else
 							sTabView = CStr(iSection - 4) & cmfullRow & sDesc
 						End If
