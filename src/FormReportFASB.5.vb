@@ -55,7 +55,7 @@ Partial Public Class FormReportFASB
                 ' of the report.
                 If iaIDCount(4) = 1 AndAlso iaIDCount(10) > 1 Then
                     'If printing a subtotal then no month change lines
-                    If (sDo(3) <> "0") And iSubs(1) <> 0 Or iSubs(2) <> 0 Then
+                    If (sDo(3) <> "0") And (iSubs(1) <> 0 Or iSubs(2) <> 0) Then
                         Dim sStartLine As String = "Start " & saFName(iSubs(1)) & " "
                         Select Case iSubs(1)
                             Case 3
@@ -177,7 +177,7 @@ Partial Public Class FormReportFASB
                             End If
                         End If
                     End If
-                Else
+                ElseIf (samRecord(6) = "ER") Or (samRecord(6) = "IR") Then
                     iActualReversalRecordCount += 1
                 End If
 
@@ -451,10 +451,10 @@ Partial Public Class FormReportFASB
                     Dim sLine3 As String
                     If bmReportDetail Then
                         sLine3 = CStr(iSection - 3) & sFullRow & sDesc
-                    ElseIf iSection = 4 Or bmReportDetail = False Then
+                    ElseIf iSection = 4 Then
                         sLine3 = sDesc
                     ElseIf bmReportDetail = False Then
-                        sLine3 = CStr(iSection - 5) & cmfullRow & sDesc
+                        sLine3 = CStr(iSection - 4) & cmfullRow & sDesc
                     Else
                         sLine3 = CStr(iSection - 4) & cmfullRow & sDesc
                     End If
