@@ -84,9 +84,11 @@ Partial Public Class FormReportFASB
          Else
             smAsk = "Y"
          End If
-         ' Cancel does not return here. It sets bmCancelPBar, which the voucher loop checks every
-         ' 25 entries before anything is printed.
-         If smAsk = "C" Then bmCancelPBar = True
+         ' Cancel sets bmCancelPBar and returns the original postings before anything is printed.
+         If smAsk = "C" Then
+            bmCancelPBar = True
+            Return uInArray
+         End If
          ' No returns the original postings unchanged.
          If smAsk = "N" Then Return uInArray
          psubConsolidatedJournal(alGLNumber)
