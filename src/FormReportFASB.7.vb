@@ -207,6 +207,8 @@ Partial Public Class FormReportFASB
                 moddata.qBox.SelectAll()
                 moddata.qBox.Copy()
             Catch ex As Exception
+            Finally
+                moddata.qBox.Dispose()
             End Try
         End If
     End Sub
@@ -443,14 +445,14 @@ Partial Public Class FormReportFASB
                 Try
                     If Me.ActiveControl Is DP1 Then
                         ' Enter on the date picker is turned into Tab to move on. Returning True
-                        ' consumes the Enter. Every other key returns False.
+                        ' consumes the Enter. Every other key goes on to the base processing.
                         SendKeys.Send("{Tab}")
                         Return True
                     End If
                 Catch ex As Exception
                 End Try
         End Select
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
     Private Sub LabelPrintRecords_MouseUp(sender As Object, e As MouseEventArgs) Handles LabelPrintRecords.MouseUp
