@@ -423,6 +423,12 @@ Partial Public Class FormReportFASBbond
                 alHistoryFiles.Add(sHistoryFileName)
             End If
         Catch ex As Exception
+            If swWriter IsNot Nothing Then
+                Try
+                    swWriter.Close()
+                Catch
+                End Try
+            End If
             sReportError = "Error when saving records in " & sDescription & smFeed
             sReportError += "File name: " & sqFullFileName & smFeed
             sReportError += smFeed & smFeed
