@@ -437,7 +437,7 @@ Partial Public Class FormReportFASBbond
                     End If
                 End If
                 ' Only exact "E" or "I" codes count toward daWorker and the maturity tallies.
-                ' Every other code, such as IR or ER, counts as a reversal record instead.
+                ' Only IR or ER codes count as reversal records instead.
                 If samRecord(6) = "E" Or samRecord(6) = "I" Then
                     Dim i As Integer
                     'Add to Dn mod on total detail
@@ -459,7 +459,7 @@ Partial Public Class FormReportFASBbond
                                 End If
                         End Select
                     End If
-                Else
+                ElseIf samRecord(6) = "ER" Or samRecord(6) = "IR" Then
                     ' Feeds the closing note. For example, 120 records with 4 reversals prints a
                     ' net count of 116.
                     iActualReversalRecordCount = iActualReversalRecordCount + 1
