@@ -605,7 +605,7 @@ Partial Public Class FormReportFASBbond
                 End If
             End If
         End If
-        If qC.Name = qRTBTemp.Name Then
+        If qC IsNot Nothing AndAlso qC.Name = qRTBTemp.Name Then
         End If
 
         Dim MNU1 As New ContextMenu
@@ -660,6 +660,8 @@ Partial Public Class FormReportFASBbond
                 qBox.SelectAll()
                 qBox.Copy()
             Catch
+            Finally
+                qBox.Dispose()
             End Try
 
         End If
