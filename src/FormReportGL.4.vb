@@ -308,7 +308,7 @@ Partial Public Class FormReportGL
         ' so the marker is not appended twice.
         z = InStr(1, s, smdot, CompareMethod.Text)
         If z > 0 Then
-            s = b.Substring(0, z - 2)
+            s = b.Substring(0, z - 5)
         End If
 
 
@@ -545,7 +545,7 @@ Partial Public Class FormReportGL
                 m = PanelReportName.Height + PanelFields.Height - 20
                 z = "F1 or click Help display to close"
                 bDisplayingDateHelp = True
-                If ActiveControl.Name <> bTempHelpBox.Name Then
+                If iHelpbox > 2 AndAlso ActiveControl.Name <> bTempHelpBox.Name Then
                     bTempHelpBox.Focus()
                     bTempHelpBox.SelectionStart = iBoxSelectionStartHelp
                     bTempHelpBox.SelectionLength = iboxSelectionLengthHelp
