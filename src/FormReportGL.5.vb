@@ -271,7 +271,7 @@ Partial Public Class FormReportGL
             ' failing pair number.
             Dim iTemp As Integer = imError
             'The next line is because the error number has both date range error number, but msgbox number is report number.
-            If imError <> 8 Then sWhichDate &= " From date: " & ShowAnyDate(sFromDate) & " is greater than Through date: " & ShowAnyDate(sThruDate)
+            If imError <> 8 AndAlso imError <> 7 Then sWhichDate &= " From date: " & ShowAnyDate(sFromDate) & " is greater than Through date: " & ShowAnyDate(sThruDate)
             qfunMsgBox(sWhatType & smFeed & smFeed & sWhichDate, "Error", "K", "K", "1")
             imError = iTemp
             'Restore Report name if applicable
