@@ -160,7 +160,7 @@ Partial Public Class FormReportGL
 			If Len(sNewValues) > 0 Then
                 ' The new description goes on its own line, so existing text that does not already
                 ' end in a line feed gets one first.
-                If Len(sNewValues) > 2 Then If sNewValues.Substring(Len(sNewValues) - 2, 2) <> smFeed Then sNewValues = sNewValues & smFeed
+                If Len(sNewValues) < 2 OrElse sNewValues.Substring(Len(sNewValues) - 2, 2) <> smFeed Then sNewValues = sNewValues & smFeed
 				tboxValues.Text = sNewValues & smDescription & smFeed
 			Else
                 tboxValues.Text = smDescription & smFeed
@@ -426,7 +426,7 @@ EarlyExit:
 			Call psubModColorContrast(PanelCalc, PanelHistory)
 			PanelCalc.TabStop = False
 			RB1.TabStop = False
-			RB1.TabStop = False
+			RB2.TabStop = False
 			PanelCalc.Height = 70
             PanelCalc.BorderStyle = System.Windows.Forms.BorderStyle.None
 
