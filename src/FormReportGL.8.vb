@@ -9,6 +9,8 @@ Partial Public Class FormReportGL
         ' An empty option string would make the Substring calls below throw, so it becomes
         ' "00000", with every option off.
         If smPrintOptions = "" Then smPrintOptions = "00000"
+        If Len(smPrintOptions) < 5 Then smPrintOptions = " 0001"
+        If imReportNumber = 97 Or imReportNumber = 99 Then smPrintOptions = " 0010"
         ' When records output is on and both totals options are off, the records labels move up to
         ' the F1 row and the totals caption is hidden.
         If smPrintOptions.Substring(1, 1) = "1" Or smPrintOptions.Substring(3, 1) = "1" Then
