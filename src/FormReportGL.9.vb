@@ -25,6 +25,8 @@ Partial Public Class FormReportGL
         If qControl Is Nothing Then
             If qRTBTemp.Visible Then
                 qControl = qRTBTemp
+            Else
+                qControl = Me
             End If
         Else
             If qRTBTemp.Visible Then
@@ -135,6 +137,8 @@ Partial Public Class FormReportGL
                 qBox.SelectAll()
                 qBox.Copy()
             Catch
+            Finally
+                qBox.Dispose()
             End Try
         End If
     End Sub
@@ -417,7 +421,7 @@ Partial Public Class FormReportGL
             Catch
             End Try
         End If
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
 #End Region
