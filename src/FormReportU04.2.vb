@@ -691,7 +691,7 @@ Partial Public Class FormReportU04
         ' Any existing filter marker is removed before it may be added again, so an entry shows at
         ' most one marker.
         If ipos > 0 Then
-            sl = sTl.Substring(0, ipos - 2)
+            sl = sTl.Substring(0, ipos - 5)
         End If
         If Trim(saFValues(ifld)) <> Nothing Then
             sl += "    " + smdot + "  Filter  " + smdot
