@@ -68,12 +68,13 @@ Partial Public Class FormReportU04
             If iHelpbox < (balBoxes.Count - 1) Then
                 'the TextBoxes for date fields
 
+                bTempHelpBox = qBox
+                ' The selection is saved before focus can move so that it can be put back
+                ' below.
+                iBoxSelectionStartHelp = qBox.SelectionStart
+                iboxSelectionLengthHelp = qBox.SelectionLength
+
                 If iHelpbox >= 3 Then
-                    bTempHelpBox = qBox
-                    ' The selection is saved before focus can move so that it can be put back
-                    ' below.
-                    iBoxSelectionStartHelp = qBox.SelectionStart
-                    iboxSelectionLengthHelp = qBox.SelectionLength
 
                     Dim iOFF As Integer
 
@@ -844,12 +845,10 @@ Partial Public Class FormReportU04
                 'end of zero fix.
 
                 If Len(sString) > 0 Then
-                    ' The separator is checked only when the existing text is longer than two
-                    ' characters. The new description is then appended on its own line.
-                    If Len(sString) > 2 Then
-                        If Not sString.Substring(Len(sString) - 2, 2) = smFeed Then
-                            sString = sString & smFeed
-                        End If
+                    ' A separator is added unless the existing text already ends with one.
+                    ' The new description is then appended on its own line.
+                    If Not sString.EndsWith(smFeed) Then
+                        sString = sString & smFeed
                     End If
                     tboxValues.Text = sString & smDescription & smFeed
                 Else
@@ -868,7 +867,7 @@ Partial Public Class FormReportU04
     Private Sub psubNextBox()
 
         If bUpdatingTBoxValues Then
-            If tboxValues.Focus = True Then
+            If tboxValues.Focused = True Then
                 'nop
             Else
                 ' With no current box, Next starts at box 3 and Prior starts at the title box.
@@ -890,7 +889,7 @@ Partial Public Class FormReportU04
     Private Sub psubPriorBox()
 
         If bUpdatingTBoxValues Then
-            If tboxValues.Focus = True Then
+            If tboxValues.Focused = True Then
                 'nop
             Else
                 If iTbox = 0 Then
