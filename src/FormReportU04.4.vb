@@ -126,7 +126,7 @@ Partial Public Class FormReportU04
 				psubModColorContrast(PanelCalc, PanelHistory)
 				PanelCalc.TabStop = False
 				RB1.TabStop = False
-				RB1.TabStop = False
+				RB2.TabStop = False
 				PanelCalc.Height = 70
 				PanelCalc.BorderStyle = System.Windows.Forms.BorderStyle.None
 				
@@ -558,7 +558,7 @@ Partial Public Class FormReportU04
 		
 		Dim iTransCount As Integer = 0
 		' For multi-month exports the master is calculated for a single month: the thru month if
-		' it was already calculated, otherwise the month before it.
+		' it was already calculated, otherwise the month before the from month.
 		If bCreateMultipleExportRecords Then
 			If bFinalMonthWasCalculated Then
 				amCF(2) = amCF(1)
