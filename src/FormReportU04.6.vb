@@ -16,6 +16,8 @@ Partial Public Class FormReportU04
         If oFocusControl Is Nothing Then
             If qRTBTemp.Visible Then
                 oFocusControl = qRTBTemp
+            Else
+                oFocusControl = Me
             End If
         Else
             If qRTBTemp.Visible Then
@@ -81,7 +83,7 @@ Partial Public Class FormReportU04
                 .Add("Date and Field Filters", AddressOf lblDisposedThru_DoubleClick)
             End If
 
-            If moddata.bmAllocate AndAlso imReportNumber = 97 Or imReportNumber = 99 Then
+            If moddata.bmAllocate AndAlso (imReportNumber = 97 Or imReportNumber = 99) Then
                 .Add("Expand Allocation records", AddressOf lblReportFormat_Click)
             End If
 
@@ -126,6 +128,8 @@ Partial Public Class FormReportU04
                 qBox.Copy()
             Catch
                 'a poor way of coding, one kig to not fall off a cliff
+            Finally
+                qBox.Dispose()
             End Try
         End If
     End Sub
@@ -393,7 +397,7 @@ Partial Public Class FormReportU04
                 Catch
                 End Try
         End Select
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
 
