@@ -443,7 +443,7 @@ Partial Public Class FormSpreadImport
             psubPopulateListView(sPreviousOpenedFile)
             bmCancelPBar = False
         Else
-            qfunMsgBox(sPreviousOpenedFile & smFeed & "Path\File does not exist." & smFeed & Me.Text & smFeed & smFeed, "Invalid path/file", "O", "O", "1")
+            qfunMsgBox(sFileName & smFeed & "Path\File does not exist." & smFeed & Me.Text & smFeed & smFeed, "Invalid path/file", "O", "O", "1")
         End If
 
         ' The recent-files menu is enabled only while the first recent-file entry is visible.
