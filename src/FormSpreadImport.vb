@@ -5,6 +5,8 @@ Partial Public Class FormSpreadImport
 
     Inherits MasterForm
 
+    Private bmColumnChoicesSaveFailed As Boolean = False
+
     Private Sub psubGetNextBox()
         Dim iBoxCounter As Int32
         Try
@@ -47,6 +49,7 @@ field_found:
     End Sub
 
     Private Sub psubSaveColumnChoices()
+        bmColumnChoicesSaveFailed = False
         ' An empty list means there is nothing to write, so the file on disk is left as it is.
         If almColumnLetters.Count <= 0 Then
             LabelF3.Visible = False
@@ -67,6 +70,7 @@ field_found:
             Dim sMessage As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             Dim sLongMessage As String = "An error occurred trying to save Spreadsheet Column selections to disk in file: " & sDiskFileNameToUse & smFeed
             sLongMessage &= "Program: " & Me.Name
+            bmColumnChoicesSaveFailed = True
             qsubInternalError(sLongMessage, sMessage)
             Me.Close()
         Finally
@@ -156,7 +160,7 @@ field_found:
             almColumnLetters.Add(Trim(sColumnLetterString))
         Next iField
         psubSaveColumnChoices()
-        Return True
+        Return Not bmColumnChoicesSaveFailed
     End Function
 
     Private Sub psubGetPriorBox()
@@ -454,7 +458,6 @@ field_found:
     Private Sub psubThreadPopulate()
         Try
             bmCancelPBar = False
-            imError = 0
 
             Try
                 ' This runs off the UI thread, so ListView1 is changed only through the ModInvoke
@@ -470,6 +473,7 @@ field_found:
                 If Not bmCancelPBar Then
                     bmThreadError = True
                     smThreadErrorMessage = CStr(alPastedArray(0))
+                    imError = 0
                     bmCancelPBar = True
                     alPastedArray = New ArrayList
                 End If
