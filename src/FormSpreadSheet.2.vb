@@ -153,7 +153,11 @@ Partial Public Class FormSpreadSheet
                     ' in turn, and zero-length fields consume no column. If field 2 has length 0,
                     ' field 3 reads column 2.
                     iwhere += 1     '                                       Set to column number of incoming raw data
-                    sRecHold = Trim(modfunRemoveExcelCharacters(saRow(iwhere)))
+                    If iwhere > UBound(saRow) Then
+                        sRecHold = ""
+                    Else
+                        sRecHold = Trim(modfunRemoveExcelCharacters(saRow(iwhere)))
+                    End If
 
                 Else
                     iwhere = alAddNewColumnNumbers(i)
@@ -162,6 +166,7 @@ Partial Public Class FormSpreadSheet
                     ' almColumnLetters(i). The first letter is the main value, and up to three
                     ' more columns are appended after "\".
                     If iwhere = 999 Then
+                        sRecHold = ""
 
                         Try
                             Dim saa() As String = Split(almColumnLetters(i), ",", -1, CompareMethod.Text)
@@ -960,6 +965,7 @@ Partial Public Class FormSpreadSheet
                     ' stays last. Field 9 "ABC-" with field 13 "Q" becomes "ABC*Q-".
                     If InStr(samRecord(9), "*") > 0 Then
                         Dim sa() As String = Split(samRecord(9), "*", -1, CompareMethod.Text)
+                        If samRecord(9).EndsWith("-") Then sa(0) &= "-"
                         samRecord(9) = sa(0)
                     End If
                     If InStr(samRecord(10), "*") > 0 Then
