@@ -218,6 +218,10 @@ Partial Public Class FormSystem
         psubModColorBlueFade(Me, PanelSystem)
 
         'Add labels to the screens panel as appropriate for each application
+        For j = PanelScreens.Controls.Count - 1 To 0 Step -1
+            If PanelScreens.Controls(j).Name = "" Then PanelScreens.Controls(j).Dispose()
+        Next
+
         PanelScreens.Controls.Clear()
 
         If bHasMasterFile Then
@@ -235,7 +239,6 @@ Partial Public Class FormSystem
                     Case Else
                         If bmMarketing Then
                             modLabelInit(LabelRecords, 16, 1, "  Enter new and existing", "  records to the software", 1)
-                            modLabelInit(LabelRecords, 16, 1, "  " & samCompanies(0, 2) & " record", "  listing: Add, edit, delete", 1)
                         Else
                             modLabelInit(LabelRecords, 16, 1, "  " & samCompanies(0, 2) & " record", "  listing: Add, edit, delete", 1)
                         End If
