@@ -100,12 +100,21 @@ Partial Public Class FormSystem
 
     Private Sub psubVALREREL()
         ' imError is reset first, so the form is always attempted; any exception it raises is
-        ' dropped without a message.
+        ' reported through qsubInternalError.
         imError = 0
         If imError = 0 Then
             Try
                 qfunOpenAForm(Me, "USCVIEW")
             Catch ex As Exception
+                Dim ErrDescription As String = Err.Description &
+                    smFeed &
+                    smFeed &
+                    ex.ToString &
+                    smFeed
+                Dim srError As String = "An error occurred trying to " &
+                    "open (or while operating within) module: " &
+                    "USCVIEW" & smFeed
+                qsubInternalError(srError, ErrDescription)
 
             Finally
 
