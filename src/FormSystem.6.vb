@@ -725,8 +725,8 @@ GoEndRadixthreefour:
                 .Add("Edit records using a spreadsheet", AddressOf DoDocI02).Visible = LabelSSEditUsing.Enabled
                 .Add("Allocation Methods", AddressOf DoDocA01).Visible = LabelAllocations.Enabled
                 .Add("Allocate a spreadsheet", AddressOf DoDocA30).Visible = LabelSSAllocate.Enabled
-                .Add("Upload a spreadsheet", AddressOf DoDocA30).Visible = LabelSSUpload.Enabled
-                .Add("Allocate and upload a spreadsheet", AddressOf DoDocA30).Visible = LabelSSBoth.Enabled
+                .Add("Upload a spreadsheet", AddressOf DoDocA31).Visible = LabelSSUpload.Enabled
+                .Add("Allocate and upload a spreadsheet", AddressOf DoDocA32).Visible = LabelSSBoth.Enabled
                 .Add("Future Projections report", AddressOf DoDocP01).Visible = LabelFuture.Enabled
                 .Add("MyReports", AddressOf DoDocM01).Visible = LabelMyReports.Enabled
                 ' Description file help is offered only while MyReports is available.
