@@ -12,8 +12,9 @@ Partial Public Class FormSystem
         Dim i As Integer 'Counter variable.
 
         qsubGetListViewIndex(LV)
-        ' Falls back to the first row when nothing is selected, so the list must hold at least one
-        ' row here.
+        ' Falls back to the first row when nothing is selected; an empty list leaves nothing to
+        ' do here.
+        If LV.Items.Count = 0 Then Exit Sub
         If qIndex < 0 Then LV.Items(0).Selected = True : qIndex = 0 : LV.Items(0).EnsureVisible()
 
         Dim sShortCoName As String 'format variable.
