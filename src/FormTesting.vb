@@ -115,8 +115,12 @@ Public Class FormTesting
                     If Not bCalcThruMaturity Then
                         days -= 1 'days prior to the maturity
                     End If
-                    iDaysInMonth(i) = days 'days
+                    iDaysInMonth(iMonthsLeft) = days 'days
                     datelist.Add(d2) 'date 2
+                ElseIf iMonthsLeft = 1 Then
+                    iDaysInMonth(1) = 1 + d2.Day - d1.Day
+                    If Not bCalcThruMaturity Then iDaysInMonth(1) -= 1
+                    datelist.Add(d2)
                 End If 'dif moths > 1
 
                 For i = 1 To iMonthsLeft
@@ -341,7 +345,7 @@ Public Class FormTesting
 
         Catch ex As Exception
             sMsg = Err.Description & smFeed & ex.ToString & smFeed
-            sMsg = "Reading the file error:" & smFeed
+            sMsg = "Reading the file error:" & smFeed & sMsg
             ' A failure returns one message row instead of throwing, so the caller prints "1
             ' rows."
             alnData.Add(sMsg)
