@@ -245,7 +245,7 @@ Partial Public Class FormVALREREL01
                             sreturn = sreturn & sRB & "Can't be: " & samRecord(32) & smFeed
                         End Try
                     Else
-                        samRecord(32) = "#0.00000"
+                        samRecord(32) = Format$(0.0#, "#0.00000")
                     End If
                 End If
 
