@@ -298,11 +298,15 @@ Partial Public Class FormVALREREL01Trinity
 
             dOurBalloon = dtermballoon
             If dOurBalloon = 0 Then
-                If CDbl(samRecord(17)) > 0 Then
-                    If CDbl(samRecord(17)) < dOurBalloon Then
-                        dOurBalloon = CDbl(samRecord(17))
+                Try
+                    If CDbl(samRecord(17)) > 0 Then
+                        If dOurTerm = 0 Or CDbl(samRecord(17)) < dOurTerm Then
+                            dOurBalloon = CDbl(samRecord(17))
+                        End If
                     End If
-                End If
+                Catch s As Exception
+                    dOurBalloon = 0
+                End Try
             End If
             If dOurBalloon > 1 Then
                 dOurTerm = dOurBalloon
