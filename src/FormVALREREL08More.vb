@@ -375,6 +375,7 @@ Public Class FormVALREREL08More
 		' A negative amount is turned positive before the calculation runs. Each month's three
 		' figures are negated again below, so -1,200.00 is computed as 1,200.00 and shown as
 		' negative rows.
+		Dim sPresent As String = modPack()
 		Dim dReversal As Double = 1
 		If CDbl(samRecord(4)) < 0 Then
 			dReversal = dReversal * -1
@@ -395,10 +396,9 @@ Public Class FormVALREREL08More
 
 		Dim dTotalDays As Double = 0
 
-		' Snapshot of samRecord, restored at the end so that the basis, copy and month fields set
-		' below do not outlive this fill. It is taken after the sign flip, so the restored amount
-		' is the positive one.
-		Dim sPresent As String = modPack()
+		' Snapshot of samRecord (sPresent), restored at the end so that the basis, copy and month
+		' fields set below do not outlive this fill. It is taken before the sign flip, so the
+		' restored amount keeps its sign.
 
 		' Basis day count for the amortization module; 365 unless RB1 or RB3 is checked.
 		samRecord(21) = "365"
@@ -448,7 +448,7 @@ Public Class FormVALREREL08More
 			.SubItems.Add(" ")
 
 			Try
-				.SubItems.Add(Format(CDbl(samRecord(4)), "#,##0.00"))
+				.SubItems.Add(Format(CDbl(samRecord(4)) * dReversal, "#,##0.00"))
 			Catch
 				.SubItems.Add(" ")
 			End Try
@@ -724,6 +724,7 @@ Public Class FormVALREREL08More
 
 		imTitleLines = 4
 
+		Dim bCopyPrinterSetting As Boolean = bmReportPrinter
 		Try
 			Dim i As Integer
 
@@ -752,11 +753,11 @@ Public Class FormVALREREL08More
 				salPage.Add(modListView.modfunListViewJoin("N"))
 			Next i
 			' The report printer flag is forced off only for this print and then restored.
-			Dim bCopyPrinterSetting As Boolean = bmReportPrinter
 			bmReportPrinter = False
 			qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
 			bmReportPrinter = bCopyPrinterSetting
 		Catch oExcept As System.Exception
+			bmReportPrinter = bCopyPrinterSetting
 			Dim sMsg As String = Err.Description & smFeed & smFeed & oExcept.ToString & smFeed
 			qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
 		End Try
