@@ -257,6 +257,7 @@ Partial Public Class FormVALREREL10
                             If bDoTotalsOnly = False Then
                                 psubMultipleFeeIDTotals(samRecord(30)) 'alTotals returned outside routine after all id totals are looked at. 
                             End If
+                            sFourFeesID = modfunRemoveDiamondsFromID(samRecord(30), True)
                         End If
                     Else
                         Try
@@ -853,6 +854,8 @@ Partial Public Class FormVALREREL10
                                     .SubItems.Add(" ")
                                     .SubItems.Add("")
                                 End With
+                                ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
+                                alindex.Add("No")
 
                             End If
                             If bThereWereErrors = True Then
