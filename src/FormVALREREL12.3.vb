@@ -477,7 +477,7 @@ Partial Public Class FormVALREREL12
                     Next
 
                     ' Total line for portfolio
-                    If aAmRate(0, 6) + (aAmRate(1, 6)) + (aAmRate(2, 6)) + (aAmRate(3, 6)) > 0 Then
+                    If aAmRate(0, 0) + (aAmRate(1, 0)) + (aAmRate(2, 0)) + (aAmRate(3, 0)) > 0 Then
                         Try
                             Dim sIO As String = "Portfolio: Count " & aAmRate(0, 0) + aAmRate(1, 0) + aAmRate(2, 0) + aAmRate(3, 0)
                             Dim sPortfolioWeightedLabel As String = "$Weighted:"
@@ -486,7 +486,12 @@ Partial Public Class FormVALREREL12
                             Try
                                 ' Weighted rate is the sum of par times coupon over the sum of
                                 ' par, e.g. (100,000 x 0.05 + 300,000 x 0.03) / 400,000 = 0.03500.
-                                sPortfolioWeightedRate = Format(dMaturedChrQR / dMaturedPar, "#0.00000")
+                                If dMaturedPar <> 0 Then
+                                    sPortfolioWeightedRate = Format(dMaturedChrQR / dMaturedPar, "#0.00000")
+                                Else
+                                    sPortfolioWeightedLabel = ""
+                                    sPortfolioWeightedRate = ""
+                                End If
                             Catch
                                 sPortfolioWeightedLabel = ""
                                 sPortfolioWeightedRate = ""
