@@ -219,7 +219,7 @@ Partial Public Class FormVALREREL12
             ' "1".
             If UBound(sArray) > 5 Then 'do year 365 or 360
                 Try
-                    dYear = CDbl(sArray(6))
+                    If Trim(sArray(6)) <> "" Then dYear = CDbl(sArray(6))
                     If (dYear = 0) Then
                         dYear = 365
                     End If
