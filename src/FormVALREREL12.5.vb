@@ -112,20 +112,23 @@ Partial Public Class FormVALREREL12
             bmLandscape = True
             bmReportPrinter = False
 
-            If bUseReportView = False Then
-                'needs to be the screen print
-                qsubPrintDocument(imTitleLines, "Schedule", ModCustomer.bmReportPrinter)
-            Else
-                ' The report width number is 10 only while the report view opens. Other screens
-                ' expect 1.
-                ModListView.imRVWidthReportNumber = 10
-                qfunOpenAForm(FPBarForm, "REPORTVIEW")
-                ModListView.imRVWidthReportNumber = 1
-                bmCancelPBar = False
-            End If
+            Try
+                If bUseReportView = False Then
+                    'needs to be the screen print
+                    qsubPrintDocument(imTitleLines, "Schedule", ModCustomer.bmReportPrinter)
+                Else
+                    ' The report width number is 10 only while the report view opens. Other screens
+                    ' expect 1.
+                    ModListView.imRVWidthReportNumber = 10
+                    qfunOpenAForm(FPBarForm, "REPORTVIEW")
+                    ModListView.imRVWidthReportNumber = 1
+                    bmCancelPBar = False
+                End If
 
-            bmReportPrinter = bSavePrinter
-            bmLandscape = bSaveLandscape
+            Finally
+                bmReportPrinter = bSavePrinter
+                bmLandscape = bSaveLandscape
+            End Try
 
         Catch ex As Exception
             Dim s As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
@@ -294,7 +297,7 @@ ThreadExit:
                             End Select
 
                             Select Case intc
-                                Case 8 : Continue For
+                                Case 8, 9, 10 : Continue For
                                 Case 7 'original face
                                     s = s & cmChar & samRecord(intFirstLoopPos) 'Must be saved without change
                                     ' The raw field is added straight to a Double, so a
@@ -326,7 +329,7 @@ ThreadExit:
                                 ' This total keeps five decimals because it sums the stored rates,
                                 ' while the money totals use two.
                                 s = s & cmChar & Format(Group(k), "#0.00000")
-                            Case 8
+                            Case 8, 9, 10
                                 Continue For
                             Case Else
                                 s = s & cmChar & Format(Group(k), "#,##0.00")
@@ -354,6 +357,7 @@ ThreadExit:
         Catch ex As Exception
             Dim kk As Integer = ModListView.alGraph.Count
             s = ex.ToString & smFeed
+            qsubOK(s & qfunPadForBiggerMsgBox(200), "An error occurred")
         Finally
             'Run these next lines if things screw up
             '   Fix screen and call me back if needed
