@@ -390,7 +390,7 @@ Partial Public Class FormVALREREL13
 
                     'ok .. this is to add the group totals but only if at least one item by group was added
 
-                    If TempArray(0, 6) + TempArray(1, 6) + TempArray(2, 6) + TempArray(3, 6) > 0.0# Then
+                    If TempArray(0, 0) + TempArray(1, 0) + TempArray(2, 0) + TempArray(3, 0) > 0.0# Then
                         'then at least one of the groups must of had at least one item.
                         Try
                             Dim sLabel As String = "Portfolio"
@@ -398,7 +398,12 @@ Partial Public Class FormVALREREL13
                             Try
                                 'weight group/type total by (CR) principal first (like a bond yield).
                                 'And, yes, obviously you can get an incorrect calculation depending on the balance of investments. ok!
-                                sIncomeYieldWeight = Format(dTotCoupon / dTotPrin, "#0.00000")
+                                If dTotPrin > 0.0# Then
+                                    sIncomeYieldWeight = Format(dTotCoupon / dTotPrin, "#0.00000")
+                                Else
+                                    sIncomeWeight = ""
+                                    sIncomeYieldWeight = ""
+                                End If
                             Catch
                                 sIncomeWeight = ""
                                 sIncomeYieldWeight = ""
