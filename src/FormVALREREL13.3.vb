@@ -185,9 +185,9 @@ Partial Public Class FormVALREREL13
             Dim x7 As Double = 0
             If UBound(saRow) > 5 Then
                 Try
-                    ' Non-numeric text is forced to 1 so it falls into Case Else, while 0 means
-                    ' the 360 default.
-                    x7 = saRow(6)
+                    ' Non-numeric text is forced to 1 so it falls into Case Else, while blank or 0
+                    ' means the 360 default.
+                    If Trim(saRow(6)) <> "" Then x7 = saRow(6)
                     If x7 = 0 Then x7 = 360
                 Catch
                     x7 = 1
@@ -217,7 +217,7 @@ Partial Public Class FormVALREREL13
             Catch
                 sError &= "Invalid payment frequency." & smfeed
             End Try
-            sError = pfuntesttextboxes()
+            sError &= pfuntesttextboxes()
             Dim s9 As String = ""
             If sError = "" Then
                 If UBound(saRow) > 16 Then
@@ -245,7 +245,7 @@ Partial Public Class FormVALREREL13
                                     imError = 0
                                     s9 = ""
                                 ElseIf modDateYYYY(s9) >= modDateYYYY(samRecord(22)) Then
-                                    sError &= "Column R Early Maturity date: " & ShowAnyDate(s9) & " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(12)) & smfeed
+                                    sError &= "Column R Early Maturity date: " & ShowAnyDate(s9) & " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(22)) & smfeed
                                     imError = 0
                                     s9 = ""
                                 End If
