@@ -74,18 +74,21 @@ Partial Public Class FormVALREREL13
             Dim bStoreLand As Boolean = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
-            If bUseReportView = False Then
-                qsubPrintDocument(moddata.imTitleLines, "Schedule", bmReportPrinter)
-            Else
-                ' The width report number is 10 only while REPORTVIEW is open, then goes back to
-                ' 1.
-                ModListView.imRVWidthReportNumber = 10
-                qfunOpenAForm(moddata.FPBarForm, "REPORTVIEW")
-                ModListView.imRVWidthReportNumber = 1
-                bmCancelPBar = False
-            End If
-            bmReportPrinter = bStoreBackReportPrinter
-            bmLandscape = bStoreLand
+            Try
+                If bUseReportView = False Then
+                    qsubPrintDocument(moddata.imTitleLines, "Schedule", bmReportPrinter)
+                Else
+                    ' The width report number is 10 only while REPORTVIEW is open, then goes back to
+                    ' 1.
+                    ModListView.imRVWidthReportNumber = 10
+                    qfunOpenAForm(moddata.FPBarForm, "REPORTVIEW")
+                    ModListView.imRVWidthReportNumber = 1
+                    bmCancelPBar = False
+                End If
+            Finally
+                bmReportPrinter = bStoreBackReportPrinter
+                bmLandscape = bStoreLand
+            End Try
 
         Catch ex As Exception
             Dim smError As String = Err.Description & moddata.smFeed & moddata.smFeed & CStr(ex.ToString) & moddata.smFeed
@@ -168,7 +171,7 @@ ExitSub:
                     smText = smText & cmChar & "$Weighted EIR"       'FULLDATE = 2
                     ModListView.alGraph.Add(smText)
 
-                    Dim Total(10) As Double     'make sure ReDim matches alGraph.Add(smText)
+                    Dim Total(8) As Double     'make sure ReDim matches alGraph.Add(smText)
 
                     For I = 0 To moddata.almRecords.Count - 1
                         If (I + 1) Mod 50 = 0 Then ModListView.psubmodLVUpdatePbar(2, "", I, 1)
@@ -309,6 +312,7 @@ ExitSub:
         Catch ex As Exception
             Dim icount As Integer = ModListView.alGraph.Count
             Dim smEr = ex.ToString & moddata.smFeed
+            qsubOK(smEr & qfunPadForBiggerMsgBox(200), "An error occurred")
             ' Leaving the Catch by GoTo still runs Finally first, so disposal and restoring
             ' alGraph happen on error too.
             GoTo KeepGoing
