@@ -433,7 +433,9 @@ Partial Public Class FormVALREREL13
 							' Interest, column 10 of the last parsed row and the JV label are
 							' appended to field 13, which becomes elements 3 onward of the dot
 							' list.
-							samRecord(13) &= smdot & Format(imInterest, "#,##0.00") & smdot & sParseThis(10) & smdot & sAccrualJVisFor
+							Dim sLastCol10 As String = ""
+							If sParseThis IsNot Nothing AndAlso UBound(sParseThis) >= 10 Then sLastCol10 = sParseThis(10)
+							samRecord(13) &= smdot & Format(imInterest, "#,##0.00") & smdot & sLastCol10 & smdot & sAccrualJVisFor
 							samRecord(9) = sDaysInfo(1) 'number of days
 							samRecord(10) = sDaysInfo(2) 'days basis
 							samRecord(3) = smWasDate0
@@ -569,6 +571,7 @@ Partial Public Class FormVALREREL13
 				End If
 			Catch ex As Exception
 				Dim smMsg As String = ex.ToString & smFeed
+				qsubOK(smMsg, "Report canceled")
 				bmCancelPBar = True
 			End Try
 		End If
@@ -585,10 +588,13 @@ Partial Public Class FormVALREREL13
 			' settings are restored after.
 			bmLandscape = True
 			bmReportPrinter = False
-			qfunOpenAForm(FPBarForm, "REPORTVIEW")
-			imRVWidthReportNumber = 1 ' good here. goes after 1 is open
-			bmReportPrinter = bWasReportPrinter
-			bmLandscape = bWasLandscape
+			Try
+				qfunOpenAForm(FPBarForm, "REPORTVIEW")
+				imRVWidthReportNumber = 1 ' good here. goes after 1 is open
+			Finally
+				bmReportPrinter = bWasReportPrinter
+				bmLandscape = bWasLandscape
+			End Try
 		End If
 
 		modReportingClear()
@@ -613,6 +619,7 @@ Partial Public Class FormVALREREL13
 				almJVArray = modfunAllocateAllocate(almJVArray, False, True)
 				If bmDidAnyAllocationsOccur Then
 					salPage.Add(" ")
+					Dim bAllocPrinterHold As Boolean = bmReportPrinter
 					bmReportPrinter = False
 					salPage.Add(" ")
 					If MLVColumns.Count > 0 Then
@@ -620,6 +627,7 @@ Partial Public Class FormVALREREL13
 						qfunOpenAForm(FPBarForm, "REPORTVIEW")
 						imRVWidthReportNumber = 1
 					End If
+					bmReportPrinter = bAllocPrinterHold
 					salPage = New ArrayList
 				End If
 			End If
