@@ -368,6 +368,7 @@ Partial Public Class FormVALREREL141
                             If Not bDoTotalsOnly Then
                                 psubMultipleFeeIDTotals(samRecord(30))
                             End If
+                            sFourFeesID = modfunRemoveDiamondsFromID(samRecord(30), True)
                         End If
                     Else
                         Try
@@ -1249,6 +1250,7 @@ Partial Public Class FormVALREREL141
                                     .SubItems.Add(" ")
                                     .SubItems.Add("")
                                 End With
+                                ModInvokeListViewAddItem(ListView1, lsp)
                             End If
 
                             If bThereWereErrors Then
