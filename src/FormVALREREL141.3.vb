@@ -55,7 +55,7 @@ Partial Public Class FormVALREREL141
 
         Dim iRows, iColumns As Integer
         For iRows = 0 To 3
-            For iColumns = 0 To UBound(dWorksheetTotals, 1)
+            For iColumns = 0 To UBound(dWorksheetTotals, 2)
                 Me.dWorksheetTotals(iRows, iColumns) = 0
             Next
         Next
@@ -268,7 +268,7 @@ Partial Public Class FormVALREREL141
                 End If
 
 
-                Dim sGroupQualifierHeader As String = "Worksheet " & sworksheetname & ": " & sRateArray & "   Count: " & Format(dWorksheetTotals(i, 0), "#,##0")
+                Dim sGroupQualifierHeader As String = "Worksheet: " & sworksheetname & sRateArray & "   Count: " & Format(dWorksheetTotals(i, 0), "#,##0")
                 ' The CPR note is added only when at least one rate is shown.
                 If u <> "" Or v <> "" Then
                     sGroupQualifierHeader = sGroupQualifierHeader & "   $Weighted rates use CPR Balance"
