@@ -475,6 +475,8 @@ Partial Public Class FormVALREREL141 : Inherits MasterForm
 
         salPage.Add("<Underline>")
 
+        Dim bRPTP As Boolean = bmReportPrinter
+        Dim bRL As Boolean = bmLandscape
         Try
             Dim i As Integer
 
@@ -526,7 +528,7 @@ Partial Public Class FormVALREREL141 : Inherits MasterForm
                     End If
                 End If
 
-                ' Rows with fewer than 13 subitems fill only the slots they have.
+                ' Rows with fewer than 13 subitems fill the slots they have and leave the rest blank.
                 Dim lCount As Integer = 12
                 If ListView1.Items(lr).SubItems.Count < 13 Then
                     lCount = ListView1.Items(lr).SubItems.Count - 1
@@ -535,6 +537,9 @@ Partial Public Class FormVALREREL141 : Inherits MasterForm
 
                 For i = 0 To lCount Step 1
                     RD(i) = Trim(ListView1.Items(lr).SubItems(i).Text)
+                Next
+                For i = lCount + 1 To 12 Step 1
+                    RD(i) = ""
                 Next
 
                 salPage.Add(modfunListViewJoin("Y"))
@@ -557,8 +562,8 @@ Partial Public Class FormVALREREL141 : Inherits MasterForm
 
             ' Saved because output is forced to landscape and to the non-report printer. Both are
             ' restored after output.
-            Dim bRPTP As Boolean = bmReportPrinter
-            Dim bRL As Boolean = bmLandscape
+            bRPTP = bmReportPrinter
+            bRL = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
 
@@ -584,6 +589,8 @@ Partial Public Class FormVALREREL141 : Inherits MasterForm
             bmLandscape = bRL
         Catch ex As Exception
             Dim msg As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
+            bmReportPrinter = bRPTP
+            bmLandscape = bRL
             qsubOK(msg & qfunPadForBiggerMsgBox(300), "An error occurred")
         End Try
 ' Reached after normal output, after a cancel, and after a caught error. This resets the shared
