@@ -84,9 +84,9 @@ Partial Public Class FormVALREREL141
 
                     ModListView.alGraph.Add(sLine)
                     Dim dTotals As Double()
-                    ' Indices 1 to 10 are summed per row; index 0 is never used. Columns 1 to 8
+                    ' Indices 1 to 8 are summed per row; index 0 is never used. Columns 1 to 8
                     ' map to record fields 8, 24, 25, 26, 2, 29, 1 and 16.
-                    ReDim dTotals(10)
+                    ReDim dTotals(8)
                     Dim iCol As Integer
 
                     iRowUBound = almRecords.Count - 1
@@ -235,6 +235,7 @@ Partial Public Class FormVALREREL141
             gg = ex
             Dim iutslaflag666 As Integer = ModListView.alGraph.Count()
             Dim sAnyError As String = gg.ToString & smFeed
+            qsubOK(sAnyError & qfunPadForBiggerMsgBox(200), "An error occurred")
         Finally
             FGI.Dispose()
 
