@@ -363,7 +363,7 @@ Partial Public Class FormVALREREL141
                         ' Three dot-separated parts are appended: the accrual formatted as
                         ' "#,##0.00" (1234.5 becomes "1,234.50"), column 10 of the last stream row
                         ' read, and sAccrualJVisFor.
-                        samRecord(13) += smdot & Format(iAccrual, "#,##0.00") & smdot & sSplit(10) & smdot & sAccrualJVisFor
+                        samRecord(13) += smdot & Format(iAccrual, "#,##0.00") & smdot & If(sSplit Is Nothing, "", sSplit(10)) & smdot & sAccrualJVisFor
 
                         samRecord(9) = sSplitJV(1)
                         samRecord(10) = sSplitJV(2)
@@ -511,6 +511,7 @@ Partial Public Class FormVALREREL141
                End If  'count 0
             Catch exr As Exception
                Dim sEr As String = exr.ToString & smFeed
+               Call qsubOK(sEr, "Error occurred building report records")
                bmCancelPBar = True
             End Try
          End If 'cancel pbar
@@ -528,10 +529,13 @@ Partial Public Class FormVALREREL141
             Dim bLand As Boolean = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
-            qfunOpenAForm(FPBarForm, "REPORTVIEW")
-            imRVWidthReportNumber = 1
-            bmReportPrinter = bPrinter
-            bmLandscape = bLand
+            Try
+               qfunOpenAForm(FPBarForm, "REPORTVIEW")
+               imRVWidthReportNumber = 1
+            Finally
+               bmReportPrinter = bPrinter
+               bmLandscape = bLand
+            End Try
          End If
 
          Call modReportingClear()
@@ -566,6 +570,7 @@ Partial Public Class FormVALREREL141
 
                      If bmDidAnyAllocationsOccur Then
                         salPage.Add(" ")
+                        Dim bAllocPrinterHold As Boolean = bmReportPrinter
                         bmReportPrinter = False
                         salPage.Add(" ")
                         If MLVColumns.Count > 0 Then
@@ -573,6 +578,7 @@ Partial Public Class FormVALREREL141
                            qfunOpenAForm(FPBarForm, "REPORTVIEW")
                            imRVWidthReportNumber = 1
                         End If
+                        bmReportPrinter = bAllocPrinterHold
                         salPage = New ArrayList
                      End If
                   End If
@@ -716,8 +722,6 @@ Partial Public Class FormVALREREL141
          alModColorChangeFontsForTheseForms = New ArrayList
          alModColorChangeFontsForTheseForms.Add(ListView1)
          psubModColorSetFontSizes()
-
-         alGraph = New ArrayList
 
          Me.Cursor = Cursors.Default
          Call qsubMoveCursor(alMoveCursorArray)
