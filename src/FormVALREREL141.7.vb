@@ -590,8 +590,8 @@ Partial Public Class FormVALREREL141
                                 ' ID list and field 1 to the amount list. A line that throws while
                                 ' being split is skipped.
                                 Dim sFileFieldArray() As String = Split(alPriorHistoriesArray.Item(iCount), smdot, -1, CompareMethod.Text)
-                                alHistoryIDPriorMonth.Add(sFileFieldArray(0))
                                 Dim sAmount As String = sFileFieldArray(1)
+                                alHistoryIDPriorMonth.Add(sFileFieldArray(0))
                                 alHistoryAmountPriorMonth.Add(sAmount)
                             Catch ex As Exception
 
@@ -636,7 +636,7 @@ Partial Public Class FormVALREREL141
                         PRmessage &= "The system was unable to find a Master File for the previous month which is required in order to compare this month to last month to determine what postings have occurred." & smFeed
                         PRmessage &= "     Unable to find:" & smFeed
                     End If
-                    PRmessage &= "     " & sPriorMonthMasterFileName & smFeed
+                    PRmessage &= "     " & sFolderForHistoryFiles & smFeed
                     PRmessage &= smFeed
                     PRmessage &= cmBold & "1)  If this is the FIRST time or earliest date for which a file is being imported," & smFeed
                     PRmessage &= "         a History File for the previous month will not exist." & smFeed
