@@ -297,7 +297,7 @@ Partial Public Class FormVALREREL141
 
             If bmFASBGrossFees Then
 
-                menuReportsReportList = qfunInitializeToolStripItem(tsmi, "menuReportsReportList", "Reports - &Fees Distribution Report", "Reports",
+                qfunInitializeToolStripItem(tsmi, "menuReportsReportList", "Reports - &Fees Distribution Report", "Reports",
                                                True,
                                                "Generate Fees Distribution Report as of Calendar Month",
                                                AddressOf btnFeesReport_Click)
