@@ -395,7 +395,7 @@ Partial Public Class FormVALREREL15
                                     Try
                                         ' The four blanks fill code columns 8-11, so the sheet
                                         ' name and row fall in columns 12 and 13.
-                                        If iCodeColumns > 0 Then .SubItems.Add(" ") : .SubItems.Add(" ") : .SubItems.Add(" ") : .SubItems.Add(" ")
+                                        .SubItems.Add(" ") : .SubItems.Add(" ") : .SubItems.Add(" ") : .SubItems.Add(" ")
                                     Catch
                                     End Try
                                     .SubItems.Add(sWorksheetName) 'v2022.5
@@ -739,7 +739,7 @@ Partial Public Class FormVALREREL15
 
                 sFName = "C" & cmChar
                 If smUSCchoice = "16" Then
-                    sFName &= ListView1.Columns(4).Text & " (mmyy)"
+                    sFName &= moddata.saFName(12) & " (mmyy)"
                 Else
                     sFName &= "Maturity (mmyy)"
                 End If
@@ -801,15 +801,15 @@ Partial Public Class FormVALREREL15
                             Try
                                 Dim iPtr As Integer = CInt(moddata.samRecord(9))
                                 moddata.samRecord(9) = "GL Debit"
-                                ' Field 9 holds a number into alDebit, which is replaced by that
-                                ' entry's text. If the list is empty or the number is above its
-                                ' count, the label stays "GL Debit". A non-numeric field 9 or 10
+                                ' Field 9 holds a number into alDebit (counted from 0), which is
+                                ' replaced by that entry's text. If the number is not below the
+                                ' list's count, the label stays "GL Debit". A non-numeric field 9 or 10
                                 ' makes CInt throw, so that row gets no graph entry.
-                                If alDebit.Count > 0 Then If iPtr <= alDebit.Count Then moddata.samRecord(9) = alDebit.Item(iPtr)
+                                If alDebit.Count > 0 Then If iPtr < alDebit.Count Then moddata.samRecord(9) = alDebit.Item(iPtr)
 
                                 iPtr = CInt(moddata.samRecord(10))
                                 moddata.samRecord(10) = "GL Credit"
-                                If alCredit.Count > 0 Then If iPtr <= alCredit.Count Then moddata.samRecord(10) = alCredit.Item(iPtr)
+                                If alCredit.Count > 0 Then If iPtr < alCredit.Count Then moddata.samRecord(10) = alCredit.Item(iPtr)
 
                                 ' Repacking stores the GL text in fields 9 and 10 in place of the
                                 ' list numbers.
@@ -883,11 +883,9 @@ Partial Public Class FormVALREREL15
                                 Dim iTempPtr As Integer = 0
                                 Select Case smJVGLNumber.Substring(0, 2)
                                     Case "SD"
-                                        iTempPtr = CInt(smJVGLNumber.Substring(2))
-                                        If alDebit.Count > 0 Then If iTempPtr <= alDebit.Count Then smJVGLNumber = alDebit.Item(iTempPtr)
+                                        If Integer.TryParse(smJVGLNumber.Substring(2), iTempPtr) AndAlso iTempPtr >= 0 AndAlso iTempPtr < alDebit.Count Then smJVGLNumber = alDebit.Item(iTempPtr)
                                     Case "SC"
-                                        iTempPtr = CInt(smJVGLNumber.Substring(2))
-                                        If alCredit.Count > 0 Then If iTempPtr <= alCredit.Count Then smJVGLNumber = alCredit.Item(iTempPtr)
+                                        If Integer.TryParse(smJVGLNumber.Substring(2), iTempPtr) AndAlso iTempPtr >= 0 AndAlso iTempPtr < alCredit.Count Then smJVGLNumber = alCredit.Item(iTempPtr)
                                 End Select
                                 ' After an "SD"/"SC" number is mapped, only the part after smdot
                                 ' is kept as the journal account, which is field 2 of the subtotal
