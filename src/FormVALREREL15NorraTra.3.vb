@@ -135,7 +135,6 @@ Partial Public Class FormVALREREL15NorraTra
                 If alPastedArray.Count > 1 Then
                     iRecordsImportCount = 1
                     iStartImportingAtRow = 1
-                    alPass1Interest.Add("0.00")
 
                     If pfunIsSamRecordOkayForPPQ(0, alPastedArray(0)) = True Then
                         Dim smType As String = UCase(samRecord(1))
@@ -776,11 +775,11 @@ Partial Public Class FormVALREREL15NorraTra
                 saFType(27) = "N"
 
                 saFName(28) = "Months Remaining"
-                saShortFName(28) = saFName(27)
+                saShortFName(28) = saFName(28)
                 saFType(28) = "N"
 
                 saFName(29) = "Months Past"
-                saShortFName(29) = saFName(27)
+                saShortFName(29) = saFName(29)
 
                 saFType(29) = "N"
 
@@ -811,7 +810,7 @@ Partial Public Class FormVALREREL15NorraTra
                 sKeepGraph &= cmChar & ListView1.Columns(6).Text
                 sKeepGraph &= cmChar & ListView1.Columns(7).Text
                 alGraph.Add(sKeepGraph)
-                If bDoGraph = False Then
+                If bDoGraph = True Then
                     qsubPBar(-1, almRecords.Count, "Creating general ledger postings by account number")
 
                     For I = 0 To almRecords.Count - 1
@@ -831,7 +830,7 @@ Partial Public Class FormVALREREL15NorraTra
                                     Dim iDB As Integer = samRecord(9)
                                     samRecord(9) = "GL Debit"
                                     If alDebit.Count > 0 Then
-                                        If iDB <= alDebit.Count Then
+                                        If iDB < alDebit.Count Then
                                             samRecord(9) = alDebit(iDB)
                                         End If
                                     End If
@@ -839,7 +838,7 @@ Partial Public Class FormVALREREL15NorraTra
                                     iDB = samRecord(10)
                                     samRecord(10) = "GL Credit"
                                     If alCredit.Count > 0 Then
-                                        If iDB <= alCredit.Count Then
+                                        If iDB < alCredit.Count Then
                                             samRecord(10) = alCredit(iDB)
                                         End If
                                     End If
@@ -911,7 +910,7 @@ Partial Public Class FormVALREREL15NorraTra
                                         If smJVGLNumber.Substring(0, 2) = "SD" Then
                                             imm = smJVGLNumber.Substring(2)
                                             If alDebit.Count > 0 Then
-                                                If imm <= alDebit.Count Then
+                                                If imm < alDebit.Count Then
                                                     smJVGLNumber = alDebit(imm)
                                                 End If
                                             End If
@@ -919,7 +918,7 @@ Partial Public Class FormVALREREL15NorraTra
                                         ElseIf smJVGLNumber.Substring(0, 2) = "SC" Then
                                             imm = smJVGLNumber.Substring(2)
                                             If alCredit.Count > 0 Then
-                                                If imm <= alCredit.Count Then
+                                                If imm < alCredit.Count Then
                                                     smJVGLNumber = alCredit(imm)
                                                 End If
                                             End If
