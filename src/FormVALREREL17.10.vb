@@ -539,7 +539,7 @@ Partial Public Class FormVALREREL17
             If qfunWasIClicked(RTB2) Then ctrl1 = RTB2
         End If
 
-        ContextMenu1.MenuItems.Clear()
+        ContextMenu2.MenuItems.Clear()
         Dim conmenu As New ContextMenu
 
         bBoxIsCurrent = ModForm.qfunAmIABox(ctrl1)
