@@ -159,7 +159,7 @@ Partial Public Class FormVALREREL17
             Call qsubGetListViewIndex(ListView1)
             ' In totals-only mode, drilling in is allowed only when row 1 is selected and it holds
             ' the sample-record marker text.
-            If Not (qIndex = 1 And ListView1.Items(1).SubItems(0).Text = "SubTotals Only:  First record is shown as a sample") Then
+            If Not (qIndex = 1 AndAlso ListView1.Items(1).SubItems(0).Text = "SubTotals Only:  First record is shown as a sample") Then
                 Exit Sub
             End If
         End If
@@ -288,8 +288,8 @@ Partial Public Class FormVALREREL17
         Catch ex As Exception
         End Try
         Call psubCalculateMonths()
-        ' The integer month count is converted to text implicitly.
-        CBFontSize.Text = iSecondPeriodMonths
+        ' The integer month count is converted to text implicitly, or 1 when no second period exists yet.
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
     Private Sub psubCalculateMonths()
