@@ -1410,6 +1410,7 @@ Partial Public Class FormVALREREL17
                                 lvi = modfunLVCreateABlankFiller(ListView1, "")
                                 If bOkayToDoLT_SD_Recaps Then ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
                                 lvi = New ListViewItem("RECAP: SD BALANCE CHANGES")
+                                Dim lviSDHeader As ListViewItem = lvi
                                 With lvi
                                     .SubItems.Add("Begin SD Bal")
                                     ' In a spreadsheet, a leading apostrophe makes the cell text,
@@ -1483,7 +1484,7 @@ Partial Public Class FormVALREREL17
                                             ElseIf aSDArray(0, 19) = 0 Then
                                                 .SubItems.Add(Format(aSDArray(0, 17), "#,##0.00"))
                                             Else
-                                                If bOkayToDoLT_SD_Recaps Then ListView1.Items(ListView1.Items.Count - 1).SubItems(6).Text &= "-LT"
+                                                If bOkayToDoLT_SD_Recaps AndAlso Not lviSDHeader.SubItems(6).Text.EndsWith("-LT") Then lviSDHeader.SubItems(6).Text &= "-LT"
                                                 .SubItems.Add(Format((aSDArray(0, 17) - aSDArray(0, 19)) * -1, "#,##0.00") & _
                                             " [" & Format(aSDArray(0, 17), "#,##0.00") & _
                                             "-" & Format(aSDArray(0, 19), "#,##0.00") & "]")
@@ -1900,14 +1901,14 @@ Partial Public Class FormVALREREL17
                                 iListIndex = CInt(samRecord(9))
                                 samRecord(9) = "GL Debit"
                                 If alDebit.Count > 0 Then
-                                    If iListIndex <= alDebit.Count Then
+                                    If iListIndex < alDebit.Count Then
                                         samRecord(9) = alDebit(iListIndex)
                                     End If
                                 End If
                                 iListIndex = CInt(samRecord(10))
                                 samRecord(10) = "GL Credit"
                                 If alCredit.Count > 0 Then
-                                    If iListIndex <= alCredit.Count Then
+                                    If iListIndex < alCredit.Count Then
                                         samRecord(10) = alCredit(iListIndex)
                                     End If
                                 End If
@@ -1976,7 +1977,7 @@ Partial Public Class FormVALREREL17
                                     If smJVGLNumber.Substring(0, 2) = "SD" Then
                                         iLLIST = CInt(smJVGLNumber.Substring(2))
                                         If alDebit.Count > 0 Then
-                                            If iLLIST <= alDebit.Count Then
+                                            If iLLIST < alDebit.Count Then
                                                 Try
                                                     Dim saTempSplit = Split(alDebit(iLLIST), smdot)
                                                     sDescript = saTempSplit(0)
@@ -1990,7 +1991,7 @@ Partial Public Class FormVALREREL17
                                     ElseIf smJVGLNumber.Substring(0, 2) = "SC" Then
                                         iLLIST = CInt(smJVGLNumber.Substring(2))
                                         If alCredit.Count > 0 Then
-                                            If iLLIST <= alCredit.Count Then
+                                            If iLLIST < alCredit.Count Then
                                                 Try
                                                     Dim saTempSplit = Split(alCredit(iLLIST), smdot)
                                                     sDescript = saTempSplit(0)
