@@ -462,7 +462,10 @@ Partial Public Class FormVALREREL17
                 qfunOpenAForm(Me, "REPORTVIEW")
                 imRVWidthReportNumber = 1
                 bmReportPrinter = bSave
-            Catch
+            Catch ex As Exception
+                qfunMsgBox(ex.ToString,
+                            "Generating schedule in " & Me.Name.ToString,
+                            "K", "K", "1")
             End Try
         End If
         ' Clear the shared report buffers so the next report starts empty.
