@@ -184,8 +184,13 @@ Partial Public Class FormVALREREL17
                 RF(6) = "R16"  '--- R16 or R15'
                 RF(7) = "R16"  '--- R16 or R15'
                 RF(8) = "R09"
-                ' The layout choice reads field 6 of whichever record is currently unpacked. Each
+                ' The layout choice reads field 6 of the first kept record. Each
                 ' row below is switched on its own field 6.
+                Dim iFirst As Integer
+                For iFirst = 0 To almRecords.Count - 1
+                    modUnpack(almRecords(iFirst))
+                    If samRecord(1) = "OK" Then Exit For
+                Next
                 s56 = samRecord(6)
                 Select Case s56
                     Case "3"
@@ -267,7 +272,7 @@ Partial Public Class FormVALREREL17
                 RF(7) = "R12"   '--- R12 or R11'
                 RF(8) = "R05"   '--- R05 or R04' TO GO
 
-                Select Case samRecord(6)
+                Select Case s56
                     Case "3"
                         RF(1) = "L21"
                         RF(4) = "R09"
