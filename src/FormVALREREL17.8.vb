@@ -156,9 +156,9 @@ Partial Public Class FormVALREREL17
             ' holds whichever ran last.
             modDatasubSaveAnyFileNew(smUSCcopyfile, "Schedule", salPage, True)
             qsubSetDataObjectFromAFile(smUSCcopyfile)
-            ' The count includes the header line, so copying 10 rows reports "11 rows were
+            ' The header line is not counted, so copying 10 rows reports "10 rows were
             ' copied".
-            Dim i As Integer = salPage.Count
+            Dim i As Integer = salPage.Count - 1
             sDoCopy = i & modfunPlural(i, " row was ", " rows were ") _
             & "copied to the Clipboard and can be pasted elsewhere, such as a spreadsheet." & smFeed
             sDoCopy = sDoCopy & smFeed
@@ -504,6 +504,7 @@ Partial Public Class FormVALREREL17
         Catch ex As Exception
             ic = alGraph.Count
             Dim sMsg As String = ex.ToString & smFeed
+            qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
         Finally
             FormGraph.Dispose()
             qsubDoingPBar(qBoxGraph, QBoxPB, 3, "", 1, 100)
@@ -713,7 +714,9 @@ Partial Public Class FormVALREREL17
                     End Try
                 End If
 
-            Catch
+            Catch ex As Exception
+                Dim sMsg As String = ex.ToString & smFeed
+                qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
         End If
         ' bTheFileWasImported is cleared on every path, so it is True only while psubF6 runs for
