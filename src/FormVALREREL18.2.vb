@@ -1049,7 +1049,7 @@ Partial Public Class FormVALREREL18
             sGraphTopHeaders = "C" & cmChar
 
             If smUSCchoice = "16" Then
-               sGraphTopHeaders = sGraphTopHeaders & .Columns(4).Text & " (mmyy)"
+               sGraphTopHeaders = sGraphTopHeaders & saFName(12) & " (mmyy)"
             Else
                sGraphTopHeaders &= "Maturity (mmyy)"
             End If
@@ -1057,11 +1057,11 @@ Partial Public Class FormVALREREL18
             ModCustomer.saShortFName(27) = saFName(27)
             saFType(27) = "N"
             saFName(28) = "Months Remaining"
-            ModCustomer.saShortFName(28) = saFName(27)
+            ModCustomer.saShortFName(28) = saFName(28)
             saFType(28) = "N"
 
             saFName(29) = "Months Past"
-            ModCustomer.saShortFName(29) = saFName(27)
+            ModCustomer.saShortFName(29) = saFName(29)
             saFType(29) = "N"
 
 
@@ -1114,13 +1114,13 @@ Partial Public Class FormVALREREL18
                         Dim idec As Integer = CInt(samRecord(9))
                         samRecord(9) = "GL Debit"
 
-                        If alDebit.Count > 0 AndAlso idec <= alDebit.Count _
+                        If alDebit.Count > 0 AndAlso idec < alDebit.Count _
                         Then samRecord(9) = alDebit(idec)
 
                         idec = CInt(samRecord(10))
                         samRecord(10) = "GL Credit"
 
-                        If alCredit.Count > 0 AndAlso idec <= alCredit.Count _
+                        If alCredit.Count > 0 AndAlso idec < alCredit.Count _
                         Then samRecord(10) = alCredit(idec)
 
                         almRecords(i2) = modPack()
@@ -1228,11 +1228,11 @@ Partial Public Class FormVALREREL18
                         Dim idec As Integer = 0
                         If smJVGLNumber.Substring(0, 2) = "SD" Then
                            idec = CInt(smJVGLNumber.Substring(2))
-                           If alDebit.Count > 0 AndAlso idec <= alDebit.Count _
+                           If alDebit.Count > 0 AndAlso idec < alDebit.Count _
                            Then smJVGLNumber = alDebit(idec)
                         ElseIf smJVGLNumber.Substring(0, 2) = "SC" Then
                            idec = CInt(smJVGLNumber.Substring(2))
-                           If alCredit.Count > 0 AndAlso idec <= alCredit.Count _
+                           If alCredit.Count > 0 AndAlso idec < alCredit.Count _
                            Then smJVGLNumber = alCredit(idec)
                         End If
                         Dim adec() As String = Split(smJVGLNumber, smdot)
