@@ -80,10 +80,10 @@ Partial Public Class FormVALREREL18
 
             ' The first row seen for each new sheet name is treated as that sheet's header row. It
             ' builds the search string and returns without validation or error output.
-            ' soldWorksheetName keeps its value between calls.
+            ' soldWorksheetName keeps its value between calls. Pasted rows carry no sheet name.
+            If sWorksheetName = "Pasted" Then sWorksheetName = ""
             If sWorksheetName <> soldWorksheetName Then
 
-                If sWorksheetName = "Pasted" Then sWorksheetName = ""
                 soldWorksheetName = sWorksheetName
                 Call psubBuildSearchString(sRow, sWorksheetName)
                 bThisWasAHeaderRow = True
