@@ -370,16 +370,14 @@ Partial Public Class FormVALREREL20New
                                 .SubItems.Add(Format(dataarray(iDo, 3), "#,##0.00"))
                                 .SubItems.Add(Format(dataarray(iDo, 4), "#,##0.00"))
                                 ' Sheet name and row are added only when sWorksheetName is set,
-                                ' with four blanks first if code columns exist so they line up
+                                ' with four blanks first so they line up
                                 ' with columns 12 and 13.
                                 If sWorksheetName <> "" Then
                                     Try
-                                        If iCodeColumns > 0 Then
-                                            .SubItems.Add(" ")
-                                            .SubItems.Add(" ")
-                                            .SubItems.Add(" ")
-                                            .SubItems.Add(" ")
-                                        End If
+                                        .SubItems.Add(" ")
+                                        .SubItems.Add(" ")
+                                        .SubItems.Add(" ")
+                                        .SubItems.Add(" ")
                                     Catch
                                     End Try
                                     .SubItems.Add(sWorksheetName)
@@ -756,7 +754,7 @@ Partial Public Class FormVALREREL20New
                 ' separated by cmChar and fields inside the first group by backslash.
                 sGraphRecord = "C" & cmChar
                 If smUSCchoice = "16" Then
-                    sGraphRecord = sGraphRecord & ListView1.Columns(4).Text & " (mmyy)"
+                    sGraphRecord = sGraphRecord & saFName(12) & " (mmyy)"
                 Else
                     sGraphRecord = sGraphRecord & "Maturity (mmyy)"
                 End If
@@ -819,7 +817,7 @@ Partial Public Class FormVALREREL20New
                                 Dim iK As Integer = CInt(samRecord(9))
                                 samRecord(9) = "GL Debit"
                                 If alDebit.Count > 0 Then
-                                    If iK <= alDebit.Count Then
+                                    If iK < alDebit.Count Then
 
                                         samRecord(9) = alDebit(iK)
                                     End If
@@ -827,7 +825,7 @@ Partial Public Class FormVALREREL20New
                                 iK = CInt(samRecord(10))
                                 samRecord(10) = "GL Credit"
                                 If alCredit.Count > 0 Then
-                                    If iK <= alCredit.Count Then
+                                    If iK < alCredit.Count Then
                                         samRecord(10) = alCredit(iK)
                                     End If
                                 End If
@@ -906,22 +904,25 @@ Partial Public Class FormVALREREL20New
                             ' kept.
                             If Len(smJVGLNumber) > 2 Then
                                 Dim iSearchSTNo As Integer = 0
-                                If smJVGLNumber.Substring(0, 2) = "SD" Then
-                                    iSearchSTNo = CInt(smJVGLNumber.Substring(2))
-                                    If alDebit.Count > 0 Then
-                                        If iSearchSTNo <= alDebit.Count Then
-                                            smJVGLNumber = alDebit(iSearchSTNo)
+                                Try
+                                    If smJVGLNumber.Substring(0, 2) = "SD" Then
+                                        iSearchSTNo = CInt(smJVGLNumber.Substring(2))
+                                        If alDebit.Count > 0 Then
+                                            If iSearchSTNo < alDebit.Count Then
+                                                smJVGLNumber = alDebit(iSearchSTNo)
+                                            End If
                                         End If
-                                    End If
-                                ElseIf smJVGLNumber.Substring(0, 2) = "SC" Then
-                                    iSearchSTNo = CInt(smJVGLNumber.Substring(2))
-                                    If alCredit.Count > 0 Then
-                                        If iSearchSTNo <= alCredit.Count Then
-                                            smJVGLNumber = alCredit(iSearchSTNo)
+                                    ElseIf smJVGLNumber.Substring(0, 2) = "SC" Then
+                                        iSearchSTNo = CInt(smJVGLNumber.Substring(2))
+                                        If alCredit.Count > 0 Then
+                                            If iSearchSTNo < alCredit.Count Then
+                                                smJVGLNumber = alCredit(iSearchSTNo)
+                                            End If
                                         End If
-                                    End If
 
-                                End If
+                                    End If
+                                Catch
+                                End Try
                                 Dim saTempJV() As String = Split(smJVGLNumber, smdot, -1, CompareMethod.Text)
                                 If UBound(saTempJV) > 0 Then
                                     smJVGLNumber = saTempJV(1)
