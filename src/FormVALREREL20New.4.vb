@@ -89,6 +89,9 @@ Partial Public Class FormVALREREL20New
         MLVText = MLVText & s & smFeed
         salPage.Add(s)
 
+        Dim bKeepReportPrinter As Boolean = bmReportPrinter
+        Dim bKeepLandscape As Boolean = bmLandscape
+
         Try
 
             If sSheetName <> "" Then
@@ -334,8 +337,8 @@ TopOfQLoop:
 
                 ' The printer and orientation settings are forced for this report only and
                 ' restored after the view closes.
-                Dim bKeepReportPrinter As Boolean = bmReportPrinter
-                Dim bKeepLandscape As Boolean = bmLandscape
+                bKeepReportPrinter = bmReportPrinter
+                bKeepLandscape = bmLandscape
 
                 bmLandscape = True
                 bmReportPrinter = False
@@ -378,6 +381,11 @@ TopOfQLoop:
             s = "Error creating schedule"
             MLVText = MLVText & s & smFeed
             salPage.Add(s)
+
+            bmReportPrinter = bKeepReportPrinter
+            bmLandscape = bKeepLandscape
+
+            qsubOK(s & smFeed & smFeed & ex.Message & smFeed, "An error occurred")
 
         End Try
 
@@ -509,9 +517,9 @@ TopOfQLoop:
 
                     qsubSetDataObjectFromAFile(smUSCcopyfile)
 
-                    ' The count includes the header line. For example, 10 copied rows report "11
+                    ' The header line is not counted. For example, 10 copied rows report "10
                     ' rows were copied".
-                    Dim i As Integer = salPage.Count
+                    Dim i As Integer = salPage.Count - 1
 
                     s = i & modfunPlural(i, " row was ", " rows were ") & "copied to the Clipboard and can be pasted elsewhere, such as an Excel worksheet." & smFeed
                     s = s & ModDocumentation.modDocfunHowToPaste()
@@ -790,6 +798,7 @@ TopOfQLoop:
         Catch ex As Exception
 
             qsubThreadExError(ex.Message, ex.ToString)
+            bmClipboardOutputIsAJournalVoucher = False
             imError = 0
             ' A failure is marked as a cancel, so the caller treats the run as not completed.
             bmCancelPBar = True
