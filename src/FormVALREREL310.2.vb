@@ -280,6 +280,7 @@ Partial Public Class FormVALREREL310
                             Catch ex As Exception
                             End Try
                             If bDoTotalsOnly = False Then psubMultipleFeeIDTotals(samRecord(30))
+                            sFourFeesID = modfunRemoveDiamondsFromID(samRecord(30), True)
                         End If
                     Else
                         Try
@@ -873,6 +874,8 @@ Partial Public Class FormVALREREL310
                                     .SubItems.Add(" ")
                                     .SubItems.Add("")
                                 End With
+                                ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
+                                alindex.Add("No")
                             End If
                             If bThereWereErrors = True Then
                                 lvi = pfunLVNewWHITEFiller("Error(s)")
