@@ -40,7 +40,7 @@ Partial Public Class FormVALREREL310
         Dim iLoop1 As Integer
         For iLoop1 = 0 To 3
             Dim iLoop2 As Integer
-            For iLoop2 = 0 To UBound(dWorksheetTotals)
+            For iLoop2 = 0 To UBound(dWorksheetTotals, 2)
                 dWorksheetTotals(iLoop1, iLoop2) = 0
             Next iLoop2
         Next iLoop1
@@ -237,7 +237,7 @@ Partial Public Class FormVALREREL310
                 End If
 
 
-                Dim stext As String = "Worksheet " & sworksheetname & ": " & stempin & "   " & "Count: " & Format(dWorksheetTotals(iLoop1, 0), "#,##0")
+                Dim stext As String = "Worksheet: " & sworksheetname & stempin & "   " & "Count: " & Format(dWorksheetTotals(iLoop1, 0), "#,##0")
                 ' The "$Weighted" note appears only when at least one of the two rates was
                 ' computed.
                 If etemprate <> "" Or btemprate <> "" Then
