@@ -472,11 +472,11 @@ Partial Public Class FormVALREREL310
                     If bmCancelPBar Then GoTo EndScheduleCalendarDisplaystilWorking
                 End If
                 Dim imSIcount As Integer = 12
-                ' When a row has fewer than 13 subitems, only those entries are overwritten. The
-                ' remaining RD entries keep whatever the previous row, or the header, left there.
+                ' When a row has fewer than 13 subitems, only those entries are filled from the
+                ' row. The remaining RD entries are set to blank.
                 If Me.ListView1.Items(imL).SubItems.Count < 13 Then imSIcount = Me.ListView1.Items(imL).SubItems.Count - 1
-                For imRFcol = 0 To imSIcount
-                    RD(imRFcol) = Trim(Me.ListView1.Items(imL).SubItems(imRFcol).Text)
+                For imRFcol = 0 To 12
+                    RD(imRFcol) = If(imRFcol <= imSIcount, Trim(Me.ListView1.Items(imL).SubItems(imRFcol).Text), "")
                 Next
                 salPage.Add(modfunListViewJoin("Y"))
             Next
