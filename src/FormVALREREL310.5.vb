@@ -48,7 +48,7 @@ Partial Public Class FormVALREREL310
                     sError = sError &
                                 "The system is expecting at least 27 columns (A thru AA) to be imported." & smFeed
                     sError = sError &
-                                "     Only " & UBound(s) &
+                                "     Only " & (UBound(s) + 1) &
                                 " columns were found in the first worksheet." & smFeed
                     sError = sError &
                                 "     (Were any columns closed?  Excel omits a closed column from import.)" & smFeed
@@ -585,6 +585,7 @@ Partial Public Class FormVALREREL310
                 End If
             Catch ex As Exception
                 Dim ss As String = ex.ToString & smFeed
+                qsubOK(ss, "Error occurred creating report")
                 bmCancelPBar = True
             End Try
         End If
@@ -641,6 +642,7 @@ Partial Public Class FormVALREREL310
 
                     If bmDidAnyAllocationsOccur Then
                         salPage.Add(" ")
+                        Dim bAllocPrinterHold As Boolean = bmReportPrinter
                         bmReportPrinter = False
                         salPage.Add(" ")
                         If MLVColumns.Count > 0 Then
@@ -651,6 +653,7 @@ Partial Public Class FormVALREREL310
 
                             imRVWidthReportNumber = 1
                         End If
+                        bmReportPrinter = bAllocPrinterHold
                         salPage = New ArrayList
 
                     End If
@@ -790,7 +793,6 @@ Partial Public Class FormVALREREL310
         psubModColorSetFontSizes()
 
 
-        alGraph = New ArrayList
         Me.Cursor = Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
     End Sub
