@@ -60,6 +60,7 @@ Partial Public Class FormVALREREL310
 
 
         If iIndex >= 0 And iIndex < almRecords.Count Then
+            Dim sholdUSCchoice As String = smUSCchoice
             Try
 
                 modUnpack(almRecords(iIndex))
@@ -76,7 +77,7 @@ Partial Public Class FormVALREREL310
                 ' The stored choice is mapped to the mode the VALREREL form runs in: 13 and 40 give 5,
                 ' 10 and 11 give 2, and everything else gives 1. The original value is put back
                 ' once the form returns.
-                Dim sholdUSCchoice As String = smUSCchoice
+                sholdUSCchoice = smUSCchoice
                 Select Case sholdUSCchoice
                     Case "13", "40"
                         smUSCchoice = "5"
@@ -177,7 +178,8 @@ Partial Public Class FormVALREREL310
                 Me.Cursor = Cursors.Default
 
             Catch ex As Exception
-
+                smUSCchoice = sholdUSCchoice
+                modsetVALRERELWorkingFileNames(smUSCchoice)
             End Try
 
             ' This sits outside the Try, so the cross-app flag and ibShortCount are restored even
@@ -475,7 +477,7 @@ Partial Public Class FormVALREREL310
             ModFormPDF(Me, salPage)
 
         Catch ex As Exception
-
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
         End Try
 
         ' These lines are outside the Try, so the PDF flag and the page buffer are reset even if
