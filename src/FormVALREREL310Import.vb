@@ -88,8 +88,8 @@ Partial Public Class FormVALREREL310
 
                     alGraph.Add(sRow)
 
-                    ' Slots 1 to 10 are filled and totalled. Slot 0 is never used.
-                    Dim dTotalsForGraph(10) As Double
+                    ' Slots 1 to 8 are filled and totalled. Slot 0 is never used.
+                    Dim dTotalsForGraph(8) As Double
                     For iFunctionKey = 0 To almRecords.Count - 1
                         ' The progress bar moves only every 50th record, e.g. after records 50,
                         ' 100 and 150.
