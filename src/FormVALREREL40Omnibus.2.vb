@@ -150,13 +150,15 @@ Partial Public Class FormVALREREL40Omnibus
                             ' MUST ALSO BE CAPTURING WEIGHTED RATE USING ON MONTH ENDING RECORDS
                             Try
 
-                                ' This has its own Try, so a bad rate leaves the weights short but
-                                ' still lists the row. If the first product throws, the second is
-                                ' skipped too.
-                                dWeight += (CDbl(samRecord(1)) * CDbl(samRecord(2)))
-                                dWeightEff += (CDbl(samRecord(16)) * CDbl(samRecord(2)))
+                                ' Both products are worked out before either weight is added. A bad
+                                ' rate or weight passes on to the row Try, so the row is skipped
+                                ' before it is listed and neither weight takes it.
+                                Dim dRowWeight As Double = (CDbl(samRecord(1)) * CDbl(samRecord(2)))
+                                Dim dRowWeightEff As Double = (CDbl(samRecord(16)) * CDbl(samRecord(2)))
+                                dWeight += dRowWeight
+                                dWeightEff += dRowWeightEff
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                             Dim bt As Integer = 3 ' total accum row
@@ -202,6 +204,7 @@ Partial Public Class FormVALREREL40Omnibus
                         End With
                     Catch ex As Exception
                         ex.ToString()
+                        bThereWereErrors = True
                     End Try
                 Else
                     If (iIndex < iAmImportErrorCount) Then
