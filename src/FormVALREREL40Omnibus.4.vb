@@ -143,25 +143,28 @@ Partial Public Class FormVALREREL40Omnibus : Inherits MasterForm
             bmLandscape = True
             bmReportPrinter = False
 
-            If bUseReportView = False Then
-                ' do PDF.
-                If bDoingPDF = False Then
-                    qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            Try
+                If bUseReportView = False Then
+                    ' do PDF.
+                    If bDoingPDF = False Then
+                        qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+                    End If
+                Else
+                    ' Width report number 10 applies only while the report view is open and is
+                    ' reset to 1 afterwards.
+                    imRVWidthReportNumber = 10
+                    bmAllowPBarToCancel = True
+                    smPopulateExcelWithColorColumnFormats = "A,R,M,M,M,M,M,M,D,D,R,A,N"
+
+                    If bDoingPDF = False Then qfunOpenAForm(FPBarForm, "REPORTVIEW")
+
+                    imRVWidthReportNumber = 1
+                    bmCancelPBar = False
                 End If
-            Else
-                ' Width report number 10 applies only while the report view is open and is reset
-                ' to 1 afterwards.
-                imRVWidthReportNumber = 10
-                bmAllowPBarToCancel = True
-                smPopulateExcelWithColorColumnFormats = "A,R,M,M,M,M,M,M,D,D,R,A,N"
-
-                If bDoingPDF = False Then qfunOpenAForm(FPBarForm, "REPORTVIEW")
-
-                imRVWidthReportNumber = 1
-                bmCancelPBar = False
-            End If
-            bmReportPrinter = bPreviousReportPrinter
-            bmLandscape = bPreviousLandscape
+            Finally
+                bmReportPrinter = bPreviousReportPrinter
+                bmLandscape = bPreviousLandscape
+            End Try
 
         Catch Exception As Exception
             Dim q As String = Err.Description & smFeed & smFeed & Exception.ToString & smFeed
@@ -238,7 +241,7 @@ Partial Public Class FormVALREREL40Omnibus : Inherits MasterForm
 
                     alGraph.Add(sPlug)
 
-                    Dim val(10) As Double
+                    Dim val(8) As Double
                     For irow = 0 To almRecords.Count - 1
 
                         If (irow + 1) Mod 50 = 0 Then psubmodLVUpdatePbar(2, "", irow, 1)
@@ -367,6 +370,7 @@ Partial Public Class FormVALREREL40Omnibus : Inherits MasterForm
             Dim iNumRows As Integer = alGraph.Count
 
             Dim e As String = ex.ToString & smFeed
+            qsubOK(e & qfunPadForBiggerMsgBox(200), "An error occurred")
         Finally
             Form.Dispose()
             qsubDoingPBar(qBoxGraph, QBoxPB, 3, "", 1, 100)
