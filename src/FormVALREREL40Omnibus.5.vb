@@ -927,6 +927,7 @@ Partial Public Class FormVALREREL40Omnibus
         Catch EX As Exception
             Dim testString As String = ""
             testString = EX.ToString & smFeed
+            qsubOK(testString & qfunPadForBiggerMsgBox(200), "An error occurred")
         End Try
 
         'THIS NEXT BLOCK SHOULD BE RIGHT AFTER THE BLANK LINE.
