@@ -358,6 +358,7 @@ Partial Public Class FormVALREREL40Omnibus
                                 ' Otherwise the price is a dollar amount, and slot 28 holds its
                                 ' percent of principal. For example, 10,200 on 10,000 gives
                                 ' "102.00000".
+                                If dprincipal = 0.0 Then Throw New System.DivideByZeroException()
                                 samRecord(28) = Format((dpayment / dprincipal) * 100.0, "#0.00000")
                             Catch
                                 serror2 = saFName(28) & " in column F"
