@@ -15,8 +15,8 @@ Partial Public Class FormVALREREL40Omnibus
 
         End Try
         psubCalculateMonths()
-        ' Shows the month count, not the entry text.
-        CBFontSize.Text = iSecondPeriodMonths  ' present result.
+        ' Shows the month count, not the entry text, or 1 when no second period exists yet.
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths  ' present result.
 
 
         CBFontSize.Refresh()
@@ -57,7 +57,8 @@ Partial Public Class FormVALREREL40Omnibus
 
             ModFormPDF(Me, ModCustomer.salPage)
 
-        Catch
+        Catch ex As Exception
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
         End Try
 
         ' Outside the Try so the flag is cleared and the page list emptied even when printing or
