@@ -455,6 +455,7 @@ Partial Public Class FormVALREREL40Omnibus
                     End If
                     mMenuF2.Enabled = True
                     mMenuF3.Enabled = True
+                    mMenuF5.Enabled = True
                     mmenuF8.Enabled = True
                 End If
             Else

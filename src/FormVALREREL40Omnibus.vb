@@ -63,6 +63,7 @@ Partial Public Class FormVALREREL40Omnibus
                 .Add("-")
                 mMenuF5 = New MenuItem("&Save Input data", AddressOf btnf5_Click)
                 mMenuF5.Enabled = False
+                .Add(mMenuF5)
                 .Add("E&xit", AddressOf btnEscape_Click)
                 If ModCustomer.bmMarketing Then
                     .Add("-")
