@@ -342,7 +342,7 @@ Partial Public Class FormVALREREL41
         ' keep whatever they already held, and the deferral below is built from those values.
         If Trim(TBoxDesired.Text) = "" Then
             Try
-                dpayment = CDbl(TboxPayment.Text)
+                If Trim(TboxPayment.Text) = "" Then dpayment = 0 Else dpayment = CDbl(TboxPayment.Text)
                 If dpayment = Nothing Then dpayment = 0 'new 10/15/2014 may be blank for this schedule
                 If pfuntesttextboxes = "" Then
                     'make payment a negative - payment = deferral acct used
@@ -350,6 +350,7 @@ Partial Public Class FormVALREREL41
                     If dpayment = Nothing Then dpayment = 0
                     Try
                         ' This is the price per 100 of par. 99,500 / 100,000 * 100 gives 99.50000.
+                        If dprincipal = 0 Then Throw New DivideByZeroException()
                         samRecord(28) = Format((dpayment / dprincipal) * 100, "#0.00000")
                     Catch
                         pfuntesttextboxes = pfuntesttextboxes & "Invalid Issue Cost " & TboxPayment.Text & smFeed
