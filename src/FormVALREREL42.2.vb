@@ -442,7 +442,7 @@ Partial Public Class FormVALREREL42
             ' becomes 366.
             samRecord(21) = "366"
         End If
-        If RB2.Checked = False Then RB2.Checked = True
+        If RB2.Checked = False And RB3.Checked = False And RB4.Checked = False And RB5.Checked = False Then RB2.Checked = True
         If RB2.Checked Then samRecord(20) = "12"
         If RB3.Checked Then samRecord(20) = "4"
         If RB4.Checked Then samRecord(20) = "2"
