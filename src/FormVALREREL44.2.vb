@@ -129,8 +129,8 @@ Partial Public Class FormVALREREL44
 
             For i = iBegin To alPastedArray.Count - 1
                 Dim J As Integer = 0
-                ' This loop runs once, so each Exit For inside it leaves only this row's work and
-                ' moves on to the next pasted row.
+                ' This loop runs once, so each Exit For inside it leaves this row's work. Cancel,
+                ' the error limit and the import limit then also end the outer loop.
                 For J = 1 To 1
                     ' The progress update and the cancel check run only on every 25th row.
                     If (i + 1) Mod 25 = 0 Then
@@ -296,6 +296,7 @@ Partial Public Class FormVALREREL44
                         Exit For
                     End If
                 Next
+                If bmCancelPBar OrElse iAmImportErrorCount > 99 OrElse n >= imMaxImport Then Exit For
             Next
 
             If bmCancelPBar = False Then
