@@ -80,18 +80,21 @@ Partial Public Class FormVALREREL44
             Dim bSaveLandscape As Boolean = ModCustomer.bmLandscape
             ModCustomer.bmLandscape = True
             ModCustomer.bmReportPrinter = False
-            If Not bUseReportView Then
-                qsubPrintDocument(moddata.imTitleLines, "Schedule", ModCustomer.bmReportPrinter)
-            Else
-                ' The report number is 10 only while the report view is open and goes back to 1
-                ' afterwards.
-                ModListView.imRVWidthReportNumber = 10
-                qfunOpenAForm(moddata.FPBarForm, "REPORTVIEW")
-                ModListView.imRVWidthReportNumber = 1
-                moddata.bmCancelPBar = False
-            End If
-            ModCustomer.bmReportPrinter = bSaveReportPrinter
-            ModCustomer.bmLandscape = bSaveLandscape
+            Try
+                If Not bUseReportView Then
+                    qsubPrintDocument(moddata.imTitleLines, "Schedule", ModCustomer.bmReportPrinter)
+                Else
+                    ' The report number is 10 only while the report view is open and goes back to 1
+                    ' afterwards.
+                    ModListView.imRVWidthReportNumber = 10
+                    qfunOpenAForm(moddata.FPBarForm, "REPORTVIEW")
+                    ModListView.imRVWidthReportNumber = 1
+                    moddata.bmCancelPBar = False
+                End If
+            Finally
+                ModCustomer.bmReportPrinter = bSaveReportPrinter
+                ModCustomer.bmLandscape = bSaveLandscape
+            End Try
         Catch ex As Exception
             Dim sMsg As String = Err.Description & moddata.smFeed & moddata.smFeed & ex.ToString() & moddata.smFeed
             qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
@@ -162,7 +165,7 @@ Partial Public Class FormVALREREL44
                     sLine = sLine & CStr(moddata.cmChar) & "$Weighted Coupon Rate"
                     sLine = sLine & CStr(moddata.cmChar) & "$Weighted EIR"
                     ModListView.alGraph.Add(sLine)
-                    ReDim adTotals(10)
+                    ReDim adTotals(8)
                     For iRec = 0 To moddata.almRecords.Count - 1
                         ' This single-pass loop lets Exit For skip only the current record and
                         ' move on to the next one.
