@@ -117,7 +117,7 @@ Partial Public Class FormVALREREL44
                             ' Appends three smdot-separated parts to field 13: the summed
                             ' interest, column 10 of the last schedule row read, and the accrual
                             ' JV label.
-                            samRecord(13) &= smdot & Format(dmCalcInterestTHEREPORT, "#,##0.00") & smdot & asJV(10) & smdot & sAccrualJVisFor
+                            samRecord(13) &= smdot & Format(dmCalcInterestTHEREPORT, "#,##0.00") & smdot & If(asJV Is Nothing, "", asJV(10)) & smdot & sAccrualJVisFor
                             samRecord(9) = asX(1) 'the GL account!!!! of the INTEREST EXPENSE type
                             samRecord(10) = asX(2)
                             samRecord(3) = smThisStuff
@@ -287,6 +287,7 @@ Partial Public Class FormVALREREL44
                 End If
             Catch ex As Exception
                 Dim sMsg As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sMsg)
                 ' Any failure while sorting sets cancel, so no view or journal follows.
                 bmCancelPBar = True
             End Try
@@ -335,6 +336,7 @@ Partial Public Class FormVALREREL44
                 almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
 
@@ -343,6 +345,7 @@ Partial Public Class FormVALREREL44
                         qfunOpenAForm(FPBarForm, "REPORTVIEW")
                         imRVWidthReportNumber = 1 'only need the last at this point
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New ArrayList
                 End If
             End If
