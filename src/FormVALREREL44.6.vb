@@ -479,6 +479,7 @@ Partial Public Class FormVALREREL44
                         dpayment = dprincipal * (dpayment / 100)
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             pfuntesttextboxes = pfuntesttextboxes & "Invalid Purchase Price " & TboxPayment.Text & moddata.smFeed
