@@ -206,6 +206,7 @@ Partial Public Class FormVALREREL44
             psubF1()
          Case Keys.F2
             If LabelF2.Visible = True Then
+               btnf2_Click(sender, New System.EventArgs)
             End If
          Case Keys.F3
             If LabelF3.Visible = True Then
@@ -321,7 +322,7 @@ Partial Public Class FormVALREREL44
       ElseIf qfunWasIClicked(RTB2) = True Then
          box = RTB2
       End If
-      ContextMenu1.MenuItems.Clear()
+      ContextMenu2.MenuItems.Clear()
       Dim menu1 As New ContextMenu
       Dim bIAmaBox As Boolean = moddata.ModForm.qfunAmIABox(box)
       With menu1.MenuItems
