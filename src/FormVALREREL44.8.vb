@@ -25,12 +25,13 @@ Partial Public Class FormVALREREL44
         End Try
 
         If i >= 0 AndAlso i < almRecords.Count Then
+            Dim IHadIt As String = smUSCchoice
             Try
                 'get the next form and pass i
                 modUnpack(almRecords.Item(i))
                 'do all swaps here
 
-                Dim IHadIt As String = smUSCchoice
+                IHadIt = smUSCchoice
 
                 Select Case smUSCchoice
                     ' For choices 9, 10 and 11, field 15 is blanked and field 23 is copied into
@@ -85,7 +86,12 @@ Partial Public Class FormVALREREL44
 
                 ModForm.qsubMoveCursor(alMoveCursorArray)
 
-            Catch : End Try
+            Catch
+                If smUSCchoice <> IHadIt Then
+                    smUSCchoice = IHadIt
+                    modsetVALRERELWorkingFileNames(smUSCchoice)
+                End If
+            End Try
             ' Cleared even when an error inside was swallowed.
             bmUSCcrossapp = False
         End If
@@ -133,7 +139,9 @@ Partial Public Class FormVALREREL44
     Private Sub CBFontSize_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles CBFontSize.SelectionChangeCommitted
         Try : CBFontSize.DroppedDown = False : Catch ex As Exception : End Try
         psubCalculateMonths()
-        CBFontSize.Text = CStr(iSecondPeriodMonths) : CBFontSize.Refresh()
+        ' A first entry picked before any second period shows 1, the one month chosen.
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = CStr(iSecondPeriodMonths)
+        CBFontSize.Refresh()
     End Sub
 
     Private Sub psubCalculateMonths()
