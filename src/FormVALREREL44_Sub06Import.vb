@@ -322,7 +322,7 @@ Partial Public Class FormVALREREL44
 
             LabelMaturedRecords.Text = ""
             If iMatured > 0 Or iMaturedEarly > 0 Then
-                LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & moddata.modfunPlural(iMatured, " matured record", " matured records")
+                LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & moddata.modfunPlural(iMatured + iMaturedEarly, " matured record", " matured records")
             End If
             ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
 
