@@ -46,7 +46,7 @@ Partial Public Class FormVALREREL48 : Inherits MasterForm
             Try
                 modDatasubSaveAnyFileNew(smUSCcopyfile, "Schedule", salPage, True)
                 qsubSetDataObjectFromAFile(smUSCcopyfile)
-                Dim i As Integer = salPage.Count
+                Dim i As Integer = salPage.Count - 1
                 sMsg = i & modfunPlural(i, " row was ", " rows were ") & _
                        "copied to the Clipboard and can be pasted elsewhere, such as a spreadsheet." &
                         smFeed & smFeed
@@ -382,6 +382,7 @@ Partial Public Class FormVALREREL48 : Inherits MasterForm
                         dpayment = dprincipal * (dpayment / 100)
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             pfuntesttextboxes = pfuntesttextboxes & "Invalid Purchase Price " & TboxPayment.Text & smFeed
