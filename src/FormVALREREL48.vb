@@ -442,7 +442,7 @@ Partial Public Class FormVALREREL48
             samRecord(21) = "366"
         End If
 
-        If RB2.Checked = False Then
+        If RB2.Checked = False And RB3.Checked = False And RB4.Checked = False And RB5.Checked = False Then
             RB2.Checked = True
         End If
         If RB2.Checked Then
