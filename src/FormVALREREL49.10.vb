@@ -34,10 +34,10 @@ Partial Public Class FormVALREREL49
 
         ' Stops a stale or out-of-range index before the record is unpacked.
         If iIndex < 0 OrElse iIndex >= moddata.almRecords.Count Then Exit Sub
+        Dim sPriorID As String = Nothing
         Try
             moddata.modUnpack(CStr(moddata.almRecords.Item(iIndex))) 'RECALL YOUR DATA
 
-            Dim sPriorID As String
             'check to see if Amort irrc or Accrete table selected
             Select Case ModDocVALREREL.smUSCchoice
                 'only "" should go here
@@ -86,6 +86,10 @@ Partial Public Class FormVALREREL49
             moddata.ModForm.qsubMoveCursor(alMoveCursorArray)
             Me.Cursor = Windows.Forms.Cursors.Default
         Catch
+            If sPriorID IsNot Nothing Then
+                ModDocVALREREL.smUSCchoice = sPriorID
+                ModDocVALREREL.modsetVALRERELWorkingFileNames(ModDocVALREREL.smUSCchoice)
+            End If
         End Try
         ' Kept outside the Try so the cross-app flag is cleared even if opening the report fails.
         ModDocVALREREL.bmUSCcrossapp = False
@@ -149,8 +153,8 @@ Partial Public Class FormVALREREL49
         Catch ex As Exception
         End Try
         psubCalculateMonths()
-        ' Shows the month count psubCalculateMonths worked out.
-        CBFontSize.Text = iSecondPeriodMonths
+        ' Shows the month count psubCalculateMonths worked out, or 1 when no second period exists yet.
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
     Private Sub psubCalculateMonths()
