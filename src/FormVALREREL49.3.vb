@@ -223,6 +223,12 @@ Partial Public Class FormVALREREL49
 
                                 .SubItems.Add(samRecord(1))
                             End With
+                            ' The six list columns are converted before the row is listed or
+                            ' summed, so a cell that won't convert leaves the row out entirely.
+                            Dim dCells(6) As Double
+                            For c1 As Integer = 1 To 6
+                                dCells(c1) = CDbl(ltmp.SubItems(c1).Text)
+                            Next
                             Dim iCB As Integer = 3
 
 
@@ -285,16 +291,15 @@ Partial Public Class FormVALREREL49
                             GrandTotal(iCB, 0) += 1
                             Group(1) += 1
                             For c1 = 1 To 6
-                                ' The item is already in the list when these conversions run. A
-                                ' cell that won't convert ends the row in the Catch below, leaving
-                                ' iRecordCount unchanged.
-                                GrandTotal(iCB, c1) += CDbl(ltmp.SubItems(c1 + 0).Text)
-                                Group(c1 + 1) += CDbl(ltmp.SubItems(c1 + 0).Text)
+                                ' The values were converted before the item was listed.
+                                GrandTotal(iCB, c1) += dCells(c1)
+                                Group(c1 + 1) += dCells(c1)
                             Next
                             iRecordCount += 1
 
                         Catch ex As Exception
                             ex.ToString()
+                            BolExit = True
                         End Try
                     ElseIf iErrorWas < iAmImportErrorCount Then
                         BolExit = True
