@@ -457,7 +457,7 @@ Partial Public Class FormVALREREL49
                             samRecord(10) = "MyDiscounts"
                         End If
                     End If
-                    If UBound(sArr) > 6 Then
+                    If UBound(sArr) > 6 And Not bUseYield Then
                         If Trim(sArr(7)) <> "" Then
                             samRecord(9) = Trim(sArr(7))
                         End If
