@@ -73,17 +73,20 @@ Partial Public Class FormVALREREL49
             ' are restored afterwards.
             bmLandscape = True
             bmReportPrinter = False
-            If bUseReportView Then
-                ' The width number is 10 only while the report view is open, then back to 1.
-                ModListView.imRVWidthReportNumber = 10
-                qfunOpenAForm(moddata.FPBarForm, "REPORTVIEW")
-                ModListView.imRVWidthReportNumber = 1
-                moddata.bmCancelPBar = False
-            Else
-                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            End If
-            bmReportPrinter = bSaveReportPrinter
-            bmLandscape = bSaveLandscape
+            Try
+                If bUseReportView Then
+                    ' The width number is 10 only while the report view is open, then back to 1.
+                    ModListView.imRVWidthReportNumber = 10
+                    qfunOpenAForm(moddata.FPBarForm, "REPORTVIEW")
+                    ModListView.imRVWidthReportNumber = 1
+                    moddata.bmCancelPBar = False
+                Else
+                    qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+                End If
+            Finally
+                bmReportPrinter = bSaveReportPrinter
+                bmLandscape = bSaveLandscape
+            End Try
         Catch ex As Exception
             Dim msg As String = Err.Description & moddata.smFeed & moddata.smFeed & ex.ToString & moddata.smFeed
             qsubOK(msg & qfunPadForBiggerMsgBox(100), "An error occurred")
@@ -152,7 +155,7 @@ Partial Public Class FormVALREREL49
                     ModListView.alGraph.Add(s2)
 
                     Dim iiTemp As Integer
-                    Dim Group(10) As Double
+                    Dim Group(8) As Double
                     Dim iIndex As Integer
 
                     For i1 = 0 To almRecords.Count - 1
@@ -228,7 +231,7 @@ Partial Public Class FormVALREREL49
                             ' records and their share of the totals come out negated.
                             If UCase(samRecord(6)) = "D" Then dTemp = -1
                             iiTemp = 0
-                            ' Group here is the local Group(10), not the field of the same name,
+                            ' Group here is the local Group(8), not the field of the same name,
                             ' so the running totals start at zero on every build and feed only the
                             ' "T" line.
                             For iIndex = 1 To UBound(Group) 'iIndex = "1" below should start with this number
@@ -294,6 +297,7 @@ Partial Public Class FormVALREREL49
         Catch ex As Exception
             Dim i1count As Integer = ModListView.alGraph.Count
             Dim sMsg As String = ex.ToString & smFeed
+            qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
         Finally
             frm.Dispose()
             qsubDoingPBar(qBoxGraph, QBoxPB, 3, "", 1, 100)
