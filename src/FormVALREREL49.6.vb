@@ -266,10 +266,9 @@ Partial Public Class FormVALREREL49
             End If
             LabelMaturedRecords.Text = ""
             If iMatured > 0 Or iMaturedEarly > 0 Then
-                ' The total adds both counts, while the plural wording is chosen from iMatured
-                ' alone.
+                ' The total adds both counts, and the plural wording is chosen from that total.
                 LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & _
-                    modfunPlural(iMatured, " matured record", " matured records")
+                    modfunPlural(iMatured + iMaturedEarly, " matured record", " matured records")
             End If
             ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
             If Label1.Visible Then
