@@ -118,7 +118,7 @@ Partial Public Class FormVALREREL49
                             modUnpack(sUnpackedSamRecord)
                             ' sLParts is the last stream line that was split. When the loop
                             ' stopped early, that is the first line past the through month.
-                            samRecord(13) &= smdot & Format(decTotalAccrued, "#,##0.00") & smdot & sLParts(10) & smdot & sAccrualJVisFor
+                            samRecord(13) &= smdot & Format(decTotalAccrued, "#,##0.00") & smdot & If(sLParts IsNot Nothing, sLParts(10), "") & smdot & sAccrualJVisFor
 
                             samRecord(9) = sLineParts(1)
                             samRecord(10) = sLineParts(2)
@@ -368,6 +368,7 @@ Partial Public Class FormVALREREL49
             Catch ex As Exception
                 ' Any failure while sorting cancels every later step.
                 sCode = ex.ToString + smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sCode)
                 bmCancelPBar = True
             End Try
         End If
@@ -421,6 +422,7 @@ Partial Public Class FormVALREREL49
 
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
 
@@ -430,6 +432,7 @@ Partial Public Class FormVALREREL49
                         qfunOpenAForm(FPBarForm, "REPORTVIEW")
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
 
                     salPage = New ArrayList
                 End If
