@@ -367,6 +367,7 @@ Partial Public Class FormVALREREL49
                     dpayment = dprincipal * (dpayment / 100)
                 Else
                     Try
+                        If dprincipal = 0 Then Throw New DivideByZeroException()
                         samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                     Catch
                         pfuntesttextboxes = pfuntesttextboxes & "Invalid Purchase Price " & TboxPayment.Text & smFeed
@@ -380,6 +381,7 @@ Partial Public Class FormVALREREL49
                 ' remain beside the new one.
                 samRecord(4) = "0.00"
                 samRecord(5) = "0.00"
+                samRecord(6) = "Z"
 
                 If dprincipal > dpayment Then
                     samRecord(4) = Format(dprincipal - dpayment, "#,##0.00") 'discount
