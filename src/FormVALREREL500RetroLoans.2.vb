@@ -153,7 +153,7 @@ Partial Public Class FormVALREREL500RetroLoans
                     iTemp = 1
                     iTempCopy = 1
                     alReDoArray.Add(alPastedArray(0))
-                    alPass1Interest.Add("0.00")
+                    If bThisIsSecondPass = False Then alPass1Interest.Add("0.00")
                     If pfunIsSamRecordOkayForBonds(0, alPastedArray(0), 0) = True Then
                         bFirstRowPastedOkay = True
                     End If
@@ -1081,7 +1081,14 @@ Partial Public Class FormVALREREL500RetroLoans
                                 lvi.SubItems(0).BackColor = FColors.LblError.BackColor
                             End With
                             ModInvokeListViewAddItem(ListView1, lvi)
+                            If sScheduleTotalLines <> "" Then
+                                sScheduleTotalLines &= smdot
+                            End If
+                            sScheduleTotalLines &= lvi.SubItems(0).Text
                             iAmScheduleTotalLines += 1
+                            For ii = 1 To lvi.SubItems.Count - 1
+                                sScheduleTotalLines &= cmChar & lvi.SubItems(ii).Text
+                            Next
 
                             ' When several calendar months are calculated, errors set bmCancelPBar
                             ' instead of showing a dialog.
