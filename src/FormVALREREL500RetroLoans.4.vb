@@ -468,7 +468,7 @@ Partial Public Class FormVALREREL500RetroLoans
             Else
                 smerror &= "Column A ID/Description must be unique for each record." & smFeed
                 If bmVALREREL72IsOmnibus Then
-                    smerror &= "    If records are related, append ""-A"" or ""-2"" to the second (bearing in mind totals may be inflated)."
+                    smerror &= "    If records are related, append ""-A"" or ""-2"" to the second (bearing in mind totals may be inflated)." & smFeed
                 Else
                     smerror &= "    If records are related, append ""-A"" or ""-2"" to the second (bearing in mind totals will be inflated)." & smFeed
                 End If
@@ -1018,7 +1018,7 @@ Partial Public Class FormVALREREL500RetroLoans
                         If smerror = "" Then
                             samRecord(73) = ""
                             samRecord(74) = ""
-                            If alPastedArray.Count > iActualRow + 1 Then
+                            If alPastedArray.Count > iActualRow + 2 Then
                                 Try
                                     ' Reads the SCHEDULE row from the pasted array at iActualRow +
                                     ' 2, two lines below this record. Any index or split failure
@@ -1080,7 +1080,7 @@ Partial Public Class FormVALREREL500RetroLoans
                                     ' under the SCHEDULE row. It follows the same cap and list
                                     ' format as SCHEDULE, except that blank cells become "0"
                                     ' instead of "0.00".
-                                    Dim p2() As String = Split(alPastedArray(iActualRow + 3), cmChar)
+                                    Dim p2() As String = Split(If(alPastedArray.Count > iActualRow + 3, alPastedArray(iActualRow + 3), ""), cmChar)
                                     If UCase(Trim(p2(0))) = "PAYMENTS" Then
                                         Dim ip As Integer = UBound(p2)
                                         If ip > CInt(samRecord(72)) + 0 Then
