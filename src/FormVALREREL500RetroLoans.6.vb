@@ -425,7 +425,7 @@ Partial Public Class FormVALREREL500RetroLoans
       LabelMaturedRecords.Text = ""
       If iMatured > 0 Or iMaturedEarly > 0 Then
         ' The count shown adds normal and early matured records.
-        LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & modfunPlural(iMatured, " Finalized record", " Finalized records")
+        LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & modfunPlural(iMatured + iMaturedEarly, " Finalized record", " Finalized records")
       End If
       ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
       If Label1.Visible Then
