@@ -371,6 +371,8 @@ Partial Public Class FormVALREREL500RetroLoans
                                     samRecord(29) = smSavedInterestFrequency
                                     samRecord(16) = smSavedYieldTableList
                                     Dim smTempInterestAccrued1 As String = "0.00"
+                                    Dim smLastCalcLine10 As String = "0.00"
+                                    Dim smLastCalcLine2 As String = "0.00"
                                     Try
                                         If almPaymentStream.Count > 0 Then
                                             For imI2 = 0 To almPaymentStream.Count - 1
@@ -400,6 +402,8 @@ Partial Public Class FormVALREREL500RetroLoans
                                                     End Select
                                                     ' Column 18 of the last in-window row is kept.
                                                     smTempInterestAccrued1 = asCalcLine(18)
+                                                    smLastCalcLine10 = asCalcLine(10)
+                                                    smLastCalcLine2 = asCalcLine(2)
                                                     If imReportNumber = 7 Then
                                                         If samRecord(59) <> "" Then
                                                             If samRecord(59).Substring(3, 2) = "01" Then
@@ -432,10 +436,10 @@ Partial Public Class FormVALREREL500RetroLoans
                                     ' Field 13 becomes the GL parts followed by six
                                     ' smdot-separated values: period total, column 10,
                                     ' sAccrualJVisFor, column 2, then the two accrued-interest
-                                    ' amounts. asCalcLine is the last row the scan split, which is
-                                    ' the first row past the window when the loop exits early. A
+                                    ' amounts. Columns 10 and 2 come from the last in-window row,
+                                    ' or "0.00" when no row is in the window. A
                                     ' total of 1234.5 is written as "1,234.50".
-                                    samRecord(13) &= smdot & Format(smJVTotalForPeriod, "#,##0.00") & smdot & asCalcLine(10) & smdot & sAccrualJVisFor & smdot & asCalcLine(2) & smdot & smTempInterestAccrued & smdot & smTempInterestAccrued1
+                                    samRecord(13) &= smdot & Format(smJVTotalForPeriod, "#,##0.00") & smdot & smLastCalcLine10 & smdot & sAccrualJVisFor & smdot & smLastCalcLine2 & smdot & smTempInterestAccrued & smdot & smTempInterestAccrued1
                                     ' asGLs comes from field 13 as read before the append. It
                                     ' needs at least three parts, since parts 1 and 2 become the
                                     ' two GL numbers.
@@ -550,6 +554,8 @@ Partial Public Class FormVALREREL500RetroLoans
                             ' Rebuilt on the restored record with seven smdot-separated values:
                             ' the three opening values and the four sums.
                             samRecord(13) = bad & smdot & ok2dis16 & smdot & ok320 & smdot & Format(thru20, "#,##0.00") & smdot & Format(EOM, "#,##0.00") & smdot & Format(thisM, "#,##0.00") & smdot & Format(also, "#,##0.00")
+                        Else
+                            modUnpack(sSaveThisRecord)
                         End If
 
                     End If
@@ -1077,6 +1083,7 @@ TheGirlSellsSeashellsAtTheSeaShore:
                 almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -1086,6 +1093,7 @@ TheGirlSellsSeashellsAtTheSeaShore:
                         bmAllowPBarToCancel = False
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New ArrayList()
                 End If
             End If
