@@ -104,7 +104,6 @@ Partial Public Class FormVALREREL500RetroLoans
             ModColor.alModColorChangeFontsForTheseForms.Add(ListView1)
             ModColor.psubModColorSetFontSizes()
 
-            ModListView.alGraph = New ArrayList
             Me.Cursor = Cursors.Default
             qsubMoveCursor(alMoveCursorArray)
         End If
