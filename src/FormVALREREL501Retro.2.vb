@@ -529,7 +529,7 @@ Partial Public Class FormVALREREL501Retro
                         End If
                     End If
                     i = i + 1
-                    If i + 1 = 0 Then
+                    If idimension > 25 Then
                         qsubPBar(i + 1, 0, " ")
                         If bmCancelPBar = True Then
                             Exit For
@@ -565,7 +565,7 @@ Partial Public Class FormVALREREL501Retro
                         End If
                     End If
                     i = i + 1
-                    If i + 1 = 0 Then
+                    If idimension > 25 Then
                         qsubPBar(i + 1, 0, " ")
                         If bmCancelPBar = True Then
                             Exit For
