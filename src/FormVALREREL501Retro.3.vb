@@ -324,6 +324,8 @@ Partial Public Class FormVALREREL501Retro
                             If bDoTotalsOnly = False Then
                                 'Inserts a "sub"11 total line in listview for group of multiple fee totals
                                 Call psubMultipleFeeIDTotals(samRecord(30))
+                            Else
+                                sFourFeesID = modfunRemoveDiamondsFromID((samRecord(30)), True)
                             End If
                         End If
                     Else
@@ -947,6 +949,8 @@ Partial Public Class FormVALREREL501Retro
                                     .SubItems.Add(" ")
                                     .SubItems.Add("")
                                 End With
+                                ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
+                                alindex.Add("No")
 
                             End If
 
