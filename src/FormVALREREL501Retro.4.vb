@@ -245,7 +245,7 @@ Partial Public Class FormVALREREL501Retro
 
 
                 ' The count is formatted with grouping, so 1234 shows as 1,234.
-                Dim sDescription As String = "Worksheet " & sworksheetname & ": " & sTypeDesc & "   Count: " & Format(dWorksheetTotals(iIndex, 0), "#,##0")
+                Dim sDescription As String = "Worksheet: " & sworksheetname & sTypeDesc & "   Count: " & Format(dWorksheetTotals(iIndex, 0), "#,##0")
                 If sRatePre <> "" Or sRatePost <> "" Then
                     sDescription = sDescription & "   Rates are $Weighted"
                 End If
