@@ -121,7 +121,6 @@ baddesign:
         alModColorChangeFontsForTheseForms.Add(ListView1)
         ' Only ListView1 has its font sizes reset after the dialog.
         psubModColorSetFontSizes()
-        ModListView.alGraph = New ArrayList
 
         Cursor = Cursors.Default
 
