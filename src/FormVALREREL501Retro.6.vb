@@ -36,6 +36,9 @@ Partial Public Class FormVALREREL501Retro
         End Try
         If j < 0 Then Exit Sub
         If j >= almRecords.Count Then Exit Sub
+        Dim sChoiceBefore As String = smUSCchoice
+        Dim bFeesBefore As Boolean = bmVALREREL10CreateMultipleRecordsForMultipleFees
+        Dim alGraphBefore As ArrayList = alGraph
         Try
 
             modUnpack(CStr(almRecords.Item(j)))
@@ -128,9 +131,9 @@ Partial Public Class FormVALREREL501Retro
                             sComboString = sComboString & " plus a Paydown: " & sFourthAmount
                         End If
                     End If
-                    ' The balance bound subtracts iPadMonths, but the paydown and rate bounds do
+                    ' The balance bound allows for iPadMonths, but the paydown and rate bounds do
                     ' not.
-                    If counter <= UBound(sSchedNewBalanceArray) - iPadMonths Then
+                    If counter - iPadMonths <= UBound(sSchedNewBalanceArray) Then
                         If CDbl(sSchedNewBalanceArray(counter - iPadMonths)) <> 0 Then
                             sComboString = sComboString & " with a new Balance: " & sSchedNewBalanceArray(counter - iPadMonths) & " (the system will calculate the +/- Paydown amount)"
                         Else
@@ -440,9 +443,15 @@ Partial Public Class FormVALREREL501Retro
             ModForm.qsubMoveCursor(alMoveCursorArray)
             Cursor = Cursors.Default
         Catch ex As Exception
-            ' Any exception ends the work without a message. Control still falls through to
+            ' Any exception ends the work with an error message. Control still falls through to
             ' FARFORWARD.
             ex.ToString()
+            alGraph = alGraphBefore
+            bmVALREREL10CreateMultipleRecordsForMultipleFees = bFeesBefore
+            smUSCchoice = sChoiceBefore
+            modsetVALRERELWorkingFileNames(smUSCchoice)
+            qsubDoing(False, "")
+            qsubOK(ex.Message, "Error")
         End Try
 ' This block runs on normal completion, on cancel and after an exception. It restores ibShortCount
 ' and the view globals.
