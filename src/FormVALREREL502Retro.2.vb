@@ -345,7 +345,11 @@ Partial Public Class FormVALREREL502Retro
                         Catch
                         End Try
                     End If
-                    Dim dCheck As Double = CDbl(samRecord(24))
+                    Dim dCheck As Double = 0
+                    Try
+                        dCheck = CDbl(samRecord(24))
+                    Catch
+                    End Try
                     ' When expenses are shown as negatives, an expense's sign is flipped first. A
                     ' reversal is then an expense above zero or an income below zero.
                     If dCheck <> 0 AndAlso samRecord(6) = "E" AndAlso bDisplayExpenseAsNegative = True Then dCheck *= -1
@@ -821,6 +825,8 @@ Partial Public Class FormVALREREL502Retro
 
                                     .SubItems.Add("")  '1-18-10
                                 End With
+                                ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, item)
+                                alindex.Add("No")
                             End If
                             If bThereWereErrors = True Then
                                 item = pfunLVNewWHITEFiller("Error(s)")
@@ -832,6 +838,7 @@ Partial Public Class FormVALREREL502Retro
 
                                 item.SubItems.Item(0).BackColor = ModColor.FColors.LblError.BackColor
                                 ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, item)
+                                alindex.Add("No")
                             End If
                             If almRecords.Count > 0 Then
                                 Dim iLoopEnd As Integer = 3
