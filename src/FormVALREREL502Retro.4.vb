@@ -413,6 +413,9 @@ CHANGESEndChangeSub:
                 ' A row with 5 subitems fills RD(0) to RD(4). A row with more than 13 subitems is
                 ' cut at 13.
                 If ListView1.Items(imLoopCount).SubItems.Count < 13 Then iMaxColumns = ListView1.Items(imLoopCount).SubItems.Count - 1
+                For imRowIndex As Integer = iMaxColumns + 1 To 12
+                    RD(imRowIndex) = ""
+                Next
                 For imRowIndex As Integer = 0 To iMaxColumns
                     RD(imRowIndex) = Trim(ListView1.Items(imLoopCount).SubItems(imRowIndex).Text)
                 Next
