@@ -89,9 +89,9 @@ Partial Class FormVALREREL502Retro
 
                     alGraph.Add(sOut)
 
-                    ' Indexes 0 to 10. Index 0 is never used; slots 1 to 10 line up with the
+                    ' Indexes 0 to 8. Index 0 is never used; slots 1 to 8 line up with the
                     ' Select Case positions below and with the totals row.
-                    Dim alTotals(10) As Double 'to get totals if need to display them on the first row (cumulative)
+                    Dim alTotals(8) As Double 'to get totals if need to display them on the first row (cumulative)
 
                     For iRows = 0 To almRecords.Count - 1
                         If ((iRows + 1) Mod 50) = 0 Then psubmodLVUpdatePbar(2, "", iRows, 1)
@@ -197,7 +197,7 @@ Partial Class FormVALREREL502Retro
                     Next
 
                     ' The totals row starts with "T" and carries the record count, then one
-                    ' value per alTotals slot from 1 to 10.
+                    ' value per alTotals slot from 1 to 8.
                     sOut = "T" & cmChar & cmChar & cmChar & almRecords.Count
                     For i = 1 To UBound(alTotals)
                         Select Case i
@@ -235,6 +235,7 @@ Partial Class FormVALREREL502Retro
             Dim i As Integer = alGraph.Count
 
             Dim sMsg As String = ex.ToString & smFeed
+            qsubOK(sMsg & qfunPadForBiggerMsgBox(300), "An error occurred")
         Finally
             ff.Dispose()
             qsubDoingPBar(qBoxGraph, QBoxPB, 3, "", 1, 100)
