@@ -24,7 +24,7 @@ Partial Public Class FormVALREREL502Retro
                     smMessageString = smFeed
                     smMessageString = smMessageString & "Caution:" & smFeed
                     smMessageString = smMessageString & "The system is expecting at least 27 columns (A thru AA) to be imported." & smFeed
-                    smMessageString = smMessageString & "     Only " & UBound(smaString, 1) & " columns were found in the first worksheet." & smFeed
+                    smMessageString = smMessageString & "     Only " & (UBound(smaString, 1) + 1) & " columns were found in the first worksheet." & smFeed
                     smMessageString = smMessageString & "     (Were any columns closed?  Excel omits a closed column from import.)" & smFeed
                     smMessageString = smMessageString & smFeed
                     smMessageString = smMessageString & "As such, the system will default to and report:" & smFeed
@@ -422,6 +422,7 @@ Partial Public Class FormVALREREL502Retro
 
             Catch ex As System.Exception
                 Dim smSaveMessagestring As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, smSaveMessagestring)
                 bmCancelPBar = True
             End Try
         End If
@@ -465,6 +466,7 @@ Partial Public Class FormVALREREL502Retro
                     almJVArray = modfunAllocateAllocate(almJVArray, False, True)  'False = Journal Voucher is not being created...emerging use of system.
                     If bmDidAnyAllocationsOccur Then
                         salPage.Add(" ")
+                        Dim bAllocPrinterHold As Boolean = bmReportPrinter
                         bmReportPrinter = False
                         salPage.Add(" ")
                         If MLVColumns.Count > 0 Then
@@ -472,6 +474,7 @@ Partial Public Class FormVALREREL502Retro
                             qfunOpenAForm(FPBarForm, "REPORTVIEW")
                             imRVWidthReportNumber = 1
                         End If
+                        bmReportPrinter = bAllocPrinterHold
                         salPage = New System.Collections.ArrayList
                     End If
                 End If  'check for imError=0
@@ -589,7 +592,6 @@ Partial Public Class FormVALREREL502Retro
         alModColorChangeFontsForTheseForms = New System.Collections.ArrayList
         alModColorChangeFontsForTheseForms.Add(ListView1)
         psubModColorSetFontSizes()
-        alGraph = New System.Collections.ArrayList
         Me.Cursor = System.Windows.Forms.Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
     End Sub
