@@ -50,6 +50,10 @@ Partial Public Class FormVALREREL502Retro
         If iThisIndex < 0 Then Exit Sub
         If iThisIndex >= almRecords.Count Then Exit Sub
 
+        Dim sUSCchoiceSave As String = Nothing
+        Dim alGraph226 As ArrayList = Nothing
+        Dim bSaveFASB315CreateMultiple As Boolean = bmVALREREL10CreateMultipleRecordsForMultipleFees
+
         Try
 
             modUnpack(almRecords.Item(iThisIndex))
@@ -140,7 +144,7 @@ Partial Public Class FormVALREREL502Retro
                             sDetlRowZZ = sDetlRowZZ & " plus a Balance change of: " & sPaydown
                         End If
                     End If
-                    If i <= (UBound(arrFASBBal) - dSingleMonth) Then
+                    If i - dSingleMonth <= UBound(arrFASBBal) Then
                         If arrFASBBal(i - dSingleMonth) <> 0 Then
                             sDetlRowZZ = sDetlRowZZ & " with a new Balance: " & arrFASBBal(i - dSingleMonth) & " (the system will calculate the +/- Paydown amount)"
                         Else
@@ -309,7 +313,7 @@ Partial Public Class FormVALREREL502Retro
 
             ' smUSCchoice and the working file names are shared. The choice is saved here and both
             ' are restored after the schedule is built.
-            Dim sUSCchoiceSave As String = smUSCchoice
+            sUSCchoiceSave = smUSCchoice
 
             'AutoConvert
             Select Case sUSCchoiceSave
@@ -346,7 +350,7 @@ Partial Public Class FormVALREREL502Retro
             modsetVALRERELWorkingFileNames(smUSCchoice)
             bmUSCcrossapp = True
             'reset the alGraph values
-            Dim alGraph226 As New ArrayList
+            alGraph226 = New ArrayList
             If alGraph.Count > 0 Then
                 alGraph226.AddRange(alGraph)
                 alGraph = New ArrayList
@@ -404,7 +408,7 @@ Partial Public Class FormVALREREL502Retro
                 alFASBArray.Add(strLoanID)
                 ' The multiple-records flag is forced off only for the build, then restored. The
                 ' same is done before opening the form.
-                Dim bSaveFASB315CreateMultiple As Boolean = bmVALREREL10CreateMultipleRecordsForMultipleFees
+                bSaveFASB315CreateMultiple = bmVALREREL10CreateMultipleRecordsForMultipleFees
                 bmVALREREL10CreateMultipleRecordsForMultipleFees = False
                 alFASBArray = modfunFASBLoanPaymentStream501("12/31/2199", False, alFASBArray, 0)
                 bmVALREREL10CreateMultipleRecordsForMultipleFees = bSaveFASB315CreateMultiple
@@ -430,7 +434,7 @@ Partial Public Class FormVALREREL502Retro
                 alVALREREL501IDs = New ArrayList
 
             Else
-                Dim bSaveFASB315CreateMultiple As Boolean = bmVALREREL10CreateMultipleRecordsForMultipleFees
+                bSaveFASB315CreateMultiple = bmVALREREL10CreateMultipleRecordsForMultipleFees
                 bmVALREREL10CreateMultipleRecordsForMultipleFees = False
                 qfunOpenAForm(Me, "VALREREL")
                 bmVALREREL10CreateMultipleRecordsForMultipleFees = bSaveFASB315CreateMultiple
@@ -457,6 +461,17 @@ Partial Public Class FormVALREREL502Retro
             ' Any exception, including CDbl on a non-numeric field, ends here and falls through to
             ' the cleanup below.
             ex.ToString()
+            bmVALREREL10CreateMultipleRecordsForMultipleFees = bSaveFASB315CreateMultiple
+            If alGraph226 IsNot Nothing Then
+                alGraph = New ArrayList
+                alGraph.AddRange(alGraph226)
+            End If
+            If sUSCchoiceSave IsNot Nothing Then
+                smUSCchoice = sUSCchoiceSave
+                modsetVALRERELWorkingFileNames(smUSCchoice)
+            End If
+            qsubDoing(False, "")
+            qsubOK(ex.Message, "Error")
         End Try
 
 
