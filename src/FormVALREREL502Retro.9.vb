@@ -111,7 +111,7 @@ Partial Public Class FormVALREREL502Retro
         Catch ex As Exception
         End Try
         psubCalculateMonths()
-        CBFontSize.Text = iSecondPeriodMonths
+        CBFontSize.Text = Max(iSecondPeriodMonths, 1)
         CBFontSize.Refresh()
     End Sub
 
@@ -194,11 +194,12 @@ Partial Public Class FormVALREREL502Retro
     Private Sub pdf_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             ' bDoingPDF is True only while printing and exporting. It is reset and salPage is
-            ' cleared even when the export throws, since errors are swallowed.
+            ' cleared even when the export throws, after the error is shown to the user.
             bDoingPDF = True
             psubPrintListView(False)
             ModFormPDF(Me, salPage)
-        Catch
+        Catch ex As Exception
+            qsubOK(ex.Message, "PDF export failed")
         End Try
         bDoingPDF = False
         salPage = New ArrayList
