@@ -521,7 +521,7 @@ Partial Public Class FormVALREREL502Retro
                     RB1.Checked = True
                 End If
                 If samRecord(4) = "F" Then
-                    bDisplayExpenseAsNegative = True
+                    bDisplayExpenseAsNegative = False
                 Else
                     bDisplayExpenseAsNegative = True
                 End If
