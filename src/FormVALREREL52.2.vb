@@ -475,7 +475,9 @@ Partial Public Class FormVALREREL52
             LabelF6.Visible = False
 
             If Trim(TBoxDesired.Text) <> "" Then
+                bIAmLoaded = False
                 TBoxDesired.Text = ""
+                bIAmLoaded = True
             End If
             If PanelDesired.Visible Then psubSetDesiredBlank()
 
