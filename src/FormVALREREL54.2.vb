@@ -447,6 +447,7 @@ Partial Public Class FormVALREREL54
                         ' Prices of 200 or more are treated as dollars, and the percent is worked
                         ' back. For example, 98,340.00 / 100,000.00 * 100 = 98.34000.
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format((dpayment / dprincipal) * 100, "#0.00000")
                         Catch
                             sReturn = sReturn & "Invalid Purchase Price " & TboxPayment.Text & smFeed
