@@ -369,6 +369,11 @@ Partial Public Class FormVALREREL58
 
 
             Catch
+                Try
+                    Me.Refresh()
+                    qsubOK("Could not open the file.", "Error")
+                Catch
+                End Try
             End Try
         End If
 
@@ -808,7 +813,7 @@ Partial Public Class FormVALREREL58
                             End Try
 
                         Else
-                            ModData.samRecord(0 + 32) = "#0.00000"
+                            ModData.samRecord(0 + 32) = Format(0, "#0.00000")
                         End If
                     End If
 
