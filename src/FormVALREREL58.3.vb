@@ -125,7 +125,7 @@ Partial Public Class FormVALREREL58
                 Me.Refresh()
                 ' The pasted rows are dropped once the schedule is built, so the next F9 needs a
                 ' fresh paste unless a file was imported.
-                alPastedArray = New ArrayList
+                If Not bTheFileWasImported Then alPastedArray = New ArrayList
 
 
                 ' iJumptoRow can exceed the row count, and EnsureVisible then throws. The Catch
@@ -461,10 +461,13 @@ Partial Public Class FormVALREREL58
 
             Dim bOld As Boolean = bmReportPrinter
             ' The report printer flag is off only for this print, and the old value is restored
-            ' after a normal return.
+            ' when the print ends.
             bmReportPrinter = False
-            qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            bmReportPrinter = bOld
+            Try
+                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            Finally
+                bmReportPrinter = bOld
+            End Try
 
         Catch ex As Exception
             Dim sMessageString As String = Err.Description & smFeed & smFeed & _
@@ -519,9 +522,8 @@ Partial Public Class FormVALREREL58
                 ' tab-delimited file hold the same rows.
                 Call modDatasubSaveAnyFileNew(smUSCcopyfile, "Schedule", salPage, True)
                 Call qsubSetDataObjectFromAFile(smUSCcopyfile)
-                ' This counts every line in salPage, so any header lines are included in the
-                ' number reported.
-                Dim i As Integer = salPage.Count
+                ' The heading line that starts salPage is not counted in the number reported.
+                Dim i As Integer = salPage.Count - 1
                 sMsg = i & modfunPlural(i, " row was ", " rows were ") & "copied to the Clipboard and can be pasted elsewhere, such as a spreadsheet." & smFeed
                 sMsg = sMsg & smFeed
                 sMsg = sMsg & "The same data was also saved in this tab delimited file:" & smFeed
