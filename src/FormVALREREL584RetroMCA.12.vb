@@ -33,6 +33,8 @@ Partial Public Class FormVALREREL584RetroMCA
             Exit Sub
         End Try
         If iindex >= 0 AndAlso iindex < almRecords.Count Then
+            Dim sChoiceBeforeTry As String = smUSCchoice
+            Dim alGraphBeforeTry As ArrayList = alGraph
             Try
 
                 ' The calculation date is saved before unpacking, and this saved value is passed
@@ -184,7 +186,7 @@ Partial Public Class FormVALREREL584RetroMCA
                     Dim a() As String
 
                     ' Field 31 must hold five values separated by smdot. Fewer values raise an
-                    ' exception, the outer Catch swallows it, and no schedule or message appears.
+                    ' exception, the outer Catch reports it, and no schedule appears.
                     a = Split(samRecord(31), smdot, , vbTextCompare)
                     samRecord(23) = a(0)
                     samRecord(4) = a(1)
@@ -295,6 +297,10 @@ Partial Public Class FormVALREREL584RetroMCA
                 Me.Cursor = Cursors.Default
             Catch ex As Exception
                 Dim m1 As String = ex.ToString
+                smUSCchoice = sChoiceBeforeTry
+                modsetVALRERELWorkingFileNames(smUSCchoice)
+                alGraph = alGraphBeforeTry
+                qsubOK(smFeed & ex.Message & smFeed, "Error")
             End Try
 
             ' Error and ID lists are emptied so the next double-click starts fresh.
