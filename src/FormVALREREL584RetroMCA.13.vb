@@ -122,8 +122,8 @@ Partial Public Class FormVALREREL584RetroMCA
         Catch ex As Exception
         End Try
         psubCalculateMonths()
-        ' The box then shows the month count, not the selected index.
-        CBFontSize.Text = iSecondPeriodMonths
+        ' The box then shows the month count, not the selected index, or 1 when no second period exists yet.
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
     Private Sub psubCalculateMonths()
@@ -209,7 +209,8 @@ Partial Public Class FormVALREREL584RetroMCA
             bDoingPDF = True
             psubPrintListView(False)
             ModFormPDF(Me, ModCustomer.salPage)
-        Catch
+        Catch ex As Exception
+            qsubOK("The PDF could not be created: " & ex.Message, "PDF export")
         End Try
         bDoingPDF = False
         ModCustomer.salPage = New ArrayList
