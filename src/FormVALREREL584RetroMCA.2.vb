@@ -14,7 +14,7 @@ Partial Public Class FormVALREREL584RetroMCA : Inherits MasterForm
             ' .Item(.Count - 1) is the top-level menu added on the previous line.
             With .Item(.Count - 1).MenuItems 'add file submenu items
                 .Add("&Import a File", AddressOf btnf7_Click)
-                .Add("&Calculate a different fee", AddressOf btnf7_Click)
+                .Add("&Calculate a different fee", AddressOf CalculateAnotherFee_click)
                 .Add("-")
                 .Add("P&rint Preferences", AddressOf btnPrintPrefs_Click)
                 .Add("-")
