@@ -816,7 +816,7 @@ Partial Public Class FormVALREREL584RetroMCA
                                     If i2 = 1 Then
                                         dWorksheetTotals(iTempGroup, i2) += CDbl(vRowFiller.SubItems(i2 + 2).Text)
                                     Else
-                                        dWorksheetTotals(iTempGroup, i2) += CDbl(vRowFiller.SubItems(i2 + 1).Text)
+                                        dWorksheetTotals(iTempGroup, i2) += CDbl(vRowFiller.SubItems(i2 + 2).Text)
                                     End If
                                 End If
                             Next
@@ -829,7 +829,7 @@ Partial Public Class FormVALREREL584RetroMCA
                                     If i2 = 1 Then
                                         dGroupTotals(iTempGroup, i2) += CDbl(vRowFiller.SubItems(i2 + 2).Text)
                                     Else
-                                        dGroupTotals(iTempGroup, i2) += CDbl(vRowFiller.SubItems(i2 + 1).Text)
+                                        dGroupTotals(iTempGroup, i2) += CDbl(vRowFiller.SubItems(i2 + 2).Text)
                                     End If
                                 End If
                             Next
@@ -1200,6 +1200,8 @@ Partial Public Class FormVALREREL584RetroMCA
                                         .SubItems.Add("")
 
                                     End With
+                                    ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, vRowFiller)
+
                                     vRowFiller = ModListView.pfunLVNewWHITEFiller("Journal Voucher for Income")
                                     With vRowFiller
                                         .SubItems.Add("")
@@ -1216,6 +1218,7 @@ Partial Public Class FormVALREREL584RetroMCA
                                         .SubItems.Add("")
                                         .SubItems.Add("")
                                     End With
+                                    ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, vRowFiller)
                                 End If
                                 If dTotalAdjustmentsExpense <> 0 Then
                                     vRowFiller = ModListView.pfunLVNewWHITEFiller("Plus column " & Chr(34) & "Adjustments" & Chr(34) & " to prior period Expense")
