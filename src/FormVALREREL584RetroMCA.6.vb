@@ -4,10 +4,10 @@ Partial Public Class FormVALREREL584RetroMCA
 	'next MasterForm goes through each arraylist and sorts on Ascending the index by the last set of ListViewItems populated if requested
 
 	Private Sub psubZeroTheWorksheetTotals()
-		' All four type rows are cleared. The detail range is taken from the first dimension's
+		' All four type rows are cleared. The detail range is taken from the second dimension's
 		' bound.
 		For idxsort As Integer = 0 To 3
-			For idxdetail As Integer = 0 To UBound(dWorksheetTotals, 1)
+			For idxdetail As Integer = 0 To UBound(dWorksheetTotals, 2)
 				dWorksheetTotals(idxsort, idxdetail) = 0
 			Next
 		Next
@@ -155,7 +155,7 @@ Partial Public Class FormVALREREL584RetroMCA
 						dWorksheetTotalEff = ""
 					End Try
 				End If
-				Dim sEnglish As String = "Worksheet " & sworksheetname & ": " & sType & "   Count: " & Format(dWorksheetTotals(i, 0), "#,##0")
+				Dim sEnglish As String = "Worksheet: " & sworksheetname & sType & "   Count: " & Format(dWorksheetTotals(i, 0), "#,##0")
 				If dWorksheetTotalExt <> "" Or dWorksheetTotalEff <> "" Then
 					sEnglish += "   Rates are $Weighted"
 				End If
