@@ -230,6 +230,9 @@ Partial Public Class FormVALREREL584RetroMCA
 
                                         End If
 
+                                    ElseIf ctr = alimportExcelPayments.Count - 1 AndAlso sReturnString <> "" Then
+                                        'Adding the last deal to the list.
+                                        alin.Add(sReturnString)
                                     End If
                                 Next
                                 alimportExcelPayments = New ArrayList
@@ -638,7 +641,7 @@ Partial Public Class FormVALREREL584RetroMCA
                 End If
                 Dim iCtrItems As Integer
                 iCtrItems = 12
-                If ListView1.Items(ctr).SubItems.Count < 12 Then
+                If ListView1.Items(ctr).SubItems.Count < 13 Then
                     iCtrItems = ListView1.Items(ctr).SubItems.Count - 1
                 End If
                 For ictr = 0 To iCtrItems
