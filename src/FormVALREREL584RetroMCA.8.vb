@@ -256,8 +256,8 @@ Partial Public Class FormVALREREL584RetroMCA
 
 
                     alGraph.Add(sGraph)
-                    ' Slots 1 to 10 are used and slot 0 is not.
-                    Dim daGraph(10) As Double
+                    ' Slots 1 to 8 are used and slot 0 is not.
+                    Dim daGraph(8) As Double
                     For ii = 0 To almRecords.Count - 1
                         If (ii + 1) Mod 50 = 0 Then
                             psubmodLVUpdatePbar(2, "", ii, 1)
