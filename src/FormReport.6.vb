@@ -206,11 +206,8 @@ Partial Public Class FormReport
         If smDescription <> Nothing Then
             smInitializedString = modMakeNothing(smInitializedString)
             If VB.Len(smInitializedString) > 0 Then
-                ' Adds a line break before appending unless the text already ends with one. Text
-                ' of two characters or fewer is not checked.
-                If VB.Len(smInitializedString) > 2 Then
-                    If smInitializedString.Substring(VB.Len(smInitializedString) - 2, 2) <> smFeed Then smInitializedString = smInitializedString & smFeed
-                End If
+                ' Adds a line break before appending unless the text already ends with one.
+                If VB.Len(smInitializedString) < 2 OrElse smInitializedString.Substring(VB.Len(smInitializedString) - 2, 2) <> smFeed Then smInitializedString = smInitializedString & smFeed
                 tboxValues.Text = smInitializedString & smDescription & smFeed
             Else
                 tboxValues.Text = smDescription & smFeed
@@ -438,7 +435,7 @@ ExitF7:
 
                 PanelCalc.TabStop = False
                 RB1.TabStop = False
-                RB1.TabStop = False
+                RB2.TabStop = False
 
                 PanelCalc.BorderStyle = BorderStyle.None
             Else
