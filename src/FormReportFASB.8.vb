@@ -685,7 +685,7 @@ Partial Public Class FormReportFASB
         ' Any existing filter marker is removed before it may be added again, so an entry shows at
         ' most one marker.
         If ipos > 0 Then
-            sl = sTl.Substring(0, ipos - 2)
+            sl = sTl.Substring(0, ipos - 5)
         End If
         If Trim(saFValues(ifld)) <> Nothing Then
             sl += "    " + smdot + "  Filter  " + smdot
@@ -869,7 +869,7 @@ Partial Public Class FormReportFASB
                 sCloseText = "F1 or click Help display to close"
                 bDisplayingDateHelp = True
 
-                If Not Me.ActiveControl.Name = bTempHelpBox.Name Then
+                If iHelpbox > 2 AndAlso Not Me.ActiveControl.Name = bTempHelpBox.Name Then
                     bTempHelpBox.Focus()
                     bTempHelpBox.SelectionStart = iBoxSelectionStartHelp
                     bTempHelpBox.SelectionLength = iboxSelectionLengthHelp
@@ -1572,12 +1572,10 @@ Partial Public Class FormReportFASB
                 'end of zero fix.
 
                 If Len(sString) > 0 Then
-                    ' The separator is checked only when the existing text is longer than two
-                    ' characters. The new description is then appended on its own line.
-                    If Len(sString) > 2 Then
-                        If Not sString.Substring(Len(sString) - 2, 2) = smFeed Then
-                            sString = sString & smFeed
-                        End If
+                    ' A line feed is added unless the existing text already ends with one. The new
+                    ' description is then appended on its own line.
+                    If Len(sString) < 2 OrElse Not sString.Substring(Len(sString) - 2, 2) = smFeed Then
+                        sString = sString & smFeed
                     End If
                     tboxValues.Text = sString & smDescription & smFeed
                 Else
@@ -1758,7 +1756,7 @@ Partial Public Class FormReportFASB
 				psubModColorContrast(PanelCalc, PanelHistory)
 				PanelCalc.TabStop = False
 				RB1.TabStop = False
-				RB1.TabStop = False
+				RB2.TabStop = False
 				PanelCalc.Height = 70
 				PanelCalc.BorderStyle = System.Windows.Forms.BorderStyle.None
 				
