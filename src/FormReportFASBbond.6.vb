@@ -692,7 +692,7 @@ Partial Public Class FormReportFASBbond
         ' Any existing filter marker is removed before it may be added again, so an entry shows at
         ' most one marker.
         If ipos > 0 Then
-            sl = sTl.Substring(0, ipos - 2)
+            sl = sTl.Substring(0, ipos - 5)
         End If
         If Trim(saFValues(ifld)) <> Nothing Then
             sl += "    " + smdot + "  Filter  " + smdot
@@ -876,7 +876,7 @@ Partial Public Class FormReportFASBbond
                 sCloseText = "F1 or click Help display to close"
                 bDisplayingDateHelp = True
 
-                If Not Me.ActiveControl.Name = bTempHelpBox.Name Then
+                If iHelpbox > 2 AndAlso Not Me.ActiveControl.Name = bTempHelpBox.Name Then
                     bTempHelpBox.Focus()
                     bTempHelpBox.SelectionStart = iBoxSelectionStartHelp
                     bTempHelpBox.SelectionLength = iboxSelectionLengthHelp
@@ -1579,12 +1579,10 @@ Partial Public Class FormReportFASBbond
                 'end of zero fix.
 
                 If Len(sString) > 0 Then
-                    ' The separator is checked only when the existing text is longer than two
-                    ' characters. The new description is then appended on its own line.
-                    If Len(sString) > 2 Then
-                        If Not sString.Substring(Len(sString) - 2, 2) = smFeed Then
-                            sString = sString & smFeed
-                        End If
+                    ' A line feed is added unless the existing text already ends with one. The new
+                    ' description is then appended on its own line.
+                    If Len(sString) < 2 OrElse Not sString.Substring(Len(sString) - 2, 2) = smFeed Then
+                        sString = sString & smFeed
                     End If
                     tboxValues.Text = sString & smDescription & smFeed
                 Else
