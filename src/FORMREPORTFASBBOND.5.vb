@@ -177,7 +177,7 @@ Partial Public Class FormReportFASBbond
             Case "ENTER"
                 Try
                     ' Enter on DP1 becomes Tab and is used up here. Every other key, DP1 or not,
-                    ' returns False.
+                    ' goes on to the base processing.
                     If ActiveControl Is DP1 Then
                         SendKeys.Send("{Tab}")
                         Return True
@@ -189,7 +189,7 @@ Partial Public Class FormReportFASBbond
         End Select
 
         'Pass the keystroke on to the next level
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
 
