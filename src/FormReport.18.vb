@@ -182,7 +182,7 @@ Partial Public Class FormReport
                 sLine &= ",N,N,D" & ",A" & ",D" & ",MR" & ",N,D,A" & ",A,A,A,A" & ",A,A,A,A,A,A"
             Else
                 .Add(s1)
-                sLine &= "M,"
+                sLine &= ",M"
             End If
         End With
 
