@@ -231,6 +231,53 @@ Public Class ReportsTests
         Assert.Empty(alRows)
     End Sub
 
+    ' Print options stored shorter than five characters ("01") open the screen with the screen
+    ' totals choice, and the report runs.
+    <Fact>
+    Public Sub ReportOptionsOpensWithShortStoredPrintOptions()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim sSaved As String = moddata.smPrintOptions
+        moddata.smPrintOptions = "01"
+        Dim bTotals As Boolean = False
+        Dim alMessages As New List(Of String)
+        Try
+            Dim alRows As List(Of String) = RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onScreen:=Sub(f) bTotals = f.LabelCRTTotals.Visible AndAlso Not f.LabelCRTRecords.Visible)
+            Assert.True(bTotals)
+            Assert.Contains("23,400.00", String.Join(vbLf, alRows))
+        Finally
+            moddata.smPrintOptions = sSaved
+        End Try
+    End Sub
+
+    ' A field filter set, changed and cleared on Report Options leaves the field's row with one
+    ' Filter marker while set and as it was once cleared.
+    <Fact>
+    Public Sub FieldFilterMarkerIsReplacedWhenTheFilterChanges()
+        StartCompany()
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim alTexts As New List(Of String)
+        Dim alMessages As New List(Of String)
+        RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages, onScreen:=Sub(f)
+                                                                                                       Dim m As Reflection.MethodInfo = f.GetType().GetMethod("psubDisplaySearchFields", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                                                                                       Dim iRow As Integer = f.lboxFields.FindString("15 ")
+                                                                                                       alTexts.Add(CStr(f.lboxFields.Items(iRow)))
+                                                                                                       For Each sValue As String In {"Acme", "Sample", ""}
+                                                                                                           m.Invoke(f, New Object() {15, sValue})
+                                                                                                           alTexts.Add(CStr(f.lboxFields.Items(iRow)))
+                                                                                                       Next
+                                                                                                   End Sub)
+        Assert.Equal(alTexts(0) & "    " & moddata.smdot & "  Filter  " & moddata.smdot, alTexts(1))
+        Assert.Equal(alTexts(1), alTexts(2))
+        Assert.Equal(alTexts(0), alTexts(3))
+    End Sub
+
     ' With the print preview format, Report Options offers "Export Report" beside the title; the
     ' user checks it and the report goes to the export file and the clipboard.
     <Fact>
