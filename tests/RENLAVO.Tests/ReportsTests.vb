@@ -465,6 +465,22 @@ Public Class ReportsTests
         Assert.Equal("2026 Oct" & vbTab & "Totals for Report Summary" & vbTab & vbTab & vbTab & "23400.00" & vbTab & "2700.00" & vbTab & "12300.00" & vbTab & "11100.00" & vbTab & "0.00" & vbTab & "0.00", saExport(11))
     End Sub
 
+    ' Future Projections through 2027 with renewal at maturity cut by 100% ("R-100"): the
+    ' premium renewed in January 2027 comes back at 0.01% of its 12,000.00, not at full value.
+    <Fact>
+    Public Sub FutureProjectionsRenewalCutByAHundredPercent()
+        RequirePrinter()
+        StartCompany()
+        ModCustomer.imReportNumber = 97
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("Future Projections Report", "READ CW00 FP00 SW01 PW97 FE00", alMessages, "12/31/2027",
+            onScreen:=Sub(f) f.tboxRenewRecords.Text = "R-100")
+        Assert.Matches("2027 Jan +23,401\.20 ", String.Join(vbLf, alRows))
+    End Sub
+
     ' The History Audit report of the sample Reports file, run from the Report Options screen
     ' (months picked with its own buttons, so that it finds the history file of January 2026
     ' from the test data): changes of
