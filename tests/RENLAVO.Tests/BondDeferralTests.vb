@@ -263,6 +263,31 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
+    ' 015 and 018: the contract pasted below the last SD and SC rows has no subtotal row of its
+    ' own, so it keeps the "GL Debit" and "GL Credit" labels, while the contract above them gets
+    ' their accounts (DeferralsAfterSubtotals.txt). 018 is pasted with the setting that allows
+    ' several worksheets on: only the first pasted row is the header row.
+    <Fact>
+    Public Sub ContractBelowTheLastSubtotalKeepsTheGLLabels()
+        For Each sCode As String In {"15", "18"}
+            StartScreen(sCode)
+            moddata.bmOkayToImportMultipleWorksheets = (sCode = "18")
+            Try
+                RunSta(Sub()
+                           Dim f As Form = ImportFile(If(sCode = "15", New FormVALREREL15, CType(New FormVALREREL18, Form)), "DeferralsAfterSubtotals.txt")
+                           Dim l = ContractRecords()
+                           Assert.Equal(2, l.Count)
+                           Assert.Contains("2400", l(0)(9))
+                           Assert.Contains("4100", l(0)(10))
+                           Assert.Equal({"GL Debit", "GL Credit"}, {l(1)(9), l(1)(10)})
+                           f.Close()
+                       End Sub)
+            Finally
+                moddata.bmOkayToImportMultipleWorksheets = False
+            End Try
+        Next
+    End Sub
+
     ' V14: deferred income with long-term to short-term transfers (017): the contracts are
     ' imported and their recognition calculated as of the month.
     <Fact>
