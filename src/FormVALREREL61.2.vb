@@ -724,14 +724,14 @@ Partial Public Class FormVALREREL61
 							Dim iTemp As Integer = samRecord(9)
 							samRecord(9) = "GL Debit"
 							If alDebit.Count > 0 Then
-								If iTemp <= alDebit.Count Then
+								If iTemp < alDebit.Count Then
 									samRecord(9) = alDebit.Item(iTemp)
 								End If
 							End If
 							iTemp = samRecord(10)
 							samRecord(10) = "GL Credit"
 							If alCredit.Count > 0 Then
-								If iTemp <= alCredit.Count Then
+								If iTemp < alCredit.Count Then
 									samRecord(10) = alCredit.Item(iTemp)
 								End If
 							End If
@@ -798,14 +798,14 @@ Partial Public Class FormVALREREL61
 									If smJVGLNumber.Substring(0, 2) = "SD" Then
 										ilen = smJVGLNumber.Substring(2)
 										If alDebit.Count > 0 Then
-											If ilen <= alDebit.Count Then
+											If ilen < alDebit.Count Then
 												smJVGLNumber = alDebit.Item(ilen)
 											End If
 										End If
 									ElseIf smJVGLNumber.Substring(0, 2) = "SC" Then
 										ilen = smJVGLNumber.Substring(2)
 										If alCredit.Count > 0 Then
-											If ilen <= alCredit.Count Then
+											If ilen < alCredit.Count Then
 												smJVGLNumber = alCredit.Item(ilen)
 											End If
 										End If
