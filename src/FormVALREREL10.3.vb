@@ -65,7 +65,7 @@ Partial Public Class FormVALREREL10
         Dim iLoop1 As Integer
         For iLoop1 = 0 To 3
             Dim iLoop2 As Integer
-            For iLoop2 = 0 To UBound(dWorksheetTotals)
+            For iLoop2 = 0 To UBound(dWorksheetTotals, 2)
                 dWorksheetTotals(iLoop1, iLoop2) = 0
             Next iLoop2
         Next iLoop1
