@@ -312,7 +312,7 @@ Partial Public Class FormVALREREL49
         ElseIf (qfunWasIClicked(RTB2)) Then
             MySourceControl = RTB2
         End If
-        ContextMenu1.MenuItems.Clear()
+        ContextMenu2.MenuItems.Clear()
         Dim cm As New ContextMenu
         Dim bBoxMenu As Boolean = ModForm.qfunAmIABox(MySourceControl)
 
