@@ -463,7 +463,7 @@ Partial Public Class FormVALREREL584RetroMCA
             End If
         End If
 
-        ContextMenu1.MenuItems.Clear()
+        ContextMenu2.MenuItems.Clear()
         Dim contmenutemp As New ContextMenu
         Dim bAmIABox As Boolean = ModForm.qfunAmIABox(ocontrol)
 
