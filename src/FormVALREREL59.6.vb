@@ -147,7 +147,7 @@ Partial Public Class FormVALREREL59
             ctlCaller = RTB2
         End If
 
-        ContextMenu1.MenuItems.Clear()
+        ContextMenu2.MenuItems.Clear()
 
         Dim cmTempMenu As New ContextMenu()
         Dim bIsABox As Boolean = ModForm.qfunAmIABox(ctlCaller)
