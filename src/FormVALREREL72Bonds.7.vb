@@ -596,7 +596,7 @@ TryThis:
             If qfunWasIClicked(RTB2) Then ctl = RTB2
         End If
 
-        ContextMenu1.MenuItems.Clear()
+        ContextMenu2.MenuItems.Clear()
 
         Dim cMenu2 As ContextMenu = New ContextMenu()
 
