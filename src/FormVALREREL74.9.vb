@@ -375,9 +375,8 @@ Partial Public Class FormVALREREL74
                 oInput = RTB2
             End If
         End If
-        ' This clears ContextMenu1's items, and the rebuilt menu is then compared against
-        ' ContextMenu2.
-        ContextMenu1.MenuItems.Clear()
+        ' This clears ContextMenu2's items, and the rebuilt menu is then compared against it.
+        ContextMenu2.MenuItems.Clear()
         Dim mySender As New ContextMenu
         Dim bIAmABox As Boolean = ModForm.qfunAmIABox(oInput)
         With mySender.MenuItems
