@@ -345,7 +345,7 @@ Partial Public Class FormVALREREL78
             slControl = RTB2
         End If
 
-        ContextMenu1.MenuItems.Clear()
+        ContextMenu2.MenuItems.Clear()
         Dim cm As New ContextMenu()
 
         Dim bmIsTextBox As Boolean = ModForm.qfunAmIABox(slControl)
