@@ -288,6 +288,21 @@ Public Class BondDeferralTests
         Next
     End Sub
 
+    ' 015 with the NORRATRA journal upload: the import builds the graph values and gives the
+    ' contracts the SD and SC rows' accounts.
+    <Fact>
+    Public Sub NorraTraImportBuildsTheGraphValues()
+        StartScreen("15")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL15NorraTra, "Deferrals.txt")
+                   Assert.Equal(3 + 2, ModListView.alGraph.Count)
+                   Dim l = ContractRecords()
+                   Assert.Equal(3, l.Count)
+                   Assert.All(l, Sub(r) Assert.Contains("2400", r(9)))
+                   f.Close()
+               End Sub)
+    End Sub
+
     ' V14: deferred income with long-term to short-term transfers (017): the contracts are
     ' imported and their recognition calculated as of the month.
     <Fact>
