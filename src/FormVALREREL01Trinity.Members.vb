@@ -203,9 +203,8 @@ Partial Class FormVALREREL01Trinity
                 ' tab-delimited file hold the same rows.
                 Call modDatasubSaveAnyFileNew(smUSCcopyfile, "Schedule", salPage, True)
                 Call qsubSetDataObjectFromAFile(smUSCcopyfile)
-                ' This counts every line in salPage, so any header lines are included in the
-                ' number reported.
-                Dim i As Integer = salPage.Count
+                ' The heading line that starts salPage is not counted in the number reported.
+                Dim i As Integer = salPage.Count - 1
                 sMsg = i & modfunPlural(i, " row was ", " rows were ") & "copied to the Clipboard and can be pasted elsewhere, such as a spreadsheet." & smFeed
                 sMsg = sMsg & smFeed
                 sMsg = sMsg & "The same data was also saved in this tab delimited file:" & smFeed
