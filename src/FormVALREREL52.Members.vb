@@ -269,7 +269,7 @@ Partial Class FormVALREREL52
             Try
                 modDatasubSaveAnyFileNew(smUSCcopyfile, "Schedule", salPage, True)
                 qsubSetDataObjectFromAFile(smUSCcopyfile)
-                Dim i As Integer = salPage.Count
+                Dim i As Integer = salPage.Count - 1
                 sMsg = i & modfunPlural(i, " row was ", " rows were ") & _
                        "copied to the Clipboard and can be pasted elsewhere, such as a spreadsheet." &
                         smFeed & smFeed
