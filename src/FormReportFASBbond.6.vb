@@ -822,12 +822,13 @@ Partial Public Class FormReportFASBbond
             If iHelpbox < (balBoxes.Count - 1) Then
                 'the TextBoxes for date fields
 
+                bTempHelpBox = qBox
+                ' The selection is saved before focus can move so that it can be put back
+                ' below.
+                iBoxSelectionStartHelp = qBox.SelectionStart
+                iboxSelectionLengthHelp = qBox.SelectionLength
+
                 If iHelpbox >= 3 Then
-                    bTempHelpBox = qBox
-                    ' The selection is saved before focus can move so that it can be put back
-                    ' below.
-                    iBoxSelectionStartHelp = qBox.SelectionStart
-                    iboxSelectionLengthHelp = qBox.SelectionLength
 
                     Dim iOFF As Integer
 
@@ -876,7 +877,7 @@ Partial Public Class FormReportFASBbond
                 sCloseText = "F1 or click Help display to close"
                 bDisplayingDateHelp = True
 
-                If iHelpbox > 2 AndAlso Not Me.ActiveControl.Name = bTempHelpBox.Name Then
+                If Not Me.ActiveControl.Name = bTempHelpBox.Name Then
                     bTempHelpBox.Focus()
                     bTempHelpBox.SelectionStart = iBoxSelectionStartHelp
                     bTempHelpBox.SelectionLength = iboxSelectionLengthHelp
@@ -1579,9 +1580,9 @@ Partial Public Class FormReportFASBbond
                 'end of zero fix.
 
                 If Len(sString) > 0 Then
-                    ' A line feed is added unless the existing text already ends with one. The new
-                    ' description is then appended on its own line.
-                    If Len(sString) < 2 OrElse Not sString.Substring(Len(sString) - 2, 2) = smFeed Then
+                    ' A separator is added unless the existing text already ends with one.
+                    ' The new description is then appended on its own line.
+                    If Not sString.EndsWith(smFeed) Then
                         sString = sString & smFeed
                     End If
                     tboxValues.Text = sString & smDescription & smFeed
@@ -1601,7 +1602,7 @@ Partial Public Class FormReportFASBbond
     Private Sub psubNextBox()
 
         If bUpdatingTBoxValues Then
-            If tboxValues.Focus = True Then
+            If tboxValues.Focused = True Then
                 'nop
             Else
                 ' With no current box, Next starts at box 3 and Prior starts at the title box.
@@ -1623,7 +1624,7 @@ Partial Public Class FormReportFASBbond
     Private Sub psubPriorBox()
 
         If bUpdatingTBoxValues Then
-            If tboxValues.Focus = True Then
+            If tboxValues.Focused = True Then
                 'nop
             Else
                 If iTbox = 0 Then
