@@ -306,7 +306,8 @@ Public Class FasbTests
 
     ' Runs the report tasks sTasks of a FASB Report Options screen for the month of sFrom to
     ' sThru (typed in its boxes, unless none are given) as a monthly posting (from the import
-    ' file); every report view that opens is read (its rows, cells joined by "|") and closed.
+    ' file); every report view that opens is read (its notes, then its rows, cells joined by
+    ' "|") and closed.
     Private Shared Function RunFasbReport(ByVal tboxFrom As System.Windows.Forms.TextBox, ByVal tboxThru As System.Windows.Forms.TextBox, ByVal sTasks As String, ByVal sFrom As String, ByVal sThru As String, ByVal doReports As Action) As String
         Dim alRows As New List(Of String)
         ModCustomer.samReports(0, 1) = "Monthly Posting"
@@ -317,6 +318,7 @@ Public Class FasbTests
                                For Each o As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
                                    Dim v As FormReportView = TryCast(o, FormReportView)
                                    If v IsNot Nothing AndAlso v.Visible Then
+                                       alRows.Add(v.RTB1.Text)
                                        For Each item As System.Windows.Forms.ListViewItem In v.ListView1.Items
                                            Dim s As String = ""
                                            For Each c As System.Windows.Forms.ListViewItem.ListViewSubItem In item.SubItems
@@ -387,6 +389,8 @@ Public Class FasbTests
         Assert.Contains("B1002|", sAll)
         Assert.Contains("Report Total|", sAll)
         Assert.Contains("ST1:", sAll)
+        ' B1005, bought at par (code Z), is no ER/IR reversal record.
+        Assert.DoesNotContain("ER/IR reversal", sAll)
         Dim sHistory As String = Path.Combine(sWork, "EOM2024File10", "202411" & ModCustomer.sqFileMaster)
         Assert.True(File.Exists(sHistory), sHistory)
         Dim alHistory As String() = File.ReadAllLines(sHistory)
