@@ -352,6 +352,19 @@ Public Class CalculatorsTests
         End Using
     End Sub
 
+    ' Code 052: an override typed while the desired rate box holds a rate clears the desired rate
+    ' and stays itself.
+    <Fact>
+    Public Sub Code52OverrideTypedOverADesiredRateStays()
+        Using f As Form = ShownCalculator("52", "TboxPrincipal", "149,200.00", "TboxRate", "6.125", "TboxPayment", "98.62", "TboxTerm", "12/15/2026", "TboxIncome", "03/15/2030", "TBoxDesired", "5.5")
+            Dim tOverride As TextBox = CType(f.GetType().GetProperty("TBoxOverride", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), TextBox)
+            tOverride.Text = "6.2"
+            Assert.Equal("6.2", tOverride.Text)
+            Assert.Equal("", CType(f.GetType().GetProperty("TBoxDesired", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), TextBox).Text)
+            CloseAnswered(f)
+        End Using
+    End Sub
+
     ' Code 058 (one loan with rate changes): "Update Schedule" on 165,000.00 at 6.125% for 360
     ' months of 1,002.56 gives a first month of 842.19 interest and 164,839.63 left; F4 closes.
     ' Code 041 (bond with issue costs): F7 on 149,200.00 at 1.125% less 500.00 of costs starts
