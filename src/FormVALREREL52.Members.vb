@@ -546,6 +546,7 @@ Partial Class FormVALREREL52
                     If dpayment = Nothing Then dpayment = 0
                     Try
                         ' This is the price per 100 of par. 99,500 / 100,000 * 100 gives 99.50000.
+                        If dprincipal = 0 Then Throw New DivideByZeroException()
                         samRecord(28) = Format((dpayment / dprincipal) * 100, "#0.00000")
                     Catch
                         pfuntesttextboxes = pfuntesttextboxes & "Invalid Issue Cost " & TboxPayment.Text & smFeed
