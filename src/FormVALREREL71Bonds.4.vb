@@ -210,6 +210,7 @@ Partial Public Class FormVALREREL71Bonds
                         Try
                             ' Otherwise the price is an amount and the percent is derived from it.
                             ' For example 10,200 on par 10,000 gives 102.00000.
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format((dpayment / dprincipal) * 100, "#0.00000")
                         Catch
 
