@@ -288,6 +288,7 @@ Partial Public Class FormVALREREL81
                 If pfuntesttextboxes = "" Then
                     Try
                         ' Price as a percent of par, so 950 on 1,000 is stored as 95.00000.
+                        If dprincipal = 0 Then Throw New DivideByZeroException()
                         samRecord(28) = Format(((dpayment / dprincipal) * 100), "#0.00000")
                     Catch
                         pfuntesttextboxes = pfuntesttextboxes & sMessagePart & TboxPayment.Text & smFeed
