@@ -602,9 +602,40 @@ Public Class FasbTests
         Assert.DoesNotContain("MyIncome D", asPostings)
     End Sub
 
-    ' Answers every message box of the program with its default button while it runs; the
-    ' boxes' texts are kept.
-    Private Shared Function AnswerMessageBoxes(ByVal alTexts As List(Of String)) As System.Windows.Forms.Timer
+    ' B2's upload task cancelled at its question whether to consolidate the postings: no
+    ' consolidated journal voucher is shown (a voucher shows in a print preview, read and closed).
+    <Fact>
+    Public Sub LoanUploadCancelledAtTheConsolidationQuestionShowsNoVoucher()
+        StartFasbCompany(11)
+        ModFASB.sFASBImportFileName = "Unitpdq11.txt"
+        ModFASB.sFASBImportTableName = "STANDARD"
+        bmUpload = True
+        Dim f As New FormReportFASB
+        Dim sAll As String
+        Dim alPreviews As New List(Of String)
+        Dim t As System.Windows.Forms.Timer = AnswerMessageBoxes(New List(Of String), "by consolidating")
+        AddHandler t.Tick, Sub()
+                               For Each p As System.Windows.Forms.PrintPreviewDialog In System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.PrintPreviewDialog)().ToList()
+                                   alPreviews.Add(p.Text)
+                                   p.Close()
+                               Next
+                           End Sub
+        Try
+            f.Show()
+            System.Windows.Forms.Application.DoEvents()
+            sAll = RunFasbReport(f.tboxCalcFrom, f.tboxCalcThru, "RE00 CW00 SW01 PW01 UN00", "12/01/2024", "12/31/2024", AddressOf f.psubDoReports)
+        Finally
+            t.Stop()
+            t.Dispose()
+            f.Close()
+        End Try
+        Assert.Contains("L2001|", sAll)
+        Assert.DoesNotContain(alPreviews, Function(s) s.Contains("Consolidated"))
+    End Sub
+
+    ' Answers every message box of the program with its default button while it runs (with
+    ' Cancel a box whose text holds sCancelOn, when given); the boxes' texts are kept.
+    Private Shared Function AnswerMessageBoxes(ByVal alTexts As List(Of String), Optional ByVal sCancelOn As String = Nothing) As System.Windows.Forms.Timer
         Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each o As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
@@ -612,6 +643,7 @@ Public Class FasbTests
                                    If m IsNot Nothing AndAlso m.Visible Then
                                        alTexts.Add(m.RTB1.Text)
                                        moddata.smMsgBox(1) = Left(Trim(moddata.smMsgBox(3)) & "Y", 1)
+                                       If sCancelOn IsNot Nothing AndAlso m.RTB1.Text.Contains(sCancelOn) Then moddata.smMsgBox(1) = "C"
                                        GetType(FormMessageBox).GetMethod("psubclose", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m, Nothing)
                                    End If
                                Next
