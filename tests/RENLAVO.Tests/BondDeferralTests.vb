@@ -228,6 +228,11 @@ Public Class BondDeferralTests
                    SetPrivate(f, "bIncludeDetail", True)
                    AssertPostingFileWritten(f, "4100", "1500")
                    f.Close()
+                   ' A bond whose year days (column G) are left blank takes 365; 200 is refused.
+                   f = ImportFile(New FormVALREREL12, "BondsYearDays.txt")
+                   Assert.Equal({"365"}, Records().Select(Function(r) r(21)).ToArray())
+                   Assert.Contains("Invalid YearDays:200", ImportErrorRows(f))
+                   f.Close()
                End Sub)
         StartScreen("49")
         RunSta(Sub()
@@ -399,6 +404,11 @@ Public Class BondDeferralTests
                    Assert.Contains("Error rows count: 1", ImportErrorRows(f))
                    ' Reports (F8), the trial balance report (2), writes the posting file.
                    AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F8), 1, "4100", "1500")
+                   f.Close()
+                   ' A bond whose year days (column G) are left blank takes 360; 200 is refused.
+                   f = ImportFile(New FormVALREREL13, "BondsYearDays.txt")
+                   Assert.Equal({"360"}, Records().Select(Function(r) r(21)).ToArray())
+                   Assert.Contains("Invalid YearDays:200", ImportErrorRows(f))
                    f.Close()
                End Sub)
     End Sub
