@@ -794,6 +794,11 @@ Public Class LedgerTests
                        Assert.Equal("120.00", months(0).SubItems(1).Text)
                        Assert.Equal("10.00", months(11).SubItems(1).Text)
                        Assert.Equal("0.00", months(11).SubItems(3).Text)
+                       ' -780.00 is spread the same way with each row negative, the opening balance too.
+                       f.TboxPrincipal.Text = "-780.00"
+                       GetType(FormVALREREL08More).GetMethod("BtnDisplay_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                       Assert.Equal("-780.00", f.ListView1.Items(0).SubItems(3).Text)
+                       Assert.Equal("-120.00", f.ListView1.Items(1).SubItems(1).Text)
                    End Using
                End Sub)
     End Sub
