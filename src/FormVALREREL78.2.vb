@@ -853,9 +853,9 @@ Partial Public Class FormVALREREL78
                         End If
                     Next
 
-                    ' The portfolio line and all recap rows below appear only when the coupon
-                    ' interest total (subitem 6) is positive.
-                    If dTotals(0, 6) + dTotals(1, 6) + dTotals(2, 6) + dTotals(3, 6) > 0 Then
+                    ' The portfolio line and all recap rows below appear only when at least one
+                    ' row was counted.
+                    If dTotals(0, 0) + dTotals(1, 0) + dTotals(2, 0) + dTotals(3, 0) > 0 Then
                         Try
                             sRowHeader = "Portfolio"
                             If RBPremiumIsMinus.Checked Then
