@@ -168,6 +168,11 @@ Public Class BondDeferralTests
         Next
     End Sub
 
+    ' The list's rows, their cells joined by blanks.
+    Private Shared Function ListText(f As Form) As String
+        Return String.Join(" ", CType(f.Controls.Find("ListView1", True)(0), ListView).Items.Cast(Of ListViewItem)().SelectMany(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)()).Select(Function(t) t.Text))
+    End Function
+
     ' The import's note of its refused rows (the results box; the count itself is reset once shown).
     Private Shared Function ImportErrorRows(f As Form) As String
         Return CType(f.GetType().GetProperty("RTB2", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), RichTextBox).Text
@@ -229,9 +234,11 @@ Public Class BondDeferralTests
                    AssertPostingFileWritten(f, "4100", "1500")
                    f.Close()
                    ' A bond whose year days (column G) are left blank takes 365; 200 is refused.
+                   ' Its ID ends in "*", so no par is weighted and the portfolio shows no rate.
                    f = ImportFile(New FormVALREREL12, "BondsYearDays.txt")
                    Assert.Equal({"365"}, Records().Select(Function(r) r(21)).ToArray())
                    Assert.Contains("Invalid YearDays:200", ImportErrorRows(f))
+                   Assert.DoesNotContain("NaN", ListText(f))
                    f.Close()
                End Sub)
         StartScreen("49")
@@ -406,9 +413,11 @@ Public Class BondDeferralTests
                    AssertReportsPostJournal(f, Sub() PressKey(f, Keys.F8), 1, "4100", "1500")
                    f.Close()
                    ' A bond whose year days (column G) are left blank takes 360; 200 is refused.
+                   ' Its ID ends in "*", so no par is weighted and the portfolio shows no rate.
                    f = ImportFile(New FormVALREREL13, "BondsYearDays.txt")
                    Assert.Equal({"360"}, Records().Select(Function(r) r(21)).ToArray())
                    Assert.Contains("Invalid YearDays:200", ImportErrorRows(f))
+                   Assert.DoesNotContain("NaN", ListText(f))
                    f.Close()
                End Sub)
     End Sub
