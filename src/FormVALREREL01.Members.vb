@@ -937,7 +937,8 @@ Partial Class FormVALREREL01
             bDoingPDF = True
             psubPrintListView()
             ModFormPDF(Me, salPage)
-        Catch
+        Catch ex As Exception
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
         End Try
         ' These resets run even when the export fails, so the next export starts with the flag
         ' cleared and an empty page list.
