@@ -661,8 +661,10 @@ Partial Public Class FormVALREREL71Bonds
             SalPageTwo.Add("JUMP TO NEW DOCUMENT")
             Call psubPrintListView(False)
             ModFormPDF(Me, SalPageTwo)
-        Catch : End Try
-        ' Reset after the export even when it throws, since the Catch swallows the error.
+        Catch ex As Exception
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
+        End Try
+        ' Reset after the export even when it throws.
         bDoingPDF = False
         SalPageTwo = New ArrayList
     End Sub
