@@ -460,7 +460,8 @@ Partial Public Class FormVALREREL71CyleVia
             bDoingPDF = True
             psubPrintListView()
             ModFormPDF(Me, salPage)
-        Catch
+        Catch ex As Exception
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
         End Try
         bDoingPDF = False
         salPage = New ArrayList
