@@ -663,6 +663,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
             psubPrintListView(True)
             ModFormPDF(Me, SalPageTwo)
         Catch ex As Exception
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
         End Try
         bDoingPDF = False
         SalPageTwo = New ArrayList
