@@ -120,6 +120,39 @@ Public Class CalculatorsTests
         End Using
     End Sub
 
+    ' A reprice after 6 months with the reprice-by box left blank stores a reprice-by of zero.
+    <Fact>
+    Public Sub LoanCalculatorStoresABlankRepriceByAsZero()
+        NewRecord()
+        moddata.smDate = "01/15/2030"
+        ModDocVALREREL.bmUSCcrossapp = False
+        Using f As New FormVALREREL01
+            f.TboxPrincipal.Text = "100000.00"
+            f.TboxRate.Text = "6.00000"
+            f.TboxPayment.Text = "8606.64"
+            f.TboxTerm.Text = "12"
+            f.TBoxRepriceAt.Text = "6"
+            f.TBoxRepriceBy.Text = ""
+            Assert.Equal("", CStr(CallPrivate(f, "psubSetVariables", "")))
+            Assert.Equal("0.00000", moddata.samRecord(32))
+        End Using
+    End Sub
+
+    ' The Trinity batch (FormCustomTrinity): a lease of 1,000.00 paid 300.00 a month up to
+    ' 04/01/2030 ends with a final payment of 100.00, which stays 100.00 and is not raised to the
+    ' scheduled 300.00.
+    <Fact>
+    Public Sub TrinityLeaseKeepsASmallFinalPayment()
+        NewRecord()
+        Using f As New FormCustomTrinity
+            Dim sInput As String = String.Join(moddata.cmChar, {"1000", "02/01/2030", "02/01/2030", "04/01/2030", "0", "1000", "300", "02/01/2030", "2"})
+            CallPrivate(f, "psubVerifyData", sInput, "2")
+            Dim dR(,) As Double = CType(FieldOf(f, "dR"), Double(,))
+            Dim x As Integer = Array.IndexOf(CType(FieldOf(f, "sR"), String()), "04/01/2030")
+            Assert.Equal(100.0, dR(x, 2), 2)
+        End Using
+    End Sub
+
     ' The posting file's consolidation joins postings to the same account on the same side and
     ' keeps the others apart, in the order first seen.
     <Fact>
