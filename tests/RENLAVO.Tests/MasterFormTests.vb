@@ -268,6 +268,34 @@ Public Class MasterFormTests
         Assert.Equal("C", sAnswer)
     End Sub
 
+    ' A message box whose Yes and No buttons carry captions answers No to the No caption's letter
+    ' ("YNC-P-O": O), while C still cancels when a caption starts with C too ("YNC-Cash-Lifetime").
+    <Fact>
+    Public Sub MessageBoxCaptionLetterAnswersItsButton()
+        PpqWorkFolder()
+        For Each sCase As String In {"ON-P-O", "CC-Cash-Lifetime"}
+            Dim k As Keys = If(sCase(0) = "O"c, Keys.O, Keys.C)
+            Dim bPressed As Boolean = False
+            Using tmr As New Timer With {.Interval = 100}
+                AddHandler tmr.Tick, Sub()
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If Not (f.Visible AndAlso TypeOf f Is FormMessageBox) Then Continue For
+                                             If bPressed Then
+                                                 ' The letter left the box open: close it unanswered.
+                                                 moddata.smMsgBox(1) = "-"
+                                                 CallPrivate(f, "psubclose")
+                                             Else
+                                                 bPressed = True
+                                                 CallPrivate(f, "FormMessageBox_KeyDown", f, New KeyEventArgs(k))
+                                             End If
+                                         Next
+                                     End Sub
+                tmr.Start()
+                Assert.Equal(sCase.Substring(1, 1), ModForm.qfunMsgBox("Pick one", "Caption letters", "YNC" & sCase.Substring(2), "", ""))
+            End Using
+        Next
+    End Sub
+
 #End Region
 
 End Class
