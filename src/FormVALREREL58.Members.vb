@@ -570,7 +570,7 @@ Partial Class FormVALREREL58
             Dim dmyterm As Double = dtermballoon         'ballooned terms
             If dmyterm = 0 Then
                 If CDbl(samRecord(17)) > 0 Then
-                    If CDbl(samRecord(17)) < dmyterm Then
+                    If dOurTerm = 0 Or CDbl(samRecord(17)) < dOurTerm Then
                         dmyterm = CDbl(samRecord(17))
                     End If
                 End If
