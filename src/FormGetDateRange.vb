@@ -168,6 +168,7 @@ Public Class FormGetDateRange
     ''' Unlike LabelEsc, any mouse button accepts the dates.
     ''' </summary>
     Private Sub LabelF4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LabelF4.MouseUp
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Return
         Dim aArg As New System.EventArgs
         Dim aButton As New Button
         ButtonF4_Click(aButton, EventArgs.Empty)
