@@ -82,6 +82,20 @@ Public Class BondCalculatorSchedulesTests
         End Using
     End Sub
 
+    ' Code 41: the Issue Cost box may be left blank; the bond is then priced at par (100.00000).
+    <Fact>
+    Public Sub BondCalculatorTakesABlankIssueCost()
+        DiscountBondRecord()
+        Using f As New FormVALREREL41
+            Dim saBoxes(,) As String = {{"TboxPrincipal", "100,000.00"}, {"TboxRate", "5"}, {"TboxTerm", "01/01/2030"}, {"TboxIncome", "12/31/2031"}, {"TboxPayment", ""}, {"TBoxDesired", ""}, {"TBoxCallDate", ""}, {"TBoxConvertibleDate", ""}, {"TBoxConvertibleRate", ""}}
+            For i As Integer = 0 To UBound(saBoxes, 1)
+                f.Controls.Find(saBoxes(i, 0), True)(0).Text = saBoxes(i, 1)
+            Next
+            Assert.Equal("", CStr(CallPrivate(f, "pfuntesttextboxes")))
+            Assert.Equal("100.00000", moddata.samRecord(28))
+        End Using
+    End Sub
+
     ' For omnibus records the Par increase and reduction topics (A13, A14) give the D60 help.
     <Fact>
     Public Sub OmnibusParChangesShowTheDTopic()
