@@ -574,11 +574,13 @@ Public Class LoanPortfolioScreensTests
     End Sub
 
     ' V6 (040): Graph (F11 label) opens the graph screen on the packages: their premium/discount
-    ' totals -9,000.00.
+    ' totals -9,000.00; every row has as many columns as the header.
     <Fact>
     Public Sub OmnibusGraphLabelGraphsThePackages()
         OmnibusDecemberReport("F11")
         Assert.Contains(ModListView.alGraph.Cast(Of String)(), Function(r) r.StartsWith("T" & moddata.cmChar) AndAlso r.Contains(moddata.cmChar & "-9,000.00"))
+        Dim iColumns As Integer = Split(CStr(ModListView.alGraph(0)), CStr(moddata.cmChar)).Length
+        Assert.All(ModListView.alGraph.Cast(Of String)(), Sub(r) Assert.Equal(iColumns, Split(r, CStr(moddata.cmChar)).Length))
     End Sub
 
     ' V6 (040): the Reports label's recognition breakdown (report 3): December's 141.69 all amortized;
