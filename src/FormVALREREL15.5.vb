@@ -165,7 +165,7 @@ Partial Public Class FormVALREREL15
         End Try
         psubCalculateMonths()
         ' The box shows the month count actually used, not the raw index.
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
 
