@@ -64,7 +64,7 @@ Partial Public Class FormVALREREL18
 
         psubCalculateMonths()
 
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
 
     End Sub
