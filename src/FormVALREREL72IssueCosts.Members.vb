@@ -263,7 +263,7 @@ Partial Public Class FormVALREREL72IssueCosts
         End Try
         psubCalculateMonths()
         ' Shows the month count actually used, e.g. selected index 2 displays 3.
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
 
