@@ -2992,7 +2992,7 @@ M00:
         End Try
         psubCalculateMonths()
         ' Shows the month count actually used, e.g. selected index 2 displays 3.
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
 
