@@ -297,7 +297,7 @@ Partial Public Class FormVALREREL74
 
         ' The box is then set to the month count, not to the chosen item text.
         psubCalculateMonths()
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
     Private Sub psubCalculateMonths()
