@@ -238,7 +238,7 @@ Partial Public Class FormVALREREL84
             psubCalculateMonths()
         End If
         ' Shows the number of months actually used, which can differ from the chosen item.
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
     Private Sub psubCalculateMonths()
