@@ -264,7 +264,7 @@ Partial Public Class FormVALREREL84ELTALIO
 
         psubCalculateMonths()
         ' The combo shows the month count actually run, not the item text.
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
     End Sub
     ''' <summary>
