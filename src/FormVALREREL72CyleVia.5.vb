@@ -561,7 +561,7 @@ Partial Public Class FormVALREREL72CyleVia
             ' The counters are reset at the start of each run, so the label reflects only this
             ' import.
             If iMatured > 0 Or iMaturedEarly > 0 Then
-                LabelMaturedRecords.Text = "* = " & CStr(iMatured + iMaturedEarly) & modfunPlural(iMatured, " Finalized record", " Finalized records")
+                LabelMaturedRecords.Text = "* = " & CStr(iMatured + iMaturedEarly) & modfunPlural(iMatured + iMaturedEarly, " Finalized record", " Finalized records")
             End If
             ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
 
