@@ -1421,7 +1421,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             LabelMaturedRecords.Text = ""
 
             ' Shown only when at least one record was matured or matured early.
-            If iMatured > 0 Or iMaturedEarly > 0 Then LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & modfunPlural(iMatured, " Finalized record", " Finalized records")
+            If iMatured > 0 Or iMaturedEarly > 0 Then LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & modfunPlural(iMatured + iMaturedEarly, " Finalized record", " Finalized records")
 
 
             ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
