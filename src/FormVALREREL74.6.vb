@@ -516,7 +516,7 @@ Partial Public Class FormVALREREL74
             LabelMaturedRecords.Text = ""
             If iMatured > 0 Or iMaturedEarly > 0 Then
                 ' The count shown adds matured and early-matured records together.
-                LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & modfunPlural(iMatured, " matured/finalized record", " matured/finalized records")
+                LabelMaturedRecords.Text = "* = " & iMatured + iMaturedEarly & modfunPlural(iMatured + iMaturedEarly, " matured/finalized record", " matured/finalized records")
             End If
             ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
 
