@@ -540,7 +540,7 @@ Partial Public Class FormVALREREL78
             LabelMaturedRecords.Text = ""
             If iMatured > 0 Or iMaturedEarly > 0 Then
                 ' The label counts both matured and early matured records.
-                LabelMaturedRecords.Text = "* = " & CStr(iMatured + iMaturedEarly) & modfunPlural(iMatured, " matured record", " matured records")
+                LabelMaturedRecords.Text = "* = " & CStr(iMatured + iMaturedEarly) & modfunPlural(iMatured + iMaturedEarly, " matured record", " matured records")
             End If
             ToolTip1.SetToolTip(LabelMaturedRecords, " See Help Topics about Matured records. ")
 
