@@ -370,7 +370,7 @@ NextPrintReportAskHowManyDigits:
 
                     alGraph.Add(scopy)
                     ' This local hides the Group field, which this method never touches.
-                    Dim Group(10) As Double
+                    Dim Group(8) As Double
 
                     For i = 0 To almRecords.Count - 1
 
