@@ -595,6 +595,7 @@ Partial Class FormVALREREL500RetroLoans
                         End If
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             sError &= "Invalid Price " & TboxPayment.Text & smFeed
