@@ -439,6 +439,7 @@ Done:
 							End If
 						Else
 							Try
+								If dprincipal = 0 Then Throw New DivideByZeroException()
 								samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
 							Catch
 								sColumn = saFName(28) & " in column F"
