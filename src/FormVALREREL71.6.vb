@@ -188,6 +188,7 @@ Partial Public Class FormVALREREL71
                         dpayment = dprincipal * (dpayment / 100)
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             serror = serror & sPayPrompt & TboxPayment.Text & smFeed
