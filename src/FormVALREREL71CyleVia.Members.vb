@@ -1197,6 +1197,7 @@ Partial Class FormVALREREL71CyleVia
                         dpayment = dprincipal * (dpayment / 100)
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             serror = serror & sPayPrompt & TboxPayment.Text & smFeed
