@@ -511,6 +511,7 @@ Partial Public Class FormVALREREL74
                     ' At 200 or more the value is already a dollar price, and the percent is
                     ' derived from it. A price of 80,800 on a Par of 80,000 stores 101.00000.
                     Try
+                        If dprincipal = 0 Then Throw New DivideByZeroException()
                         moddata.samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                     Catch
                         pfuntesttextboxes = pfuntesttextboxes & "Invalid Price " & TboxPayment.Text & moddata.smFeed
