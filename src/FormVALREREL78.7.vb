@@ -433,6 +433,7 @@ Partial Public Class FormVALREREL78
                         End If
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             serror = serror & "Invalid Column F Price " & TboxPayment.Text & smFeed
