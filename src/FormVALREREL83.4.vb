@@ -172,6 +172,7 @@ Partial Public Class FormVALREREL83
                     Try
                         ' The price is stored as a percent of par, e.g. 954,500 on 1,000,000 gives
                         ' 95.45000.
+                        If dprincipal = 0 Then Throw New DivideByZeroException()
                         samRecord(28) = Format((dpayment / dprincipal) * 100, "#0.00000")
                     Catch
                         serror += sLocalPrice & TboxPayment.Text & smFeed
