@@ -461,6 +461,7 @@ Partial Class FormVALREREL84ELTALIO
                         End If
                     Else
                         Try
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(28) = Format(dpayment / dprincipal * 100, "#0.00000")
                         Catch
                             sError &= "Invalid Price " & TboxPayment.Text & smFeed
