@@ -538,7 +538,7 @@ Partial Class FormVALREREL52
         ' keep whatever they already held, and the deferral below is built from those values.
         If Trim(TBoxDesired.Text) = "" Then
             Try
-                dpayment = CDbl(TboxPayment.Text)
+                If Trim(TboxPayment.Text) = "" Then dpayment = 0 Else dpayment = CDbl(TboxPayment.Text)
                 If dpayment = Nothing Then dpayment = 0 'new 10/15/2014 may be blank for this schedule
                 If pfuntesttextboxes = "" Then
                     ' A price under 200 is a percent of par (98.64), otherwise dollars (98,640.00).
