@@ -652,7 +652,8 @@ LoopThroughDesired:
             bDoingPDF = True
             psubPrintListView()
             ModFormPDF(Me, SalPageTwo)
-        Catch
+        Catch ex As Exception
+            qsubOK("The PDF could not be created." & smFeed & smFeed & ex.Message, "PDF")
         End Try
         ' These resets sit outside the Try, so they run even if the PDF fails, and later prints go
         ' back to normal.
