@@ -571,6 +571,7 @@ Partial Class FormVALREREL59
                 End If
             Catch ex As Exception
                 Dim sError = ex.ToString() & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sError)
                 bmCancelPBar = True
             End Try
         End If
