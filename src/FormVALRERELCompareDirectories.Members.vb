@@ -577,6 +577,7 @@ Partial Class FormVALRERELCompareDirectories
                 End If
             Catch ex As Exception
                 Dim sError = ex.ToString() & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sError)
                 bmCancelPBar = True
             End Try
         End If
