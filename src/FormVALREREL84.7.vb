@@ -405,6 +405,7 @@ Partial Public Class FormVALREREL84
                 End If
             Catch ex As Exception
                 Dim sMsg As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sMsg)
                 ' Any report-building error cancels the remaining steps.
                 bmCancelPBar = True
             End Try
