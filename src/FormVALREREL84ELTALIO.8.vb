@@ -351,6 +351,7 @@ Partial Public Class FormVALREREL84ELTALIO
             Catch ex As Exception
                 ' Any report-building error sets cancel, so every later step is skipped.
                 rsMsg = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, rsMsg)
                 bmCancelPBar = True
             End Try
         End If
