@@ -216,6 +216,23 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
+    ' V11 (044): more good rows pasted than the import maximum (2 here): the import stops there.
+    <Fact>
+    Public Sub BondImportStopsAtTheMaximumCount()
+        StartScreen("44")
+        Dim iWas As Integer = ModCustomer.imMaxImport
+        ModCustomer.imMaxImport = 2
+        Try
+            RunSta(Sub()
+                       Dim f As Form = ImportFile(New FormVALREREL44, "Bonds.txt")
+                       Assert.Equal(2, Records().Count)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModCustomer.imMaxImport = iWas
+        End Try
+    End Sub
+
     ' V12: straight-line bond portfolio (012): the same file, straight line; the discount bond
     ' of 80,000.00 bought at 96 has a 3,200.00 discount to recognize. 049 imports it the same
     ' way, and its Reports (F8) trial balance report (2) writes the posting file.
