@@ -382,23 +382,25 @@ Partial Class FormVALREREL500RetroLoans
 
             bmReportPrinter = False
 
-            If bUseReportView = False Then
-                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            Else
-                bmAllowFormListViewToRebuildSalPage = False
-                ' Width report 10 applies only while the report view is open; it is set back to 1
-                ' straight after.
-                imRVWidthReportNumber = 10
-                bmAllowPBarToCancel = True
-                smReportViewBigTitle = "Bond Listing"
-                qfunOpenAForm(FPBarForm, "REPORTVIEW")
-                smReportViewBigTitle = ""
-                imRVWidthReportNumber = 1
-                bmCancelPBar = False
-            End If
-
-            bmReportPrinter = bSaveReportPrinter
-            bmLandscape = bSaveLandscape
+            Try
+                If bUseReportView = False Then
+                    qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+                Else
+                    bmAllowFormListViewToRebuildSalPage = False
+                    ' Width report 10 applies only while the report view is open; it is set back
+                    ' to 1 straight after.
+                    imRVWidthReportNumber = 10
+                    bmAllowPBarToCancel = True
+                    smReportViewBigTitle = "Bond Listing"
+                    qfunOpenAForm(FPBarForm, "REPORTVIEW")
+                    smReportViewBigTitle = ""
+                    imRVWidthReportNumber = 1
+                    bmCancelPBar = False
+                End If
+            Finally
+                bmReportPrinter = bSaveReportPrinter
+                bmLandscape = bSaveLandscape
+            End Try
 
         Catch ex As Exception
 
