@@ -210,6 +210,7 @@ Partial Public Class FormVALREREL12
             Exit Sub
         End Try
         If iIndex < 0 OrElse iIndex >= almRecords.Count Then Exit Sub
+        Dim sPriorID As String = smUSCchoice
         Try
             modUnpack(CStr(almRecords.Item(iIndex)))
             ' The calculator reads par from field 2, maturity from 22 and the price from 27; this
@@ -218,7 +219,6 @@ Partial Public Class FormVALREREL12
             samRecord(2) = samRecord(14)
             samRecord(22) = samRecord(12)
             samRecord(27) = Format(CDbl(samRecord(14)) + If(samRecord(11) = "P", 1, -1) * CDbl(samRecord(4)), "#,##0.00")
-            Dim sPriorID As String = smUSCchoice
             smUSCchoice = "48"
             modsetVALRERELWorkingFileNames(smUSCchoice)
             bmUSCcrossapp = True
@@ -238,6 +238,8 @@ Partial Public Class FormVALREREL12
             ModForm.qsubMoveCursor(alMoveCursorArray)
             Me.Cursor = Cursors.Default
         Catch
+            smUSCchoice = sPriorID
+            modsetVALRERELWorkingFileNames(smUSCchoice)
         End Try
         bmUSCcrossapp = False
     End Sub
