@@ -215,9 +215,9 @@ Partial Public Class FormVALREREL13
             Exit Sub
         End Try
         If iIndex < 0 OrElse iIndex >= almRecords.Count Then Exit Sub
+        Dim sPriorID As String = smUSCchoice
         Try
             modUnpack(CStr(almRecords.Item(iIndex)))
-            Dim sPriorID As String = smUSCchoice
             smUSCchoice = "52"
             modsetVALRERELWorkingFileNames(smUSCchoice)
             bmUSCcrossapp = True
@@ -237,6 +237,8 @@ Partial Public Class FormVALREREL13
             ModForm.qsubMoveCursor(alMoveCursorArray)
             Me.Cursor = Cursors.Default
         Catch
+            smUSCchoice = sPriorID
+            modsetVALRERELWorkingFileNames(smUSCchoice)
         End Try
         bmUSCcrossapp = False
     End Sub
