@@ -211,9 +211,9 @@ Partial Public Class FormVALREREL72IssueCosts
             Exit Sub
         End Try
         If iIndex < 0 OrElse iIndex >= almRecords.Count Then Exit Sub
+        Dim sPriorID As String = smUSCchoice
         Try
             modUnpack(CStr(almRecords.Item(iIndex)))
-            Dim sPriorID As String = smUSCchoice
             smUSCchoice = "71"
             modsetVALRERELWorkingFileNames(smUSCchoice)
             bmUSCcrossapp = True
@@ -233,6 +233,8 @@ Partial Public Class FormVALREREL72IssueCosts
             ModForm.qsubMoveCursor(alMoveCursorArray)
             Me.Cursor = Cursors.Default
         Catch
+            smUSCchoice = sPriorID
+            modsetVALRERELWorkingFileNames(smUSCchoice)
         End Try
         bmUSCcrossapp = False
     End Sub
