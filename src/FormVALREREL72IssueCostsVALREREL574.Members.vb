@@ -216,9 +216,9 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             Exit Sub
         End Try
         If iIndex < 0 OrElse iIndex >= almRecords.Count Then Exit Sub
+        Dim sPriorID As String = smUSCchoice
         Try
             modUnpack(CStr(almRecords.Item(iIndex)))
-            Dim sPriorID As String = smUSCchoice
             smUSCchoice = "71"
             modsetVALRERELWorkingFileNames(smUSCchoice)
             bmUSCcrossapp = True
@@ -238,6 +238,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             ModForm.qsubMoveCursor(alMoveCursorArray)
             Me.Cursor = Cursors.Default
         Catch
+            smUSCchoice = sPriorID
+            modsetVALRERELWorkingFileNames(smUSCchoice)
         End Try
         bmUSCcrossapp = False
     End Sub
