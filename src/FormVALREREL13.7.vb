@@ -78,7 +78,7 @@ Partial Public Class FormVALREREL13
 
         End Try
         psubCalculateMonths()
-        CBFontSize.Text = iSecondPeriodMonths
+        If iSecondPeriodMonths = 0 Then CBFontSize.Text = "1" Else CBFontSize.Text = iSecondPeriodMonths
         CBFontSize.Refresh()
 
     End Sub
