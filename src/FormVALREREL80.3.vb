@@ -1332,7 +1332,14 @@ Partial Public Class FormVALREREL80
                             If binnermonthsOkayToDisplayListView Then
                                 modInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
                             End If
+                            If sScheduleTotalLines <> "" Then
+                                sScheduleTotalLines &= smdot
+                            End If
+                            sScheduleTotalLines &= lvi.SubItems(0).Text
                             iAmScheduleTotalLines += 1
+                            For jj = 1 To lvi.SubItems.Count - 1
+                                sScheduleTotalLines &= cmChar & lvi.SubItems.Item(jj).Text
+                            Next
 
                             ' ****************************************************************************************************************
                             '           THERE WERE IMPORT ERRORS
