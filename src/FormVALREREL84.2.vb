@@ -1353,9 +1353,14 @@ Partial Public Class FormVALREREL84
                             If binnermonthsOkayToDisplayListView Then
                                 ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, oLvi)
                             End If
-                            ' Counted as a total line, though it is not appended to
-                            ' sScheduleTotalLines.
+                            If sScheduleTotalLines <> "" Then
+                                sScheduleTotalLines &= smdot
+                            End If
+                            sScheduleTotalLines &= oLvi.SubItems.Item(0).Text
                             iAmScheduleTotalLines += 1
+                            For k = 1 To oLvi.SubItems.Count - 1
+                                sScheduleTotalLines &= cmChar & oLvi.SubItems(k).Text
+                            Next
                             ' The message box appears only when at most one calendar month is
                             ' being calculated.
                             If iWasNumberOfCalendarMonthsToCalculate <= 1 Then
