@@ -1705,7 +1705,15 @@ Partial Public Class FormVALREREL84ELTALIO
                             If binnermonthsOkayToDisplayListView Then
                                 ModInvokeListViewAddItem(ListView1, lvites)
                             End If
+                            If sScheduleTotalLines <> "" Then
+                                sScheduleTotalLines = sScheduleTotalLines & smdot
+                            End If
+                            sScheduleTotalLines = sScheduleTotalLines & lvites.SubItems(0).Text
                             iAmScheduleTotalLines += 1
+                            Dim icolrecap As Integer
+                            For icolrecap = 1 To lvites.SubItems.Count - 1
+                                sScheduleTotalLines = sScheduleTotalLines & cmChar & lvites.SubItems(icolrecap).Text
+                            Next
 
                             ' With more than one calendar month to calculate, errors raise the
                             ' cancel flag rather than showing a dialog.
