@@ -262,7 +262,7 @@ Partial Public Class FormVALREREL10
                 End If
 
 
-                Dim stext As String = "Worksheet " & sworksheetname & ": " & stempin & "   " & "Count: " & Format(dWorksheetTotals(iLoop1, 0), "#,##0")
+                Dim stext As String = "Worksheet: " & sworksheetname & stempin & "   " & "Count: " & Format(dWorksheetTotals(iLoop1, 0), "#,##0")
                 ' The "$Weighted" note appears only when at least one of the two rates was
                 ' computed.
                 If etemprate <> "" Or btemprate <> "" Then
