@@ -1123,7 +1123,6 @@ Partial Public Class FormVALREREL72Bonds
         ModColor.alModColorChangeFontsForTheseForms.Add(ListView1)
 
         ModColor.psubModColorSetFontSizes()
-        ModListView.alGraph = New ArrayList
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
