@@ -1810,7 +1810,6 @@ Partial Public Class FormVALREREL72CyleVia
         ModColor.alModColorChangeFontsForTheseForms.Add(ListView1)
 
         ModColor.psubModColorSetFontSizes()
-        ModListView.alGraph = New ArrayList
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
