@@ -102,7 +102,6 @@ Partial Public Class FormVALREREL72IssueCosts
         ModColor.alModColorChangeFontsForTheseForms.Add(ListView1)
 
         ModColor.psubModColorSetFontSizes()
-        ModListView.alGraph = New ArrayList
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
