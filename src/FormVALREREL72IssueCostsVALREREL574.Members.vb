@@ -2654,7 +2654,6 @@ M00:
         ModColor.alModColorChangeFontsForTheseForms.Add(ListView1)
 
         ModColor.psubModColorSetFontSizes()
-        ModListView.alGraph = New ArrayList
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
         qsubMoveCursor(alMoveCursorArray)
