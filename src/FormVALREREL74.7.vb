@@ -545,7 +545,6 @@ Partial Public Class FormVALREREL74
         alModColorChangeFontsForTheseForms = New ArrayList
         alModColorChangeFontsForTheseForms.Add(ListView1)
         psubModColorSetFontSizes()
-        alGraph = New ArrayList
         Cursor = Cursors.Default
 		qsubMoveCursor(alMoveCursorArray)
     End Sub
