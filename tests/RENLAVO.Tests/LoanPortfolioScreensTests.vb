@@ -396,6 +396,26 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' V2 (500): a loan whose PAYMENTS row is left off (its SCHEDULE row the file's last line) is
+    ' imported.
+    <Fact>
+    Public Sub RetrospectiveLoanWithoutPaymentsRowIsImported()
+        StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL500RetroLoans
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500NoPayments.txt", New Date(2026, 12, 31))
+                       Assert.True(1 = Records().Count, f.RTB2.Text)
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASB.bmVALREREL72BusinessVersion = False
+            ModFASB.bmVALREREL72IsOmnibus = False
+        End Try
+    End Sub
+
     ' V2 (500): Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
     ' a month over 2024-2028) yields what its price and its principal and interest give (a monthly
     ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; its label Copy F3 copies the list.
