@@ -396,6 +396,28 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' V1 (502): the Presets file's field 4 "F" turns "display expense as (negative)" off for the
+    ' next import; any other value leaves it on.
+    <Fact>
+    Public Sub Retro502PresetsChooseHowExpenseIsShown()
+        StartVALREREL("10", "10")
+        moddata.bmVALREREL502Retro = True
+        Try
+            RunSta(Sub()
+                       For Each s As String In {"F", ""}
+                           moddata.samRecord(2) = "1" : moddata.samRecord(3) = "" : moddata.samRecord(4) = s
+                           moddata.modDatasubSaveAnyFileNew(ModDocVALREREL.smVALRERELPresets, "Input Data", New ArrayList From {moddata.modPack()}, True)
+                           Using f As New FormVALREREL502Retro
+                               CallPrivate(f, "psubRefreshInput")
+                               Assert.Equal(s <> "F", CBool(f.GetType().GetField("bDisplayExpenseAsNegative", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)))
+                           End Using
+                       Next
+                   End Sub)
+        Finally
+            moddata.bmVALREREL502Retro = False
+        End Try
+    End Sub
+
     ' V2 (500): a loan whose PAYMENTS row is left off (its SCHEDULE row the file's last line) is
     ' imported.
     <Fact>
