@@ -1235,6 +1235,7 @@ EndPrintListView:
                     almJVArray = modfunAllocateAllocate(almJVArray, False, True)  'False = Journal Voucher is not being created...emerging use of system.
                     If bmDidAnyAllocationsOccur Then
                         salPage.Add(" ")
+                        Dim bAllocPrinterHold As Boolean = bmReportPrinter
                         bmReportPrinter = False
                         salPage.Add(" ")
                         If MLVColumns.Count > 0 Then
@@ -1242,6 +1243,7 @@ EndPrintListView:
                             qfunOpenAForm(FPBarForm, "REPORTVIEW")
                             imRVWidthReportNumber = 1
                         End If
+                        bmReportPrinter = bAllocPrinterHold
                         salPage = New System.Collections.ArrayList
                     End If
                 End If  'check for imError=0
