@@ -628,6 +628,7 @@ Partial Class FormVALREREL59
                 almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -635,6 +636,7 @@ Partial Class FormVALREREL59
                         qfunOpenAForm(FPBarForm, "REPORTVIEW")
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New ArrayList
                 End If
             End If
