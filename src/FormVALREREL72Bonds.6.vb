@@ -1074,6 +1074,7 @@ Partial Public Class FormVALREREL72Bonds
 					almJVArray = modfunAllocateAllocate(almJVArray, False, True)
 					If bDidAnyAllocationsOccur Then
 						salPage.Add(" ")
+						Dim bAllocPrinterHold As Boolean = bmReportPrinter
 						bmReportPrinter = False
 						salPage.Add(" ")
 						If MLVColumns.Count > 0 Then
@@ -1083,6 +1084,7 @@ Partial Public Class FormVALREREL72Bonds
 							bmAllowPBarToCancel = False
 							imRVWidthReportNumber = 1
 						End If
+						bmReportPrinter = bAllocPrinterHold
 						salPage = New ArrayList
 					End If
 				End If
