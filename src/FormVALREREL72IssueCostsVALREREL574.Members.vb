@@ -2503,6 +2503,7 @@ M00:
                     almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                     If bmDidAnyAllocationsOccur Then
                         salPage.Add(" ")
+                        Dim bAllocPrinterHold As Boolean = bmReportPrinter
                         bmReportPrinter = False
                         salPage.Add(" ")
                         If MLVColumns.Count > 0 Then
@@ -2512,6 +2513,7 @@ M00:
                             bmAllowPBarToCancel = False
                             imRVWidthReportNumber = 1
                         End If
+                        bmReportPrinter = bAllocPrinterHold
                         salPage = New ArrayList
                     End If
                 End If
