@@ -420,6 +420,7 @@ Partial Public Class FormVALREREL74
                     'allocation has been done.
                     'create alJVArray for each cycle
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -429,6 +430,7 @@ Partial Public Class FormVALREREL74
                         bmAllowPBarToCancel = False
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New ArrayList
                 End If
             End If
