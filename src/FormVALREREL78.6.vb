@@ -449,6 +449,7 @@ Partial Public Class FormVALREREL78
 
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -457,6 +458,7 @@ Partial Public Class FormVALREREL78
                         qfunOpenAForm(FPBarForm, "REPORTVIEW")
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     ' The allocation page lines are dropped here so they do not carry into the
                     ' journal voucher.
                     salPage = New ArrayList
