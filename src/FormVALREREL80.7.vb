@@ -648,6 +648,7 @@ Partial Public Class FormVALREREL80
 
                 If bmDidAnyAllocationsOccur = True Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
 
@@ -659,6 +660,7 @@ Partial Public Class FormVALREREL80
                         bmAllowPBarToCancel = False
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
 
                     ' The allocation report lines are dropped here so they do not carry into the
                     ' voucher or the posting file.
