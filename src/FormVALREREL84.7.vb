@@ -455,6 +455,7 @@ Partial Public Class FormVALREREL84
                 almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -464,6 +465,7 @@ Partial Public Class FormVALREREL84
                         bmAllowPBarToCancel = False
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New System.Collections.ArrayList
                 End If
             End If
