@@ -394,6 +394,7 @@ Partial Public Class FormVALREREL84ELTALIO
                 almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -403,6 +404,7 @@ Partial Public Class FormVALREREL84ELTALIO
                         bmAllowPBarToCancel = False
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New ArrayList
                 End If
             End If
