@@ -631,6 +631,7 @@ Partial Class FormVALRERELCompareDirectories
                 almJVArray = modfunAllocateAllocate(almJVArray, False, True)
                 If bmDidAnyAllocationsOccur Then
                     salPage.Add(" ")
+                    Dim bAllocPrinterHold As Boolean = bmReportPrinter
                     bmReportPrinter = False
                     salPage.Add(" ")
                     If MLVColumns.Count > 0 Then
@@ -638,6 +639,7 @@ Partial Class FormVALRERELCompareDirectories
                         qfunOpenAForm(FPBarForm, "REPORTVIEW")
                         imRVWidthReportNumber = 1
                     End If
+                    bmReportPrinter = bAllocPrinterHold
                     salPage = New ArrayList
                 End If
             End If
