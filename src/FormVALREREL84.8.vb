@@ -73,7 +73,7 @@ Partial Public Class FormVALREREL84
                     sValue = smFeed
                     sValue = sValue & "Caution:" & smFeed
                     sValue = sValue & "The system is expecting at least 30 columns (A thru AE) to be imported." & smFeed
-                    sValue = sValue & "     Only " & UBound(sValueArray) & " columns were found in the first worksheet." & smFeed
+                    sValue = sValue & "     Only " & (UBound(sValueArray) + 1) & " columns were found in the first worksheet." & smFeed
                     sValue = sValue & "     (Were any columns closed?  Excel omits a closed column from import.)" & smFeed
                     sValue = sValue & smFeed
                     sValue = sValue & "As such, the system will default to and report:" & smFeed
