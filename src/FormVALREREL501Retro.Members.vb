@@ -895,6 +895,9 @@ CHANGESEndChangeSub:
                 ' A row with 5 subitems fills RD(0) to RD(4). A row with more than 13 subitems is
                 ' cut at 13.
                 If ListView1.Items(imLoopCount).SubItems.Count < 13 Then iMaxColumns = ListView1.Items(imLoopCount).SubItems.Count - 1
+                For imRowIndex As Integer = iMaxColumns + 1 To 12
+                    RD(imRowIndex) = ""
+                Next
                 For imRowIndex As Integer = 0 To iMaxColumns
                     RD(imRowIndex) = Trim(ListView1.Items(imLoopCount).SubItems(imRowIndex).Text)
                 Next
@@ -1323,7 +1326,7 @@ EndPrintListView:
                     smMessageString = smFeed
                     smMessageString = smMessageString & "Caution:" & smFeed
                     smMessageString = smMessageString & "The system is expecting at least 27 columns (A thru AA) to be imported." & smFeed
-                    smMessageString = smMessageString & "     Only " & UBound(smaString, 1) & " columns were found in the first worksheet." & smFeed
+                    smMessageString = smMessageString & "     Only " & (UBound(smaString, 1) + 1) & " columns were found in the first worksheet." & smFeed
                     smMessageString = smMessageString & "     (Were any columns closed?  Excel omits a closed column from import.)" & smFeed
                     smMessageString = smMessageString & smFeed
                     smMessageString = smMessageString & "As such, the system will default to and report:" & smFeed
