@@ -357,6 +357,8 @@ Partial Public Class FormVALREREL72Bonds
 								samRecord(16) = smSamRecordCopy16
 								Dim SDtotalPurchased As String
 								SDtotalPurchased = "0.00"
+								Dim sLastCalcLine10 As String = "0.00"
+								Dim sLastCalcLine2 As String = "0.00"
 								Try
 									If saPaymentStream.Count > 0 Then
 										'  Get the amount for the NEXT CF as of the requested month.
@@ -371,6 +373,8 @@ Partial Public Class FormVALREREL72Bonds
 												dmEA = saCalculationsLines(2)
 												dmBalance = saCalculationsLines(10)
 												dmBookValue = saCalculationsLines(17)
+												sLastCalcLine10 = saCalculationsLines(10)
+												sLastCalcLine2 = saCalculationsLines(2)
 												' Report 3 takes the cash total built by its month
 												' loop. Report 5 sums column 2 and the others sum
 												' column 17 over the span. E.g. two rows with column
@@ -403,12 +407,11 @@ Partial Public Class FormVALREREL72Bonds
 								End Try
 								bDidINTaccr = True
 								modUnpack(smJV)
-								' saCalculationsLines holds the last row the scan split. That is
-								' the first row past the span when the scan stopped early, or the
-								' stream's final row otherwise. Field 13 gains six dot-separated
+								' Columns 10 and 2 come from the last row in the span, or "0.00"
+								' when no row is in the span. Field 13 gains six dot-separated
 								' parts: accrual, column 10, sAccrualJVisFor, column 2, smO and
 								' total purchased.
-								samRecord(13) = samRecord(13) & smdot & Format$(dmCompAccrual, "#,##0.00") & smdot & saCalculationsLines(10) & smdot & sAccrualJVisFor & smdot & saCalculationsLines(2) & smdot & smO & smdot & SDtotalPurchased
+								samRecord(13) = samRecord(13) & smdot & Format$(dmCompAccrual, "#,##0.00") & smdot & sLastCalcLine10 & smdot & sAccrualJVisFor & smdot & sLastCalcLine2 & smdot & smO & smdot & SDtotalPurchased
 								samRecord(9) = saZZZCodeNamesToUse(1)
 								samRecord(10) = saZZZCodeNamesToUse(2)
 								samRecord(3) = smZ
