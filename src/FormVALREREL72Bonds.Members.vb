@@ -192,7 +192,7 @@ Partial Public Class FormVALREREL72Bonds
                                 If Trim(saRow(2)) <> "" Then
                                     samRecord(3) = sDate
                                     samRecord(22) = sDate
-                                ElseIf Trim(saRow(3)) <> "" Then
+                                ElseIf UBound(saRow) > 2 AndAlso Trim(saRow(3)) <> "" Then
                                     samRecord(3) = sRateChangeDate
                                     samRecord(22) = sRateChangeDate
                                 End If
