@@ -1195,6 +1195,7 @@ EndPrintListView:
 
             Catch ex As System.Exception
                 Dim smSaveMessagestring As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, smSaveMessagestring)
                 bmCancelPBar = True
             End Try
         End If
