@@ -1349,7 +1349,7 @@ Public Class FormVALREREL65
 			bmCancelPBar = False
 
 		Else
-			qfunMsgBox(sPreviousOpenedFile & smFeed & "Path\File does not exist." & smFeed & Text & smFeed & smFeed, "Invalid path/file", "O", "O", "1")
+			qfunMsgBox(sName & smFeed & "Path\File does not exist." & smFeed & Text & smFeed & smFeed, "Invalid path/file", "O", "O", "1")
 		End If
 		mFilesOpened.Enabled = qFileMenuFiles(1).Visible
 
