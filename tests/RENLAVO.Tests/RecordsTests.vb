@@ -493,6 +493,30 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' M3: a row cut short after its amount (fewer columns than the fields read) is reported as
+    ' short; the other rows are still checked.
+    <Fact>
+    Public Sub EditUsingASpreadsheetReportsAShortRow()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   ModCustomer.bmSSAddNew = False
+                   Using d As New ScreenDriver
+                       Dim f As New FormSpreadSheet
+                       f.Show()
+                       Application.DoEvents()
+                       CallPrivate(f, "psubStepOne")
+                       Dim rows As New ArrayList
+                       For Each sLine As String In Clipboard.GetText().Replace(vbCrLf, vbLf).Split(CChar(vbLf))
+                           If sLine.Trim() <> "" Then rows.Add(sLine)
+                       Next
+                       rows(1) = String.Join(vbTab, CStr(rows(1)).Split(CChar(vbTab)).Take(5))
+                       CallPrivate(f, "psubStepTwo", rows)
+                       Assert.Contains("Row 2 contains insufficient number of columns.", f.RTB1.Text)
+                       Assert.Equal(rows.Count - 2, CType(f.GetType().GetField("alnew", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ArrayList).Count)
+                   End Using
+               End Sub)
+    End Sub
+
     ' A worksheet ID already in the Master File is refused on import.
     <Fact>
     Public Sub ImportRefusesAnIdAlreadyInTheMasterFile()
