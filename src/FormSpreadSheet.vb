@@ -547,17 +547,20 @@ Partial Public Class FormSpreadSheet
         'for each company.
 
         Dim sFileName As String = "ImportColumns" & imCompanyNumber & ".txt"
-        ' Index 0 holds a mode code and indexes 1 onward hold column letters. Any failure to open
-        ' or read the file falls back to the defaults below.
+        ' Index 0 holds a mode code and indexes 1 onward hold column letters. An empty file or any
+        ' failure to open or read the file falls back to the defaults below.
         almColumnLetters = New System.Collections.ArrayList
+        Dim s As System.IO.StreamReader = Nothing
         Try
             'WE HAVE A FILE ?
-            Dim s As System.IO.StreamReader = System.IO.File.OpenText(sFileName)
+            s = System.IO.File.OpenText(sFileName)
             Do While s.Peek <> -1
                 almColumnLetters.Add(s.ReadLine())
             Loop
             s.Close()
+            If almColumnLetters.Count = 0 Then Throw New System.IO.EndOfStreamException()
         Catch
+            If s IsNot Nothing Then s.Close()
 
             ' With the default "F" code the replace flag stays false. The presets below need
             ' imMaxFields to be at least 7.
