@@ -448,6 +448,28 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' M2: an empty Field Table file (ImportColumns1.txt) is read as no choices: the screen opens
+    ' with the default columns (A description, B begin date, C amount, D term) and imports by them.
+    <Fact>
+    Public Sub ImportWithAnEmptyFieldTableFileUsesTheDefaultColumns()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim iBefore As Integer = MasterLines().Count
+                   ModCustomer.bmSSAddNew = True
+                   File.WriteAllText("ImportColumns" & ModCustomer.imCompanyNumber & ".txt", "")
+                   Using d As New ScreenDriver
+                       Dim f As New FormSpreadSheet
+                       f.Show()
+                       Application.DoEvents()
+                       CallPrivate(f, "psubStepTwo", New ArrayList From {Join({"Parking deposit", "01/01/2027", "300.00", "12"}, vbTab)})
+                       CallPrivate(f, "psubStepThree")
+                   End Using
+                   Dim l As List(Of String()) = MasterLines()
+                   Assert.Equal(iBefore + 1, l.Count)
+                   Assert.Equal({"Parking deposit", "300.00", "12"}, {l(iBefore)(1), l(iBefore)(4), l(iBefore)(7)})
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub ImportFromCsvAddsItsRows()
         RunSta(Sub()
