@@ -614,9 +614,13 @@ Partial Public Class ExcelTests
         saLine(2) = Format(CDec(saLine(2)) - 100D, "#,##0.00")
         alMarch(iLine) = String.Join("\", saLine)
         File.WriteAllLines(sHistory, alMarch)
-        ImportMcaFile("202404Deals.txt", New Date(2024, 4, 30), Sub(f) Return)
+        Dim alTexts As New List(Of String)
+        ImportMcaFile("202404Deals.txt", New Date(2024, 4, 30), Sub(f) alTexts.AddRange(CType(Member(f, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(r) r.Text.Trim())))
         Assert.Equal(dApril + 100D, CDec(line("202404", "M1002")(2)))
         Assert.Equal(dAprilOther, CDec(line("202404", "M1001")(2)))
+        ' The catch-up is listed as an adjustment to prior period income, with its journal voucher.
+        Assert.Contains("Plus column ""Adjustments"" to prior period Income", alTexts)
+        Assert.Contains("Journal Voucher for Income", alTexts)
     End Sub
 
     ' 584 with payments allowed (MCAparams.txt, first letter T) and no payments file read: the
