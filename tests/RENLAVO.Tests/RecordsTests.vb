@@ -587,6 +587,35 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' M9: the Subtotal Fields hold at most five fields (the default limit): six are refused,
+    ' five are taken.
+    <Fact>
+    Public Sub MyReportsRefusesMoreSubtotalFieldsThanTheLimit()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   Dim bSix As Boolean = True
+                   Dim bFive As Boolean = False
+                   Using d As New ScreenDriver
+                       d.OnScreen(GetType(FieldsMyReports), Sub(screen As Form) screen.BeginInvoke(Sub()
+                                                                                                     Dim fields As FieldsMyReports = CType(screen, FieldsMyReports)
+                                                                                                     fields.TboxName.Text = "1,2,6,13,14,15"
+                                                                                                     bSix = CBool(CallPrivate(screen, "pfunCleanUpSubtotals"))
+                                                                                                     fields.TboxName.Text = "1,2,6,13,14"
+                                                                                                     bFive = CBool(CallPrivate(screen, "pfunCleanUpSubtotals"))
+                                                                                                     fields.TboxDescription.Text = "Five subtotals"
+                                                                                                     CallPrivate(screen, "psubF4")
+                                                                                                 End Sub))
+                       Dim f As New SetupEditMyReports
+                       f.Show()
+                       Application.DoEvents()
+                       CallPrivate(f, "psubCreateNewRecord", 0)
+                       CallPrivate(f, "psubF4")
+                   End Using
+                   Assert.False(bSix)
+                   Assert.True(bFive)
+               End Sub)
+    End Sub
+
     ' M10: a value and description entered in the GL names Description File are saved to it by
     ' Finished, also after Print Descriptions.
     <Fact>
