@@ -14,6 +14,8 @@ Partial Public Class FormReport
         Dim myCrtN As Boolean
         qsubSetFormSizes(Me)
         If smPrintOptions = "" Then smPrintOptions = "00000"
+        ' Options shorter than five characters fall back to " 0001", which shows only the screen
+        ' totals choice.
         If Len(smPrintOptions) < 5 Then smPrintOptions = " 0001"
         ' Positions 1 to 4 of smPrintOptions are flags: print detail, print totals, screen detail,
         ' screen totals; position 0 is not read. The Substring calls need at least five
@@ -161,10 +163,6 @@ Partial Public Class FormReport
         btnEscape.Width = 80
         btnEscape.Left = PanelFields.Left
         btnEscape.Visible = True
-
-        ' Options shorter than five characters fall back to " 0001", which shows only the screen
-        ' totals choice.
-        If Len(smPrintOptions) < 5 Then smPrintOptions = " 0001"
 
         ' Reports 97 and 99 always replace the stored options with " 0010", so only the screen
         ' detail choice is shown. This matches the F4 key handling, which only acts for these two

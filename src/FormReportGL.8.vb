@@ -9,7 +9,13 @@ Partial Public Class FormReportGL
         ' An empty option string would make the Substring calls below throw, so it becomes
         ' "00000", with every option off.
         If smPrintOptions = "" Then smPrintOptions = "00000"
+        ' Print options are read by position: 1 print records, 2 print totals, 3 screen records, 4
+        ' screen totals, where "1" turns the option on. Position 0 is never read. This default of
+        ' " 0001" leaves only screen totals.
         If Len(smPrintOptions) < 5 Then smPrintOptions = " 0001"
+        ' Reports 97 and 99 get " 0010", which leaves screen records as the only output. This
+        ' matches the F4 key, which for these two reports runs the screen records handler. It is
+        ' set before the labels below are placed from the options.
         If imReportNumber = 97 Or imReportNumber = 99 Then smPrintOptions = " 0010"
         ' When records output is on and both totals options are off, the records labels move up to
         ' the F1 row and the totals caption is hidden.
@@ -145,19 +151,6 @@ Partial Public Class FormReportGL
         btnEscape.Width = 80
         btnEscape.Left = PanelFields.Left
         btnEscape.Visible = True
-
-        ' Print options are read by position: 1 print records, 2 print totals, 3 screen records, 4
-        ' screen totals, where "1" turns the option on. Position 0 is never read. This default of
-        ' " 0001" leaves only screen totals.
-        If Len(smPrintOptions) < 5 Then smPrintOptions = " 0001"
-        ' Reports 97 and 99 get " 0010", which leaves screen records as the only output. This
-        ' matches the F4 key, which for these two reports runs the screen records handler.
-        Select Case imReportNumber
-            Case 97
-                smPrintOptions = " 0010"
-            Case 99
-                smPrintOptions = " 0010"
-        End Select
 
         If smPrintOptions.Substring(1, 1) = "1" Then
             LabelPrintRecords.Visible = True
