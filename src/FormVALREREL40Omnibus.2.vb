@@ -148,18 +148,13 @@ Partial Public Class FormVALREREL40Omnibus
                             .SubItems.Add(samRecord(1))
 
                             ' MUST ALSO BE CAPTURING WEIGHTED RATE USING ON MONTH ENDING RECORDS
-                            Try
-
-                                ' Both products are worked out before either weight is added. A bad
-                                ' rate or weight passes on to the row Try, so the row is skipped
-                                ' before it is listed and neither weight takes it.
-                                Dim dRowWeight As Double = (CDbl(samRecord(1)) * CDbl(samRecord(2)))
-                                Dim dRowWeightEff As Double = (CDbl(samRecord(16)) * CDbl(samRecord(2)))
-                                dWeight += dRowWeight
-                                dWeightEff += dRowWeightEff
-                            Catch ex As Exception
-                                Throw
-                            End Try
+                            ' Both products are worked out before either weight is added. A bad
+                            ' rate or weight passes on to the row Try, so the row is skipped
+                            ' before it is listed and neither weight takes it.
+                            Dim dRowWeight As Double = (CDbl(samRecord(1)) * CDbl(samRecord(2)))
+                            Dim dRowWeightEff As Double = (CDbl(samRecord(16)) * CDbl(samRecord(2)))
+                            dWeight += dRowWeight
+                            dWeightEff += dRowWeightEff
 
                             Dim bt As Integer = 3 ' total accum row
                             Dim dDiscount As Double = 0 ' <= this will load the discount
