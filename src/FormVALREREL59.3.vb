@@ -96,7 +96,7 @@ Partial Public Class FormVALREREL59
                     ' The "C" row is the header and is always the first entry in alGraph.
                     alGraph.Add(sGraphData)
 
-                    Dim adSubtotalArray(10) As Double
+                    Dim adSubtotalArray(8) As Double
 
                     For iPaintF11 = 0 To almRecords.Count - 1
 
