@@ -620,9 +620,9 @@ Partial Public Class FormVALREREL59
                         iloc = 0
                         If Trim(vaReturn(imFeeNums)) <> System.String.Empty Then
                             Try
-                                ' A subtotal prints only when a running total in columns 1-4 has
-                                ' grown past the group's first line. For example, with a first
-                                ' line of 100 and a second of 50, 150 > 100 prints it; a lone line
+                                ' A subtotal prints only when a running total in columns 1-4
+                                ' differs from the group's first line. For example, with a first
+                                ' line of 100 and a second of 50, 150 <> 100 prints it; a lone line
                                 ' does not.
                                 If UCase(vaReturn(imFeeNums)) = "BL" Then
                                     Dim imTemp As Integer
@@ -630,7 +630,7 @@ Partial Public Class FormVALREREL59
 
                                     bmSubtotals = False
                                     For imTemp = 1 To 4
-                                        If dfeetotals(imTemp) > dFeeSub(imTemp) Then
+                                        If dfeetotals(imTemp) <> dFeeSub(imTemp) Then
                                             bmSubtotals = True
                                             Exit For
                                         End If
@@ -761,11 +761,10 @@ Partial Public Class FormVALREREL59
                         End If
                     Next
 
-                    ' smHaccrualDataLine must have at least three characters, meaning some FOR
-                    ' group was read. Otherwise Substring throws into the outer Catch and the
-                    ' preview is skipped. A match means the fees ended on the fiscal-year closing
-                    ' month, so those totals print and restart.
-                    If UCase(smHaccrualDataLine.Substring(0, 3)) = UCase(modFunGetAlphaMonth(ChangeDateToMDY(modAddTime(modGetDate(sStartDate, True), 11, 1)))) Then
+                    ' smHaccrualDataLine is empty when no FOR group was read, and then no
+                    ' fiscal-year totals print here. A match means the fees ended on the
+                    ' fiscal-year closing month, so those totals print and restart.
+                    If UCase(Microsoft.VisualBasic.Left(smHaccrualDataLine, 3)) = UCase(modFunGetAlphaMonth(ChangeDateToMDY(modAddTime(modGetDate(sStartDate, True), 11, 1)))) Then
                         Try
                             RD(0) = "     Fiscal Year Totals"
                             RD(1) = Format(t5, "#,##0.00")
@@ -953,7 +952,7 @@ Partial Public Class FormVALREREL59
             Dim bm2_13 As Boolean
 
             ' The printer and landscape flags are saved, forced for a landscape preview, and
-            ' restored after the form opens. An exception from the open skips the restore.
+            ' restored after the form opens. The restore runs even if the open throws.
             bm2_11_3 = bmReportPrinter
             bm2_13 = bmLandscape
             bmLandscape = True 'v2.13
@@ -962,19 +961,23 @@ Partial Public Class FormVALREREL59
             ' value.
             imRVWidthReportNumber = 11
 
-            Call qfunOpenAForm(Me, "REPORTVIEW") 'uh folks we did it.
-            imRVWidthReportNumber = 1
-            bmCancelPBar = False
-            bmReportPrinter = bm2_11_3
-            'v2.11.3 end
-            'v2.13b
-            bmLandscape = bm2_13
-            'v2.13b end
+            Try
+                Call qfunOpenAForm(Me, "REPORTVIEW") 'uh folks we did it.
+            Finally
+                imRVWidthReportNumber = 1
+                bmCancelPBar = False
+                bmReportPrinter = bm2_11_3
+                'v2.11.3 end
+                'v2.13b
+                bmLandscape = bm2_13
+                'v2.13b end
+            End Try
 
 
         Catch ex As Exception
             Dim temp As String
             temp = ex.ToString & smFeed
+            qsubOK(temp & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
 
         ' This runs whether or not the Try failed, so the next report starts with empty shared
