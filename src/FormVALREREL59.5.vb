@@ -139,6 +139,11 @@ Done:
 					End Try
 				End If
 			Catch
+				Try
+					Me.Refresh()
+					qsubOK("Could not open the file.", "Error")
+				Catch
+				End Try
 			End Try
 		End If
 		bTheFileWasImported = False
@@ -393,11 +398,7 @@ Done:
 				sColumn = saFName(32) & " in column K"
 			End If
 			imError = 0
-			If bPassOne = True Then
-				sError = sError & "Invalid column D " & saFName(2) & ": " & sMatDateBox & modErrorMessage(i) & moddata.smFeed
-			Else
-				sError = sError & "Invalid column K " & saFName(2) & ": " & sMatDateBox & modErrorMessage(i) & moddata.smFeed
-			End If
+			sError = sError & "Invalid " & sColumn & ": " & sMatDateBox & modErrorMessage(i) & moddata.smFeed
 		Else
 			samRecord(22) = ChangeToMDY(samRecord(22))
 		End If
