@@ -328,6 +328,7 @@ Partial Public Class FormVALREREL59
         ' view update is ended.
         Call ModDocumentation.psubModDocCreateRichTextBox(RTB2, True, sRTB2)
         Call ModInvokeDelegates.ModInvokeListViewEndUpdate(ListView1)
+        Cursor = Cursors.Default
 
     End Sub
 
