@@ -514,6 +514,7 @@ Partial Public Class FormVALREREL70
                 .SubItems.Add(" ")
                 .SubItems.Add(" ")
             End With
+            ModInvokeListViewAddItem(ListView1, lviX)
         End If
         Dim rvn As String
         rvn = "Discount"
