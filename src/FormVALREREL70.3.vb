@@ -386,14 +386,14 @@ Partial Public Class FormVALREREL70
             Next I
 
             ' Printing always uses the non-report printer setting. The caller's setting is
-            ' restored afterwards, but only on success, because an exception jumps past the
-            ' restore.
+            ' restored afterwards, even when printing fails.
             Dim bSaveprinter As Boolean = bmReportPrinter
             bmReportPrinter = False
-
-            qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-
-            bmReportPrinter = bSaveprinter
+            Try
+                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            Finally
+                bmReportPrinter = bSaveprinter
+            End Try
 
         Catch excpt As System.Exception
             Dim sMsg As String = Err.Description & smFeed & smFeed & excpt.ToString & smFeed
