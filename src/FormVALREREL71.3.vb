@@ -202,31 +202,35 @@ Partial Public Class FormVALREREL71
 
         ' When the yield equals the coupon, there is no premium or discount. A cost basis other
         ' than 100 is then shown as call recognition, and G adds D instead of subtracting it.
-        If CDbl(moddata.samRecord(5)) = CDbl(moddata.samRecord(4)) Then 'yld=coupon
+        Try 'yld vs coupon and cost basis may not parse
+            If CDbl(moddata.samRecord(5)) = CDbl(moddata.samRecord(4)) Then 'yld=coupon
 
-            If CDbl(moddata.samRecord(44)) <> 100 Then 'COSTBASIS
-                If bIAmLoaded = True Or ModDocVALREREL.bmUSCcrossapp = True Then
-                    t = "Call"
-                    itm = t
-                    m = "Recognition"
-                    n = "Recognized"
-                    ListView1.Columns(6).Text = "G=PriorG+D"
+                If CDbl(moddata.samRecord(44)) <> 100 Then 'COSTBASIS
+                    If bIAmLoaded = True Or ModDocVALREREL.bmUSCcrossapp = True Then
+                        t = "Call"
+                        itm = t
+                        m = "Recognition"
+                        n = "Recognized"
+                        ListView1.Columns(6).Text = "G=PriorG+D"
 
-                    ' For example, a cost basis of 102 is above par, so H=Par+G. A cost basis of
-                    ' 98 gives H=Par-G.
-                    If CDbl(moddata.samRecord(44)) > 100 Then 'COSTBASIS
-                        ListView1.Columns(7).Text = "H=Par+G"
+                        ' For example, a cost basis of 102 is above par, so H=Par+G. A cost basis of
+                        ' 98 gives H=Par-G.
+                        If CDbl(moddata.samRecord(44)) > 100 Then 'COSTBASIS
+                            ListView1.Columns(7).Text = "H=Par+G"
 
-                    Else
-                        ListView1.Columns(7).Text = "H=Par-G"
+                        Else
+                            ListView1.Columns(7).Text = "H=Par-G"
+
+                        End If
 
                     End If
 
+
                 End If
-
-
             End If
-        End If
+        Catch ex As Exception
+
+        End Try
 
         itmx = ModListView.pfunLVNewWHITEFiller("Accrual days,")
 
