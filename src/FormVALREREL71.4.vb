@@ -54,7 +54,7 @@ Partial Public Class FormVALREREL71
         '-------------------------------------------------------------------------------------------------------------
         Dim item1 As New ListViewItem("")
         If bShowQuarterlyTotals = True Then
-            sQuarterIn = sQuarterIn & "Quarter total"
+            sQuarterIn = sQuarterIn & " Quarter total"
             item1 = New ListViewItem(sQuarterIn)
             ' Per-subitem BackColor only shows with UseItemStyleForSubItems off.
             item1.UseItemStyleForSubItems = False
@@ -196,6 +196,7 @@ Partial Public Class FormVALREREL71
             Dim Dimension As Integer
             Dimension = alGraph.Count
             Dim InfoData As String = ex.ToString & smFeed
+            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
