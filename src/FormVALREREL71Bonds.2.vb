@@ -914,54 +914,57 @@ Partial Public Class FormVALREREL71Bonds
 
                         ' modPack and modUnpack bracket the VALREREL72 helper calls so their
                         ' changes to shared state are undone. Nothing between them may leave
-                        ' the block; the inner Try keeps exceptions from skipping the restore.
+                        ' the block; the Try with Finally keeps exceptions from skipping the restore.
                         Dim sSavePack As String = modPack()
-
-                        If samRecord(57) = "0" Then
-                            dArrColsBJK(0) = dColBPremiumDiscount
-                        Else
-
-                            sNextDueDate = ModReporting.pfunModReportVALREREL72SetAccrueFromAndNextCouponNextDueDate(arStr(0))
-
-                            ' The first row seeds the pending payment month from
-                            ' samRecord(61).
-                            If i = 0 Then
-                                sPreviousColJPmtDate = samRecord(61)
-
-                            End If
-
-                            dArrColsBJK(0) = modfunVALREREL72GetOneMonthEarnedButNotAccruedInterest(arStr(0)) 'oct is sept J + accrue sept for october
-
-                        End If
-
                         Try
-                            ' When this row's month matches the pending payment month, the row
-                            ' becomes a due-date row. Column J then shows the next due date
-                            ' and the pending month is reloaded.
-                            If modDateYYMM(arStr(0)) = modDateYYMM(sPreviousColJPmtDate) Then
 
-                                bPutDueDateRowHere = True
-                                sColJPaymentDate = sNextDueDate
+                            If samRecord(57) = "0" Then
+                                dArrColsBJK(0) = dColBPremiumDiscount
+                            Else
 
-                                sPreviousColJPmtDate = samRecord(61)
+                                sNextDueDate = ModReporting.pfunModReportVALREREL72SetAccrueFromAndNextCouponNextDueDate(arStr(0))
+
+                                ' The first row seeds the pending payment month from
+                                ' samRecord(61).
+                                If i = 0 Then
+                                    sPreviousColJPmtDate = samRecord(61)
+
+                                End If
+
+                                dArrColsBJK(0) = modfunVALREREL72GetOneMonthEarnedButNotAccruedInterest(arStr(0)) 'oct is sept J + accrue sept for october
 
                             End If
 
-                        Catch ex As Exception
+                            Try
+                                ' When this row's month matches the pending payment month, the row
+                                ' becomes a due-date row. Column J then shows the next due date
+                                ' and the pending month is reloaded.
+                                If modDateYYMM(arStr(0)) = modDateYYMM(sPreviousColJPmtDate) Then
 
+                                    bPutDueDateRowHere = True
+                                    sColJPaymentDate = sNextDueDate
+
+                                    sPreviousColJPmtDate = samRecord(61)
+
+                                End If
+
+                            Catch ex As Exception
+
+                            End Try
+
+                            ' The last row is always a due-date row dated samRecord(61), earning
+                            ' the full monthly interest with no remainder.
+                            If i = alJ.Count - 1 Then
+                                bPutDueDateRowHere = True
+                                sColJPaymentDate = samRecord(61)
+                                dArrColsBJK(0) = CDbl(arStr(2))
+                                dArrColsBJK(2) = 0
+
+                            End If
+
+                        Finally
+                            modUnpack(sSavePack)
                         End Try
-
-                        ' The last row is always a due-date row dated samRecord(61), earning
-                        ' the full monthly interest with no remainder.
-                        If i = alJ.Count - 1 Then
-                            bPutDueDateRowHere = True
-                            sColJPaymentDate = samRecord(61)
-                            dArrColsBJK(0) = CDbl(arStr(2))
-                            dArrColsBJK(2) = 0
-
-                        End If
-
-                        modUnpack(sSavePack)
 
 
                     End If
@@ -2140,37 +2143,34 @@ Partial Public Class FormVALREREL71Bonds
 
                 End If
 
-
-            Else
-
-                ' Feed sequences are removed so the message fits one list cell.
-                smRecalculatingCostBasisEIRerrormessage = smRecalculatingCostBasisEIRerrormessage.Replace(smFeed, "")
-
-                KeyItem = New System.Windows.Forms.ListViewItem(smRecalculatingCostBasisEIRerrormessage)
-
-                With KeyItem
-
-                    .UseItemStyleForSubItems = False
-
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-
-
-
-                    .SubItems(0).BackColor = ModColor.FColors.LblError.BackColor
-
-                End With
-
-                ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, KeyItem)
-
             End If
 
+        Else
 
+            ' Feed sequences are removed so the message fits one list cell.
+            smRecalculatingCostBasisEIRerrormessage = smRecalculatingCostBasisEIRerrormessage.Replace(smFeed, "")
+
+            KeyItem = New System.Windows.Forms.ListViewItem(smRecalculatingCostBasisEIRerrormessage)
+
+            With KeyItem
+
+                .UseItemStyleForSubItems = False
+
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+
+
+
+                .SubItems(0).BackColor = ModColor.FColors.LblError.BackColor
+
+            End With
+
+            ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, KeyItem)
 
         End If
 
