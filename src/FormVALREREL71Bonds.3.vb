@@ -335,7 +335,7 @@ Partial Public Class FormVALREREL71Bonds
 
         Dim sFASBLine As String = ""
 
-        ' If the stream call left an error message, only the header row is added.
+        ' If the stream call left an error message, only the header row and the error row are added.
         If Trim(smRecalculatingCostBasisEIRerrormessage) = "" Then
 
             Dim dTotalDays As Double = 0.0
@@ -517,6 +517,7 @@ Partial Public Class FormVALREREL71Bonds
                                     .SubItems.Add("")
 
                                 End With
+                                ModInvokeListViewAddItem(ListView1, lviWHITEFillerItem)
                             End If
 
                         End If
@@ -889,6 +890,8 @@ Partial Public Class FormVALREREL71Bonds
                                                 Next
                                             End With
 
+                                            ModInvokeListViewAddItem(ListView1, lviWHITEFillerItem)
+
                                         End If
 
                                         If UBound(ssplitIncreaseDetail) > 12 Then
@@ -918,6 +921,8 @@ Partial Public Class FormVALREREL71Bonds
                                                         .SubItems.Add(ssplitIncreaseDetail(14))
 
                                                     End With
+
+                                                    ModInvokeListViewAddItem(ListView1, lviWHITEFillerItem)
 
                                                 End If
                                             Catch ex As Exception
@@ -2247,25 +2252,25 @@ Partial Public Class FormVALREREL71Bonds
                     LabelF6.Visible = False
                 End If
 
-            Else
-                smRecalculatingCostBasisEIRerrormessage = smRecalculatingCostBasisEIRerrormessage.Replace(smFeed, "")
-                lviWHITEFillerItem = New ListViewItem(smRecalculatingCostBasisEIRerrormessage)
-                lviWHITEFillerItem.UseItemStyleForSubItems = False
-                With lviWHITEFillerItem
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-                    .SubItems.Add("")
-
-                    lviWHITEFillerItem.SubItems.Item(0).BackColor = FColors.LblError.BackColor
-
-                End With
-                ModInvokeListViewAddItem(ListView1, lviWHITEFillerItem)
             End If
 
+        Else
+            smRecalculatingCostBasisEIRerrormessage = smRecalculatingCostBasisEIRerrormessage.Replace(smFeed, "")
+            lviWHITEFillerItem = New ListViewItem(smRecalculatingCostBasisEIRerrormessage)
+            lviWHITEFillerItem.UseItemStyleForSubItems = False
+            With lviWHITEFillerItem
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+                .SubItems.Add("")
+
+                lviWHITEFillerItem.SubItems.Item(0).BackColor = FColors.LblError.BackColor
+
+            End With
+            ModInvokeListViewAddItem(ListView1, lviWHITEFillerItem)
         End If
 
         ' Everything from here on runs on every path, including when the stream returned an error.
