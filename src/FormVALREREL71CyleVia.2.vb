@@ -635,11 +635,14 @@ Partial Public Class FormVALREREL71CyleVia
 
         End If
 
-        If CDbl(samRecord(5)) = CDbl(samRecord(4)) AndAlso CDbl(samRecord(44)) <> 100 Then
-            If bIAmLoaded Or bmUSCcrossapp Then
-                Dim dPercentCalled As Double = CDbl(samRecord(44))
+        Try
+            If CDbl(samRecord(5)) = CDbl(samRecord(4)) AndAlso CDbl(samRecord(44)) <> 100 Then
+                If bIAmLoaded Or bmUSCcrossapp Then
+                    Dim dPercentCalled As Double = CDbl(samRecord(44))
+                End If
             End If
-        End If
+        Catch
+        End Try
 
         ' Each header row is one label plus seven subitems, matching columns 0 to 7.
         lvItem1 = pfunLVNewWHITEFiller("Accrual days,")
