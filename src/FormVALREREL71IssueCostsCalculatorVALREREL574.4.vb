@@ -494,7 +494,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
 
             Try
                 ' Element 0 picks the totals mode: F gives none, A gives annual, T turns quarterly
-                ' off. Element 1 is the fiscal year-end month. Element 2 is a totals-only flag.
+                ' on. Element 1 is the fiscal year-end month. Element 2 is a totals-only flag.
                 ' Any failure while reading leaves the defaults above in place.
                 arrySamOut = modDataFunReadAnyFile(sQuarterFile, "Input Data")
                 If arrySamOut.Count > 0 Then
@@ -511,8 +511,8 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
                             CB2.Checked = True
                             bShowAnnualTotals = True
                         Case "T"
-                            CB1.Checked = False
-                            bShowQuarterlyTotals = False
+                            CB1.Checked = True
+                            bShowQuarterlyTotals = True
 
                     End Select
                 End If
@@ -527,8 +527,8 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
                 End If
                 If arrySamOut.Count > 2 Then
                     If arrySamOut(2) = "T" Then
-                        CBTotalsOnly.Checked = False
-                        bTotalsOnly = False
+                        CBTotalsOnly.Checked = True
+                        bTotalsOnly = True
 
                     End If
                 End If
