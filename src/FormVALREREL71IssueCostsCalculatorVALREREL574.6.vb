@@ -770,6 +770,9 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
 											.SubItems.Add(sIncrease(9))
 											.SubItems.Add(sIncrease(10))
 										End With
+										If bTotalsOnly = False Then
+											Call ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, LVI)
+										End If
 									End If
 									If UBound(sIncrease) > 12 Then
 										Try
@@ -792,6 +795,9 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
 													.SubItems.Add(sIncrease(12))
 													.SubItems.Add(sIncrease(14))
 												End With
+												If bTotalsOnly = False Then
+													Call ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, LVI)
+												End If
 											End If
 										Catch ex As Exception
 											ex.ToString()
@@ -947,6 +953,22 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
 						ex.ToString()
 					End Try
 					
+					' Blank or non-numeric fields 1 to 4 become "0", so the CDbl calls below do
+					' not throw.
+					Dim iField As Integer = 0
+					For iField = 1 To 4
+						If Trim(sAddOutput(iField)) = "" Then
+							sAddOutput(iField) = "0"
+						Else
+							Try
+								Dim dTest As Decimal = CDec(sAddOutput(iField))
+							Catch ex As Exception
+								ex.ToString()
+								sAddOutput(iField) = "0"
+							End Try
+						End If
+					Next iField
+					
 					dSummaryInterestCollected += CDec(sAddOutput(1))
 					dSummaryInterestPaid += CDec(sAddOutput(2))
 					dSummaryAccrual += CDec(sAddOutput(3))
@@ -972,22 +994,6 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
 						sSource = sSource & cmChar & ListView1.Items(ListView1.Items.Count - 1).SubItems(iSubItem).Text
 					Next iSubItem
 					alGraph.Add(sSource)
-					
-					' Blank or non-numeric fields 1 to 4 become "0", so the CDbl calls below do
-					' not throw.
-					Dim iField As Integer = 0
-					For iField = 1 To 4
-						If Trim(sAddOutput(iField)) = "" Then
-							sAddOutput(iField) = "0"
-						Else
-							Try
-								Dim dTest As Decimal = CDec(sAddOutput(iField))
-							Catch ex As Exception
-								ex.ToString()
-								sAddOutput(iField) = "0"
-							End Try
-						End If
-					Next iField
 					
 					dLV1ColCGrandTotal += CDbl(sAddOutput(1))
 					dLV1ColDGrandTotal += CDbl(sAddOutput(2))
