@@ -830,6 +830,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
                                                 .SubItems(iBackColorIndex).BackColor = ModColor.FColors.LblControl.BackColor
                                             Next
                                         End With
+                                        If bTotalsOnly = False Then ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
                                     End If
 
                                     If UBound(arrIncreaseRow) > 12 Then
@@ -852,6 +853,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
                                                     .SubItems.Add(arrIncreaseRow(12))
                                                     .SubItems.Add(arrIncreaseRow(14))
                                                 End With
+                                                If bTotalsOnly = False Then ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
 
                                             End If
                                         Catch ex As Exception
@@ -921,22 +923,24 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
                         Else
                             .SubItems.Add("")
                         End If
-                        ' On the final period under the D option, column C becomes the running sum
+                        ' On the final period under the D option, column C shows the running sum
                         ' of C, which already includes this period; with 100, 200 and 300 in C the
                         ' last row shows 600.00.
+                        Dim sColumnC As String = arrParLine(2)
                         If moddata.samRecord(IND64_sSAMMarkSweepOption) = "D" AndAlso iLineNumber >= aFASBConvertiblePar2Array.Count - 1 Then
-                            arrParLine(2) = Format(dParSchedulePriorPrincipal, "#,##0.00")
+                            sColumnC = Format(dParSchedulePriorPrincipal, "#,##0.00")
                         End If
-                        If CDec(arrParLine(2)) <> 0 Then
-                            .SubItems.Add(arrParLine(2))
+                        If CDec(sColumnC) <> 0 Then
+                            .SubItems.Add(sColumnC)
                         Else
                             .SubItems.Add("")
                         End If
                         If CDec(arrParLine(3)) <> 0 Then
                             If moddata.samRecord(IND64_sSAMMarkSweepOption) = "D" Then
-                                arrParLine(3) = ""
+                                .SubItems.Add("")
+                            Else
+                                .SubItems.Add(arrParLine(3))
                             End If
-                            .SubItems.Add(arrParLine(3))
                         Else
                             .SubItems.Add("")
                         End If
