@@ -1370,7 +1370,12 @@ Partial Public Class FormVALREREL72Bonds
                                 Item.UseItemStyleForSubItems = False
                                 Item.SubItems(0).BackColor = FColors.LblError.BackColor
                                 ModInvokeListViewAddItem(ListView1, Item)
+                                If sScheduleTotalLines <> "" Then sScheduleTotalLines &= smdot
+                                sScheduleTotalLines &= Item.SubItems(0).Text
                                 iAmScheduleTotalLines += 1
+                                For iq As Integer = 1 To Item.SubItems.Count - 1
+                                    sScheduleTotalLines &= cmChar & Item.SubItems(iq).Text
+                                Next
                                 ' For multi-month runs the cancel flag is set instead of
                                 ' showing a message box.
                                 If iWasNumberOfCalendarMonthsToCalculate > 1 Then
@@ -1406,6 +1411,7 @@ Partial Public Class FormVALREREL72Bonds
                                     .SubItems.Add("")      'discounts 14
                                     Item.UseItemStyleForSubItems = False
                                     ModInvokeListViewAddItem(ListView1, Item)
+                                    iAmScheduleTotalLines += 1
                                 End With
                             End If
                         End If
