@@ -1110,7 +1110,6 @@ Partial Public Class FormVALREREL72Bonds
                                         If samRecord(59) = "" Then
                                             samRecord(59) = sCalcDate
                                             bMatured = True
-                                            samRecord(59) = smVALREREL72BondWasPaidOffDate
                                             samRecord(60) = "Par is zero"
                                         End If
                                     Else
