@@ -435,9 +435,9 @@ Partial Public Class FormVALREREL72Bonds
                     If bCostBasisInitialFileImportGenerateYTD Then
                         Dim iMonth As Integer = CInt(smDate.Substring(0, 2))
                         Try
-                            ' Index 11 is 12 months. This runs after the restore above, so the YTD
-                            ' pass overrides the remembered month count.
-                            CBFontSize.SelectedIndex = 11
+                            ' Index iMonth - 1 is January through the calendar month. This runs after
+                            ' the restore above, so the YTD pass overrides the remembered month count.
+                            CBFontSize.SelectedIndex = iMonth - 1
                             Dim eventArgs As New EventArgs
                             CBFontSize_SelectionChangeCommitted(CBFontSize, eventArgs)
                         Catch
