@@ -1319,11 +1319,15 @@ Partial Public Class FormVALREREL72CyleVia
                                         .SubItems.Add("")
                                         .SubItems.Add("")
                                     End With
+                                    ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
                                     If sScheduleTotalLines <> "" Then
-
+                                        sScheduleTotalLines &= smdot
                                     End If
+                                    sScheduleTotalLines &= lvi.SubItems(0).Text
+                                    iAmScheduleTotalLines += 1
 
                                     For iFirstCount = 1 To lvi.SubItems.Count - 1
+                                        sScheduleTotalLines &= cmChar & lvi.SubItems(iFirstCount).Text
                                     Next
 
                                 End If
@@ -1387,7 +1391,12 @@ Partial Public Class FormVALREREL72CyleVia
                             lvi.UseItemStyleForSubItems = False
                             lvi.SubItems(0).BackColor = ModColor.FColors.LblError.BackColor
                             ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
+                            If sScheduleTotalLines <> "" Then sScheduleTotalLines &= smdot
+                            sScheduleTotalLines &= lvi.SubItems(0).Text
                             iAmScheduleTotalLines += 1
+                            For iFirstCount = 1 To lvi.SubItems.Count - 1
+                                sScheduleTotalLines &= cmChar & lvi.SubItems(iFirstCount).Text
+                            Next
                             ' Runs covering more than one calendar month set the cancel flag
                             ' instead of showing the dialog.
                             If iWasNumberOfCalendarMonthsToCalculate > 1 Then
@@ -1417,6 +1426,8 @@ Partial Public Class FormVALREREL72CyleVia
                             End With
 
                             lvi.UseItemStyleForSubItems = False
+                            ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
+                            iAmScheduleTotalLines += 1
                         End If
 
 
