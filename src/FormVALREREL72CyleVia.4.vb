@@ -1196,7 +1196,7 @@ Partial Public Class FormVALREREL72CyleVia
                                                 If modDateYYMM(saLiness(0)) > modDateYYMM(sCalcDate) Then Exit For
                                                 dMyCouponInterest += CDec(saLiness(2))
                                                 iss += CDbl(saLiness(20))
-                                                iam += CDbl(saLiness(20))
+                                                iam += CDbl(saLiness(21))
                                                 itb += CDbl(saLiness(22))
                                             End If
                                         Next
@@ -1267,7 +1267,6 @@ Partial Public Class FormVALREREL72CyleVia
                                         '*******************************************************
                                         samRecord(59) = sCalcDate
                                         bEarlyRedeemOrCalledWasDone = True
-                                        samRecord(59) = smVALREREL72BondWasPaidOffDate
                                         samRecord(60) = "Par is zero"
                                     End If
                                 Else
