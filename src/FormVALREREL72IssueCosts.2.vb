@@ -112,7 +112,7 @@ Partial Public Class FormVALREREL72IssueCosts
                     .SubItems.Add(sRateText2)     'reports Premium or Disc rate in total
                     .SubItems.Add(sTRCtype)
                     ' Zero values show as blank cells rather than 0.00. Column 14 is shown or
-                    ' blanked together with column 13.
+                    ' blanked on its own value.
                     If dGroupTotals(ll, 11) <> 0 Then
                         .SubItems.Add(Format(dGroupTotals(ll, 11), "#,##0.00"))
                     Else
@@ -125,9 +125,12 @@ Partial Public Class FormVALREREL72IssueCosts
                     End If
                     If dGroupTotals(ll, 13) <> 0 Then
                         .SubItems.Add(Format(dGroupTotals(ll, 13), "#,##0.00"))
-                        .SubItems.Add(Format(dGroupTotals(ll, 14), "#,##0.00"))
                     Else
                         .SubItems.Add("")
+                    End If
+                    If dGroupTotals(ll, 14) <> 0 Then
+                        .SubItems.Add(Format(dGroupTotals(ll, 14), "#,##0.00"))
+                    Else
                         .SubItems.Add("")
                     End If
                 End With
