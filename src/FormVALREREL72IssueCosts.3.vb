@@ -1149,7 +1149,6 @@ processdataload:
                                     If samRecord(59) = "" Then
                                         samRecord(59) = sCalcDate
                                         bBondIsPaidOff = True
-                                        samRecord(59) = smVALREREL72BondWasPaidOffDate
                                         samRecord(60) = "Par is zero"
                                     End If
                                 Else
