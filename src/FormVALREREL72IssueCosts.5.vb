@@ -115,8 +115,8 @@ Partial Public Class FormVALREREL72IssueCosts
                             End If
                         Case 3
                             ' Accrued interest is refused while only issue costs are being
-                            ' imported. Exit Sub also skips all the resets at the end of this
-                            ' method.
+                            ' imported. Nothing prints, but the resets at the end of this
+                            ' method still run.
                             If Not bmVALREREL72DoingIssueCostsAndImportingIssueCostsOnly Then
 
                                 sExtraReportTitle = "" ' Means do not change the m.mSTitle
@@ -132,7 +132,7 @@ Partial Public Class FormVALREREL72IssueCosts
                                 End If
                             Else
                                 qsubOK("Invalid selection", "Selection is invalid")
-                                Exit Sub
+                                sResp = "C"
                             End If
 
 
