@@ -634,6 +634,7 @@ Partial Public Class FormVALREREL72IssueCosts
                 ' A failure while sorting sets the cancel flag, so nothing after it is shown or
                 ' posted.
                 Dim sMsg As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sMsg)
                 bmCancelPBar = True
             End Try
         End If
