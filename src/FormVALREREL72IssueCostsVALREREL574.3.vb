@@ -522,9 +522,9 @@ Private Sub psubFillListViewForBonds()
                                             dGroupTotals(3, 9) += CDbl(samRecord(26)) * CDbl(samRecord(16))
                                             dtotals(3, 9) += CDbl(samRecord(26)) * CDbl(samRecord(16))
 
-                                            ' The maturity test here uses field 8. The row 4
-                                            ' branch below uses field 26 instead.
-                                            If CDbl(samRecord(8)) <= 0 Then
+                                            ' The maturity test here uses field 26, as does the
+                                            ' row 4 branch below.
+                                            If CDbl(samRecord(26)) <= 0 Then
                                                 bSomeRecordsHaveMatured = True
                                                 Dim iWderecs As Integer
                                                 iWderecs = lvwAddme.SubItems.Count - 1
@@ -1003,6 +1003,7 @@ Private Sub psubFillListViewForBonds()
                                 .SubItems.Add("")
                                 .SubItems.Add("")
                             End With
+                            ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwAddme)
                         End If
 
 
