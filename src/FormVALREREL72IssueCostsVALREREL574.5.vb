@@ -1018,8 +1018,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                                             If sRTB2 <> "" Then
                                                                 sRTB2 = sRTB2 & "   Sheet: " & sWorksheetName & moddata.smFeed
                                                                 ' In multi-sheet imports the reported row is the
-                                                                ' worksheet row plus the pasted row index.
-                                                                sRTB2 = sRTB2 & "     Row: " & CInt(sWorksheetRow) + idorowForPRs & moddata.smFeed
+                                                                ' master's worksheet row plus the offset from its pasted row.
+                                                                sRTB2 = sRTB2 & "     Row: " & CInt(sWorksheetRow) + (idorowForPRs - idorow) & moddata.smFeed
                                                                 bThereWereErrors = True
                                                             End If
                                                         End If
@@ -1256,7 +1256,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             If moddata.alExcelFileNamesAndSheets.Count < 2 Then
                 sRTB2 = sRTB2 & cmRed & cmBold & "ERROR for record on Row " & idorow & moddata.smFeed
             Else
-                sRTB2 = sRTB2 & cmRed & cmBold & "ERROR for: " & sPart(0) & moddata.smFeed
+                sRTB2 = sRTB2 & cmRed & cmBold & "ERROR for: " & sPart(1) & moddata.smFeed
                 If sRTB2 <> "" Then
                     sRTB2 = sRTB2 & "   Sheet: " & sWorksheetName & moddata.smFeed
                     sRTB2 = sRTB2 & "     Row: " & sWorksheetRow & moddata.smFeed
