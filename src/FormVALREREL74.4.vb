@@ -423,7 +423,7 @@ Partial Public Class FormVALREREL74
                                         dDate = ""
                                     ElseIf modDateYYYY(dDate) >= modDateYYYY(samRecord(22)) Then
                                         smr += sinvalidColn & isamRecord + 1 & " Call Date: " & ShowAnyDate(dDate) & _
-                                        " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(12)) & smFeed
+                                        " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(22)) & smFeed
                                         imError = 0
                                         dDate = ""
                                     End If
