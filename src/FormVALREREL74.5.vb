@@ -100,6 +100,8 @@ Partial Public Class FormVALREREL74
         salPage.Add(cmLineOne)
         salPage.Add(modfunUSCname(smUSCchoice) & cmPageNumber)
         imTitleLines = 4
+        Dim bSaveReportPrinter As Boolean = bmReportPrinter
+        Dim bSaveLandscape As Boolean = bmLandscape
 
         Try
 
@@ -214,7 +216,7 @@ Partial Public Class FormVALREREL74
                 s = s & ",4,4"
             End If
 
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 s = s & ",4,4"
             End If
 
@@ -315,9 +317,6 @@ Partial Public Class FormVALREREL74
 
             ' Printing always runs landscape on the non-report printer. The user's two settings
             ' are put back afterwards.
-            Dim bSaveReportPrinter As Boolean = bmReportPrinter
-            Dim bSaveLandscape As Boolean = bmLandscape
-
             bmLandscape = True
 
             bmReportPrinter = False
@@ -342,6 +341,8 @@ Partial Public Class FormVALREREL74
 
         Catch ex As Exception
 
+            bmReportPrinter = bSaveReportPrinter
+            bmLandscape = bSaveLandscape
             Dim msg As String
             msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             qsubOK(msg & qfunPadForBiggerMsgBox(100), "An error occurred")
@@ -448,7 +449,7 @@ Partial Public Class FormVALREREL74
 
                     alGraph.Add(smText)
 
-                    ReDim Group(10)
+                    ReDim Group(8)
 
                     Dim sText As String
 
@@ -465,8 +466,8 @@ Partial Public Class FormVALREREL74
                             modUnpack(almRecords(imRecord))
 
                             ' With RB9 checked, records whose begin month is later than the
-                            ' amortize-thru date are left out of the detail rows, but the T line's
-                            ' count below is still almRecords.Count.
+                            ' amortize-thru date are left out of the detail rows and of the T
+                            ' line's count below.
                             If RB9.Checked AndAlso _
                                     modDateYYMM(samRecord(3)) > modDateYYMM(sParAmortizeThruDate) Then
                                 Exit For
@@ -537,7 +538,7 @@ Partial Public Class FormVALREREL74
                             smText = smText & "\" & samRecord(32)      '   group
                             smText = smText & "\" & samRecord(41)   '   YY
                             '   mat year
-                            smText = smText & "\" & sText2.Substring(6, 4)
+                            smText = smText & "\" & If(sText2 = "", "<blank value>", sText2.Substring(6, 4))
 
                             smText = smText & cmChar
                             smText = smText & cmChar & "1"
@@ -623,7 +624,7 @@ Partial Public Class FormVALREREL74
 
                     Next imRecord
 
-                    smText = "T" & cmChar & cmChar & cmChar & almRecords.Count
+                    smText = "T" & cmChar & cmChar & cmChar & (alGraph.Count - 1)
 
                     Dim Ubnd As Integer
                     Ubnd = UBound(Group)
