@@ -170,7 +170,7 @@ Partial Public Class FormVALREREL74
                             ' s holds the last row that was split, which is the row past the
                             ' ending period when the loop stopped early. Field 13 gains three more
                             ' smdot separated parts.
-                            samRecord(13) &= smdot & Format(dTotalInterest, "#,##0.00") & smdot & s(10) & smdot & sAccrualJVisFor
+                            samRecord(13) &= smdot & Format(dTotalInterest, "#,##0.00") & smdot & If(s Is Nothing, "", s(10)) & smdot & sAccrualJVisFor
                             samRecord(9) = s3333(1)
                             samRecord(10) = s3333(2)
                             samRecord(3) = sSaveDescription 'rev 19-may-14
@@ -377,6 +377,7 @@ Partial Public Class FormVALREREL74
                 ' skips the viewer, the voucher and the posting file.
                 Dim s As String
                 s = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, s)
                 bmCancelPBar = True
             End Try
 
