@@ -465,7 +465,8 @@ Partial Public Class FormVALREREL74
         End If
 
         If pfuntesttextboxes = "" Then
-            ' Only the year parts are compared, and only when every field so far is valid.
+            ' The full dates are compared (modDateYYYY gives YYYYMMDD), and only when every field so
+            ' far is valid.
             If moddata.modDateYYYY(moddata.samRecord(3)) > moddata.modDateYYYY(moddata.samRecord(22)) Then
                 pfuntesttextboxes = pfuntesttextboxes & "Maturity date must be greater than Begin date." & moddata.smFeed
                 pfuntesttextboxes = pfuntesttextboxes & "   " & TboxTerm.Text & " TO " & TboxIncome.Text & moddata.smFeed
