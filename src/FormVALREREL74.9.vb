@@ -230,6 +230,9 @@ Partial Public Class FormVALREREL74
                 If LabelF2.Visible = False Then
                     Exit Sub
                 End If
+                Dim ee As New EventArgs
+                Call btnf2_Click(sender, ee)
+                Exit Sub
             Case "114"
                 If LabelF3.Visible = False Then
                     Exit Sub
