@@ -755,26 +755,30 @@ Partial Public Class FormVALREREL76
         End Try
 
         ' A call price of exactly 100 hides column 4 and replaces its heading text.
-        If CType(samRecord(44), Double) = 100 Then
-            bShowColumn4 = False
-            ListView1.Columns(4).Text = "E"
-        End If
-
-        ' The call headings apply only when both values are equal, the call price is not 100, and
-        ' the form is loaded or cross-app. A call price above 100 adds F to par, and below 100
-        ' subtracts it.
-        If CType(samRecord(5), Double) = CType(samRecord(4), Double) AndAlso CType(samRecord(44), Double) <> 100 AndAlso (bIAmLoaded Or bmUSCcrossapp) Then
-            smdisc = "Call"
-            smdisc1 = smdisc
-            smaccretion = "Recognition"
-            smbalance = "Recognized"
-            ListView1.Columns(5).Text = "F=PriorF+D"
-            If CType(samRecord(44), Double) > 100 Then
-                ListView1.Columns(6).Text = "G=Par+F"
-            Else
-                ListView1.Columns(6).Text = "G=Par-F"
+        ' A blank call price (none entered) throws here and leaves the headings as they are.
+        Try
+            If CType(samRecord(44), Double) = 100 Then
+                bShowColumn4 = False
+                ListView1.Columns(4).Text = "E"
             End If
-        End If
+
+            ' The call headings apply only when both values are equal, the call price is not 100, and
+            ' the form is loaded or cross-app. A call price above 100 adds F to par, and below 100
+            ' subtracts it.
+            If CType(samRecord(5), Double) = CType(samRecord(4), Double) AndAlso CType(samRecord(44), Double) <> 100 AndAlso (bIAmLoaded Or bmUSCcrossapp) Then
+                smdisc = "Call"
+                smdisc1 = smdisc
+                smaccretion = "Recognition"
+                smbalance = "Recognized"
+                ListView1.Columns(5).Text = "F=PriorF+D"
+                If CType(samRecord(44), Double) > 100 Then
+                    ListView1.Columns(6).Text = "G=Par+F"
+                Else
+                    ListView1.Columns(6).Text = "G=Par-F"
+                End If
+            End If
+        Catch
+        End Try
 
 
         lvi = New ListViewItem("Accrual days,")
