@@ -518,10 +518,11 @@ Partial Public Class FormVALREREL78
                                     If dCallPrice < 200.0# Then    'it has NOT been reduced to "percent of par"
                                         samRecord(44) = Format(dCallPrice, "#.00000")
                                     Else
-                                        samRecord(44) = Format((dCallPrice / CDbl(samRecord(2))) * 100.0#, "#.00000")  'billions of dollar calls will cause samRecord(2) to be larger than 100
+                                        dCallPrice = (dCallPrice / CDbl(samRecord(2))) * 100.0#
+                                        samRecord(44) = Format(dCallPrice, "#.00000")  'billions of dollar calls will cause samRecord(2) to be larger than 100
                                     End If
                                     ' The type is assigned only when none is set yet. Note
-                                    ' that dCallPrice is compared before any conversion to
+                                    ' that dCallPrice is compared after any conversion to
                                     ' percent.
                                     If dCallPrice <> 100.0# Then    'only mess if it is NOT the default value
                                         Select Case samRecord(6)
