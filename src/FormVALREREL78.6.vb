@@ -126,8 +126,9 @@ Partial Public Class FormVALREREL78
                             End Try
                             ' saPayment is the last row split: the first row past the thru month
                             ' when the loop exits early, otherwise the final row of the stream.
-                            ' Its column 10 is appended to the debit line below.
-                            Dim sWasInt As String = saPayment(10) 'VALREREL70012
+                            ' Its column 10, when present, is appended to the debit line below.
+                            Dim sWasInt As String = ""
+                            If saPayment IsNot Nothing AndAlso saPayment.Length > 10 Then sWasInt = saPayment(10) 'VALREREL70012
                             modUnpack(sWasRecord)
                             ' Appends three dot-separated parts to the debit line: this window's
                             ' interest formatted as "#,##0.00", the column 10 value, and the
@@ -407,6 +408,7 @@ Partial Public Class FormVALREREL78
                 ' Any report error sets the cancel flag, so no view, allocation, voucher or
                 ' posting follows.
                 Dim sFile As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sFile)
                 bmCancelPBar = True
             End Try
         End If
@@ -528,7 +530,7 @@ Partial Public Class FormVALREREL78
 
     ''' <summary>
     ''' Saves bmChanged, imCurrent, imWhat and alGraph before the setup screen opens, and restores
-    ''' them when it closes.
+    ''' them when it closes; alGraph is then emptied, so the next graph (F11) builds it again.
     ''' </summary>
     Private Sub psubF9LoadSetupEditPMethods()
 
