@@ -66,8 +66,8 @@ Partial Public Class FormVALREREL80
         Dim iMaxRows As Integer
         Dim imTempAmoFields As Integer
         Dim smScheduleTotalsVariable As String
-        Dim bOldReportPrinter As Boolean
-        Dim bOldLandscape As Boolean
+        Dim bOldReportPrinter As Boolean = bmReportPrinter
+        Dim bOldLandscape As Boolean = bmLandscape
 
         iMaxRows = ListView1.Items.Count
         qsubPBar(-1, iMaxRows, "Formatting " & CStr(iMaxRows) & " rows ....")
@@ -289,6 +289,8 @@ Partial Public Class FormVALREREL80
             bmReportPrinter = bOldReportPrinter
             bmLandscape = bOldLandscape
         Catch ex As Exception
+            bmReportPrinter = bOldReportPrinter
+            bmLandscape = bOldLandscape
             Dim strError As String
             strError = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             qsubOK(strError & qfunPadForBiggerMsgBox(100), "An error occurred")
@@ -382,7 +384,7 @@ Partial Public Class FormVALREREL80
                     smline = smline & cmChar & "$Weighted Coupon Rate" '"RateWG"
                     smline = smline & cmChar & "$Weighted EIR" '"RateEIRWG"
                     alGraph.Add(smline)
-                    ReDim Total(10)
+                    ReDim Total(8)
                     For ik = 0 To almRecords.Count - 1
                         ' This loop runs exactly once per record so that the Exit For below skips
                         ' only the current record and the outer loop moves on to the next one.
@@ -461,7 +463,11 @@ Partial Public Class FormVALREREL80
                             smline = smline & "\" & samRecord(41) 'Eff Int Rate
                             ' smNextEOM must also be at least 10 characters here, or Substring
                             ' throws.
-                            smline = smline & "\" & smNextEOM.Substring(6, 4) 'Year
+                            If smNextEOM <> "" Then
+                                smline = smline & "\" & smNextEOM.Substring(6, 4) 'Year
+                            Else
+                                smline = smline & "\<blank value>"
+                            End If
                             smline = smline & cmChar
                             smline = smline & cmChar & "1"
                             Dim decOpposite As Decimal
@@ -523,7 +529,7 @@ Partial Public Class FormVALREREL80
                     Next
                     ' "T" plus two empty fields puts the record count under the "Count" header,
                     ' which is the fourth field.
-                    smline = "T" & cmChar & cmChar & cmChar & almRecords.Count
+                    smline = "T" & cmChar & cmChar & cmChar & (alGraph.Count - 1)
                     'Find the TOTALS
                     For ik = 1 To UBound(Total)
                         If ik = 7 Or ik = 8 Then
@@ -560,6 +566,7 @@ Partial Public Class FormVALREREL80
             ikAl = alGraph.Count
             Dim ex As String
             ex = bupupbup.ToString & smFeed
+            qsubOK(ex & qfunPadForBiggerMsgBox(100), "An error occurred")
 
         Finally
             FormGraphInput1.Dispose()
