@@ -574,6 +574,7 @@ Partial Public Class FormVALREREL80
 
             Catch ex As Exception
                 Dim sTempError As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sTempError)
 
 
                 ' Any report error cancels all later stages.
