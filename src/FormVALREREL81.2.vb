@@ -41,7 +41,7 @@ Partial Public Class FormVALREREL81
         If bThisIsQuarterEnd = False Then Return False
         Dim MyLine As New ListViewItem("")
         If bShowQuarterlyTotals Then
-            sFQN &= "Quarter total"
+            sFQN &= " Quarter total"
             MyLine = New ListViewItem(sFQN)
             ' Without this, every cell is drawn in the item's own style and the per-cell BackColor
             ' below is ignored.
@@ -136,6 +136,7 @@ Partial Public Class FormVALREREL81
             Catch ex As Exception
                 Dim b = ModListView.alGraph.Count
                 Dim sMsg = String.Concat(ex.ToString, moddata.smFeed)
+                qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
                 ' A failing graph form hides LabelF6. Because this method only runs while LabelF6
                 ' is visible, the graph option stays off from then on.
                 LabelF6.Visible = False
