@@ -271,7 +271,7 @@ Partial Public Class FormVALREREL81
         If Not bmVALREREL80isVALREREL82 Then
             RB361.Visible = False
             Label5.Text = "Zero for Add-on interest"
-            TboxRate.Enabled = False
+            TboxRate.Enabled = True
             LabelRate.Text = "Rate"
             If bmUSCcrossapp Then
                 TboxIncome.Enabled = False
