@@ -267,13 +267,14 @@ Partial Public Class FormVALREREL81
             mMenuF5.Enabled = True
 
             ' ddaysinyear is rounded before the comparison. The schedule is recalculated only when
-            ' the day basis really changed, and errors from that recalculation are ignored.
+            ' the day basis really changed, and errors from that recalculation are displayed.
             If dbefore <> CInt(Format(ddaysinyear, "#0")) Then
                 'if there is no change in radiobutton settings then dont recalc end date
                 Try
                     Dim ee As New System.EventArgs
                     BtnDisplay_Click(sender, ee)
-                Catch
+                Catch ex As Exception
+                    psubdisplayerror(ex.Message)
                 End Try
                 'recalc end date
             End If
@@ -418,7 +419,7 @@ Partial Public Class FormVALREREL81
                 mMenuF5.Enabled = True
 
                 ' The schedule is recalculated only when the month actually changed. Any exception
-                ' from the recalculation is swallowed.
+                ' from the recalculation is displayed.
                 If iSaveFiscalMonth <> iEndingFiscalMonth Then
                     Try
 
@@ -430,7 +431,8 @@ Partial Public Class FormVALREREL81
                         BtnDisplay_Click(se, ee)
 
 
-                    Catch
+                    Catch ex As Exception
+                        psubdisplayerror(ex.Message)
                     End Try
                 End If
 
