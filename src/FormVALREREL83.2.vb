@@ -342,6 +342,7 @@ Partial Public Class FormVALREREL83
                                                     .SubItems(k).BackColor = FColors.LblControl.BackColor
                                                 Next
                                             End With
+                                            ModInvokeListViewAddItem(ListView1, lvwItem)
                                         End If
 
                                         lvwItem = New ListViewItem(sJustHold(1) & " " & sJustHold(0))
@@ -510,12 +511,6 @@ Partial Public Class FormVALREREL83
                     Catch
                     End Try
 
-                    dTotColC1 += CType(sArray(2), Decimal)
-                    dTotColD1 += CType(sArray(3), Decimal)
-                    dTotColE1 += CType(sArray(4), Decimal)
-                    dTotColC2 += CType(sArray(2), Decimal)
-                    dTotColD2 += CType(sArray(3), Decimal)
-                    dTotColE2 += CType(sArray(4), Decimal)
                     sDate = sArray(0)
 
                     ' Blank or non-decimal values in columns B to E are shown and summed as 0.
@@ -533,6 +528,13 @@ Partial Public Class FormVALREREL83
                         End If
 
                     Next
+
+                    dTotColC1 += CType(sArray(2), Decimal)
+                    dTotColD1 += CType(sArray(3), Decimal)
+                    dTotColE1 += CType(sArray(4), Decimal)
+                    dTotColC2 += CType(sArray(2), Decimal)
+                    dTotColD2 += CType(sArray(3), Decimal)
+                    dTotColE2 += CType(sArray(4), Decimal)
 
                     ' dTotalDaily sums column B, including any renewal amounts placed there, and
                     ' feeds "Total B + H".
