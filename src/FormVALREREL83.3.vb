@@ -45,6 +45,7 @@ Partial Public Class FormVALREREL83
         ' end below.
         Dim iDateMonth As Integer = CInt(sDate.Substring(3, 2))
         Dim bCalledByLV1 As Boolean = True
+        Dim sRowDate As String = sDate
         ' If the value is above 1 but year-month differs from the last total written, the totals
         ' are closed out under sPriorDate instead, and the step-back below is skipped.
         If iDateMonth > 1 AndAlso moddata.modDateYYMM(sDate) <> moddata.modDateYYMM(sPriorDate) Then 'right month but year(s) changed
@@ -93,7 +94,7 @@ Partial Public Class FormVALREREL83
             Return False
         Else
             'This is what is actually used on a screen
-            sPriorDate = sDate
+            sPriorDate = sRowDate
             ' sPriorDate changes only when a total row is written, so the comparison above is
             ' always against the date of the last total, not the previous detail row.
             If CB1.Checked Then scol1 = ""
@@ -254,6 +255,7 @@ Partial Public Class FormVALREREL83
                         RD(2) = " "
                         RD(3) = " "
                 End Select
+                salPage.Add(modfunListViewJoin("N"))
             Next iReportColumn
             RF(0) = "L14" : RF(1) = "R17" : RF(2) = "R17" : RF(3) = "R16" : RF(4) = "R17" : RF(5) = "R17" : RF(6) = "R16" : RF(7) = "R18"
             salPage.Add("<Underline>")
@@ -295,19 +297,22 @@ Partial Public Class FormVALREREL83
                 End If
             Catch ex As Exception
             End Try
-            imTitleLines = 5 'see modLayout for number of title lines by image/form/report, otherwise use one.
+            imTitleLines = 8 'see modLayout for number of title lines by image/form/report, otherwise use one.
             ' bmReportPrinter is forced off for this schedule and put back afterwards, in both
             ' print and PDF mode.
             Dim bmReportPrinterSave As Boolean = bmReportPrinter
             bmReportPrinter = False
-            If bDoingPDF = False Then
-                Call qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            Else
-                ' In PDF mode pages are gathered in SalPageTwo rather than printed, so SalPageTwo
-                ' must already exist.
-                SalPageTwo.AddRange(salPage)
-            End If
-            bmReportPrinter = bmReportPrinterSave
+            Try
+                If bDoingPDF = False Then
+                    Call qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+                Else
+                    ' In PDF mode pages are gathered in SalPageTwo rather than printed, so SalPageTwo
+                    ' must already exist.
+                    SalPageTwo.AddRange(salPage)
+                End If
+            Finally
+                bmReportPrinter = bmReportPrinterSave
+            End Try
         Catch ex As Exception
             Dim strMsg As String = Err.Description & smFeed : strMsg &= smFeed : strMsg &= ex.ToString & smFeed
             Call qsubOK(strMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
