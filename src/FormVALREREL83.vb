@@ -63,6 +63,7 @@ Partial Public Class FormVALREREL83
 
         mmenuF6 = New MenuItem("&Graph schedule", New EventHandler(AddressOf btnf6_Click))
         mmenuF6.Enabled = False
+        mBar.Add(mmenuF6)
         mBar.Add("-")
 
         mMenuF5 = New MenuItem("&Save Input data", New EventHandler(AddressOf btnf5_Click))
