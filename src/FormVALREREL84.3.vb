@@ -31,7 +31,7 @@ Partial Public Class FormVALREREL84
         Dim a As Integer
 
         For lTrend = 0 To 3
-            For a = 0 To UBound(dWorksheetTotals, 1)
+            For a = 0 To UBound(dWorksheetTotals, 2)
                 dWorksheetTotals(lTrend, a) = 0.0#
             Next a
         Next lTrend
