@@ -1030,10 +1030,10 @@ Partial Public Class FormVALREREL84
             End If
             '
             If bImportFileIsEltaLioMasterSheet Then
-                ' The "|" is a temporary marker. "Column A" becomes "Column|D", so a later Replace
+                ' The "|" is a temporary marker. "Column A " becomes "Column|D ", so a later Replace
                 ' for "Column D" no longer matches it, and each label is remapped at most once.
                 ' The final Replace turns the markers back into spaces.
-                sError = sError.Replace("Column A", "Column|D")
+                sError = sError.Replace("Column A ", "Column|D ")
                 sError = sError.Replace("Column B", "Column|H")
                 sError = sError.Replace("Column C", "Column|C")
                 sError = sError.Replace("Column D", "Column|W")
