@@ -218,28 +218,31 @@ Partial Public Class FormVALREREL84
             '************************************************************************
             Dim bSave As Boolean
             ' Output always runs landscape and not on the report printer. Both settings are put
-            ' back below only when no exception is raised first.
+            ' back below, even when an exception is raised.
             bSave = bmReportPrinter
             Dim bSaveL As Boolean
             bSaveL = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
-            If bUseReportView = False Then
-                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            Else
-                bmAllowFormListViewToRebuildSalPage = False
-                imRVWidthReportNumber = 10
-                bmAllowPBarToCancel = True
-                smReportViewBigTitle = "Record Listing"
-                ' One Excel format letter for each base column, 0 to 11.
-                smPopulateExcelWithColorColumnFormats = "A,R,M,M,M,M,M,M,D,D,M,D"
-                qfunOpenAForm(FPBarForm, "REPORTVIEW")
-                smReportViewBigTitle = ""
-                imRVWidthReportNumber = 1
-                bmCancelPBar = False
-            End If
-            bmReportPrinter = bSave
-            bmLandscape = bSaveL
+            Try
+                If bUseReportView = False Then
+                    qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+                Else
+                    bmAllowFormListViewToRebuildSalPage = False
+                    imRVWidthReportNumber = 10
+                    bmAllowPBarToCancel = True
+                    smReportViewBigTitle = "Record Listing"
+                    ' One Excel format letter for each base column, 0 to 11.
+                    smPopulateExcelWithColorColumnFormats = "A,R,M,M,M,M,M,M,D,D,M,D"
+                    qfunOpenAForm(FPBarForm, "REPORTVIEW")
+                    smReportViewBigTitle = ""
+                    imRVWidthReportNumber = 1
+                    bmCancelPBar = False
+                End If
+            Finally
+                bmReportPrinter = bSave
+                bmLandscape = bSaveL
+            End Try
         Catch ex As Exception
             Dim sErr As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             qsubOK(sErr & qfunPadForBiggerMsgBox(100), "An error occurred")
@@ -328,7 +331,7 @@ AllDone:
 
                     alGraph.Add(smB)
                     '******************************************************************************
-                    Dim aR(10) As Double
+                    Dim aR(8) As Double
                     For X = 0 To almRecords.Count - 1
                         For I As Integer = 1 To 1
                             If (X + 1) Mod 50 = 0 Then
