@@ -219,7 +219,7 @@ Partial Public Class FormVALREREL84
                                                         bIAmHappyWithOnlyOneOfThese = False
                                                     Else
                                                         bIAmHappyWithOnlyOneOfThese = True
-                                                        sDataArray(0) = sThisRowHouseholdName & smDiamond & smDiamond & smDiamond & smDiamond & smVALREREL10ColumnHeadersPTX(i30 + 1)
+                                                        sDataArray(0) = Trim(sThisRowHouseholdName) & smDiamond & smDiamond & smDiamond & smDiamond & smVALREREL10ColumnHeadersPTX(i30 + 1)
                                                     End If
 
                                                 Case 4
@@ -237,7 +237,7 @@ Partial Public Class FormVALREREL84
                                                         bIAmHappyWithOnlyOneOfThese = False
                                                     Else
                                                         bIAmHappyWithOnlyOneOfThese = True
-                                                        sDataArray(0) = sThisRowHouseholdName & smDiamond & smDiamond & smDiamond & smDiamond & smDiamond & smVALREREL10ColumnHeadersPTX(i30 + 1)
+                                                        sDataArray(0) = Trim(sThisRowHouseholdName) & smDiamond & smDiamond & smDiamond & smDiamond & smDiamond & smVALREREL10ColumnHeadersPTX(i30 + 1)
                                                     End If
                                             End Select
 
