@@ -44,12 +44,14 @@ Partial Public Class FormVALREREL84ELTALIO
 
         If index >= 0 AndAlso index < almRecords.Count Then
 
+            Dim sFIFOtemp As String = ModDocVALREREL.smUSCchoice
+            Dim altempGraph As New System.Collections.ArrayList
             Try
                 modUnpack(almRecords.Item(index))
                 Dim sSaleDate As String = sWasDate.Substring(6, 4)
                 Dim sOriginalIssueDate As String = sParAmortizeThruDate.Substring(6, 4)
                 Dim sCalcDate As String = smDate.Substring(6, 4)
-                Dim sFIFOtemp As String = ModDocVALREREL.smUSCchoice
+                sFIFOtemp = ModDocVALREREL.smUSCchoice
                 Select Case sFIFOtemp
                     Case "84"
                         ' Without cost basis, an 84 record does not open the detail screen.
@@ -71,7 +73,7 @@ Partial Public Class FormVALREREL84ELTALIO
                 ModDocVALREREL.bmUSCcrossapp = True      '03/24/2020 for RVW widths for 10 column imports with 84 report
                 ' The detail screen starts with an empty graph list, and the rows saved here are
                 ' put back when it closes.
-                Dim altempGraph As New System.Collections.ArrayList
+                altempGraph = New System.Collections.ArrayList
                 If alGraph.Count > 0 Then
                     altempGraph.AddRange(alGraph)
                     alGraph = New System.Collections.ArrayList
@@ -110,6 +112,14 @@ Partial Public Class FormVALREREL84ELTALIO
                 Me.Cursor = Cursors.Default
 
             Catch
+                If altempGraph.Count > 0 Then
+                    alGraph = New System.Collections.ArrayList
+                    alGraph.AddRange(altempGraph)
+                End If
+                If ModDocVALREREL.smUSCchoice <> sFIFOtemp Then
+                    ModDocVALREREL.smUSCchoice = sFIFOtemp
+                    ModDocVALREREL.modsetVALRERELWorkingFileNames(ModDocVALREREL.smUSCchoice)
+                End If
             End Try
             ' The outer Catch swallows all errors, so this reset also runs when the detail
             ' calculation fails.
