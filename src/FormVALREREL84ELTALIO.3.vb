@@ -502,7 +502,6 @@ Partial Public Class FormVALREREL84ELTALIO
                                     ' totals, because the normal flush below is skipped by
                                     ' Exit For.
                                     If bmVALREREL10CreateMultipleRecordsForMultipleFees = True Then
-                                        sFourFeesID = "???"
                                         If i = alPastedArray.Count - 1 Then
                                             psubMultipleFeeIDTotals(sFourFeesID, True, False)
                                         End If
