@@ -100,8 +100,8 @@ Partial Public Class FormVALREREL84ELTALIO
                 If Not bFinalRecord Then
                     Try
                         Dim iAutoIDindexOfCurrentID As Integer
-                        ' CInt fails if the last entry is "No" or "Group"; the empty Catch then
-                        ' adds nothing to alIDindex.
+                        ' CInt fails if the last entry is "No" or "Group"; the Catch then
+                        ' adds "No" to alIDindex.
                         iAutoIDindexOfCurrentID = CInt(alIDindex.Item(alIDindex.Count - 1))
                         If bSentByGroupTotals Then
                             alIDindex.Add("No")
@@ -112,6 +112,7 @@ Partial Public Class FormVALREREL84ELTALIO
                             alIDindex.Add(Format(iAutoIDindexOfCurrentID, "#0"))
                         End If
                     Catch ex As Exception
+                        alIDindex.Add("No")
                     End Try
                 Else
                     alIDindex.Add("No")
