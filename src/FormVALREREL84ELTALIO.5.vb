@@ -1449,7 +1449,7 @@ JUST_DISPLAY_ONLY:
             ' a "Column H" rule; the "|" is turned back into a space at the end. The matches are
             ' plain substrings, so the order of these lines matters.
             If bImportFileIsEltaLioMasterSheet = True Then
-                smNotes = smNotes.Replace("Column A", "Column|D")
+                smNotes = smNotes.Replace("Column A ", "Column|D ")
                 smNotes = smNotes.Replace("Column B", "Column|H")
                 smNotes = smNotes.Replace("Column C", "Column|C")
                 smNotes = smNotes.Replace("Column D", "Column|W")
