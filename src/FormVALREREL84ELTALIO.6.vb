@@ -391,7 +391,7 @@ Partial Public Class FormVALREREL84ELTALIO
 
                     alGraph.Add(sGheader)
 
-                    Dim dTotal(10) As Double
+                    Dim dTotal(8) As Double
 
                     For imRec = 0 To almRecords.Count - 1
                         Dim sGrecord As String = ""
