@@ -197,7 +197,7 @@ Partial Public Class FormVALREREL84ELTALIO
                           bIsFeeColumnBlank = False
                         Else
                           bIsFeeColumnBlank = True
-                          smArrayDelineated(0) = sClient & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & smVALREREL10ColumnHeadersPTX(iFeeArray + 1)
+                          smArrayDelineated(0) = Trim(sClient) & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & smVALREREL10ColumnHeadersPTX(iFeeArray + 1)
 
 
                         End If
@@ -214,7 +214,7 @@ Partial Public Class FormVALREREL84ELTALIO
                           bIsFeeColumnBlank = False
                         Else
                           bIsFeeColumnBlank = True
-                          smArrayDelineated(0) = sClient & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & smVALREREL10ColumnHeadersPTX(iFeeArray + 1)
+                          smArrayDelineated(0) = Trim(sClient) & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & moddata.smdiamond & smVALREREL10ColumnHeadersPTX(iFeeArray + 1)
 
                         End If
                     End Select
