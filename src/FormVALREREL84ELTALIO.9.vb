@@ -59,7 +59,7 @@ Partial Public Class FormVALREREL84ELTALIO
                 sEach = smFeed
                 sEach = sEach + "Caution:" + smFeed
                 sEach = sEach + "The system is expecting at least 30 columns (A thru AE) to be imported." + smFeed
-                sEach = sEach + "     Only " + UBound(sEachRowArray).ToString + " columns were found in the first worksheet." + smFeed
+                sEach = sEach + "     Only " + (UBound(sEachRowArray) + 1).ToString + " columns were found in the first worksheet." + smFeed
                 sEach = sEach + "     (Were any columns closed?  Excel omits a closed column from import.)" + smFeed
                 sEach = sEach + smFeed
                 sEach = sEach + "As such, the system will default to and report:" + smFeed
@@ -447,7 +447,7 @@ Partial Public Class FormVALREREL84ELTALIO
             If InStr(sInvestorNumberString, "6") > 0 Then
                 sInvestorNumberString = "6"
             End If
-            oThread = New System.Threading.Thread(AddressOf psubThreadForInvestorReportSub)
+            oThread = New System.Threading.Thread(AddressOf psubThreadForInvestorReport)
             qsubPBarStartoThread(Me, "Investor Report")
         End If
         ' The cancel flag is cleared whether the report was started or declined, so a cancel from
