@@ -60,6 +60,7 @@ Partial Public Class FormVALRERELCompareDirectories
 				.Add("-")
 				mMenuF5 = New MenuItem("&Save Input data", AddressOf btnf5_Click)
 				mMenuF5.Enabled = False
+				.Add(mMenuF5)
 				.Add("E&xit", AddressOf btnEscape_Click)
 
 

@@ -575,6 +575,7 @@ Partial Public Class FormVALRERELCompareDirectories
 
 
                 qsubPBarStartoThread(Me,  "Importing")
+                mMenuF5.Enabled = True
             End If
         End If
             ListView1.Refresh()
