@@ -195,6 +195,11 @@ Partial Public Class FormVALRERELCompareDirectories
 
                             .SubItems.Add(Format(Me.dLVCouponRate, "#0.00000"))
 
+                            Dim dCols(6) As Double
+                            For x = 1 To 6
+                                dCols(x) = CDbl(.SubItems(x).Text)
+                            Next x
+
                             Dim iPD As Integer = 3
                             Dim dDiscount As Double = Me.dLVDiscount
                             Dim dPremium As Double = Me.dLVPremium
@@ -247,16 +252,17 @@ Partial Public Class FormVALRERELCompareDirectories
                             Group(R.rOKCount) += 1
                             ' Sub-items 1 to 6 are summed by position, so they must stay numeric
                             ' text in this order. Text CDbl cannot read throws to the catch below
-                            ' after the row is shown and counted in dGroup, so iRowCount misses
-                            ' it.
+                            ' before the row is shown or summed, and counts as an error row.
                             For x = 1 To 6
-                                dGroup(iPD, x) += CDbl(lvi.SubItems(x).Text)
-                                Group(x + 1) += CDbl(lvi.SubItems(x).Text)
+                                dGroup(iPD, x) += dCols(x)
+                                Group(x + 1) += dCols(x)
                             Next x
                             iRowCount += 1
                         End With ' lvi
                     Catch ex As Exception
                         ex.ToString()
+                        Me.iAmImportErrorCount += 1
+                        bError = True
                     End Try
                 Else
                     If iIndex < Me.iAmImportErrorCount Then
@@ -393,7 +399,12 @@ Partial Public Class FormVALRERELCompareDirectories
                             sTitle = "Portfolio: Count " & CStr(dGroup(0, 0) + dGroup(1, 0) + dGroup(2, 0) + dGroup(3, 0))
                             sWeightedCoupon = "$Weighted:"
                             Try
-                                sTemp = Format(dLVsInterestT / dLVsWeightT, "#0.00000")
+                                If dLVsWeightT > 0 Then
+                                    sTemp = Format(dLVsInterestT / dLVsWeightT, "#0.00000")
+                                Else
+                                    sWeightedCoupon = ""
+                                    sTemp = ""
+                                End If
                             Catch
                                 sWeightedCoupon = ""
                                 sTemp = ""
