@@ -229,7 +229,7 @@ Partial Public Class FormVALRERELCompareDirectories
                 End Select
             End If
             '**************************************************
-            sError = pfuntesttextboxes()
+            sError &= pfuntesttextboxes()
 
             Dim sNextdDate As String = ""
             If sError = "" Then
@@ -253,7 +253,7 @@ Partial Public Class FormVALRERELCompareDirectories
                                     imError = 0
                                     sNextdDate = ""
                                 ElseIf modDateYYYY(sNextdDate) >= modDateYYYY(samRecord(12)) Then
-                                    sError &= "Column R Early Maturity date: " & ShowAnyDate(sNextdDate) & " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(22)) & smFeed
+                                    sError &= "Column R Early Maturity date: " & ShowAnyDate(sNextdDate) & " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(12)) & smFeed
                                     imError = 0
                                     sNextdDate = ""
                                 End If
