@@ -114,18 +114,21 @@ Partial Public Class FormVALRERELCompareDirectories
         Dim bSavesmLandscape As Boolean = bmLandscape
         bmLandscape = True
         bmReportPrinter = False
-        If bUseReportView = False Then
-            qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-        Else
-            ' The width setting is 10 only while ReportView opens, then goes back to 1.
-            imRVWidthReportNumber = 10
-            qfunOpenAForm(FPBarForm, "REPORTVIEW")
-            imRVWidthReportNumber = 1
+        Try
+            If bUseReportView = False Then
+                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            Else
+                ' The width setting is 10 only while ReportView opens, then goes back to 1.
+                imRVWidthReportNumber = 10
+                qfunOpenAForm(FPBarForm, "REPORTVIEW")
+                imRVWidthReportNumber = 1
 
-            bmCancelPBar = False
-        End If
-        bmReportPrinter = bSavesmreportprinter
-        bmLandscape = bSavesmLandscape
+                bmCancelPBar = False
+            End If
+        Finally
+            bmReportPrinter = bSavesmreportprinter
+            bmLandscape = bSavesmLandscape
+        End Try
         Catch ex As Exception
             Dim sError As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
                 qsubOK(sError & qfunPadForBiggerMsgBox(100), "An error occurred")
@@ -208,7 +211,7 @@ Partial Public Class FormVALRERELCompareDirectories
 
                     alGraph.Add(sGraphLine)
 
-                    Dim dTotalArray(10) As Double
+                    Dim dTotalArray(8) As Double
 
                     Dim iColumn As Integer
 
@@ -357,11 +360,12 @@ Partial Public Class FormVALRERELCompareDirectories
         bmGraphCountIsZero = False
         Dim obj As New FormGraphInput
         Try
-            ' Errors from the dialog are swallowed so the Finally cleanup always runs.
+            ' Errors from the dialog are reported, and the Finally cleanup always runs.
             obj.ShowDialog(Me)
         Catch ex As Exception
             Dim ialGraph As Integer = alGraph.Count
             Dim sError As String = ex.ToString & smFeed
+            qsubOK(sError & qfunPadForBiggerMsgBox(100), "An error occurred")
         Finally
             obj.Dispose()
 
