@@ -1547,7 +1547,7 @@ Public Class FormVALRERELMenu
         ModDocVALREREL.smUSCchoice = "0"
         ModListView.modLVsubReopenAndSaveReportWidths(1, ListView1)
         ModDocVALREREL.smUSCchoice = ""
-        imRVWidthReportNumber = 1
+        imRVWidthReportNumber = 0
         ListView1.Dispose()
 
         alModColorChangeFontsForTheseForms = New ArrayList
