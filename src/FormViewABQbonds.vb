@@ -212,14 +212,17 @@ Public Class FormViewABQbonds
                             Case "M"
                                 ' "M" keys are one character longer than the field. The sign goes
                                 ' first, and any minus inside the value becomes a space before
-                                ' padding to the field's length.
+                                ' padding to the field's length. Negative keys take the lower sign
+                                ' and inverted digits (as ModSort's) so larger magnitudes sort first.
                                 iAlen += 1
-                                Dim smthSign As String = "+"
+                                Dim smthSign As String = "1"
                                 If InStr(sFm, "-") > 0 Then
-                                    smthSign = "-"
+                                    smthSign = "0"
                                     sFm = Replace(sFm, "-", " ")
                                 End If
-                                sFm = smthSign & modFormatRight(sFm, iAlen - 1)
+                                sFm = modFormatRight(sFm, iAlen - 1)
+                                If smthSign = "0" Then sFm = ModSort.modSortfunNegativeKey(sFm)
+                                sFm = smthSign & sFm
                             Case Else
                                 'Must be "A" or "U"
                                 If Len(sFm) > 100 Then
@@ -673,7 +676,8 @@ Public Class FormViewABQbonds
                         ' failure in this block sets bmCancelPBar, the same flag psubBuildTheView
                         ' checks before opening the report.
                         If s2(4) = 0 Then Exit For
-                    Catch
+                    Catch ex As Exception
+                        qsubThreadExError(ex.Message, ex.ToString)
                         bmCancelPBar = True
                         Exit For
                     End Try
