@@ -76,6 +76,8 @@ Public Class FormViewDescriptions
 
         aSortFiller = New ArrayList
         sFN = ""    'new array of active filenumbers
+        iWasLastSortColumn = -1
+        sWasSortUporDown = ""
 
         For x = 1 To 1
             If imDescriptionFile < 100 Then
@@ -213,12 +215,14 @@ Public Class FormViewDescriptions
                 End If
 
                 sTemp = Nothing
-                ' sLabel must hold a name, cmChar, then a number. Without the second part
-                ' sArray(1) throws, and a non-numeric second part fails the implicit conversion to
-                ' Integer.
+                ' sLabel holds a name, cmChar, then a number. Without the second part (an empty
+                ' RTQ list) iMaxLength keeps its value, and a non-numeric second part fails the
+                ' implicit conversion to Integer.
                 Dim sArray As String() = Split(sLabel, cmChar, -1, CompareMethod.Text)
                 sColumn1 = sArray(0)
-                iMaxLength = sArray(1)
+                If sArray.Length > 1 Then
+                    iMaxLength = sArray(1)
+                End If
                 sTemp = sColumn1 & "s and their descriptions."
                 Label1.Text = sTemp
 
@@ -334,7 +338,7 @@ Public Class FormViewDescriptions
 
                                 If I <> 21 Then
                                     ModInvokeDelegates.ModInvokeListViewAddColumn(ListView1, saFName(21), 90, System.Windows.Forms.HorizontalAlignment.Right)
-                                    iaFN(z) = 5
+                                    iaFN(z) = 21
                                     z += 1
                                 End If
                             Case Else
@@ -535,7 +539,8 @@ Public Class FormViewDescriptions
     End Sub
 
     Private Sub psubSortListView(ByVal icol As Integer)
-        If icol > -1 And icol < ListView1.Columns.Count Then
+        Dim saSortFields As String() = Split(sFN, ",", -1, CompareMethod.Text)
+        If icol > -1 And icol < ListView1.Columns.Count AndAlso icol < saSortFields.Length AndAlso IsNumeric(saSortFields(icol)) Then
 
             With LabelSorting
                 .Text = "Sorting: Step 1"
@@ -546,7 +551,7 @@ Public Class FormViewDescriptions
             End With
 
             'Determine file number and type of sort by looking at element;
-            Dim iFN As Integer = Split(sFN, ",", -1, CompareMethod.Text)(icol)
+            Dim iFN As Integer = saSortFields(icol)
 
             ' Each key is the sort value, cmChar, then the row's current position, e.g. "ABC" &
             ' cmChar & "7". Equal values fall back to the position as text, so position 10 sorts
@@ -629,7 +634,7 @@ Public Class FormViewDescriptions
     ''' </summary>
     Private Sub psubUpdate()
 
-        Dim sFileAlpha As String = sFileName.Substring(0, 2).Substring(0, 2)
+        Dim sFileAlpha As String = Microsoft.VisualBasic.Left(sFileName, 2)
 
         moddata.ModForm.qsubLock("D")
 
@@ -742,7 +747,9 @@ Public Class FormViewDescriptions
 
             Case "119"
                 'F8
-                psubUpdate()
+                If LabelF8.Visible Then
+                    psubUpdate()
+                End If
 
             Case "27"
                 'Escape
