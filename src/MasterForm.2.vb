@@ -33,8 +33,8 @@ Partial Public Class MasterForm
         End Select
 
         If irn <> 0 Then
-            ' Unlock runs before FileClose. If Unlock throws, FileClose is skipped and the file
-            ' number stays open.
+            ' Unlock runs before FileClose. If Unlock throws, the file number is still closed in
+            ' the Catch.
             Try
 90:             FileSystem.Unlock(irn)
 100:            FileClose(irn)
@@ -45,6 +45,10 @@ Partial Public Class MasterForm
                   "The system is unable to ""Unlock"" the file.  This is typically because the user has not been given Network Permissions allowing for same.  Occasionally this Permission is under ""Advanced Permissions"".  Once those Permissions have been assigned, this user should exit the software and open it again.  A ""cold start"" may also be required in order to clear Locks.  If the problem persists, please contact BELTERA." & smFeed & smFeed & _
                   "MS Error:" & smFeed & _
                   ex.ToString & smFeed
+                Try
+                    FileClose(irn)
+                Catch ex2 As Exception
+                End Try
             End Try
         End If
 
@@ -349,6 +353,8 @@ Partial Public Class MasterForm
                 End Try
             End If
 
+            qform.Dispose()
+
         Catch ex As Exception
 60:         qfunMsgBox(ex.ToString, "Can't open FormHelpRTB", "K", "K", "1")
         End Try
@@ -523,6 +529,7 @@ Partial Public Class MasterForm
             If qform.DialogResult = Windows.Forms.DialogResult.Cancel Then
                 qfunCancelThread = True
             End If
+            qform.Dispose()
         Catch ex As ArithmeticException
         End Try
 
