@@ -625,6 +625,7 @@ Partial Public Class MasterForm
                 qsubQuickError("", qTempMsg, qNoFileError)
             End If
         End Try
+        myProcess.Dispose()
         Me.Cursor = Cursors.Default
 
     End Sub
