@@ -156,11 +156,9 @@ Partial Public Class MasterForm
                     FPBarFormP2014.LabelMessage.Text = smessage
                     FPBarFormP2014.LabelMessage.Refresh()
                     FPBarFormP2014.LabelMessage.BringToFront()
-                    FPBarFormP2014.GboxProgression.Text = "Getting Excel stuff"
-                    FPBarFormP2014.PbarProgress.Value = 11
+                    FPBarFormP2014.GboxProgression.Refresh()
                     FPBarFormP2014.PbarProgress.Refresh()
                     FPBarFormP2014.lblCount.Refresh()
-                    FPBarFormP2014.lblCount.Text = "hi"
                     FPBarFormP2014.Refresh()
                 Else
                     FPBarFormP2014.LabelMessage.Visible = False
