@@ -70,8 +70,9 @@ Partial Public Class MasterForm
     End Sub
 
     ''' <summary>
-    ''' Waits until FPBarForm.Tag reads "Open". It sleeps 50 ms between checks only while the thread
-    ''' reports alive. Errors reading Tag, such as a Nothing Tag, are caught and the check repeats.
+    ''' Waits until FPBarForm.Tag reads "Open". It sleeps 50 ms between checks while the thread
+    ''' reports alive and returns once it does not. Errors reading Tag, such as a Nothing Tag, are
+    ''' caught and the check repeats.
     ''' </summary>
     Friend Sub qsubxxxPBarBeginThread()
         'new PBarForm3 and prior
@@ -89,6 +90,8 @@ Partial Public Class MasterForm
                 While FPBarForm.Tag.ToString <> "Open"
                     If qfunIs2014NthreadAlive() Then
                         System.Threading.Thread.Sleep(50)
+                    Else
+                        Exit Sub
                     End If
                 End While
             Catch ex As Exception
@@ -97,6 +100,8 @@ Partial Public Class MasterForm
             Try
                 ' The outer loop ends only when the trimmed Tag equals "Open".
                 If Trim(FPBarForm.Tag) = "Open" Then
+                    iIsOpen = 0
+                ElseIf Not qfunIs2014NthreadAlive() Then
                     iIsOpen = 0
                 End If
             Catch ex As Exception
@@ -108,8 +113,8 @@ Partial Public Class MasterForm
     End Sub
 
     ''' <summary>
-    ''' Waits until the progress form is the active form. If ActiveForm is Nothing, the check
-    ''' throws, the error is caught and the wait continues. Once the form is active, it is marked
+    ''' Waits until the progress form is the active form. If ActiveForm is Nothing or the progress
+    ''' thread is no longer alive, the wait ends. Once the wait ends, it is marked
     ''' closed and hidden while it stays active.
     ''' </summary>
     Friend Sub qsubPBarxxxEndThread()
@@ -120,8 +125,10 @@ Partial Public Class MasterForm
         Dim iIsClosing As Integer = 1
         While iIsClosing
             Try
-                If Trim(ActiveForm.Name) = FPBarForm.Name Then
+                If ActiveForm Is Nothing OrElse Trim(ActiveForm.Name) = FPBarForm.Name OrElse Not qfunIs2014NthreadAlive() Then
                     iIsClosing = 0
+                Else
+                    System.Threading.Thread.Sleep(25)
                 End If
             Catch ex As Exception
             End Try
@@ -567,6 +574,7 @@ Partial Public Class MasterForm
                     End If
                 Catch ex As Exception
                 End Try
+                pv.Dispose()
             Catch ex As Exception
                 Dim MsgString As String = Err.Description & smFeed
                 MsgString = MsgString & ex.ToString()
