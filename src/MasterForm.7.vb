@@ -159,7 +159,7 @@ LoopBack:
                                 ' If a multi-line box would cross fPageBottom, the line is given
                                 ' back to iPageLine and the page is ended. The whole box then
                                 ' starts on the next page.
-                                If iBoxLines > 1 AndAlso (fYposition + (iBoxLines * CSng(PrintFont.Height))) >= fPageBottom Then
+                                If iBoxLines > 1 AndAlso iFirstColumn > iTpagelines AndAlso (fYposition + (iBoxLines * CSng(PrintFont.Height))) >= fPageBottom Then
                                     iPageLine -= 1 ' Decrement cause this iline has not been passed on
                                     iBoxLines = 0
                                     fYposition = fPageBottom + 1
@@ -201,6 +201,7 @@ LoopBack:
                             ' Pieces after each smFeed are inserted into salPage right after the
                             ' current line, so they print as the following lines.
                             Dim alFlines() As String = Split(sOneLine, smFeed, -1, CompareMethod.Text)
+                            salPage.Item(iOLine) = CStr(salPage.Item(iOLine)).Replace(sOneLine, alFlines(0))
                             sOneLine = alFlines(0)
 
                             'add more data to printer page
@@ -461,7 +462,7 @@ LoopBack:
                                                         decWordOrImage = decWordOrImage / 100
                                                         Dim fBarlength As Single = CSng(Format(decWordOrImage * CDec(fleft), "#0"))
                                                         e.Graphics.DrawLine(myPen, ptf.X, ptf.Y + myPen.Width - 5, ptf.X + fBarlength, fYposition + myPen.Width - 5) 'draw the line
-                                                        myPen.Width = iPwidth ' set it back
+                                                        myPen.Width = iPwidth : myPen.Color = Color.Black ' set it back
                                                     End If
                                                 Else
                                                     ' Text before cmRed is drawn black and text after it
@@ -469,8 +470,9 @@ LoopBack:
                                                     ' is red.
                                                     Dim salRedparts() As String = Split(salWParts(ipart), cmRed, -1, CompareMethod.Text)
                                                     If UBound(salRedparts) > 0 Then
+                                                        If Right.Alignment = StringAlignment.Far Then ptf.X -= e.Graphics.MeasureString(salRedparts(1), PrintFont).Width
                                                         e.Graphics.DrawString(salRedparts(0), PrintFont, brushx, ptf, Right)
-                                                        ptf.X += e.Graphics.MeasureString(salRedparts(0), PrintFont).Width
+                                                        If Right.Alignment = StringAlignment.Far Then ptf.X += e.Graphics.MeasureString(salRedparts(1), PrintFont).Width Else ptf.X += e.Graphics.MeasureString(salRedparts(0), PrintFont).Width
                                                         salRedparts(0) = salRedparts(1)
                                                     End If
                                                     brushx = Brushes.Red
@@ -539,7 +541,7 @@ LoopBack:
             If imodPrinterError = 0 Then
                 ' Pages before iPageBegin are laid out so the counters advance, then wiped and the
                 ' handler starts again. The printer only receives pages from iPageBegin on.
-                If iPageNumber < iPageBegin Then e.Graphics.Clear(Color.White) : GoTo LoopBack 'skipping ahead to max pages
+                If iPageNumber < iPageBegin Then e.Graphics.Clear(Color.White) : myPen.Dispose() : GoTo LoopBack 'skipping ahead to max pages
                 ' Pages after iPageEnd are not printed.
                 If iPageNumber >= iPageEnd Then iPageLine = salPage.Count ' shortcut out
             End If
@@ -558,6 +560,7 @@ LoopBack:
         ' Cancel is kept in step both ways between bmCancelPBar and e.Cancel.
         If bmCancelPBar Then e.Cancel = True
         If e.Cancel Then bmCancelPBar = True
+        myPen.Dispose()
 
     End Sub
 
