@@ -192,6 +192,8 @@ Partial Public Class MasterForm
                 ' The image is drawn at 98% of its pixel size from the top left corner, so a 1000
                 ' x 600 image covers 980 x 588 and leaves a blank strip on the right and bottom.
                 osrc_sec.DrawImage(xImage, 0, 0, xImage.PixelWidth * 0.98, xImage.PixelHeight * 0.98)
+                osrc_sec.Dispose()
+                xImage.Dispose()
             Next
 
             'now add the promo sales pitch page to the pdf
@@ -304,6 +306,7 @@ Partial Public Class MasterForm
             ' path that cannot be loaded, lands in the Catch, and no PDF is saved or opened.
             ModForm.qsubShell(sFileName, "", False)
         Catch ex As Exception
+            qsubDoing(False, "")
             MsgBox("PDF creation failuer in TRY. " & smFeed & ex.ToString, MsgBoxStyle.Information)
         End Try
 
