@@ -149,8 +149,8 @@ Partial Public Class MasterForm
 
                     End Try
                 Else
-                    ' With no rows, the single blank page already added is saved, and the reset of
-                    ' bInitializePrint and bPrintingIsDone is skipped.
+                    ' With no rows, the single blank page already added is saved, after
+                    ' bInitializePrint and bPrintingIsDone are reset.
                     GoTo SavePdf
                 End If
 
@@ -396,7 +396,7 @@ NotBoxed:
                                                 ' After an early exit, imi is the first word not
                                                 ' placed. The words from there on are inserted after
                                                 ' any rows split off above.
-                                                If imi < UBound(sar1) Then ' Didnt end up using backup string
+                                                If imi <= UBound(sar1) Then ' Didnt end up using backup string
                                                     Dim smBackup As String = ""
                                                     For ii = imi To UBound(sar1)
                                                         smBackup = smBackup & sar1(ii) & Chr(32)
@@ -713,9 +713,9 @@ EndOfThisLine:
                 If iPageLine >= salpagein.Count Then Exit While
 
             End While
+SavePdf:
             bInitializePrint = True
             bPrintingIsDone = True
-SavePdf:
             ' A cancelled run neither saves nor opens the file and still returns an empty string.
             ' Only exceptions reach the returned text.
             If Not bmCancelPBar Then
