@@ -417,16 +417,16 @@ Module ModAuditReport
     ''' Returns the signed change from the old to the new amount. An amount is negated when its GL
     ''' (field 9) ends in "-". The old GL comes from sOldGL, the new one from samRecord(9), so
     ''' samRecord must hold the new record. Example: old 4.00 under a GL ending in "-" and new 5.00
-    ''' under a GL without it gives 5 - (-4) = +9. Both amounts go through CDec, so a blank or
-    ''' non-numeric one throws.
+    ''' under a GL without it gives 5 - (-4) = +9. A blank amount counts as zero; a non-numeric
+    ''' one throws.
     ''' </summary>
     Friend Function pfunModAuditMoney(ByVal sOldAmt As String, ByVal sOldGL As String, ByVal sNewAmt As String) As String
         pfunModAuditMoney = ""
-        Dim dcAdjAmt As Decimal = CDec(sOldAmt)
+        Dim dcAdjAmt As Decimal = If(Trim(sOldAmt) = "", 0D, CDec(sOldAmt))
         Dim ilen As Integer = Len(sOldGL)
         If ilen > 0 Then If sOldGL.Substring(ilen - 1, 1) = "-" Then dcAdjAmt = dcAdjAmt * -1
 
-        Dim dcOAmt As Decimal = CDec(sNewAmt)
+        Dim dcOAmt As Decimal = If(Trim(sNewAmt) = "", 0D, CDec(sNewAmt))
         ilen = Len(samRecord(9))
         If ilen > 0 Then If samRecord(9).Substring(ilen - 1, 1) = "-" Then dcOAmt = dcOAmt * -1
         dcOAmt = dcOAmt - dcAdjAmt
@@ -437,15 +437,19 @@ Module ModAuditReport
         pfunModAuditMoney = pfunModAuditMoney & Trim(modFieldRight(dcOAmt, 18))
     End Function
     ''' <summary>
-    ''' Returns field 4 as text, with "-" prepended when field 9 ends in "-", so "4.00" becomes
-    ''' "-4.00". Reads samRecord, so call it after modUnpack.
+    ''' Returns field 4 as text, with its sign flipped when field 9 ends in "-", so "4.00" becomes
+    ''' "-4.00" and "-4.00" becomes "4.00". Reads samRecord, so call it after modUnpack.
     ''' </summary>
     Friend Function pfunmodauditnegativeamount() As String
         pfunmodauditnegativeamount = samRecord(4)
         Dim ilen As Integer = Len(samRecord(9))
         If ilen > 0 Then
             If samRecord(9).Substring(ilen - 1, 1) = "-" Then
-                pfunmodauditnegativeamount = "-" & samRecord(4)
+                If Trim(samRecord(4)).StartsWith("-") Then
+                    pfunmodauditnegativeamount = Trim(samRecord(4)).Substring(1)
+                Else
+                    pfunmodauditnegativeamount = "-" & samRecord(4)
+                End If
             End If
         End If
     End Function
