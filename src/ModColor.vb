@@ -558,8 +558,8 @@ Module ModColor
     Friend Sub psubModColorContrast(ByVal FromCC As System.Windows.Forms.Control, ByVal ChangeCC As System.Windows.Forms.Control)
 
         Dim fcolor As System.Drawing.Color = FromCC.BackColor
-        ' Adding 5 to the packed ARGB value raises the blue byte, e.g. blue 200 becomes 205.
-        Dim iColor As Integer = fcolor.ToArgb
+        ' Adding 5 raises the blue byte, e.g. blue 200 becomes 205; it stops at 255.
+        Dim iColor As Integer = fcolor.B
 
         If bModUseXPThemes Then
             iColor = iColor + 5
@@ -567,7 +567,7 @@ Module ModColor
             iColor = iColor + 5
         End If
 
-        Dim htmlcolor As System.Drawing.Color = Color.FromArgb(iColor)
+        Dim htmlcolor As System.Drawing.Color = Color.FromArgb(fcolor.A, fcolor.R, fcolor.G, Min(iColor, 255))
         ChangeCC.BackColor = htmlcolor
 
     End Sub
@@ -578,7 +578,7 @@ Module ModColor
 
         If bmWeb Then
             If modFontSize < 9 Or modFontSize > 13 Then modFontSize = 11
-            FontPrinterFont = modColorFunSetPrinterFont(FColors.LblFont6.Name, 1)
+            FontPrinterFont = modColorFunSetPrinterFont(FColors.LblFont6.Font.FontFamily.Name, 1)
             Return
         End If
 
@@ -622,7 +622,7 @@ Module ModColor
         Else
 
             If modFontSize < 9 Or modFontSize > 13 Then modFontSize = 11
-            FontPrinterFont = modColorFunSetPrinterFont(FColors.LblFont8.Name, 1)
+            FontPrinterFont = modColorFunSetPrinterFont(FColors.LblFont8.Font.FontFamily.Name, 1)
             modColorSubSavePrinterFont(FontPrinterFont)
         End If
     End Sub
