@@ -17,14 +17,13 @@ Module ModCultureNumbers
         ModCultSamDouble = Format(damt, simage)
         If modCultureIsOurCulture = False Then
             ModCultSamDouble = ModCultSamDouble.Replace(",", "?").Replace(".", ",").Replace("?", ".")
-            ModCultSamDouble = damt.ToString
         End If
     End Function
     Friend Function ModCultReadDecimal(ByVal sDecimal As String) As Decimal
         'SQL Float/money can only handle decimal point, not comma culture differences
         ModCultReadDecimal = 0
         If modCultureIsOurCulture = False Then
-            ModCultReadDecimal = CDec(sDecimal.Replace(",", ".").Replace(".", ","))
+            ModCultReadDecimal = CDec(sDecimal.Replace(",", "?").Replace(".", ",").Replace("?", "."))
         Else
             ' CDec parses with the current culture's separators.
             ModCultReadDecimal = CDec(sDecimal)
@@ -34,9 +33,7 @@ Module ModCultureNumbers
         'SQL Float/money can only handle decimal point, not comma culture differences
         ModCultReadDouble = 0
         If modCultureIsOurCulture = False Then
-            ModCultReadDouble = CDbl(sDouble)
-            sDouble.Replace(".", "").Replace(",", ".")
-            ModCultReadDouble = CDbl(sDouble.Replace(".", "").Replace(",", "."))
+            ModCultReadDouble = CDbl(sDouble.Replace(",", "?").Replace(".", ",").Replace("?", "."))
         Else
             ' The parsed Decimal is widened to Double on return.
             ModCultReadDouble = CDec(sDouble) 'ie double
