@@ -208,9 +208,7 @@ Module ModDocU04
             ' second heading.
             sDoc &= PfunModU04DocR("R21")
 
-         Case "R20"
-
-         Case "R21"
+         Case "R20", "R21"
 
             sDoc &= pfunModU04DocF("F03")
 
