@@ -58,9 +58,12 @@ Module ModDocU05
             sDoc &= pfunModDocA("A01")
             sDoc &= smFeed
 
+         Case Else
+            sDoc = ""
+
       End Select
 
-      ' On a first call an unmatched code returns the heading alone.
+      ' An unmatched code clears the heading, so the not-found text is returned.
       If sDoc <> "" Then Return sDoc
 
       Return "Documentation " & sNumber & " for U05DocA not found"
@@ -161,9 +164,12 @@ Module ModDocU05
          Case "S99"
             Return PfunModDocS("S99")
 
+         Case Else
+            sDoc = ""
+
       End Select
 
-      ' On a first call an unmatched code returns the heading instead of the not-found text.
+      ' An unmatched code clears the heading, so the not-found text is returned.
       If sDoc <> "" Then Return sDoc
 
       Return "Documentation " & sNumber & " for U05DocS not found"
