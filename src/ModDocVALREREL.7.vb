@@ -334,7 +334,7 @@ Partial Module ModDocVALREREL
                 If bmVALREREL53IsActive = False Then
                     ' The early-call and matured-records topic is added only when the VALREREL53
                     ' variant is not active. The shared matured-bond text below is always added.
-                    k = k & PfunModVALRERELDocA("A21")
+                    k = k & PfunModVALRERELDocA("A21").Replace("Documentation A21 for VALRERELDocA not found", "")
                 End If
 
                 k = k & PfunModVALRERELDocA("A10")
@@ -388,8 +388,7 @@ Partial Module ModDocVALREREL
                 If bmVALREREL53ColumnsAthruGonlyIsActive = False Then
                     ' This section is left out when only columns A through G are active. If the
                     ' choice is also outside the four codes below, nothing is added and A21
-                    ' returns the "not found" line, which A17 and A22 then include in their own
-                    ' text.
+                    ' returns the "not found" line, which A17 and A22 leave out of their text.
                     k = cmBold & "Early call, sale, redemption, maturity ...." & smFeed
                     k = k & "There may be times when, for whatever reason (sale, trade, early redemption to name a few), a record is not to be maintained until maturity." & smFeed
                     k = k & "To ""Mature"" a record prior to Column D Maturity date:" & smFeed
@@ -415,7 +414,7 @@ Partial Module ModDocVALREREL
             Case "A22"
                 ' Same text as A21 followed by the matured-bond text. It is used when both are
                 ' wanted under one code.
-                k = PfunModVALRERELDocA("A21")
+                k = PfunModVALRERELDocA("A21").Replace("Documentation A21 for VALRERELDocA not found", "")
                 k = k & PfunModVALRERELDocA("A10")
 
 
