@@ -1154,7 +1154,7 @@ Partial Module ModDocumentation
                 ' paragraph appears.
                 If ModID.bmOkayToEditAReportRecord Then
                     sDoc &= moddata.cmBold & "Edit a record" & moddata.smFeed
-                    sDoc &= "To edit a record, double click the row."
+                    sDoc &= "To edit a record, double click the row." & moddata.smFeed
                     sDoc &= "     Additional instructions will then be provided." & moddata.smFeed
                     sDoc &= moddata.smFeed
                 End If
@@ -1276,14 +1276,14 @@ Partial Module ModDocumentation
                         sDoc = moddata.cmBold & moddata.cmGreen & moddata.cmFont12 & moddata.saFName(17) & " Descriptions" & moddata.smFeed
                         sDoc &= SD()
                         sDoc &= moddata.smFeed
-                        sDoc &= "Alphanumeric " & moddata.saFName(15) & "s allow you to group records associated with the same " & ModCustomer.saShortFName(15) & "." & moddata.smFeed
+                        sDoc &= "Alphanumeric " & moddata.saFName(17) & "s allow you to group records associated with the same " & ModCustomer.saShortFName(17) & "." & moddata.smFeed
                         sDoc &= moddata.smFeed
                         sDoc &= "Descriptions are not required by the system and may be entered at any time." & moddata.smFeed
                         sDoc &= moddata.smFeed
                         sDoc &= "If " & moddata.saFName(17) & " Descriptions exist:" & moddata.smFeed
-                        sDoc &= "     - Codes can be copy/pasted into the " & moddata.saFName(15) & " field when creating or editing a record." & moddata.smFeed
+                        sDoc &= "     - Codes can be copy/pasted into the " & moddata.saFName(17) & " field when creating or editing a record." & moddata.smFeed
                         sDoc &= "     - A description will appear on the Field Editing screen." & moddata.smFeed
-                        sDoc &= "     - Descriptions will appear at " & moddata.saFName(15) & " Report subtotals." & moddata.smFeed
+                        sDoc &= "     - Descriptions will appear at " & moddata.saFName(17) & " Report subtotals." & moddata.smFeed
                         sDoc &= moddata.smFeed
                         sDoc &= PfunModDoc("S85")
 
