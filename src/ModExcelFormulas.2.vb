@@ -227,8 +227,8 @@ Partial Module ModExcelFormulas
 
                     moddata.ModForm.qsubPBar(iREP, 0, "")
 
-                    ' A cancel jumps past the save and close but still releases the Excel objects.
-                    ' Because bmCancelPBar is set, the file is not opened.
+                    ' A cancel jumps past the save; the workbook is closed unsaved, Excel quits and
+                    ' the Excel objects are released. Because bmCancelPBar is set, the file is not opened.
                     If moddata.bmCancelPBar Then GoTo SkipFromExcelError
 
                     iREP = iREP + 1
@@ -643,7 +643,6 @@ Partial Module ModExcelFormulas
                             ElseIf iRetroView = ModFASBUSCLoans501.iRetroViewScheduleShowMaxPaydownsRow Then
 
                                 smxlWorkSheet.Cells(iREP, icolRetro).Interior.Color = HighlightPaidFill
-                                If icolRetro > 14 Then HighlightYellow = HighlightPaidFill
 
                             End If
 
@@ -919,6 +918,14 @@ Partial Module ModExcelFormulas
 ' shared variables reset before the file is opened.
 SkipFromExcelError:
 
+                    If moddata.bmCancelPBar Then
+                        Try
+                            smxlWorkBook.Close(False)
+                            smxlapp.Quit()
+                        Catch
+                        End Try
+                    End If
+
                     ModFormatExcel.releaseObject(smxlapp)
                     ModFormatExcel.releaseObject(smxlWorkBook)
                     ModFormatExcel.releaseObject(smxlWorkSheet)
@@ -934,6 +941,21 @@ SkipFromExcelError:
                     End If
 
                 Catch ex As Exception
+
+                    Try
+
+                        If smxlWorkBook IsNot Nothing Then smxlWorkBook.Close(False)
+                        If smxlapp IsNot Nothing Then smxlapp.Quit()
+
+                    Catch
+
+                    End Try
+
+                    ModFormatExcel.releaseObject(smxlapp)
+                    ModFormatExcel.releaseObject(smxlWorkBook)
+                    ModFormatExcel.releaseObject(smxlWorkSheet)
+
+                    modExcelCloseVariables()
 
                     alErrors = New ArrayList
 
