@@ -185,11 +185,16 @@ Partial Module ModExcelFormulas
                         ' marker or after 999 periods. alExcelColumn1 and dRetroArray must cover
                         ' every period reached.
                         Do Until Col > 999
-                            ' Polls for cancel every 5 periods. Cancelling skips notes, save and
-                            ' close and goes straight to the release code.
+                            ' Polls for cancel every 5 periods. Cancelling skips notes and save,
+                            ' closes without saving and goes straight to the release code.
                             If Col Mod 5 = 0 Then
                                 moddata.ModForm.qsubPBar(Col, 0, "") 'use to cancel
                                 If bmCancelPBar = True Then
+                                    Try
+                                        smxlWorkBook.Close(False)
+                                        smxlapp.Quit()
+                                    Catch
+                                    End Try
                                     GoTo CancelPopulate
                                 End If
                             End If
@@ -320,6 +325,15 @@ CancelPopulate:
 
 
                 Catch ex As Exception
+                    Try
+                        If smxlWorkBook IsNot Nothing Then smxlWorkBook.Close(False)
+                        If smxlapp IsNot Nothing Then smxlapp.Quit()
+                    Catch
+                    End Try
+                    If smxlapp IsNot Nothing Then releaseObject(smxlapp)
+                    If smxlWorkBook IsNot Nothing Then releaseObject(smxlWorkBook)
+                    If smxlWorkSheet IsNot Nothing Then releaseObject(smxlWorkSheet)
+                    modExcelCloseVariables()
                     alErrorReport = New ArrayList
                     alErrorReport.Add("Excel interface error" & moddata.smFeed)
                     alErrorReport.Add("Unable to populate worksheet with data values")
