@@ -1817,10 +1817,10 @@ Module ModFASB
                 End If
 
                 ' Afterwards samRecord(33) holds the adjustment, samRecord(34) a copy of the
-                ' payment, and samRecord(35) the repriced rate. A positive adjustment must keep
+                ' payment, and samRecord(35) the repriced rate. A nonzero adjustment must keep
                 ' the new rate above 0 and below 100.
                 drate = CDbl(samRecord(1))
-                If dAdjust > 0 Then
+                If dAdjust <> 0 Then
                     If drate + dAdjust <= 0 Then
                         alFASBErrors.Add(srow & "Reprice will set Rate <= zero: " & samRecord(32))
                         Return False
