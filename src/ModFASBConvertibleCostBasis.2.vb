@@ -1416,7 +1416,7 @@ Partial Module ModFASBConvertibleCostBasis
                         dtAmortDate = dtFreezeEIRDate
                         Exit For
                     End If
-                    dtAmortDate = dtAmortDate.AddMonths(1)
+                    dtAmortDate = modGetDate(samRecord(3), True).AddMonths(m + 1)
                 Next m
                 ' A requested month at or past the end gets a zeroed line with the accumulated
                 ' total.
