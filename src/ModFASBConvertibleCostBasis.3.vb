@@ -59,7 +59,7 @@ Partial Module ModFASBConvertibleCostBasis
         If Trim(samRecord(43)) <> "" Then
             dtDateEnd = modGetDate(samRecord(43), True)
             If (sEarlyOriginal = "") Or (modDateYYYY(sEarly) > modDateYYYY(samRecord(43))) Then
-                If ModFASB.bmACalledCallableBondRequiresASaleDate Then sEarlyOriginal = samRecord(43)
+                If ModFASB.bmACalledCallableBondRequiresASaleDate Then sEarly = samRecord(43)
             End If
             If bmUseCostBasis = True Then
                 If CDbl(samRecord(44)) <> 100.0# Then
@@ -378,8 +378,11 @@ Partial Module ModFASBConvertibleCostBasis
                         dRateNew = CDbl(samRecord(38))
                         samRecord(1) = samRecord(38)
                         Dim dCalledDay As Double = CDbl(sCalledDate.Substring(3, 2))
-                        If dCalledDay > 1.0# Then
-                            dDaysAfterRateChange = dEIRperiodMathInput + 1.0# - dCalledDay
+                        Dim dFirstCountedDay As Double = 1.0#
+                        If iLOOP = 0 Then dFirstCountedDay = CDbl(dtDate.Day)
+                        If dCalledDay > dFirstCountedDay Then
+                            dDaysAfterRateChange = dEIRperiodMathInput + dFirstCountedDay - dCalledDay
+                            If dDaysAfterRateChange < 0.0# Then dDaysAfterRateChange = 0.0#
                             dEIRperiodMathInput -= dDaysAfterRateChange
                         Else
                             dDaysAfterRateChange = dEIRperiodMathInput
