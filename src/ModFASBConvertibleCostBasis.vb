@@ -645,8 +645,10 @@ Partial Module ModFASBConvertibleCostBasis
                             dNewCouponRate = samRecord(38)
                             samRecord(1) = samRecord(38)
                             Dim dCostBasisDay As Double = CDbl(sEffectiveInterestRateDate.Substring(3, 2))
-                            If dCostBasisDay > 1 Then
-                                dDaysAtNewRate = dDaysAtOldRate + 1 - dCostBasisDay
+                            Dim dFirstAccrualDay As Double = 1
+                            If lCounter = 0 Then dFirstAccrualDay = dtFirstOfME.Day
+                            If dCostBasisDay > dFirstAccrualDay Then
+                                dDaysAtNewRate = dDaysAtOldRate + dFirstAccrualDay - dCostBasisDay
                                 dDaysAtOldRate = dDaysAtOldRate - dDaysAtNewRate
                             Else
                                 dDaysAtNewRate = dDaysAtOldRate
