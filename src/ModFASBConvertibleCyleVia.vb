@@ -348,6 +348,7 @@ Module ModFASBConvertibleCyleVia
                         If bEarlyCallDetected AndAlso modDateYYMM(sConvertibleChangeDate) >= modDateYYMM(ChangeDateToMDY(dtEarlyDate)) Then
                             bConvertibleThisMonth = False
                             bPaydownPending = True
+                            dConvertibleSwitchDay = 0
                         End If
                     End If
                     sPaydownDoc = ""
@@ -1023,7 +1024,7 @@ Module ModFASBConvertibleCyleVia
                             Try
                                 ' A full 30-day period gets one extra day here, so the payoff day
                                 ' decrement below leaves the count at 30.
-                                If dDaysOriginal = 30 AndAlso dDaysThisLine = 30 Then
+                                If dDaysOriginal = 30 AndAlso dDaysThisLine = 30 AndAlso dPar - dPaydownAmount <= 0 AndAlso Not bEarlyCallDetected Then
                                     dDaysThisLine += 1
                                 End If
                                 dRunningCarrying += dEffectiveInterest - dStatedInterest
@@ -1460,13 +1461,17 @@ Module ModFASBConvertibleCyleVia
                                 Dim dQuarterCompound As Double = 0
                                 ' The compounded annual yield is shown in field 67, using quarters
                                 ' of 90, 91, 92 and 92 days over 365. For example, 5% compounds to
-                                ' about 5.0945%. A par of zero makes the division fail, and field
-                                ' 67 then falls back to field 40.
+                                ' about 5.0945%. A par of zero, or any failure, makes field 67
+                                ' fall back to field 40.
                                 dQuarterCompound = (dParForCompounding + dQuarterCompound) * dYieldForCompounding / 100 * 90 / 365
                                 dQuarterCompound += (dParForCompounding + dQuarterCompound) * dYieldForCompounding / 100 * 91 / 365
                                 dQuarterCompound += (dParForCompounding + dQuarterCompound) * dYieldForCompounding / 100 * 92 / 365
                                 dQuarterCompound += (dParForCompounding + dQuarterCompound) * dYieldForCompounding / 100 * 92 / 365
-                                samRecord(67) = Format(dQuarterCompound / dParForCompounding * 100, "#0.00000")
+                                If dParForCompounding = 0 Then
+                                    samRecord(67) = samRecord(40)
+                                Else
+                                    samRecord(67) = Format(dQuarterCompound / dParForCompounding * 100, "#0.00000")
+                                End If
                                 Dim sQuarterlyYield As String = samRecord(67)
                             Catch ex As Exception
                                 samRecord(67) = samRecord(40)
