@@ -397,6 +397,7 @@ Module ModFASBIndexedLoans
                         sRateChange = ""
                     End If
                     Dim bScheduledRateThisMonth As Boolean = False
+                    bRateUnchanged = True
                     ' Date strings are read as MM/DD/YYYY throughout: characters 3-4 are the day,
                     ' 6-9 the year and 0-1 the month.
                     If Trim(sRateChange) <> "" AndAlso modDateYYMM(sRowAccrualDate) = modDateYYMM(sRateChange) Then
@@ -575,7 +576,7 @@ Module ModFASBIndexedLoans
                                 ' On a 360 basis the walk stops at day 30, so on day 30 of a
                                 ' 31-day month the loop also checks the 31st. Otherwise a renewal
                                 ' dated the 31st would never be found.
-                                If iDayNumber = 30 AndAlso iEndDay = 30 AndAlso iPerYearDivisor = 360 AndAlso Date.DaysInMonth(OneDate.Year, OneDate.Month) > 30 Then
+                                If iDayNumber = 30 AndAlso iEndDay = 30 AndAlso iPerYearDivisor = 360 AndAlso Date.DaysInMonth(dateRow.Year, dateRow.Month) > 30 Then
                                     iLastRenewDay += 1
                                 End If
                                 For iRenewDay = iDayNumber To iLastRenewDay
