@@ -1241,6 +1241,9 @@ Partial Module ModFASBUSCLoans
                                                         sLookupKey = Trim(Split(sLookupKey, smdiamond, -1, CompareMethod.Text)(0)) & smdot & modDateYYMM(sAccrualStartDate)
                                                     End If
                                                     iFoundIndex = alFASBLoanRateChangeNumbers.IndexOf(sLookupKey)
+                                                    If iFoundIndex < 0 Then
+                                                        iFoundIndex = alFASBLoanRateChangeNumbers.IndexOf(UCase(sLookupKey))
+                                                    End If
                                                     If Trim(samRecord(53)) <> "" Then
                                                         iFoundIndex = -1
                                                     End If
@@ -1295,6 +1298,9 @@ Partial Module ModFASBUSCLoans
                                                         sLookupKey = Trim(Split(sLookupKey, smdiamond, -1, CompareMethod.Text)(0)) & smdot & modDateYYMM(sAccrualStartDate)
                                                     End If
                                                     iFoundIndex = alFASBPaymentChangeNumbers.IndexOf(sLookupKey)
+                                                    If iFoundIndex < 0 Then
+                                                        iFoundIndex = alFASBPaymentChangeNumbers.IndexOf(UCase(sLookupKey))
+                                                    End If
                                                     If iFoundIndex >= 0 Then
                                                         Dim dNewPayment As Double = CDbl(alFASBPaymentChangeAmounts(iFoundIndex))
                                                         Dim dSavedEIRForPayment As Double = dEIRRate
@@ -1464,21 +1470,35 @@ Partial Module ModFASBUSCLoans
                                     If bDoWeHaveToCalculateAPayment = True Then
                                         samRecord(2) = "0.00"
                                     End If
+                                    Dim dSavedAdjRate As Double = dRate
+                                    Dim dSavedAdjEIR As Double = dEIRRate
+                                    Dim dSavedAdjPayment As Double = dPayment
+                                    Dim sSavedAdjRateText As String = samRecord(1)
                                     samRecord(35) = Format(dRate * 100 + CDbl(samRecord(32)), "#0.00000")
                                     dRate = CDbl(samRecord(35)) / 100
                                     samRecord(1) = samRecord(35)
+                                    bRateChangeErrorOccurred = False
                                     psubAdjustRateDueToRateChange(bisThisAFile, sSpacer, dPrincipaltouse, dPVofLoan, dAmortTerm, dPaymentsRemaining, dPayment, bDoWeHaveToCalculateAPayment, dRate, dEIRRate)
-                                    dPayment = CDbl(Format(dNewAdjustedPandI, "#,##0.00"))
-                                    dPaymentToApply = dPayment
-                                    dRate = dNewAdjustedInterestRate / 100
-                                    dEIRRate = dNewAdjustedEIR / 100
-                                    ' Only pasted output shows the adjusted rate, payment and
-                                    ' EIR in the monthly records.
-                                    If bisThisAFile = False Then
-                                        samRecord(1) = samRecord(35)
-                                        samRecord(2) = Format(dNewAdjustedPandI, "#,##0.00")
-                                        samRecord(16) = Format(dNewAdjustedEIR, "#0.00000")
+                                    If bRateChangeErrorOccurred = True Then
+                                        dPayment = dSavedAdjPayment
+                                        dPaymentToApply = dPayment
+                                        dRate = dSavedAdjRate
+                                        dEIRRate = dSavedAdjEIR
+                                        samRecord(1) = sSavedAdjRateText
+                                    Else
+                                        dPayment = CDbl(Format(dNewAdjustedPandI, "#,##0.00"))
+                                        dPaymentToApply = dPayment
+                                        dRate = dNewAdjustedInterestRate / 100
+                                        dEIRRate = dNewAdjustedEIR / 100
+                                        ' Only pasted output shows the adjusted rate, payment and
+                                        ' EIR in the monthly records.
+                                        If bisThisAFile = False Then
+                                            samRecord(1) = samRecord(35)
+                                            samRecord(2) = Format(dNewAdjustedPandI, "#,##0.00")
+                                            samRecord(16) = Format(dNewAdjustedEIR, "#0.00000")
+                                        End If
                                     End If
+                                    bRateChangeErrorOccurred = False
 
                                 End If
                             End While
