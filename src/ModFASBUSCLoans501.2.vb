@@ -183,7 +183,7 @@ Partial Module ModFASBUSCLoans501
                         ' anywhere in H sets samRecord(61) to N and is removed before letter H is
                         ' copied into samRecord(2), so "1500N" stores 1500. The check must stay
                         ' ahead of the H step or the N would reach the payment.
-                        If InStr(UCase(sCell(7)), "N") > 0 Then
+                        If UBound(sCell) >= 7 AndAlso InStr(UCase(sCell(7)), "N") > 0 Then
 
                             samRecord(61) = "N"
                             sCell(7) = sCell(7).Replace("N", "").Replace("n", "")
@@ -1016,7 +1016,12 @@ Partial Module ModFASBUSCLoans501
                                     Dim dTerm As Integer
                                     Dim iDifference As Integer
 
-                                    dTerm = samRecord(7)
+                                    Try
+                                        dTerm = samRecord(7)
+                                    Catch ex As Exception
+                                        alFASBErrors.Add(sBad & "Invalid Term: " & samRecord(7))
+                                        Exit Sub
+                                    End Try
 
                                     ' version 2.90
                                     If samRecord(17) <> 0 Then
