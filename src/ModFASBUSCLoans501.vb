@@ -591,7 +591,12 @@ ExitSub:
                     ' The rate is a percent and must be above 0 and at most 99. Zero is allowed
                     ' for balloons, and a value in samRecord(53) skips the check because that path
                     ' charges no interest.
-                    dEIR = CType(samRecord(1), Decimal)
+                    Try
+                        dEIR = CType(samRecord(1), Decimal)
+                    Catch ex As Exception
+                        alFASBErrors.Add(sErrorRow & " Invalid Interest Rate: " & samRecord(1))
+                        Exit For
+                    End Try
 
                     If dEIR <= 0 Or dEIR > 99 Then
                         If bFASBisBalloon = True And dEIR = 0 Then
@@ -1615,7 +1620,7 @@ ExitSub:
                                                     dINTExpAmort = 0
                                                     dPaymentApplied = 0
                                                     dBeginBalance = 0
-                                                    samRecord(22) = modfunGetAlphaMonthTickYear(sCalcThruDate & "\0.00\0.00")
+                                                    samRecord(22) = modfunGetAlphaMonthTickYear(sCalcThruDate) & "\0.00\0.00"
                                                     dFeesToPrinciple = 0
                                                 End If
                                             End If
