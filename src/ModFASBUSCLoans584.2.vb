@@ -157,7 +157,7 @@ Partial Module ModFASBUSCLoans584
 
                     End Select
 
-                    If Trim(strarr(igo)) <> "" Then
+                    If igo <= UBound(strarr) AndAlso Trim(strarr(igo)) <> "" Then
                         If li <> 0 Then
 
                             If li = 30 Then
@@ -211,7 +211,7 @@ Partial Module ModFASBUSCLoans584
                                 ' the gross expense total grows by the full 250.
                                 dratio = CType(sFeeAmount, Double) / 100
                                 If dratio = 0 Then
-                                    dratio = 100
+                                    dratio = 1
                                 End If
 
                                 ' The fee's share replaces column G as the ownership for this row.
@@ -244,7 +244,7 @@ Partial Module ModFASBUSCLoans584
 
                 ' A non-blank column H stamps samRecord(47) with the import date. That stamp is
                 ' what turns on the current face value checks further down.
-                If Trim(strarr(7)) <> "" Then
+                If UBound(strarr) >= 7 AndAlso Trim(strarr(7)) <> "" Then
                     samRecord(47) = smVALREREL502FileImportDate
                 Else
                     samRecord(46) = "0.00"
@@ -363,9 +363,8 @@ Partial Module ModFASBUSCLoans584
                 ' leaves 250.00 on the record.
                 If imVALREREL584FeeToImport < 2 Then
                     If BIsAFile Then
-                        dmusc584GrossOriginalIncome += CType(samRecord(4), Double)
-                        dmusc584GrossOriginalExpense += CType(samRecord(5), Double)
                         Try
+                            dmusc584GrossOriginalIncome += CType(samRecord(4), Double)
                             If CType(samRecord(4), Double) <> 0 Then
                                 If dEffYield <> 100 Then
                                     If dEffYield <> 0 Then
@@ -377,6 +376,7 @@ Partial Module ModFASBUSCLoans584
                             alFASBErrors.Add(sbad & "Invalid Income Deferral: " & samRecord(4))
                         End Try
                         Try
+                            dmusc584GrossOriginalExpense += CType(samRecord(5), Double)
                             If CType(samRecord(5), Double) <> 0 Then
                                 If dEffYield <> 100 Then
                                     samRecord(5) = Format(CType(samRecord(5), Double) * (dEffYield / 100), "#,##0.00")
@@ -456,7 +456,7 @@ Partial Module ModFASBUSCLoans584
                 ' The freeze date at index 14 first extends samRecord(65) when it falls later.
                 ' This happens even if the freeze date is cleared afterwards for being after the
                 ' import month.
-                samRecord(66) = Trim(strarr(14))
+                If UBound(strarr) > 13 Then samRecord(66) = Trim(strarr(14))
                 If samRecord(66) <> "" Then
                     samRecord(66) = ModDataTestImportDate(samRecord(66))
                     If imError <> 0 Then
