@@ -371,7 +371,7 @@ Partial Module ModFASBUSCLoans584
                                     ' rows directly below it. The scan skips the listed labels
                                     ' and stops at the first unrecognized row or one that
                                     ' cannot be split.
-                                    If iUnpackLoop < alimport.Count - 2 Then
+                                    If iUnpackLoop < alimport.Count - 1 Then
                                         'Populate Retro paydowns, balances and rates from the adjacent rows.
                                         For iLoopSearchforAdjacentRetroRows As Integer = iUnpackLoop + 1 To alimport.Count - 1
                                             '
@@ -2070,7 +2070,7 @@ Partial Module ModFASBUSCLoans584
                                             dMonthAmortization = 0
                                             dMonthPrincipalReduction = 0
                                             dPrincipalBalance = 0
-                                            samRecord(22) = modfunGetAlphaMonthTickYear(sCalcThruDate & "\0.00\0.00")
+                                            samRecord(22) = modfunGetAlphaMonthTickYear(sCalcThruDate) & "\0.00\0.00"
                                             dFeeToPrincipal = 0
                                         End If
                                     End If
@@ -2085,7 +2085,7 @@ Partial Module ModFASBUSCLoans584
                                         If bPaidOff = False AndAlso bmVALREREL10CreateMultipleRecordsForMultipleFees = False AndAlso iRetroViewWhichSchedule <> 9999 AndAlso (dMonthsRemaining > 1 And dPrincipalBalance > 0) Then
                                             Dim dRetroChangeAmount As Double = 0
                                             If CInt(dLifeToDateRecognitionSingleRecordsOnly) <= iRetroViewScheduleShowMaxPaydownsRow Then
-                                                dRetroChangeAmount = pfunGetRetroPaydownOrBalanceChange(iRetroRow - iRetroAccruedInterestMonths, dPrincipalBalance)
+                                                dRetroChangeAmount = pfunGetRetroPaydownOrBalanceChange(CInt(dLifeToDateRecognitionSingleRecordsOnly) - iRetroAccruedInterestMonths, dPrincipalBalance)
                                             End If
                                             If dRetroChangeAmount <> 0 Then
                                                 dRetroPaydownOrBalanceAmount = dRetroChangeAmount
