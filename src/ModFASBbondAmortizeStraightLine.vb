@@ -46,7 +46,7 @@ Module ModFASBbondAmortizeStraightLine
                 samRecord(24) = "0.00" 'month
                 samRecord(25) = "0.00"
                 samRecord(26) = samRecord(4)
-                AmortMonth.Add(sCalcMonth & cmChar & "0.00" & cmChar & "0.00" & cmChar & "0.00" & cmChar & "0.00" & cmChar & "0.00" & cmChar & samRecord(2) & cmChar & "0.00" & cmChar & "0" & cmChar & "0" & cmChar & "0")
+                AmortMonth.Add(sCalcMonth & cmChar & "0.00" & cmChar & "0.00" & cmChar & "0.00" & cmChar & "0.00" & cmChar & "0.00" & cmChar & samRecord(2) & cmChar & "0.00" & cmChar & "0" & cmChar & "0" & cmChar & "0" & cmChar & "0" & cmChar & sEC)
                 modfunFASBStraightLineAmortization = AmortMonth : Exit Function
             End If
         End If
@@ -235,7 +235,7 @@ Step01:
                     If modDateYYMM(sCalcMonth) >= modDateYYMM(ChangeDateToMDY(CurrDate)) Then
                         samRecord(24) = "0.00" : samRecord(25) = samRecord(4) : samRecord(26) = "0.00" : samRecord(29) = "0.00"
                         AmortMonth = New ArrayList
-                        AmortMonth.Add(sCalcMonth & cmChar & "0.00" & cmChar & "0.00" & cmChar & samRecord(24) & cmChar & "0.00" & cmChar & samRecord(2) & cmChar & samRecord(26) & cmChar & "0.00" & cmChar & "0" & cmChar & "0" & cmChar & "0" & cmChar & sEC)
+                        AmortMonth.Add(sCalcMonth & cmChar & "0.00" & cmChar & "0.00" & cmChar & samRecord(24) & cmChar & "0.00" & cmChar & samRecord(2) & cmChar & samRecord(26) & cmChar & "0.00" & cmChar & "0" & cmChar & "0" & cmChar & "0" & cmChar & "0" & cmChar & sEC)
                         modfunFASBStraightLineAmortization = AmortMonth : Exit Function
                     End If
                 End If
