@@ -57,6 +57,7 @@ Module ModFASBbondCommon
         Dim alFinalZeros As New ArrayList
         Dim alAmortArr As ArrayList
         Dim sDateCurrentForAmortCalc As String
+        Dim imImportedOkCount As Integer = 0
 
         ' This While runs only once, because bLoop is set True at its end. Exit While is the way
         ' to abandon the import on cancel and jump straight to the merge and cleanup below.
@@ -77,6 +78,7 @@ Module ModFASBbondCommon
                     If moddata.imError > 0 Then
                         ModFASB.alFASBErrors.AddRange(CType(alImportArrayList, ICollection))
                         bLoop = True
+                        Return
                     End If
                     ' ibumper is 2 when "XLS" appears anywhere in the upper-cased path, 1
                     ' otherwise, and 0 in future mode.
@@ -258,7 +260,6 @@ Module ModFASBbondCommon
                         bLoop = moddata.bmCancelPBar
                         If bLoop Then Exit While
                     End If
-                    sOutString = "Record:" & moddata.samRecord(30) & " "
 
                     If Not bfuture Then
                         moddata.modUnpack(CStr(alImportArrayList.Item(iUnpackLoop)))
@@ -273,6 +274,7 @@ Module ModFASBbondCommon
                         saHsyRecOld = Split(" " & cmChar & CStr(alImportArrayList.Item(iUnpackLoop)), cmChar, , CompareMethod.Text)
                         samRecord(18) = ""
                     End If
+                    sOutString = "Record:" & moddata.samRecord(30) & " "
 
                     ' The ID comparison ignores case. The first occurrence is kept and each later
                     ' one is reported and skipped.
@@ -325,11 +327,7 @@ Module ModFASBbondCommon
                     ' written. Exit For leaves bEIchange False.
                     If dDeferral = 0 AndAlso Not ModFASB.bFASBImportAllLoans Then
                         Dim bZeroBalance As Boolean = False
-                        If alHistoryArrayListAcctNumbers.Count > 0 Then
-                            If alHistoryArrayListAcctNumbers.IndexOf(UCase(samRecord(30))) < 0 Then
-                                bZeroBalance = True
-                            End If
-                        Else
+                        If Not bImportRecordOK Then
                             bZeroBalance = True
                         End If
                         If bZeroBalance Then
@@ -514,6 +512,7 @@ Module ModFASBbondCommon
                     '
                     samRecord(0) = " "
                     moddata.almRecords.Add(moddata.modPack())
+                    imImportedOkCount += 1
                     bEIchange = True
                     '
                     '
@@ -689,8 +688,8 @@ eBothImportAndHistory:
 
                 ModFASB.alFASBErrors.Add("Import file row count: " & alImportArrayList.Count)
                 ' almRecords includes reversal and finalized rows as well as imported ones.
-                ModFASB.alFASBErrors.Add("Records imported okay count: " & moddata.almRecords.Count)
-                ModFASB.alFASBErrors.Add("Records/rows not imported count: " & alImportArrayList.Count - moddata.almRecords.Count)
+                ModFASB.alFASBErrors.Add("Records imported okay count: " & imImportedOkCount)
+                ModFASB.alFASBErrors.Add("Records/rows not imported count: " & alImportArrayList.Count - imImportedOkCount)
                 ModFASB.alFASBErrors.Add(" ")
             End If
             '
