@@ -218,7 +218,7 @@ Module ModFDSSInew
         ' imMaxFields.
         For ilI = 23 To 29 Step 1
             saFName(ilI) = "Open"
-            saShortFName(ilI) = saFName(1)
+            saShortFName(ilI) = saFName(ilI)
             saFType(ilI) = "A"
             iaFLen(ilI) = 0
         Next ilI
