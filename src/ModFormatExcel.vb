@@ -498,7 +498,7 @@ Module ModFormatExcel
                                         Case "D" 'date
                                         Case "$" 'dollar sign
                                         Case "(" 'red font
-                                            orng = xlWorkSheet.Range("2", indexColumn)
+                                            orng = xlWorkSheet.Range(LCase(modfunGetSSColumn(iColumn + 1)) & "2", indexColumn)
 
                                             orng.Font.Color = Color.Red
                                         Case Else
