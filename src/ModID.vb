@@ -129,6 +129,7 @@ Module ModID
     ''' </summary>
     Friend Sub modIDsubNotesSaveANote(sid As String, sNote As String)
         If Not (bmmodIDNotesIsOpen) Then modIDsubNotesOpen("C")
+        If Not (bmmodIDNotesIsOpen) Then Exit Sub
         sid = Trim(sid)
         Dim sValue As String = ""
         Dim iPointer As Integer = -1
@@ -160,11 +161,11 @@ Module ModID
     End Sub
 
     ''' <summary>
-    ''' Always writes to the current notes file name, even when the lists were loaded from a
-    ''' history copy. The changed flag is cleared whether or not anything was written.
+    ''' Writes to the current notes file name only when the lists were loaded from the current
+    ''' notes file, not a history copy. The changed flag is cleared whether or not anything was written.
     ''' </summary>
     Friend Sub modIDsubSaveTheNotesFile()
-        If bmmodIDNotesChanged Then
+        If bmmodIDNotesChanged And (smmodIDNotesFileDate = "Current Notes File") Then
             modDatasubSaveAnyFile(smmodIDNotesFileName, "Notes", alModIDNotesFile, True)
         End If
         bmmodIDNotesChanged = False
