@@ -99,9 +99,10 @@ Partial Module ModLSBO
                     salPage.Add(modfunListViewJoin("Y"))
                 Next
 
-        Catch
+        Catch ex As Exception
+            salPage.Add("Error building record view: " & ex.Message)
         End Try
-        ' This runs even when the Try above failed, because the empty Catch swallows any error.
+        ' This runs even when the Try above failed, because the Catch handles any error.
         bmCancelPBar = False
     End Sub
     '============================================================================================
