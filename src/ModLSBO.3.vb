@@ -133,6 +133,7 @@ Partial Module ModLSBO
             Case "C33"
                 sDoc = sDoc + ModDocumentation.PfunModDocC(sNumber)
             Case "C34"
+                sDoc = sDoc + ModDocumentation.PfunModDocC(sNumber)
             Case "C35"
                 sDoc = sDoc + ModDocumentation.PfunModDocC(sNumber)
                 sDoc = sDoc + smFeed
