@@ -128,7 +128,7 @@ Partial Module ModLSBO
 
                 sTemp = sTemp & cmBold & "Entering multiple fields" & smFeed
                 sTemp = sTemp & "Sample entry for multiple fields and a String, Length:" & smFeed
-                sTemp = sTemp & "30,1,4,9.1.3,9.5.6    would export:" & smFeed
+                sTemp = sTemp & "30,1,4,10.1.3,10.5.6    would export:" & smFeed
                 sTemp = sTemp & "Col    Value" & smFeed
                 sTemp = sTemp & "   A      ID Number (field 30)" & smFeed
                 sTemp = sTemp & "   B      Servicer (field 1)" & smFeed
