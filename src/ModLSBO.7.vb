@@ -438,7 +438,7 @@ Partial Module ModLSBO
                 sPage += "   Set From-Through Date Filter accordingly." & moddata.smFeed
                 ' The doubled quotes put literal quote marks around "09" and around the field name
                 ' in the displayed text.
-                sPage += "   Click Field """ & "09""" & saFName(9) & """." & moddata.smFeed
+                sPage += "   Click Field """ & "09"" """ & saFName(9) & """." & moddata.smFeed
                 sPage += "   Keyin the account numbers desired: "
 
                 ' The With block only shortens the cmSplit and cmItalic references; other moddata
