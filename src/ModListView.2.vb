@@ -81,6 +81,7 @@ Partial Module ModListView
                     If bOKcanCancel Then
                         modLVKill()
                         ModInvokeDelegates.ModInvokeListViewEndUpdate(LV1)
+                        CallForm.Cursor = Cursors.Default
                         Return LV1
                     End If
                 End If
@@ -210,6 +211,7 @@ Partial Module ModListView
         End If
         imColumnCount = LV1.Columns.Count
         ModInvokeDelegates.ModInvokeListViewEndUpdate(LV1)
+        CallForm.Cursor = Cursors.Default
         Return LV1
     End Function
     Friend Sub psubmodLVQuickTotal(ByVal MyCallingForm As Form, ByVal bReadMaster As Boolean, pBox As GroupBox, pBoxBar As ProgressBar) 'm=sm
