@@ -325,8 +325,9 @@ Partial Module ModListView
             Try
                 For i = 0 To UBound(saCol)
                     If saCol(i) = "N" Then
-
-                        ModInvokeListViewAddColumn(LVTemp, "Notes", 300, HorizontalAlignment.Left)
+                        If bmmodIDDisplayNotesOnSetupEdit Then
+                            ModInvokeListViewAddColumn(LVTemp, "Notes", 300, HorizontalAlignment.Left)
+                        End If
                     Else
                         'note: may have extra fields, so use imSetupEditExtraFields
                         Dim j As Integer = CInt(saCol(i))
