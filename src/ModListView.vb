@@ -33,6 +33,8 @@ Partial Module ModListView
             End If
         End If
 
+        Dim bUpdateBegun As Boolean = False
+        Dim bPbarOpen As Boolean = False
         Try '4/24/2006
             Dim saColors() As String = Split(smPopulateExcelWithColumnColors, ",", , CompareMethod.Text)
             Dim saColorFormats() As String = Split(smPopulateExcelWithColorColumnFormats, ",", , CompareMethod.Text)
@@ -57,6 +59,7 @@ Partial Module ModListView
             ipercent = 0
             Dim sline As String
             ModLV.BeginUpdate()
+            bUpdateBegun = True
             ModLV.Columns.Clear()
             ModLV.Items.Clear()
             modLVStart()
@@ -108,6 +111,7 @@ Partial Module ModListView
 
             ' The maximum is MLV.Count - 1, while the step count below starts at 1.
             psubmodLVUpdatePbar(1, "Formatting Report display for " & Format(MLV.Count, "#,##0") & " rows", 0, MLV.Count - 1)
+            bPbarOpen = True
             Dim sline3 As String
 
             Dim mycol As Integer
@@ -353,6 +357,7 @@ Partial Module ModListView
                                                             SubFillerItem = filler.SubItems(mycol)
                                                             SubFillerItem.BackColor = Color.Yellow
                                                         Case "GREEN"
+                                                            filler.UseItemStyleForSubItems = False
                                                             filler.SubItems(mycol).BackColor = Color.LightGreen
                                                     End Select
                                                 End If
@@ -375,6 +380,7 @@ Partial Module ModListView
 
             modLVDone(ModLV)
             ModLV.EndUpdate()
+            bUpdateBegun = False
             ' With more than one header row, the first item is restyled uniformly. This replaces
             ' any per-cell colours it received above.
             If imPopulateExcelWithThisManyHeaderRows > 1 Then
@@ -383,6 +389,7 @@ Partial Module ModListView
                 ModLV.Items(0).Font = FColors.ListViewNorm.Font
             End If
             psubmodLVUpdatePbar(3, "", 0, 0)
+            bPbarOpen = False
             ' The totals line is added after the progress bar has been closed.
             If Trim(smFormReportViewTotals) <> "" Then
                 psubmodLVAddTotalsLine(ModLV)
@@ -397,6 +404,12 @@ Partial Module ModListView
 
             imodPrinterError = 104
             bmCancelPBar = True
+            If bUpdateBegun Then
+                ModLV.EndUpdate()
+            End If
+            If bPbarOpen Then
+                psubmodLVUpdatePbar(3, "", 0, 0)
+            End If
 
         End Try
     End Sub
