@@ -669,11 +669,13 @@ Module ModRENLAVO
                         End Try
                     End If
                     If bdoX Then
-                        ModForm.qfunOpenAForm(sform, "VALREREL")
+                        Try
+                            ModForm.qfunOpenAForm(sform, "VALREREL")
+                        Catch ex As Exception
+                        End Try
                     End If
-                    ' The restores below run only when no exception was thrown above. An exception
-                    ' sends control to the outer Catch, which leaves smUSCchoice, the width and
-                    ' the file names at their temporary values.
+                    ' An error opening the nested screen is dropped here, as the outer Catch did,
+                    ' so the restores below always run.
                     ibShortCount = ibackupShortCount
                     ' The graph list is always replaced with a new ArrayList, either refilled from
                     ' the saved copy or left empty.
