@@ -293,9 +293,12 @@ Module ModRTQ
                 End With
                 modData.modDatasubSaveAnyFile(smSLQReportCodeFileName, "Report Code Names", alSLQReportCodeNames, True)
             End If
-            ' Field names 6 to 9 take the first four entries, so the file must hold at least four
-            ' lines. Fewer lines throw into the empty Catch, and the master file name is then not
-            ' set.
+            ' Field names 6 to 9 take the first four entries. A file with fewer lines has the
+            ' missing entries taken from the defaults.
+            Dim sDefaultNames() As String = {"ReportCodeA", "ReportCodeB", "ReportCodeC", "Purpose Code"}
+            Do While alSLQReportCodeNames.Count < 4
+                alSLQReportCodeNames.Add(sDefaultNames(alSLQReportCodeNames.Count))
+            Loop
             saFName(6) = alSLQReportCodeNames(0)
             saShortFName(6) = saFName(6)
             saFName(7) = alSLQReportCodeNames(1)
