@@ -36,6 +36,8 @@ Partial Module ModReporting
             Case 1 'heading
                 dVariable1 = 0
                 dvariable2 = 0
+                bShowPink = False
+                bShowBrown = False
                 ' Rows are indexed directly by isection (0 to 10) and columns 1 to 8 by report
                 ' column, so no section above 10 can be passed.
                 ReDim daTotals(10, 9)
