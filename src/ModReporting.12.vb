@@ -359,9 +359,9 @@ Partial Module ModReporting
                         If daTotals(isection, 15) > 0 Then ' column A ROW HEADER
                             ' ------------------------------------------------ DESCRIPTION
                             If bmReportDetail = True Then
-                                ' The plural choice uses the ID count minus one, while the number
-                                ' printed is the cost count in column 15.
-                                smLineName = smLineName & " plus" & modfunPlural(iaIDCount(isection) - 1, " Cost", " Costs") & " Count: " & Format(daTotals(isection, 15), "#,##0") & " for " & Format(daTotals(isection, 11), "#,##0.00")
+                                ' The plural choice and the number printed both use the cost count
+                                ' in column 15.
+                                smLineName = smLineName & " plus" & modfunPlural(daTotals(isection, 15), " Cost", " Costs") & " Count: " & Format(daTotals(isection, 15), "#,##0") & " for " & Format(daTotals(isection, 11), "#,##0.00")
                             Else
                                 If isection = 4 Then
                                     smLineName = smLineName & " plus Costs"
@@ -535,7 +535,7 @@ Partial Module ModReporting
                                 End If
 
                                 ' COSTS
-                                ModListView.RD(0) = "    " & modfunPlural(iaIDCount(isection) - 1, " Cost", " Costs") & " portion.  Count: " & Format(daTotals(isection, 15), "#,##0") & " for " & Format(daTotals(isection, 11), "#,##0.00") ' legal 
+                                ModListView.RD(0) = "    " & modfunPlural(daTotals(isection, 15), " Cost", " Costs") & " portion.  Count: " & Format(daTotals(isection, 15), "#,##0") & " for " & Format(daTotals(isection, 11), "#,##0.00") ' legal 
                                 ModListView.RD(1) = Format(daTotals(isection, 11), "#,##0.00")
                                 ModListView.RD(2) = Format(daTotals(isection, 12), "#,##0.00")
                                 ModListView.RD(3) = Format(daTotals(isection, 13), "#,##0.00")
