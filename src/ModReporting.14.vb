@@ -155,7 +155,7 @@ Partial Module ModReporting
                 For iDetailNUMERICcounter = 1 To dVariable1
                     ' Months that the record's data does not reach are written as zeros, so every
                     ' row keeps the same column positions.
-                    If UBound(detailArray) >= iDetailNUMERICcounter + 1 Then
+                    If UBound(detailArray) >= iColumn + 3 Then
                         ' detailArray is read in groups of four per month: reduction, interest,
                         ' balance, new debt. Balance and new debt go to the recap arrays, indexed
                         ' by month from 0.
