@@ -217,6 +217,8 @@ Partial Module ModReporting
                             End Select
                             daTotals(3, 9) += +daTotals(3, 5)
                         Catch
+                            daTotals(3, 7) = 0
+                            daTotals(3, 8) = 0
                         End Try
                     End If
                 End If
