@@ -155,7 +155,7 @@ Partial Module ModReporting
                                 ' Section 4 is the P&L side and section 5 the offset side.
                                 If isection = 4 Then sJVSubTotal = "DeferralP&L" Else sJVSubTotal = "Offset"
                             Case "E"
-                                sJVExpenseIncome = "I"
+                                sJVExpenseIncome = "E"
                                 If isection = 4 Then sJVSubTotal = "DeferralP&L" Else sJVSubTotal = "Offset"
                         End Select
                         ' Codes other than "I" and "E" post nothing but still get the GL prefix
@@ -177,9 +177,9 @@ Partial Module ModReporting
                                     End If
                             End Select
                             If sJVDescription <> "" Then sJVDescription = sJVDescription & " recognition"
-                            ' The amount is This Month plus Face Value, for example 120.00 + 30.00
-                            ' = 150.00. Face Value is totalled but never shown as a column.
-                            dJVAmount = daTotals(isection, 2) + daTotals(isection, 7)
+                            ' The amount is This Month, for example 120.00. Face Value is
+                            ' totalled but never shown as a column.
+                            dJVAmount = daTotals(isection, 2)
                             If bmVALREREL10ImportMultipleFees Then
                                 If smVALREREL10ImportMultipleFeesTheirColumnHeaders <> "" Then
                                     sJVDescription = smVALREREL10ImportMultipleFeesTheirColumnHeaders
