@@ -456,7 +456,7 @@ Partial Module ModReporting
         End Select
         '
 
-        If isection > 10 Then
+        If isection > 3 And isection < 10 Then
             RD(0) = sST2
             RD(1) = iProjectTitleLine & " month Totals:"
             RD(2) = Format(daTotals(isection, 2), "#,##0.00")
