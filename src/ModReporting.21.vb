@@ -161,6 +161,10 @@ Partial Module ModReporting
                 sTotalCol4 = samRecord(11)
 
                 If Not samRecord(57) = "" Then
+                    Dim iPageCountBefore As Integer = salPage.Count
+                    Dim iMLVCountBefore As Integer = MLV.Count
+                    Dim dBeginTotal7 As Decimal = daTotals(3, 7)
+                    Dim dBeginTotal8 As Decimal = daTotals(3, 8)
                     Try
                         Dim getSplits() As String
                         ' samRecord(57) holds one split per month, separated by smdot, with fields
@@ -259,8 +263,12 @@ Partial Module ModReporting
                         Next
                     Catch
                         ' If parsing fails, the loan falls back to samRecord(24) in columns 1 and
-                        ' 3 and zero in columns 2 and 4. Rows already added to salPage and amounts
-                        ' already added to daTotals(3, 7) and (3, 8) are kept.
+                        ' 3 and zero in columns 2 and 4. Rows already added to salPage and MLV and
+                        ' amounts already added to daTotals(3, 7) and (3, 8) are taken back.
+                        salPage.RemoveRange(iPageCountBefore, salPage.Count - iPageCountBefore)
+                        MLV.RemoveRange(iMLVCountBefore, MLV.Count - iMLVCountBefore)
+                        daTotals(3, 7) = dBeginTotal7
+                        daTotals(3, 8) = dBeginTotal8
                         daTotals(3, 1) = dPaydowns
                         daTotals(3, 2) = dMonthlyActivity
                         daTotals(3, 3) = dBegginBalancePaydowns
