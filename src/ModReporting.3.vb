@@ -165,10 +165,12 @@ Partial Module ModReporting
                     ' If a rate fails to convert, the rest of this block is skipped and the record
                     ' adds nothing to the divisor, but the report carries on.
                     Try
+                        Dim dEIRRate As Decimal = CDec(moddata.samRecord(16))
+                        Dim dNRRate As Decimal = CDec(moddata.samRecord(15))
                         'weighted eir
-                        daTotals(3, 15) = daTotals(3, 11) * CDec(moddata.samRecord(16))
+                        daTotals(3, 15) = daTotals(3, 11) * dEIRRate
                         'weighted nr
-                        daTotals(3, 16) = daTotals(3, 11) * CDec(moddata.samRecord(15))
+                        daTotals(3, 16) = daTotals(3, 11) * dNRRate
                         'total weighting divisor
                         daTotals(3, 17) = daTotals(3, 17) + daTotals(3, 11)
                     Catch
