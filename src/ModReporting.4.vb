@@ -343,13 +343,13 @@ Partial Module ModReporting
                     If isection <> 10 Then
                         modfunListViewJoin("Y")
                         salPage.Add(RD(0))
+                        Select Case smUSCchoice
+                            Case "40"
+                                Dim c = CStr(MLV(MLV.Count - 1))
+                                s56 = " " 'forceIt
+                                MLV(MLV.Count - 1) = Join(RD, cmChar) & cmChar & s56
+                        End Select
                     End If
-                    Select Case smUSCchoice
-                        Case "40"
-                            Dim c = CStr(MLV(MLV.Count - 1))
-                            s56 = " " 'forceIt
-                            MLV(MLV.Count - 1) = Join(RD, cmChar) & cmChar & s56
-                    End Select
 
                     RD(0) = ""
                     ' Sections 4 and 5 get colour and a box. Section 6 only colours its first
