@@ -200,7 +200,7 @@ Module ModSLQ
                 Dim sFileX As String = "RTQ" & imCompanyNumber & "-" _
                      & imRTQGLNumber & "-RC" & iFile & ".txt"
 
-                If modfunSLQXapplicationGetFileName <> "" Then
+                If modfunSLQXapplicationGetFileName = "" Then
                     modfunSLQXapplicationGetFileName = sFileX
                 Else
                     modfunSLQXapplicationGetFileName = modfunSLQXapplicationGetFileName _
