@@ -47,15 +47,18 @@ Module ModSort
                     Case "M"
                         ' The key is one sign character followed by the value formatted by
                         ' modFormatRight to width iLen. Every minus is replaced by a blank, so
-                        ' "-12.50" becomes "-" and modFormatRight(" 12.50", iLen).
+                        ' "-12.50" becomes "0" and modFormatRight(" 12.50", iLen) with its digits
+                        ' inverted and blanks made "Z", so negatives sort before "1" positives and
+                        ' in order, compared as text or ordinally.
                         iLen += 1
-                        Dim smsign As String = "+"
+                        Dim smsign As String = "1"
                         If InStr(sVal, "-", CompareMethod.Text) > 0 Then
-                            smsign = "-"
+                            smsign = "0"
                             sVal = Replace(sVal, "-", " ")
                         End If
 
                         sRet = smsign & modFormatRight(sVal, iLen - 1)
+                        If smsign = "0" Then sRet = smsign & modSortfunNegativeKey(sRet.Substring(1))
 
                     Case Else
                         Select Case iFd
@@ -141,13 +144,14 @@ Module ModSort
                         sRet = modZeroFill(sVal, iLen)
                     Case "M"
                         iLen += 1
-                        Dim smsign As String = "+"
+                        Dim smsign As String = "1"
                         If InStr(sVal, "-", CompareMethod.Text) > 0 Then
-                            smsign = "-"
+                            smsign = "0"
                             sVal = Replace(sVal, "-", " ")
                         End If
 
                         sRet = smsign & modFormatRight(sVal, iLen - 1)
+                        If smsign = "0" Then sRet = smsign & modSortfunNegativeKey(sRet.Substring(1))
 
                     Case Else
                         Select Case iFd
@@ -221,6 +225,22 @@ Module ModSort
 
         Return sRet
 
+    End Function
+    ''' <summary>
+    ''' Inverts each digit and turns blanks into "Z" so larger negative amounts sort first.
+    ''' </summary>
+    Friend Function modSortfunNegativeKey(sKey As String) As String
+        Dim sOut As New System.Text.StringBuilder(sKey.Length)
+        For Each c As Char In sKey
+            If c >= "0"c AndAlso c <= "9"c Then
+                sOut.Append(ChrW(AscW("9"c) - (AscW(c) - AscW("0"c))))
+            ElseIf c = " "c Then
+                sOut.Append("Z"c)
+            Else
+                sOut.Append(c)
+            End If
+        Next
+        Return sOut.ToString()
     End Function
     ''' <summary>
     ''' True only when bmNegativeOkay is set and field 9 of samRecord ends in "-". An empty field 9
