@@ -150,6 +150,7 @@ skipallofthis:
             MLVText = "Journal Voucher for " & almJVArray.Count & " transactions."
         Else
             almJVArray = New ArrayList
+            almJVLineAmounts = New ArrayList
             alMLVColumnNames = New ArrayList
             MLVColumns = New ArrayList
             MLV = New ArrayList
