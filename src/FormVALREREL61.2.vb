@@ -715,7 +715,7 @@ Partial Public Class FormVALREREL61
 					End If
 					modUnpack(CStr(almRecords.Item(ist)))
 					Select Case UCase(samRecord(1))
-					Case "SG", "SD", "SC", "GT", "SKIP", "ERROR"
+					Case "SG", "ST", "SD", "SC", "GT", "SKIP", "ERROR"
 					Case Else
 						Try
 							' Replaces the GL numbers with their SD or SC entries. If a number
