@@ -314,11 +314,7 @@ Partial Public Class FormVALREREL40Omnibus
             serror2 = saFName(22) & " in column D"
             If bPassOne = False Then serror2 = saFName(32) & " in column K"
             imError = 0
-            If bPassOne Then
-                serror = serror & "Invalid column D " & saFName(2) & ": " & sMatDateBox & modErrorMessage(ierror) & smFeed
-            Else
-                serror = serror & "Invalid column K " & saFName(2) & ": " & sMatDateBox & modErrorMessage(ierror) & smFeed
-            End If
+            serror = serror & "Invalid " & serror2 & ": " & sMatDateBox & modErrorMessage(ierror) & smFeed
         Else
             samRecord(22) = ChangeToMDY(samRecord(22))
         End If
