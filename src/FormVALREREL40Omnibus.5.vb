@@ -708,11 +708,12 @@ Partial Public Class FormVALREREL40Omnibus
 
                         End If
                     Next lRow
-                    ' Requires at least one FOR row, since sForADate needs three characters.
+                    ' sForADate is empty when no FOR row was read, and then no fiscal-year totals print
+                    ' here.
                     ' Fiscal-year totals print here only when the last FOR block's month matches
                     ' the closing month from modAddTime(start, 11, 1). Otherwise the subtotals
                     ' carry into the FUTURE section, and its first fiscal-year line covers both.
-                    If UCase(sForADate.Substring(0, 3)) = UCase(modFunGetAlphaMonth(ChangeDateToMDY(modAddTime(modGetDate(sStartDate, True), 11, 1)))) Then
+                    If UCase(Microsoft.VisualBasic.Left(sForADate, 3)) = UCase(modFunGetAlphaMonth(ChangeDateToMDY(modAddTime(modGetDate(sStartDate, True), 11, 1)))) Then
                         Try
                             RD(0) = "     Fiscal Year Totals"
                             RD(1) = Format(dTCASHTOTsubtotal, "#,##0.00")
