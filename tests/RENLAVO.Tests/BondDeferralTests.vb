@@ -455,6 +455,18 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
+    ' A subtotal (ST) row between the assets is a total, not an asset: the graph rows the import
+    ' builds hold the two assets only.
+    <Fact>
+    Public Sub DepreciationSubtotalIsNotGraphedAsAnAsset()
+        StartScreen("61")
+        RunSta(Sub()
+                   Dim f As Form = ImportFile(New FormVALREREL61, "DepreciationSubtotals.txt")
+                   Assert.Equal(2, ModListView.alGraph.Cast(Of String)().Count(Function(s) s.StartsWith("1" & moddata.cmChar)))
+                   f.Close()
+               End Sub)
+    End Sub
+
 #End Region
 
 #Region "Function keys and labels after an import (issue 21)"
