@@ -145,10 +145,13 @@ Partial Class FormVALREREL54
 
             Dim bOld As Boolean = bmReportPrinter
             ' The report printer flag is off only for this print, and the old value is restored
-            ' after a normal return.
+            ' afterwards, even when printing fails.
             bmReportPrinter = False
-            qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            bmReportPrinter = bOld
+            Try
+                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+            Finally
+                bmReportPrinter = bOld
+            End Try
 
         Catch ex As Exception
             Dim sMessageString As String = Err.Description & smFeed & smFeed & _
