@@ -212,8 +212,8 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
             samRecord(21) = "366"  'Days in Year.
         End If
 
-        ' Checking RB2 clears the other radio buttons in its group, so the lines below leave
-        ' samRecord(20) at "12".
+        ' RB2 stands outside GroupBox1, so checking it clears none of RB3 to RB5, and the last
+        ' checked button below sets samRecord(20).
         If RB2.Checked = False Then RB2.Checked = True
         If RB2.Checked = True Then samRecord(20) = "12"
         If RB3.Checked = True Then samRecord(20) = "4"
