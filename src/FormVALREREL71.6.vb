@@ -279,6 +279,7 @@ Partial Public Class FormVALREREL71
                         If NewCallPrice < 200 Then
                             samRecord(44) = Format(NewCallPrice, "#.00000")
                         Else
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(44) = Format(NewCallPrice / dprincipal * 100, "#.00000")
                         End If
                     End If
