@@ -315,6 +315,7 @@ Partial Public Class FormVALREREL71Bonds
                                 If ddollar < 200 Then
                                     samRecord(44) = Format(ddollar, "#.00000")
                                 Else 'kick out a %
+                                    If dprincipal = 0 Then Throw New DivideByZeroException()
                                     samRecord(44) = Format((ddollar / dprincipal) * 100, "#.00000")
                                     If bmVALRERELPar2 Then
                                         samRecord(44) = Format((ddollar / dprincipal) * 100, "#.00000000")
