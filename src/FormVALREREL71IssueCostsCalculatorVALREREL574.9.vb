@@ -239,6 +239,7 @@ Partial Public Class FormVALREREL71IssueCostsCalculatorVALREREL574
                         If dCallPrice < 200 Then
                             moddata.samRecord(44) = Format(dCallPrice, "#.00000")
                         Else
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             moddata.samRecord(44) = Format(dCallPrice / dprincipal * 100, "#.00000")
                             If ModFASB.bmVALRERELPar2 Then
                                 moddata.samRecord(44) = Format(dCallPrice / dprincipal * 100, "#.00000000")
