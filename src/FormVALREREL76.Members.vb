@@ -1089,6 +1089,7 @@ Partial Class FormVALREREL76
                             samRecord(44) = Format(dNewCallPrice, "#.00000")
                         Else
                             'Call Price needs to be a percentage
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(44) = Format(dNewCallPrice / dprincipal * 100, "#.00000")
                         End If
                     End If
