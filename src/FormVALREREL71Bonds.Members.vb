@@ -55,7 +55,7 @@ Partial Class FormVALREREL71Bonds
         '-------------------------------------------------------------------------------------------------------------
         Dim item1 As New ListViewItem("")
         If bShowQuarterlyTotals = True Then
-            sQuarterIn = sQuarterIn & "Quarter total"
+            sQuarterIn = sQuarterIn & " Quarter total"
             item1 = New ListViewItem(sQuarterIn)
             ' Per-subitem BackColor only shows with UseItemStyleForSubItems off.
             item1.UseItemStyleForSubItems = False
@@ -1445,6 +1445,7 @@ Partial Class FormVALREREL71Bonds
             Dim Dimension As Integer
             Dimension = alGraph.Count
             Dim InfoData As String = ex.ToString & smFeed
+            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
