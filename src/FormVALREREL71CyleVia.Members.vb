@@ -505,7 +505,7 @@ Partial Class FormVALREREL71CyleVia
         '-------------------------------------------------------------------------------------------------------------
         Dim item1 As New ListViewItem("")
         If bShowQuarterlyTotals = True Then
-            sQuarterIn = sQuarterIn & "Quarter total"
+            sQuarterIn = sQuarterIn & " Quarter total"
             item1 = New ListViewItem(sQuarterIn)
             ' Per-subitem BackColor only shows with UseItemStyleForSubItems off.
             item1.UseItemStyleForSubItems = False
@@ -873,6 +873,7 @@ Partial Class FormVALREREL71CyleVia
             Dim Dimension As Integer
             Dimension = alGraph.Count
             Dim InfoData As String = ex.ToString & smFeed
+            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
@@ -1288,6 +1289,7 @@ Partial Class FormVALREREL71CyleVia
                         If NewCallPrice < 200 Then
                             samRecord(44) = Format(NewCallPrice, "#.00000")
                         Else
+                            If dprincipal = 0 Then Throw New DivideByZeroException()
                             samRecord(44) = Format(NewCallPrice / dprincipal * 100, "#.00000")
                         End If
                     End If
