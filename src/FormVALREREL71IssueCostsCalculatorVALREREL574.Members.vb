@@ -203,6 +203,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
             Dim Dimension As Integer
             Dimension = alGraph.Count
             Dim InfoData As String = ex.ToString & smFeed
+            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
@@ -396,7 +397,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
         '-------------------------------------------------------------------------------------------------------------
         Dim item1 As New ListViewItem("")
         If bShowQuarterlyTotals = True Then
-            sQuarterIn = sQuarterIn & "Quarter total"
+            sQuarterIn = sQuarterIn & " Quarter total"
             item1 = New ListViewItem(sQuarterIn)
             ' Per-subitem BackColor only shows with UseItemStyleForSubItems off.
             item1.UseItemStyleForSubItems = False
@@ -859,7 +860,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
         ' is expected to be at least four characters long for the Substring check.
         If samRecord(53) <> "" Then
             If samRecord(53).Substring(0, 4) = "COST" Then
-                samRecord(53) = samRecord(53).Substring(3)
+                samRecord(53) = samRecord(53).Substring(4)
                 LabelPayment.Text = "Par - Issue Cost of " & samRecord(54)
                 LabelTerm.Text = "Issue Cost begin date"
                 bImportRecordisIssueCosts = True
