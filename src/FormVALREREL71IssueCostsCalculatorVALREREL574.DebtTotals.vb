@@ -28,7 +28,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
         End Select
 
         If bShowQuarterlyTotals = True Then
-            psubAddDebtTotalRow(MyLV, sQuarterIn & "Quarter total", ModColorST1, DQCollected, DQPaid, DQAccrual, DQDeferral, DQAmortization, DQAdjustment)
+            psubAddDebtTotalRow(MyLV, sQuarterIn & " Quarter total", ModColorST1, DQCollected, DQPaid, DQAccrual, DQDeferral, DQAmortization, DQAdjustment)
         End If
         If iThisMonth = iFiscalMonth Or bIsLVdone = True Then
             ' A December year-end is labelled by year alone; any other also names the month.
