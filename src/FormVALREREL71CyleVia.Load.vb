@@ -123,7 +123,7 @@ Partial Public Class FormVALREREL71CyleVia
         ' originally-issued wording. Exactly one of the two import flags is set.
         If samRecord(53) <> "" Then
             If samRecord(53).Substring(0, 4) = "COST" Then
-                samRecord(53) = samRecord(53).Substring(3)
+                samRecord(53) = samRecord(53).Substring(4)
                 LabelPayment.Text = "Par - Issue Cost of " & samRecord(54)
                 LabelTerm.Text = "Issue Cost begin date"
                 bImportRecordisIssueCosts = True
