@@ -295,6 +295,7 @@ Partial Public Class FormVALREREL71CyleVia
                                             .SubItems(ijj).BackColor = ModColor.FColors.LblControl.BackColor
                                         Next
                                     End With
+                                    ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, sLine)
                                 End If
 
                                 sLine = pfunLVNewWHITEFiller(saa(1) & " " & saa(0))
@@ -366,6 +367,7 @@ Partial Public Class FormVALREREL71CyleVia
                                             .SubItems(ijj).BackColor = ModColor.FColors.LblControl.BackColor
                                         Next
                                     End With
+                                    ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, sLine)
                                 End If
                                 '?? is below correct?
                                 If UBound(saa) > 12 Then
@@ -388,6 +390,7 @@ Partial Public Class FormVALREREL71CyleVia
                                                 .SubItems.Add("")
                                                 .SubItems.Add(sCompoundedPar)
                                             End With
+                                            ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, sLine)
 
                                         End If
                                     Catch ex As Exception
