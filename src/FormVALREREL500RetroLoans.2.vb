@@ -1117,6 +1117,7 @@ Partial Public Class FormVALREREL500RetroLoans
                                 lvi.UseItemStyleForSubItems = False
 
                             End With
+                            ModInvokeListViewAddItem(ListView1, lvi)
                         End If 'bThereWereErrors = False
                         ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
                             Label1.Visible = True
