@@ -315,6 +315,16 @@ Public Class CalculatorsTests
         End Try
     End Sub
 
+    ' Quarterly totals on the bond calculator: the first quarter's row reads "1st Quarter total".
+    <Fact>
+    Public Sub BondCalculatorNamesItsQuarterTotals()
+        Using f As FormVALREREL71Bonds = ShownBondCalculator()
+            f.CB1.Checked = True
+            Assert.Contains("1st Quarter total", f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+            CloseAnswered(f)
+        End Using
+    End Sub
+
     ' Code 071 as the Amortization Schedules menu opens it (no Par2 option): the user types the
     ' bond's terms, clicks "Update Schedule" and gets the schedule; F4 closes the screen.
     <Fact>
@@ -652,6 +662,29 @@ Public Class CalculatorsTests
             Assert.Equal("4.25000", CType(g, FormVALREREL71Bonds).TboxRate.Text)
             CloseAnswered(g)
         End Using
+    End Sub
+
+    ' The debt calculator (code 071 with the Par2 and 574 options): the quarterly and totals-only
+    ' choices its F5 saves ("T", fiscal month, "T") are checked on the screen opened next.
+    <Fact>
+    Public Sub SavedTotalsChoicesAreWhatTheDebtCalculatorOpensWith()
+        NewRecord()
+        ModFASB.bmVALRERELPar2 = True : ModFASB.bmVALREREL574 = True
+        ModDocVALREREL.smUSCchoice = "71"
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("71")
+        ModDocVALREREL.modsubUSCsetSamRecord("71")
+        moddata.modDatasubSaveAnyFileNew(ModDocVALREREL.smVALRERELFilePath & "VALREREL-71More-18Presets.txt", "Input Data", New ArrayList From {"T", "12", "T"}, True)
+        Try
+            Using g As FormVALREREL71IssueCostsCalculatorVALREREL574 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL71IssueCostsCalculatorVALREREL574)
+                g.Show()
+                Application.DoEvents()
+                Assert.True(g.CB1.Checked)
+                Assert.True(g.CBTotalsOnly.Checked)
+                CloseAnswered(g)
+            End Using
+        Finally
+            ModFASB.bmVALRERELPar2 = False : ModFASB.bmVALREREL574 = False
+        End Try
     End Sub
 
     ' Graph (F6): the graph screen opens on the schedule's lines, a bar a period.
