@@ -707,6 +707,8 @@ Public Class BondDeferralTests
                        Assert.Contains("(1,840.25)", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text.Trim() = "Loan issue costs").SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
                        ' Under the rows, the file's totals; each heading names the figures under it.
                        Assert.Contains("23,000,000.00", lv.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text.StartsWith("File Total: Debt")).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text))
+                       ' An import without errors ends with the hint to run the Reconciliation Report.
+                       Assert.Contains("For a complete analysis, run the Reconciliation Report", lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                        Assert.Equal({"Prem/Disc", "Dec'2024 Reduction", "Accumulated", "P/D Balance", "Code", "EIR", "Coupon", "Coupon Interest", "Begin Date"}, lv.Columns.Cast(Of ColumnHeader)().Skip(1).Take(9).Select(Function(c) c.Text))
                        Assert.True(CType(f.GetType().GetProperty("LabelF8", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Label).Visible)
                        ' Reports F8's trial balance (second row) is titled with the month.
