@@ -1296,7 +1296,6 @@ Partial Public Class FormVALREREL500RetroLoans
                                         If samRecord(59) = "" Then
                                             samRecord(59) = sCalcDate
                                             bmatured = True
-                                            samRecord(59) = smVALREREL72BondWasPaidOffDate
                                             samRecord(60) = "Par is zero"
                                         End If
                                     Else
