@@ -1346,7 +1346,12 @@ Partial Public Class FormVALREREL72IssueCosts
                             lvwResults.SubItems(0).BackColor = FColors.LblError.BackColor
                             ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwResults)
 
+                            If sScheduleTotalLines <> "" Then sScheduleTotalLines &= smdot
+                            sScheduleTotalLines &= lvwResults.SubItems(0).Text
                             iAmScheduleTotalLines += 1
+                            For ik As Integer = 1 To lvwResults.SubItems.Count - 1
+                                sScheduleTotalLines &= cmChar & lvwResults.SubItems(ik).Text
+                            Next
 
                             ' In multi-month runs, errors set the cancel flag instead of showing
                             ' the dialog.
@@ -1382,6 +1387,7 @@ Partial Public Class FormVALREREL72IssueCosts
                             lvwResults.UseItemStyleForSubItems = False
 
                             ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwResults)
+                            iAmScheduleTotalLines += 1
                         End If
 
 
