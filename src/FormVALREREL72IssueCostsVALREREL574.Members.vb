@@ -1696,8 +1696,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                             End If
                         Case 3
                             ' Accrued interest is refused while only issue costs are being
-                            ' imported. Exit Sub also skips all the resets at the end of this
-                            ' method.
+                            ' imported. Nothing prints, but the resets at the end of this
+                            ' method still run.
                             If Not bmVALREREL72DoingIssueCostsAndImportingIssueCostsOnly Then
 
                                 sExtraReportTitle = "" ' Means do not change the m.mSTitle
@@ -1713,7 +1713,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                 End If
                             Else
                                 qsubOK("Invalid selection", "Selection is invalid")
-                                Exit Sub
+                                sResp = "C"
                             End If
 
 
@@ -2450,6 +2450,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                 ' A failure while sorting sets the cancel flag, so nothing after it is shown or
                 ' posted.
                 Dim sMsg As String = ex.ToString & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, sMsg)
                 bmCancelPBar = True
             End Try
         End If
