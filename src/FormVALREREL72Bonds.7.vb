@@ -111,9 +111,8 @@ Partial Public Class FormVALREREL72Bonds
             sError &= "Invalid Maturity date: " & TboxIncome.Text & smFeed & "   " & modErrorMessage(iError) & smFeed
         End If
 
-        ' This runs only when every field so far is valid, so both dates can be read here. Only
-        ' the years are compared, so a maturity earlier in the same year as the begin date passes
-        ' this check.
+        ' This runs only when every field so far is valid, so both dates can be read here.
+        ' modDateYYYY gives yyyymmdd, so a maturity earlier than the begin date fails this check.
         If sError = "" Then
             If modDateYYYY(samRecord(3)) > modDateYYYY(samRecord(22)) Then
                 sError &= "Maturity date must be greater than Begin date." & smFeed
