@@ -740,6 +740,37 @@ Public Class BondDeferralTests
         End Try
     End Sub
 
+    ' Bonds (072), opened as the menu opens it: after a paste without errors, the enlarged list
+    ' (Reports F8, first report) lists each total line once, the screen's note under them left out.
+    <Fact>
+    Public Sub EnlargedBondListShowsEachTotalOnce()
+        StartScreen("44")
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("72")
+        ModDocVALREREL.smUSCchoice = "72"
+        bmVALREREL72isVALREREL72 = True
+        Try
+            RunSta(Sub()
+                       Dim f As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+                       ' The screen opens with its demo note, answered as a user would.
+                       Using c As New ScreenCloser(f)
+                           f.Show()
+                           Application.DoEvents()
+                       End Using
+                       ImportFile(f, "Bonds72.txt")
+                       Assert.DoesNotContain("ERROR", ImportErrorRows(f))
+                       Dim saListed As New List(Of String)
+                       Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) If TypeOf o Is FormReportView Then saListed.AddRange(CType(o, FormReportView).ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))}
+                           CallPrivate(f, "btnf2_Click", f, EventArgs.Empty)
+                           Application.DoEvents()
+                       End Using
+                       Assert.Single(saListed.Where(Function(s) s.StartsWith("Total Discounts")))
+                       f.Close()
+                   End Sub)
+        Finally
+            bmVALREREL72isVALREREL72 = False : bmVALREREL53IsActive = False : bmCostBasisRateChangeOkay = False : moddata.bmUseCostBasis = False
+        End Try
+    End Sub
+
     ' Issue costs (574): a "C" row is a credit, its amounts are made negative before they are
     ' added to the totals; a blank amount stays blank.
     <Fact>
