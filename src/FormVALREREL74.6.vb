@@ -416,11 +416,11 @@ Partial Public Class FormVALREREL74
                                     Dim iMonth As Integer
                                     iMonth = CInt(smDate.Substring(0, 2))
                                     Try
-                                        ' The index is the month count minus one, so 11 calculates
-                                        ' 12 months starting from the January date set above. If
-                                        ' the selection fails, the year-to-date flag is dropped so
-                                        ' the message below does not claim it.
-                                        CBFontSize.SelectedIndex = 11
+                                        ' The index is the month count minus one, so iMonth - 1
+                                        ' calculates from the January date set above through the
+                                        ' import month. If the selection fails, the year-to-date
+                                        ' flag is dropped so the message below does not claim it.
+                                        CBFontSize.SelectedIndex = iMonth - 1
                                         CBFontSize_SelectionChangeCommitted(CBFontSize, New System.EventArgs)
 
                                     Catch
