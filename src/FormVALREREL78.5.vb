@@ -452,9 +452,10 @@ Partial Public Class FormVALREREL78
                             ' calendar date is now set to January of the import year rather than the date of the initial import
                             Dim iMonth As Integer = CInt(smDate.Substring(0, 2))
                             Try
-                                ' Index 11 is 12 months. Starting from January, this covers the
-                                ' year from the calendar date that was set before the import.
-                                CBFontSize.SelectedIndex = 11 'YTD
+                                ' The index is months minus one. Starting from January, this covers
+                                ' the year through the month of the calendar date that was set
+                                ' before the import.
+                                CBFontSize.SelectedIndex = iMonth - 1 'YTD
                                 CBFontSize_SelectionChangeCommitted(CBFontSize, New System.EventArgs())
                             Catch
                                 bCostBasisInitialFileImportGenerateYTD = False
