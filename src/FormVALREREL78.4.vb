@@ -56,6 +56,8 @@ Partial Public Class FormVALREREL78
 
         Dim i As Integer
         Dim ipbarmax As Integer
+        Dim bSaveBPR As Boolean = bmReportPrinter
+        Dim bSaveBL As Boolean = bmLandscape
         ipbarmax = ListView1.Items.Count
         qsubPBar(-1, ipbarmax, "Formatting " & ipbarmax & " rows ....")
 
@@ -158,7 +160,7 @@ Partial Public Class FormVALREREL78
             If bField46Active Then
                 stemp = stemp & ",4,4"
             End If
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 stemp = stemp & ",4,4"
             End If
             smFormReportViewSortStuff = smFormReportViewSortStuff & stemp
@@ -252,12 +254,8 @@ Partial Public Class FormVALREREL78
             Catch ex As Exception
             End Try
 
-            Dim bSaveBPR As Boolean
-            Dim bSaveBL As Boolean
             ' Printing is forced to landscape with bmReportPrinter off. Both are put back after
             ' the print or report view.
-            bSaveBPR = bmReportPrinter
-            bSaveBL = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
 
@@ -281,6 +279,8 @@ Partial Public Class FormVALREREL78
             bmLandscape = bSaveBL
         Catch ex As Exception
 
+            bmReportPrinter = bSaveBPR
+            bmLandscape = bSaveBL
             Dim smsg As String
             smsg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             qsubOK(smsg & qfunPadForBiggerMsgBox(100), "An error occurred")
