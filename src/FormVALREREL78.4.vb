@@ -522,7 +522,7 @@ NextPrintReportAskHowManyDigits:
                     ' The total row starts with "T" where data rows start with "1" and the header
                     ' with "C"; its group fields and description are left empty.
                     scopy = "T" & cmChar
-                    scopy = scopy & cmChar & cmChar & almRecords.Count
+                    scopy = scopy & cmChar & cmChar & (alGraph.Count - 1)
                     For i = 1 To UBound(Group)
                         If i >= 7 AndAlso i <= 8 Then
                             scopy = scopy & cmChar & Format(Group(i), "#0.00000")
