@@ -470,7 +470,8 @@ Partial Public Class FormVALREREL74
                                         If dCallPrice < 200 Then
                                             samRecord(44) = Format(dCallPrice, "#.00000")
                                         Else
-                                            samRecord(44) = Format(dCallPrice / samRecord(2) * 100, "#.00000")
+                                            dCallPrice = dCallPrice / samRecord(2) * 100
+                                            samRecord(44) = Format(dCallPrice, "#.00000")
                                         End If
                                         ' A call price other than 100 sets the type only when it
                                         ' is not already P or D: above 100 gives "D", below 100
