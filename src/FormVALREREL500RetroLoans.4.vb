@@ -577,7 +577,7 @@ Partial Public Class FormVALREREL500RetroLoans
                                             imError = 0
                                             sCallDate = ""
                                         ElseIf modDateYYYY(sCallDate) >= modDateYYYY(samRecord(22)) Then    'must be EARLIER than MATURITY date
-                                            smerror &= sColumMsg1 & icol + 1 & " Call Date: " & ShowAnyDate(sCallDate) & " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(12)) & smFeed
+                                            smerror &= sColumMsg1 & icol + 1 & " Call Date: " & ShowAnyDate(sCallDate) & " must be earlier than Maturity Date: " & ShowAnyDate(samRecord(22)) & smFeed
                                             imError = 0
                                             sCallDate = ""
                                         End If
@@ -618,7 +618,8 @@ Partial Public Class FormVALREREL500RetroLoans
                                                     If dcallprice < 200 Then
                                                         samRecord(44) = Format(dcallprice, "#.00000")
                                                     Else
-                                                        samRecord(44) = Format(dcallprice / CDbl(samRecord(2)) * 100, "#.00000")
+                                                        dcallprice = dcallprice / CDbl(samRecord(2)) * 100
+                                                        samRecord(44) = Format(dcallprice, "#.00000")
                                                     End If
                                                     If dcallprice <> 100 Then
                                                         Select Case samRecord(6)
