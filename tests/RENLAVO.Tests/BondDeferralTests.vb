@@ -233,6 +233,30 @@ Public Class BondDeferralTests
         End Try
     End Sub
 
+    ' V11 (074, opened as the menu opens it): the graph (F11) of the imported bonds gives each
+    ' row as many columns as its header, eight amounts from the period's through the weighted EIR.
+    <Fact>
+    Public Sub CostBasisBondGraphRowsMatchTheirHeader()
+        StartScreen("74")
+        ' The menu sets 074's record up as 044's.
+        ModDocVALREREL.modsubUSCsetSamRecord("44")
+        Try
+            RunSta(Sub()
+                       Dim f As Form = ImportFile(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), "Bonds.txt")
+                       Using c As New ScreenCloser(f)
+                           PressKey(f, Keys.F11)
+                           Application.DoEvents()
+                       End Using
+                       Dim iColumns As Integer = Split(CStr(ModListView.alGraph(0)), CStr(moddata.cmChar)).Length
+                       Assert.Equal(3 + 2, ModListView.alGraph.Count)
+                       Assert.All(ModListView.alGraph.Cast(Of String)(), Sub(r) Assert.Equal(iColumns, Split(r, CStr(moddata.cmChar)).Length))
+                       f.Close()
+                   End Sub)
+        Finally
+            bmCostBasisRateChangeOkay = False : moddata.bmUseCostBasis = False
+        End Try
+    End Sub
+
     ' V12: straight-line bond portfolio (012): the same file, straight line; the discount bond
     ' of 80,000.00 bought at 96 has a 3,200.00 discount to recognize. 049 imports it the same
     ' way, and its Reports (F8) trial balance report (2) writes the posting file.
