@@ -430,13 +430,16 @@ Public Class CalculatorsTests
     End Sub
 
     ' Codes 081 (FASB 91 rate) and 083 (daily interest): F7 builds the schedule from the typed
-    ' terms (081: 5% coupon on 49,200.00 accrues 208.93 in January's 31 days; 083: 49,200.00 repaid
-    ' over 1,826 days is 26.94 a day) and F4 closes the screen.
+    ' terms (081: 5% coupon on 49,200.00 accrues 208.93 in January's 31 days, and the Quarterly box
+    ' adds rows such as "1st Quarter total"; 083: 49,200.00 repaid over 1,826 days is 26.94 a day)
+    ' and F4 closes the screen.
     <Fact>
     Public Sub Code81And83ComputeOnF7AndCloseOnF4()
         Dim f As Form = ShownCalculator("81", "TboxPrincipal", "49,200.00", "TboxRate", "5.00", "TboxPayment", "48,216.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
         Press(f, Keys.F7)
         Assert.Contains("|208.93|", RowText(ListViewOf(f), "Jan'2027"))
+        CType(f.GetType().GetProperty("CB1", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), CheckBox).Checked = True
+        Assert.NotEqual("", RowText(ListViewOf(f), "1st Quarter total"))
         CloseAnswered(f, Keys.F4)
         Assert.True(f.IsDisposed)
         f = ShownCalculator("83", "TboxPrincipal", "49,200.00", "TboxPayment", "49,000.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
