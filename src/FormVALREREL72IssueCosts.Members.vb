@@ -698,7 +698,7 @@ Partial Public Class FormVALREREL72IssueCosts
 
                     alGraph.Add(smText)
 
-                    ReDim Group(10)
+                    ReDim Group(8)
 
                     Dim sText As String
 
@@ -715,8 +715,8 @@ Partial Public Class FormVALREREL72IssueCosts
                             modUnpack(almRecords(imRecord))
 
                             ' With RB9 checked, records whose begin month is later than the
-                            ' amortize-thru date are left out of the detail rows, but the T line's
-                            ' count below is still almRecords.Count.
+                            ' amortize-thru date are left out of the detail rows and of the T
+                            ' line's count below.
                             If RB9.Checked AndAlso _
                                     modDateYYMM(samRecord(3)) > modDateYYMM(sParAmortizeThruDate) Then
                                 Exit For
@@ -787,7 +787,7 @@ Partial Public Class FormVALREREL72IssueCosts
                             smText = smText & "\" & samRecord(32)      '   group
                             smText = smText & "\" & samRecord(41)   '   YY
                             '   mat year
-                            smText = smText & "\" & sText2.Substring(6, 4)
+                            smText = smText & "\" & If(sText2 = "", "<blank value>", sText2.Substring(6, 4))
 
                             smText = smText & cmChar
                             smText = smText & cmChar & "1"
@@ -873,7 +873,7 @@ Partial Public Class FormVALREREL72IssueCosts
 
                     Next imRecord
 
-                    smText = "T" & cmChar & cmChar & cmChar & almRecords.Count
+                    smText = "T" & cmChar & cmChar & cmChar & (alGraph.Count - 1)
 
                     Dim Ubnd As Integer
                     Ubnd = UBound(Group)
