@@ -666,7 +666,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
 
                     alGraph.Add(smText)
 
-                    ReDim Group(10)
+                    ReDim Group(8)
 
                     Dim sText As String
 
@@ -683,8 +683,8 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                             modUnpack(almRecords(imRecord))
 
                             ' With RB9 checked, records whose begin month is later than the
-                            ' amortize-thru date are left out of the detail rows, but the T line's
-                            ' count below is still almRecords.Count.
+                            ' amortize-thru date are left out of the detail rows and of the T
+                            ' line's count below.
                             If RB9.Checked AndAlso _
                                     modDateYYMM(samRecord(3)) > modDateYYMM(sParAmortizeThruDate) Then
                                 Exit For
@@ -755,7 +755,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                             smText = smText & "\" & samRecord(32)      '   group
                             smText = smText & "\" & samRecord(41)   '   YY
                             '   mat year
-                            smText = smText & "\" & sText2.Substring(6, 4)
+                            smText = smText & "\" & If(sText2 = "", "<blank value>", sText2.Substring(6, 4))
 
                             smText = smText & cmChar
                             smText = smText & cmChar & "1"
@@ -841,7 +841,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
 
                     Next imRecord
 
-                    smText = "T" & cmChar & cmChar & cmChar & almRecords.Count
+                    smText = "T" & cmChar & cmChar & cmChar & (alGraph.Count - 1)
 
                     Dim Ubnd As Integer
                     Ubnd = UBound(Group)
