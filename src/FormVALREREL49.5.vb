@@ -223,7 +223,7 @@ Partial Public Class FormVALREREL49
                             s2 &= "\" & samRecord(41)
                             s2 &= cmChar
                             ' Each record puts 1 in the Count column, one field after an empty
-                            ' Desc; the totals line puts almRecords.Count there instead.
+                            ' Desc; the totals line puts the number of records graphed there instead.
                             s2 &= cmChar & "1"  'saFName(9)
                             'NOTE THIS DATA WILL HAVE TO BE REPEATED FOR THE UBND(1) LINE TOTALS ABOVE
                             Dim dTemp As Decimal = 1.0
@@ -268,7 +268,7 @@ Partial Public Class FormVALREREL49
                         Loop
                     Next
                     'Totals
-                    s2 = "T" & cmChar & cmChar & cmChar & almRecords.Count
+                    s2 = "T" & cmChar & cmChar & cmChar & (ModListView.alGraph.Count - 1)
                     Dim iend As Integer = UBound(Group)
                     For i1 = 1 To iend
                         If i1 = 7 Or i1 = 8 Then
