@@ -1597,6 +1597,8 @@ Partial Public Class FormVALREREL72Bonds
         salPage.Add(modfunUSCname(smUSCchoice) & cmPageNumber)
         imTitleLines = 4
 
+        Dim bSaveReportPrinter As Boolean = bmReportPrinter
+        Dim bSaveLandscape As Boolean = bmLandscape
         Try
 
             ' RF and RD get 12 columns, 14 with field 46, or 16 with fields 46 and 47 together.
@@ -1710,7 +1712,7 @@ Partial Public Class FormVALREREL72Bonds
                 s = s & ",4,4"
             End If
 
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 s = s & ",4,4"
             End If
 
@@ -1811,9 +1813,6 @@ Partial Public Class FormVALREREL72Bonds
 
             ' Printing always runs landscape on the non-report printer. The user's two settings
             ' are put back afterwards.
-            Dim bSaveReportPrinter As Boolean = bmReportPrinter
-            Dim bSaveLandscape As Boolean = bmLandscape
-
             bmLandscape = True
 
             bmReportPrinter = False
@@ -1837,6 +1836,8 @@ Partial Public Class FormVALREREL72Bonds
             bmLandscape = bSaveLandscape
 
         Catch ex As Exception
+            bmReportPrinter = bSaveReportPrinter
+            bmLandscape = bSaveLandscape
 
             Dim msg As String
             msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
