@@ -1483,6 +1483,8 @@ Partial Public Class FormVALREREL72IssueCosts
         salPage.Add(modfunUSCname(smUSCchoice) & cmPageNumber)
         imTitleLines = 4
 
+        Dim bSaveReportPrinter As Boolean = bmReportPrinter
+        Dim bSaveLandscape As Boolean = bmLandscape
         Try
 
             ' RF and RD get 12 columns, 14 with field 46, or 16 with fields 46 and 47 together.
@@ -1596,7 +1598,7 @@ Partial Public Class FormVALREREL72IssueCosts
                 s = s & ",4,4"
             End If
 
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 s = s & ",4,4"
             End If
 
@@ -1697,9 +1699,6 @@ Partial Public Class FormVALREREL72IssueCosts
 
             ' Printing always runs landscape on the non-report printer. The user's two settings
             ' are put back afterwards.
-            Dim bSaveReportPrinter As Boolean = bmReportPrinter
-            Dim bSaveLandscape As Boolean = bmLandscape
-
             bmLandscape = True
 
             bmReportPrinter = False
@@ -1723,6 +1722,8 @@ Partial Public Class FormVALREREL72IssueCosts
             bmLandscape = bSaveLandscape
 
         Catch ex As Exception
+            bmReportPrinter = bSaveReportPrinter
+            bmLandscape = bSaveLandscape
 
             Dim msg As String
             msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
