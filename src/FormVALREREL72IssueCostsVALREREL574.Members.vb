@@ -3654,6 +3654,8 @@ M00:
         salPage.Add(modfunUSCname(smUSCchoice) & cmPageNumber)
         imTitleLines = 4
 
+        Dim bSaveReportPrinter As Boolean = bmReportPrinter
+        Dim bSaveLandscape As Boolean = bmLandscape
         Try
 
             ' RF and RD get 12 columns, 14 with field 46, or 16 with fields 46 and 47 together.
@@ -3767,7 +3769,7 @@ M00:
                 s = s & ",4,4"
             End If
 
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 s = s & ",4,4"
             End If
 
@@ -3868,9 +3870,6 @@ M00:
 
             ' Printing always runs landscape on the non-report printer. The user's two settings
             ' are put back afterwards.
-            Dim bSaveReportPrinter As Boolean = bmReportPrinter
-            Dim bSaveLandscape As Boolean = bmLandscape
-
             bmLandscape = True
 
             bmReportPrinter = False
@@ -3894,6 +3893,8 @@ M00:
             bmLandscape = bSaveLandscape
 
         Catch ex As Exception
+            bmReportPrinter = bSaveReportPrinter
+            bmLandscape = bSaveLandscape
 
             Dim msg As String
             msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
