@@ -434,6 +434,8 @@ Partial Public Class FormVALREREL310
             imTitleLines = imTitleLines + 1
         End If
         salPage.Add("<Underline>")
+        Dim brpLast As Boolean = bmReportPrinter
+        Dim blandLast As Boolean = bmLandscape
         Try
             ' RF and RD hold 13 entries (0 to 12). The ListView needs at least 13 columns, or
             ' Columns(12) throws and the error box below is shown.
@@ -493,8 +495,6 @@ Partial Public Class FormVALREREL310
                 End If
             Catch ex As Exception
             End Try
-            Dim brpLast As Boolean = bmReportPrinter
-            Dim blandLast As Boolean = bmLandscape
             ' Output is always landscape and never sent to the report printer. The caller's
             ' settings are restored after the output.
             bmLandscape = True
@@ -515,6 +515,8 @@ Partial Public Class FormVALREREL310
             bmReportPrinter = brpLast
             bmLandscape = blandLast
         Catch ex As Exception
+            bmReportPrinter = brpLast
+            bmLandscape = blandLast
             Dim Msg As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             qsubOK(Msg & qfunPadForBiggerMsgBox(300), "An error occurred")
         End Try
