@@ -186,6 +186,8 @@ Partial Public Class FormVALREREL40Omnibus
         Dim dCASHTOTOTHERg As Double = 0
         Dim bmForADate As Boolean = False
 
+        Dim bmWASPrinter As Boolean = bmReportPrinter
+        Dim bmWASLandscape As Boolean = bmLandscape
         Try
 
             ReDim RF(7), RD(7)
@@ -912,8 +914,6 @@ Partial Public Class FormVALREREL40Omnibus
             Next
             ' The printer and landscape flags and the width number are set only for the viewer
             ' call and put back after it.
-            Dim bmWASPrinter As Boolean = bmReportPrinter
-            Dim bmWASLandscape As Boolean = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
             smPopulateExcelWithColorColumnFormats = "A,A,A,A,A,A,A,A"
@@ -926,6 +926,8 @@ Partial Public Class FormVALREREL40Omnibus
             bmLandscape = bmWASLandscape
 
         Catch EX As Exception
+            bmReportPrinter = bmWASPrinter
+            bmLandscape = bmWASLandscape
             Dim testString As String = ""
             testString = EX.ToString & smFeed
             qsubOK(testString & qfunPadForBiggerMsgBox(200), "An error occurred")
