@@ -597,6 +597,8 @@ Partial Public Class FormVALREREL584RetroMCA
 
         salPage.Add("<Underline>")
 
+        Dim bmLocalreportprinter As Boolean = bmReportPrinter
+        Dim bmLocalLandScape As Boolean = bmLandscape
         Try
             ' RF and RD hold 13 entries each, matching columns 0 to 12 of ListView1. A list with
             ' fewer columns throws at 559 and ends in the Catch at 626.
@@ -668,10 +670,8 @@ Partial Public Class FormVALREREL584RetroMCA
             End Try
 
             'sets default here
-            Dim bmLocalreportprinter As Boolean = bmReportPrinter
-            ' The printer and orientation settings are saved here and restored at 624 after the
-            ' schedule is printed or shown.
-            Dim bmLocalLandScape As Boolean = bmLandscape
+            ' The printer and orientation settings saved before the Try are restored after
+            ' the schedule is printed or shown.
             bmLandscape = True
             bmReportPrinter = False
 
@@ -700,6 +700,8 @@ Partial Public Class FormVALREREL584RetroMCA
             bmReportPrinter = bmLocalreportprinter
             bmLandscape = bmLocalLandScape
         Catch ex As Exception
+            bmReportPrinter = bmLocalreportprinter
+            bmLandscape = bmLocalLandScape
             Dim sMessage As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
             qsubOK(sMessage & qfunPadForBiggerMsgBox(300), "An error occurred")
         End Try
