@@ -670,6 +670,7 @@ Partial Public Class FormVALREREL74
         Catch ex As Exception
             Dim i1 As Integer = alGraph.Count
             Dim s As String = ex.ToString & smFeed
+            qsubOK(s & qfunPadForBiggerMsgBox(100), "An error occurred")
         Finally
             FormGrInput.Dispose()
             qsubDoingPBar(qBoxGraph, QBoxPB, 3, "", 1, 100)
