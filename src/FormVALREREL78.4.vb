@@ -553,8 +553,9 @@ NextPrintReportAskHowManyDigits:
 
 
         Catch ex As Exception
+            qsubOK(ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         Finally
-            ' Runs even when the dialog throws, which the Catch above swallows, so the graph
+            ' Runs even when the dialog throws, which the Catch above reports, so the graph
             ' flags, alGraph and the progress box are always reset.
             fTest.Dispose()
 
