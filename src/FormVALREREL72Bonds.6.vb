@@ -1022,6 +1022,7 @@ Partial Public Class FormVALREREL72Bonds
 				Dim sErr As String
 				sErr = ex.ToString
 				sErr = sErr & smFeed
+				qsubInternalError("An error occurred while building the report." & smFeed, sErr)
 				bmCancelPBar = True
 			End Try
 		End If
