@@ -1030,6 +1030,7 @@ Partial Public Class FormVALREREL500RetroLoans
                 End If
             Catch ex As Exception
                 Dim smEmsg2 As String = ex.ToString() & smFeed
+                qsubInternalError("An error occurred while building the report." & smFeed, smEmsg2)
                 bmCancelPBar = True
             End Try
         End If
