@@ -200,10 +200,10 @@ Partial Public Class FormVALREREL80
 
                             modUnpack(sKeepUploadRecordCreate)
                             ' saParts holds the last entry split: the one past the thru month, or
-                            ' the final entry. The stream must yield at least one entry with
-                            ' eleven parts. The amount is formatted with grouping and two
-                            ' decimals, so 1234.5 becomes "1,234.50".
-                            samRecord(13) &= smdot & Format(dAccrualThisPeriod, "#,##0.00") & smdot & saParts(10) & smdot & sAccrualJVisFor
+                            ' the final entry, and is empty when the stream yields none. The amount
+                            ' is formatted with grouping and two decimals, so 1234.5 becomes
+                            ' "1,234.50".
+                            samRecord(13) &= smdot & Format(dAccrualThisPeriod, "#,##0.00") & smdot & If(saParts Is Nothing, "", saParts(10)) & smdot & sAccrualJVisFor
                             samRecord(9) = s13array(1)
                             samRecord(10) = s13array(2)
                             samRecord(3) = sKeepPurchaseDate
