@@ -456,7 +456,7 @@ Partial Class FormVALRERELCompareDirectories
                     Catch
                     End Try
                     modUnpack(smSaveRecord)
-                    samRecord(13) += smdot & Format(dInt, "#,##0.00") & smdot & sBondPay(10) & smdot & sAccrualJVisFor
+                    samRecord(13) += smdot & Format(dInt, "#,##0.00") & smdot & If(sBondPay Is Nothing, "", sBondPay(10)) & smdot & sAccrualJVisFor
                     ' Fields 9 and 10 are the sort and subtotal keys "9,10" used by the accrual
                     ' report.
                     samRecord(9) = sic(1)
