@@ -16,14 +16,14 @@ Partial Public Class FormVALREREL84ELTALIO
     Private alReDoArray As ArrayList
 
     ''' <summary>
-    ''' Clears rows 0 to 3 of the worksheet totals, using the first-dimension upper bound as the
-    ''' column limit; the extensions are cleared only in rows 1 to 3, columns 1 to 3.
+    ''' Clears rows 0 to 3 of the worksheet totals, every column; the extensions are cleared only
+    ''' in rows 1 to 3, columns 1 to 3.
     ''' </summary>
     Private Sub psubZeroTheWorksheetTotals()
         Dim iRow As Integer
         Dim iCol As Integer
         For iRow = 0 To 3
-            For iCol = 0 To UBound(dWorksheetTotals, 1)
+            For iCol = 0 To UBound(dWorksheetTotals, 2)
                 dWorksheetTotals(iRow, iCol) = 0
             Next
         Next
