@@ -22,7 +22,7 @@ Partial Public Class FormVALREREL80
 		Dim irow As Integer
 		Dim icol As Integer
 		For irow = 0 To 3
-			For icol = 0 To UBound(dWorksheetTotals, 1)
+			For icol = 0 To UBound(dWorksheetTotals, 2)
 				dWorksheetTotals(irow, icol) = 0
 			Next icol
 		Next irow
