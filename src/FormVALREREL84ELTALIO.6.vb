@@ -254,34 +254,36 @@ Partial Public Class FormVALREREL84ELTALIO
             End Try
 
             ' The printer and landscape settings are saved so they can be put back after the
-            ' report is forced to landscape without the report printer.
+            ' report is forced to landscape without the report printer, even when it fails.
             Dim bm As Boolean = bmReportPrinter
             Dim bl As Boolean = bmLandscape
             bmLandscape = True
             bmReportPrinter = False
-            If Not bUseReportView Then
-                qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
-            Else
-                bmAllowFormListViewToRebuildSalPage = False
-                imRVWidthReportNumber = 10
-                bmAllowPBarToCancel = True
-                smReportViewBigTitle = "Record Listing"
-                ' One format letter for each of the 12 base columns.
-                smPopulateExcelWithColorColumnFormats = "A,R,M,M,M,M,M,M,D,D,M,D"
+            Try
+                If Not bUseReportView Then
+                    qsubPrintDocument(imTitleLines, "Schedule", bmReportPrinter)
+                Else
+                    bmAllowFormListViewToRebuildSalPage = False
+                    imRVWidthReportNumber = 10
+                    bmAllowPBarToCancel = True
+                    smReportViewBigTitle = "Record Listing"
+                    ' One format letter for each of the 12 base columns.
+                    smPopulateExcelWithColorColumnFormats = "A,R,M,M,M,M,M,M,D,D,M,D"
 
 
 
 
-                qfunOpenAForm(FPBarForm, "REPORTVIEW")
+                    qfunOpenAForm(FPBarForm, "REPORTVIEW")
 
 
-                smReportViewBigTitle = ""
-                imRVWidthReportNumber = 1
-                bmCancelPBar = False
-            End If
-
-            bmReportPrinter = bm
-            bmLandscape = bl
+                    smReportViewBigTitle = ""
+                    imRVWidthReportNumber = 1
+                    bmCancelPBar = False
+                End If
+            Finally
+                bmReportPrinter = bm
+                bmLandscape = bl
+            End Try
 
         Catch ex As Exception
             Dim s As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
