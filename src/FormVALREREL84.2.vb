@@ -450,10 +450,9 @@ Partial Public Class FormVALREREL84
                                 Catch
                                 End Try
 
-                                ' Resets the fee ID. On the last pasted row it still writes the
-                                ' final fee-group total line.
+                                ' On the last pasted row the final fee-group total line is still
+                                ' written.
                                 If bmVALREREL10CreateMultipleRecordsForMultipleFees Then
-                                    sFourFeesID = "???"
                                     If k = alPastedArray.Count - 1 Then
                                         'display last total line
                                         psubMultipleFeeIDTotals(sFourFeesID, True, False)
