@@ -160,7 +160,7 @@ Partial Public Class FormVALREREL84
                             modUnpack(sSavePack)
                             ' aVal is the last row split in the loop, which can be the first row
                             ' past the calc month rather than the last row summed.
-                            samRecord(13) &= smdot & Format(dInterest, "#,##0.00") & smdot & aVal(10) & smdot & sAccrualJVisFor
+                            samRecord(13) &= smdot & Format(dInterest, "#,##0.00") & smdot & If(aVal Is Nothing, "", aVal(10)) & smdot & sAccrualJVisFor
                             samRecord(9) = aVals(1) 'interest expense
                             samRecord(10) = aVals(2) 'principle Expense
                             samRecord(3) = sMRB 'hold Maturity date (which is SHDATE) so do not clear out second period stuff (sSave1)
