@@ -150,7 +150,7 @@ Partial Public Class FormVALREREL84ELTALIO
                             ' of 1234.5 is written as "1,234.50".
                             samRecord(13) &=
                                 smdot & Format(dcSumInterestAccrual, "#,##0.00") & _
-                                smdot & smE(10) & _
+                                smdot & If(smE Is Nothing, "", smE(10)) & _
                                 smdot & sAccrualJVisFor
 
                             samRecord(9) = smD(1)
