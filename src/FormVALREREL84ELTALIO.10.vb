@@ -37,6 +37,7 @@ Partial Public Class FormVALREREL84ELTALIO
         Dim sToCalcDate As String = modDateYYMM(sCalcDate)
 
         Dim alDeals As New ArrayList
+        Dim smLastContractNo As String = ""
 
         Dim iDealCount As Integer = 0
         Dim k As Integer = 0
@@ -64,10 +65,10 @@ Partial Public Class FormVALREREL84ELTALIO
                     Else
                         ' Position 1 means the row's investor is listed first in the selection and
                         ' starts a new deal record. Any other position is merged into the last
-                        ' record added. This needs each deal's rows to be adjacent, with the
-                        ' first-selected investor's row first, and needs a record to exist
-                        ' already. With one character, such as "6", every row starts its own
-                        ' record.
+                        ' record added when it holds the same deal, else it starts its own record.
+                        ' This needs each deal's rows to be adjacent, with the first-selected
+                        ' investor's row first. With one character, such as "6", every row starts
+                        ' its own record.
                         Dim iEltaLioRow As Integer = 1 'EltaLio lending code added 9/27/22
                         If Len(sInvestorNumberString) > 1 Then iEltaLioRow = InStr(sInvestorNumberString, SplitArray(8)) 'EltaLio lending code added 9/27/22
                         If modDateYYMM(SplitArray(1)) >= sToCalcDate And modDateYYMM(SplitArray(1)) <= sFromDate Then
@@ -110,6 +111,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 End If
                             Catch
                             End Try
+                            If iEltaLioRow <> 1 AndAlso (alDeals.Count = 0 OrElse smLastContractNo <> SplitArray(0)) Then iEltaLioRow = 1
                             If iEltaLioRow = 1 Then 'EltaLio lending code added 9/27/22
                                 samRecord(47) = SplitArray(5)
                                 samRecord(2) = SplitArray(6)
@@ -122,6 +124,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                 samRecord(11) = SplitArray(12) & smdot & SplitArray(13) & smdot & SplitArray(14) 'EltaLio lending code added 9/27/22
                                 samRecord(12) = Trim(SplitArray(15))
                                 alDeals.Add(modPack()) 'EltaLio lending code added 9/27/22
+                                smLastContractNo = SplitArray(0)
                             Else
                                 ' modUnpack restores the earlier row into samRecord, so fields 30,
                                 ' 3, 22 and 31, 10 and 12 keep the first row's values. Fields 27
@@ -191,6 +194,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                     End If
                                 Catch
                                 End Try
+                                If iEltaLioRow <> 1 AndAlso (alDeals.Count = 0 OrElse smLastContractNo <> SplitArray(0)) Then iEltaLioRow = 1
                                 If iEltaLioRow = 1 Then
                                     samRecord(47) = SplitArray(5)
                                     samRecord(2) = SplitArray(6)
@@ -204,6 +208,7 @@ Partial Public Class FormVALREREL84ELTALIO
                                     samRecord(11) = SplitArray(12) & smdot & SplitArray(13) & smdot & SplitArray(14)
                                     Dim sTempData As String = samRecord(11)
                                     alDeals.Add(modPack())
+                                    smLastContractNo = SplitArray(0)
                                 Else
                                     modUnpack(alDeals.Item(alDeals.Count - 1))
                                     samRecord(27) = Format(CDbl(samRecord(27)) + CDbl(SplitArray(3)), "#,##0.00")
