@@ -531,7 +531,7 @@ Partial Public Class FormVALREREL84
                 sInvestorNumberString = "6"
             End If
             '**********************
-            oThread = New Thread(AddressOf psubThreadForInvestorReportSub)
+            oThread = New Thread(AddressOf psubThreadForInvestorReport)
             qsubPBarStartoThread(Me, "Investor Report")
         End If
         ' The cancel flag is cleared on both paths, whether or not the report was started.
