@@ -731,7 +731,7 @@ Partial Class FormVALREREL80
                 sInvestorNumberString = "6"
             End If
             '**********************
-            oThread = New System.Threading.Thread(AddressOf psubThreadForInvestorReportSub)
+            oThread = New System.Threading.Thread(AddressOf psubThreadForInvestorReport)
             qsubPBarStartoThread(Me, "Investor Report")
         End If
         ' The cancel flag is cleared on both paths, whether or not the report was started.
@@ -786,6 +786,7 @@ Partial Class FormVALREREL80
 
         Dim alTemp As System.Collections.ArrayList = New System.Collections.ArrayList
         Dim imLastFasbContractNo As Integer = 0
+        Dim smLastContractNo As String = ""
         Dim imLoan As Integer = 0
         For imPass As Integer = 1 To 1 Step 1
             For imLoan = 0 To alVALREREL80InvestorSam.Count - 1 Step 1
@@ -803,7 +804,8 @@ Partial Class FormVALREREL80
                     Dim imCumulativeSam As Integer = 1
                     ' With more than one investor selected, the position of this row's investor in
                     ' the selection string decides its handling. Only position 1 starts a new
-                    ' report record; any other position is merged into the record added last, so
+                    ' report record; any other position is merged into the record added last
+                    ' when it holds the same contract, else it starts its own record, so
                     ' each contract's rows must arrive together with the first listed investor
                     ' first. With "6", the string is one character long, so every row stays
                     ' separate.
@@ -846,6 +848,7 @@ Partial Class FormVALREREL80
                             End If
                         Catch
                         End Try
+                        If imCumulativeSam <> 1 AndAlso (alTemp.Count = 0 OrElse smLastContractNo <> imSamSV(0)) Then imCumulativeSam = 1
                         If imCumulativeSam = 1 Then
                             samRecord(47) = imSamSV(5)
                             samRecord(2) = imSamSV(6) ' No fee
@@ -858,6 +861,7 @@ Partial Class FormVALREREL80
                             samRecord(11) = imSamSV(12) & smdot & imSamSV(13) & smdot & imSamSV(14) ' Member name
                             samRecord(12) = Trim(imSamSV(15)) ' dlr #
                             alTemp.Add(modPack())
+                            smLastContractNo = imSamSV(0)
                         Else
                             ' samRecord is a shared buffer, so the previous record must be
                             ' unpacked before amounts are added and then packed back in the same
@@ -927,6 +931,7 @@ Partial Class FormVALREREL80
                                 End If
                             Catch
                             End Try
+                            If imCumulativeSam <> 1 AndAlso (alTemp.Count = 0 OrElse smLastContractNo <> imSamSV(0)) Then imCumulativeSam = 1
                             If imCumulativeSam = 1 Then
                                 samRecord(47) = imSamSV(5)
                                 samRecord(2) = imSamSV(6)
@@ -938,6 +943,7 @@ Partial Class FormVALREREL80
                                 samRecord(11) = imSamSV(12) & smdot & imSamSV(13) & smdot & imSamSV(14) ' Member name
                                 Dim smTemp As String = samRecord(11)
                                 alTemp.Add(modPack())
+                                smLastContractNo = imSamSV(0)
                             Else
                                 modUnpack(CStr(alTemp(alTemp.Count - 1))) 'base record
                                 samRecord(27) = Format(CDbl(samRecord(27)) + CDbl(imSamSV(3)), "#,##0.00")
