@@ -42,6 +42,8 @@ Partial Public Class FormVALREREL84
             Exit Sub
         End If
         Dim saa As String
+        Dim sSaveSmValrerelChoice As String = smUSCchoice
+        Dim alSaveGraph As New ArrayList
         Try
             saa = CStr(almRecords(iaa))
             modUnpack(saa)
@@ -52,7 +54,7 @@ Partial Public Class FormVALREREL84
             Dim sCurrYear As String = smDate.Substring(6, 4)
             ' smUSCchoice is switched for the detail form and must be restored afterwards, because
             ' the working file names follow it.
-            Dim sSaveSmValrerelChoice As String = smUSCchoice
+            sSaveSmValrerelChoice = smUSCchoice
             ' Only choice "84" is remapped; any other choice opens the detail form unchanged.
             Select Case sSaveSmValrerelChoice
                 Case "84"
@@ -73,7 +75,7 @@ Partial Public Class FormVALREREL84
             bmUSCcrossapp = True
             ' The detail form starts with an empty alGraph, and this form's graph data is put back
             ' after it returns.
-            Dim alSaveGraph As New ArrayList
+            alSaveGraph = New ArrayList
             If alGraph.Count > 0 Then
                 alSaveGraph.AddRange(alGraph)
                 alGraph = New ArrayList
@@ -108,7 +110,14 @@ Partial Public Class FormVALREREL84
             ModForm.qsubMoveCursor(alMoveCursorArray)
             Cursor = Cursors.Default
         Catch ex As Exception
-
+            If alSaveGraph.Count > 0 Then
+                alGraph = New ArrayList
+                alGraph.AddRange(alSaveGraph)
+            End If
+            If smUSCchoice <> sSaveSmValrerelChoice Then
+                smUSCchoice = sSaveSmValrerelChoice
+                modsetVALRERELWorkingFileNames(smUSCchoice)
+            End If
         End Try
         ' Reset even when the block above throws, because the catch swallows the error.
         bmUSCcrossapp = False
