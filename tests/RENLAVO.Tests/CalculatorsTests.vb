@@ -615,6 +615,24 @@ Public Class CalculatorsTests
         Next
     End Sub
 
+    ' Code 083's print (F2) heads every page with the typed terms above the column headings.
+    <Fact>
+    Public Sub Code83PrintHeadsEveryPageWithItsTerms()
+        Dim f As Form = ShownCalculator("83", "TboxPrincipal", "49,200.00", "TboxPayment", "49,000.00", "TboxTerm", "12/15/2026", "TboxIncome", "12/15/2031")
+        Press(f, Keys.F7)
+        Dim sTitles As String = ""
+        Using a As New ActionAnswerer
+            a.OnScreen = Sub(d As Form) sTitles = String.Join(vbLf, ModCustomer.salPage.ToArray().Take(moddata.imTitleLines))
+            Try
+                CallPrivate(f, "btnf2_Click", f, EventArgs.Empty)
+            Finally
+                a.CloseScreen(f)
+            End Try
+        End Using
+        Assert.Contains(CType(FieldOf(f, "_LabelPrincipal"), Label).Text & ":  49,200.00", sTitles)
+        Assert.Contains("Deferral Balance", sTitles)
+    End Sub
+
     ' Copy schedule (F3): the rows as shown go to the copy file (and the clipboard from it).
     <Fact>
     Public Sub CopyScheduleWritesTheRowsToTheCopyFile()
