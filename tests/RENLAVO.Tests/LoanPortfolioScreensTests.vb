@@ -298,6 +298,36 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
+    ' V4 (084): the investor report of investors 1 and 2 for December 2026: loan LoanQ1 owned
+    ' 60/40 and loan LoanQ2 owned by investor 2 alone are two records, LoanQ2 not merged into LoanQ1.
+    <Fact>
+    Public Sub InvestorReportKeepsALoanOfTheSecondInvestorApart()
+        StartVALREREL("84", "44")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL84
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans84.txt", New Date(2026, 12, 31))
+                   ModFASBClients.alVALREREL80InvestorSam = New ArrayList
+                   ModFASBClients.alVALREREL80InvestorRenewals = New ArrayList
+                   For Each sLoan As String In {"LoanQ1|60|40", "LoanQ2||100"}
+                       Dim sa(35) As String
+                       Dim saLoan() As String = sLoan.Split("|"c)
+                       sa(0) = saLoan(0) : sa(31) = saLoan(1) : sa(32) = saLoan(2)
+                       moddata.samRecord(27) = "1,000.00"
+                       Assert.Equal("", ModVALREREL84.pfunModVALREREL84GetInvestorPortions(True, Join(sa, moddata.cmChar), saLoan(0), "12/01/2026", "12/31/2027", 900, 100, 0, 1000, ""))
+                   Next
+                   f.GetType().GetField("sInvestorNumberString", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, "1" & moddata.cmChar & "2")
+                   f.GetType().GetField("dVALREREL80InvestorReportPeriod", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, 1.0)
+                   Dim sReport As String
+                   Using c As New ScreenCloser(f)
+                       CallPrivate(f, "psubThreadForInvestorReportSub")
+                       Application.DoEvents()
+                       sReport = String.Join(vbLf, c.Messages)
+                   End Using
+                   Assert.Contains("Total count=2" & vbTab, sReport)
+                   f.Close()
+               End Sub)
+    End Sub
+
     ' V4 (082): the indexed-rate choice opens the 080 screen (ModRENLAVO) for notes with a coupon:
     ' X82-1, 80,000 at 5% bought for 76,000 over 2026-2027, yields 7.70559 and recognizes 165.97
     ' in December 2026 beside its 333.33 interest; Reports and Copy are offered.
