@@ -117,7 +117,7 @@ Partial Public Class FormVALREREL84
             If bFinalRecord = False Then
                 Try
                     ' The last entry must convert to Integer. An empty list or a "No" or "Group"
-                    ' entry lands in the empty Catch and leaves alIDindex unchanged.
+                    ' entry lands in the Catch, which adds "No" for the recap row.
                     longID = alIDindex(alIDindex.Count - 1)
                     If bSentByGroupTotals = True Then
                         ' I suspect that on these totals the last record always has to be no
@@ -129,6 +129,7 @@ Partial Public Class FormVALREREL84
                         alIDindex.Add(Format(longID, "#0"))
                     End If
                 Catch ex As Exception
+                    alIDindex.Add("No")
                 End Try
             Else
                 alIDindex.Add("No")
