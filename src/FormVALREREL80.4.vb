@@ -105,7 +105,7 @@ Partial Public Class FormVALREREL80
                     If Not bFinalRecord Then
                         Try
                             ' If the last entry is not numeric, such as "No" or "Group", CInt
-                            ' throws and the inner Catch leaves alIDindex unchanged.
+                            ' throws and the inner Catch adds "No" for the recap row.
                             Dim li As Integer = CInt(alIDindex.Item(alIDindex.Count - 1))
                             If bSentByGroupTotals Then
                                 alIDindex.Add("No")
@@ -116,6 +116,7 @@ Partial Public Class FormVALREREL80
                                 alIDindex.Add(Format(li + 1, "#0"))
                             End If
                         Catch ex As Exception
+                            alIDindex.Add("No")
                         End Try
                     Else
                         alIDindex.Add("No")
