@@ -437,7 +437,6 @@ Partial Public Class FormVALREREL80
 
                                     End Try
                                     If bmVALREREL10CreateMultipleRecordsForMultipleFees Then
-                                        sFourFeesID = "???"
                                         ' An excluded last row must still flush the pending
                                         ' fee-group totals, because the normal flush after the
                                         ' totals loop is never reached.
