@@ -481,9 +481,6 @@ Partial Module ModExcelFormulas
                                 smxlWorkSheet.Cells(j, iColumn).Interior.Color = objColor_PinkColor
                             ElseIf i = iRetroViewScheduleShowMaxPaydownsRow Then
                                 smxlWorkSheet.Cells(j, iColumn).Interior.Color = objColor_LtBlue
-                                If (iColumn > 14) Then
-                                    objColor_PinkColor = objColor_LtBlue
-                                End If
 
                             End If
                             Select Case iColumn
