@@ -533,6 +533,24 @@ Public Class ReportsTests
         Assert.DoesNotContain("000000000002", sChanged)
     End Sub
 
+    ' ID 4, gone from the master, held -500.00 under a GL ending in "-" (its amounts shown with
+    ' the sign turned): the gone list shows it turned, 500.00, rather than stopping at "--500.00".
+    <Fact>
+    Public Sub AuditTurnsTheSignOfANegativeAmountUnderAMinusGL()
+        StartCompany()
+        Dim alOld As ArrayList = moddata.modDataFunReadAnyFile(HistoryFile(), "History file")
+        Dim alNew As ArrayList = moddata.modDataFunReadAnyFile(ModCustomer.sqFileMaster, "Master file")
+        alOld.RemoveAt(0)
+        alNew.RemoveAt(0)
+        Dim i4 As Integer = alOld.Cast(Of String)().ToList().FindIndex(Function(r) r.EndsWith("000000000004"))
+        Dim sa() As String = Split(CStr(alOld(i4)), vbTab)
+        sa(3) = "-500.00" : sa(8) = "2990-"
+        alOld(i4) = Join(sa, vbTab)
+        ModCustomer.salPage = New ArrayList
+        ModAuditReport.ModAuditCompareTheFiles("January, 2026 History File", alOld, "current Master File", alNew, False, HistoryFile(), ModCustomer.sqFileMaster)
+        Assert.Contains("#1 Total: 500.00", String.Join(vbLf, ModCustomer.salPage.ToArray()))
+    End Sub
+
     <Fact>
     Public Sub PopulateAdobeWritesTheReportLinesIntoThePdf()
         StartCompany()
