@@ -370,6 +370,23 @@ Public Class RecordsTests
         Assert.Contains("000000000002" & vbTab & "Renewal due June", File.ReadAllLines("NotesMaster1.txt"))
     End Sub
 
+    ' Notes opened for January's history (as a report on a history month opens them): a note saved
+    ' then does not write January's notes over the current notes file.
+    <Fact>
+    Public Sub NoteSavedWithHistoryNotesOpenKeepsTheCurrentNotes()
+        PpqWorkFolder()
+        File.WriteAllLines("NotesMaster1.txt", {"000000000001" & vbTab & "Renewal due June"})
+        Directory.CreateDirectory("EOM2026File1")
+        File.WriteAllLines(Path.Combine("EOM2026File1", "202601NotesMaster1.txt"), {"000000000001" & vbTab & "Renewal due"})
+        ModID.modIDNotesCloseNotes()
+        ModID.modIDsubNotesOpen("01/31/2026")
+        Assert.Equal("Renewal due", ModID.modIDfunNotesGetANote("000000000001"))
+        ModID.modIDsubNotesSaveANote("000000000002", "Paid")
+        ModID.modIDsubSaveTheNotesFile()
+        ModID.modIDNotesCloseNotes()
+        Assert.Contains("000000000001" & vbTab & "Renewal due June", File.ReadAllLines("NotesMaster1.txt"))
+    End Sub
+
     ' F8 adds 600 to a calculated record: it goes on from the month after its Calculated Through
     ' date, so saving does not take that month again.
     <Fact>
