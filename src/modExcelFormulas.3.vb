@@ -687,6 +687,14 @@ Partial Module ModExcelFormulas
 ' Reached both after a normal save and on cancel.
 Exit_Finally:
 
+                    If bmCancelPBar Then
+                        Try
+                            smxlWorkBook.Close(False)
+                            smxlapp.Quit()
+                        Catch
+                        End Try
+                    End If
+
                     '30-SEP-2C  Moved all this duplicated stuff up from two places above and where it occurs when exiting successfully below
 
                     ' The last process in building the spreadsheet was to save and close these three objects.
@@ -705,6 +713,12 @@ Exit_Finally:
                     End If
 
                 Catch eFinale As Exception
+                    Try
+                        smxlWorkBook.Close(False)
+                        smxlapp.Quit()
+                    Catch
+                    End Try
+                    modExcelCloseVariables()
                     ' The returned list holds only the two messages, without the exception text.
                     arExcelData = New System.Collections.ArrayList
                     arExcelData.Add("Excel interface error" & smFeed)
