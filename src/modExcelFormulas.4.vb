@@ -1339,6 +1339,13 @@ Partial Module ModExcelFormulas
 ' This point is reached both after a normal save and after a cancel. COM references are released
 ' in every case so no Excel process is left holding them.
 ReleaseExcel:
+                    If bmCancelPBar Then
+                        Try
+                            smxlWorkBook.Close(False)
+                            smxlapp.Quit()
+                        Catch
+                        End Try
+                    End If
                     releaseObject(smxlapp)
                     releaseObject(smxlWorkBook)
                     releaseObject(smxlWorkSheet)
@@ -1351,8 +1358,14 @@ ReleaseExcel:
                     End If
 
                 Catch exRM As Exception
-                    ' Any failure while filling the sheet returns this two-item list without
-                    ' releasing the Excel references.
+                    ' Any failure while filling the sheet closes the workbook unsaved, quits Excel
+                    ' and releases the Excel references before this two-item list is returned.
+                    Try
+                        smxlWorkBook.Close(False)
+                        smxlapp.Quit()
+                    Catch
+                    End Try
+                    Call modExcelCloseVariables()
                     alScheduleRow = New ArrayList
                     alScheduleRow.Add(String.Concat("Excel interface error", ModData.smFeed))
                     alScheduleRow.Add("Unable to populate worksheet with data values")
