@@ -228,7 +228,7 @@ Partial Public Class MasterForm
                                     ' not drawn. iPageLine is stepped back so this row is read
                                     ' again, and imTopline is pushed past imNewPageLine so the
                                     ' page ends here.
-                                    If iBoxIndent > 1 Then
+                                    If iBoxIndent > 1 AndAlso imTextLine > imLineCount Then
                                         If imTopline + (iBoxIndent * font.Height) >= imNewPageLine Then
                                             iPageLine -= 1
                                             iBoxIndent = 0
@@ -286,6 +286,7 @@ NotBoxed:
                             'check for the inclusion of a feed return (only return one line.
                             If InStr(smPrintLine, smFeed) > 0 Then
                                 Dim saR As String() = Split(smPrintLine, smFeed, -1, CompareMethod.Text)
+                                salpagein(jj) = CStr(salpagein(jj)).Replace(smPrintLine, saR(0))
                                 smPrintLine = saR(0)
                                 If UBound(saR) > 0 Then
                                     For i = 1 To UBound(saR)
@@ -576,7 +577,7 @@ NotBoxed:
                                                         Dim imss As Single = Format(dbl * CDec(imXs), "#0")
                                                         gg.DrawLine(printPen, narfield.X, narfield.Y + printPen.Width - 5, narfield.X + imss, imTopline + printPen.Width - 5)
 
-                                                        printPen.Width = dOrginalWidth
+                                                        printPen.Width = dOrginalWidth : printPen.Color = PdfSharp.Drawing.XColors.Black
                                                     End If
 
                                                 Else
