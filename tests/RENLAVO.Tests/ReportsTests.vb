@@ -580,6 +580,29 @@ Public Class ReportsTests
         Assert.Contains("Report Total", sText)
     End Sub
 
+    ' Populate Adobe with nothing to write, then with a report: the report's PDF starts again at
+    ' page 1.
+    <Fact>
+    Public Sub PopulateAdobeAfterAnEmptyOneStartsAtPageOne()
+        StartCompany()
+        moddata.bmPDFmessageWasDisplayed = True
+        moddata.imTitleLines = 2
+        Dim alMessages As New List(Of String)
+        Dim tDialogs As Timer = AnswerDialogs(alMessages)
+        Try
+            Assert.Equal("", moddata.ModForm.pfunCreatePDF(New ArrayList))
+            Assert.Equal("", moddata.ModForm.pfunCreatePDF(New ArrayList From {"Demo Company - Prepaid Expenses", "Trial Balance Subsidiary Listing <PAGE>", "Report Total   23,400.00"}))
+        Finally
+            tDialogs.Stop()
+            tDialogs.Dispose()
+        End Try
+        Dim sPdf As String = moddata.modfungetVALRERELUserFolderpath() & moddata.smPDFfilename
+        Dim doc As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(sPdf.Replace("\", Path.DirectorySeparatorChar.ToString()), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Dim sb As New System.Text.StringBuilder
+        CollectText(PdfSharp.Pdf.Content.ContentReader.ReadContent(doc.Pages(0)), sb)
+        Assert.Contains("Page 1", sb.ToString())
+    End Sub
+
     Private Shared Sub CollectText(ByVal o As PdfSharp.Pdf.Content.Objects.CObject, ByVal sb As System.Text.StringBuilder)
         If TypeOf o Is PdfSharp.Pdf.Content.Objects.CString Then
             sb.Append(CType(o, PdfSharp.Pdf.Content.Objects.CString).Value)
