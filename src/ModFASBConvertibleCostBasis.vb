@@ -1539,7 +1539,7 @@ Partial Module ModFASBConvertibleCostBasis
                             dtFirstOfME = dtCurrentDate
                             Exit For
                         End If
-                        dtFirstOfME = dtFirstOfME.AddMonths(1)
+                        dtFirstOfME = modGetDate(samRecord(3), True).AddMonths(lCounter + 1)
                     Next
                     ' A calc month after the schedule ends means the bond is no longer held.
                     ' The row is zeroed but keeps the accumulated amortization and interest
