@@ -1577,7 +1577,7 @@ Module ModFASBConvertibleCyleVia
                         dtIssueDate = dtEarlyDate
                         Exit For
                     End If
-                    dtIssueDate = dtIssueDate.AddMonths(1)
+                    dtIssueDate = modGetDate(samRecord(3), True).AddMonths(iMonth101 + 1)
                 Next
                 ' A calc month at or after the end of the schedule gets a zero row carrying the
                 ' total accreted.
