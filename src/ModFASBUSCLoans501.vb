@@ -236,11 +236,10 @@ Partial Module ModFASBUSCLoans501
 
                     ' Retro first pass. The rows after a retro loan row are scanned for "MY
                     ' PAYDOWNS" and "MY BALANCES" rows, and header rows are stepped over. The
-                    ' first row with any other first cell ends the scan. The scan runs only when
-                    ' at least two rows follow.
+                    ' first row with any other first cell ends the scan.
                     If bmVALREREL501Retro AndAlso bVALREREL10RecordsAreSamRecords = False Then
                         If samRecord(56) = "Y" Then
-                            If iUnpackLoop < alimport.Count - 2 Then
+                            If iUnpackLoop < alimport.Count - 1 Then
                                 Do
                                     Dim ir As Integer = 0
                                     For ir = iUnpackLoop + 1 To alimport.Count - 1
