@@ -114,6 +114,15 @@ Public Class FasbTests
         Assert.Equal(CDec(sLast(7)), CDec(b1Dec(29)))
     End Sub
 
+    ' A second row with an ID already imported is refused, and the message names that ID.
+    <Fact>
+    Public Sub DuplicateBondIdIsReportedByItsOwnId()
+        Dim sWork As String = AbqWorkFolder()
+        File.AppendAllText(Path.Combine(sWork, "FASBabq10.txt"), "B1001" & vbTab & "100000.00" & vbTab & "01/15/2023" & vbTab & "01/15/2033" & vbTab & "0.04" & vbTab & "96500.00" & vbTab & "2" & vbCrLf)
+        RunBonds("", "11/30/2024")
+        Assert.Contains("Record:B1001 Duplicate Record ID Number.", ModFASB.alFASBErrors.Cast(Of String)())
+    End Sub
+
     ' B2: FASB 91 loan fees from the PDQ import file (ModPDQ, the Report Options screen's import):
     ' each loan's deferred fee is recognized over the loan, recognized plus deferred is the fee,
     ' and at payoff all of it is recognized.
@@ -275,6 +284,30 @@ Public Class FasbTests
         ModFASBUSCLoans.bChevronPaymentIsActive = False
         Assert.True(ModFASBUSCLoans.bRateChangeErrorOccurred)
         Assert.Equal(1, ModFASB.alFASBErrors.Count)
+    End Sub
+
+    ' A reprice that takes the rate to zero or below is refused, a cut as well as a rise.
+    <Fact>
+    Public Sub LoanRepriceToARateBelowZeroIsRefused()
+        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        For Each i As Integer In {4, 5, 8, 16, 27, 29}
+            moddata.samRecord(i) = "0"
+        Next
+        moddata.samRecord(30) = "L1"
+        moddata.samRecord(3) = "01/15/2024"
+        moddata.samRecord(1) = "6.5"
+        moddata.samRecord(2) = "1956.53"
+        moddata.samRecord(7) = "60"
+        moddata.samRecord(14) = "1"
+        moddata.samRecord(19) = "100000.00"
+        moddata.samRecord(20) = "12"
+        moddata.samRecord(21) = "360"
+        ' Reprice at payment 12 by -8 points: 6.5 - 8 is below zero.
+        moddata.samRecord(31) = "12"
+        moddata.samRecord(32) = "-8"
+        ModFASB.alFASBErrors = New ArrayList
+        Assert.False(ModFASB.MyTestLoanSamRecord("Row 2 "))
+        Assert.Contains("Row 2 Reprice will set Rate <= zero: -8", ModFASB.alFASBErrors.Cast(Of String)())
     End Sub
 
     ' A scratch copy of data/ started as company iCompany, with the test Print Work presets of
