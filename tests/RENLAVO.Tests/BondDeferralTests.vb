@@ -649,6 +649,26 @@ Public Class BondDeferralTests
         Assert.True(dMarch <> 0D, "March (before AccrueFrom) has no interest in the NET stream")
     End Sub
 
+    ' A convertible date later in the purchase month splits that month's days at it: a bond of
+    ' 80,000.00 bought 01/15/2024 (16 days on a 360 basis) at 5% turning 7% on 01/20 earns 5 days
+    ' at 5% and 11 at 7%.
+    <Fact>
+    Public Sub ConvertibleDateInThePurchaseMonthSplitsItsDays()
+        StartScreen("13")
+        Dim sa(moddata.imMaxFields) As String
+        For i As Integer = 0 To moddata.imMaxFields
+            sa(i) = ""
+        Next
+        sa(0) = " " : sa(1) = "5.00000" : sa(2) = "80,000.00" : sa(3) = "01/15/2024" : sa(4) = "3,200.00" : sa(5) = "0.00"
+        sa(6) = "D" : sa(8) = "3,200.00" : sa(20) = "2" : sa(21) = "360" : sa(22) = "01/15/2029"
+        sa(29) = "76,800.00" : sa(36) = "0.00" : sa(37) = "01/20/2024" : sa(38) = "7.00000" : sa(39) = "5.00000" : sa(40) = "5.00000" : sa(46) = "0"
+        moddata.samRecord = sa
+        Dim alStream As ArrayList = ModFASBConvertibleBonds.modfunFASBConvertibleBondPaymentStream(False, "", "")
+        Dim p() As String = Split(CStr(alStream(0)), moddata.cmChar)
+        Assert.Equal("01/15/2024", p(0))
+        Assert.Equal(226.67D, CDec(p(2)))
+    End Sub
+
     ' Another month chosen after a paste recalculates the pasted rows, not what the clipboard
     ' holds by then (018).
     <Fact>
