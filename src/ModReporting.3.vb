@@ -440,13 +440,13 @@ Partial Module ModReporting
                     Else
                         modListView.modfunListViewJoin("Y")
                         salPage.Add(RD(0))
+                        Select Case modDocVALREREL.smUSCchoice
+                            Case "40"
+                                sAltBV = MLV(MLV.Count - 1)
+                                sDateCell = " "
+                                MLV(MLV.Count - 1) = Join(RD, cmChar) & cmChar & sDateCell
+                        End Select
                     End If
-                    Select Case modDocVALREREL.smUSCchoice
-                        Case "40"
-                            sAltBV = MLV(MLV.Count - 1)
-                            sDateCell = " "
-                            MLV(MLV.Count - 1) = Join(RD, cmChar) & cmChar & sDateCell
-                    End Select
                     RD(0) = ""
 
                     If isection > 3 And isection < 7 Then
