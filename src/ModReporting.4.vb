@@ -151,13 +151,15 @@ Partial Module ModReporting
                 End If
                 ' Only records with samRecord(59) empty enter the weighted rates, each weighted by
                 ' its Par End. A rate that fails to convert leaves the rest of the block unrun, so
-                ' that record adds nothing to the denominator.
+                ' that record adds nothing to the weighted sums or the denominator.
                 If samRecord(59) = "" Then ' not paid off early
                     Try
                         daTotals(3, 15) = daTotals(3, 11) * samRecord(16) 'Begin EIR weighted Amount
                         daTotals(3, 16) = daTotals(3, 11) * samRecord(15) 'Begin Rate weighted Amount
                         daTotals(3, 17) += daTotals(3, 11) 'weighted amount denominator
                     Catch
+                        daTotals(3, 15) = 0
+                        daTotals(3, 16) = 0
                     End Try
                 End If
 
