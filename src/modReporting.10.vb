@@ -243,6 +243,8 @@ Partial Module ModReporting
                             daTotals(3, 8) = daTotals(3, 5) * CDec(samRecord(16)) 'Maturity = Cusip EIR = value in column Q        
                             daTotals(3, 9) += daTotals(3, 5)
                         Catch
+                            daTotals(3, 7) = 0
+                            daTotals(3, 8) = 0
                         End Try
                     End If
                 End If
