@@ -57,6 +57,8 @@ Partial Module ModReporting
                 ' ===============================================================================
                 dVariable1 = 0.0#
                 dvariable2 = 0.0#
+                bShowPink = False
+                bShowBrown = False
                 ' Resets every total at report start. Rows 0 to 10 cover the sections and columns
                 ' 0 to 16 the amounts.
                 ReDim daTotals(10, 16)
