@@ -20,6 +20,8 @@ Partial Module ModReporting
             Case 1
                 dVariable1 = 0
                 dvariable2 = 0
+                bShowPink = False
+                bShowBrown = False
                 ' Zeroes every total at the start of the report. Rows 0 to 10 are indexed by
                 ' section, and columns 0 to 22 hold amounts and counts.
                 ReDim daTotals(10, 22)
