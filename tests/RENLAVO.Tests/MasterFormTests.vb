@@ -243,6 +243,23 @@ Public Class MasterFormTests
         Assert.Equal({"9", "10", "100"}, lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text).ToArray())
     End Sub
 
+    ' Sort keys of an amount field put negative amounts first, the largest negative first, sorted
+    ' as the record listing sorts them (as text) and as the reports do (ordinally).
+    <Fact>
+    Public Sub AmountSortKeysOrderNegativeAmountsFirst()
+        PpqWorkFolder()
+        Dim saAmounts() As String = {"-100.00", "-5.00", "12.50", "100.00"}
+        Dim alKeys As New ArrayList
+        For i As Integer = UBound(saAmounts) To 0 Step -1
+            alKeys.Add(ModSort.pfunModSort(6, saAmounts(i), "M", 10) & moddata.cmChar & saAmounts(i))
+        Next
+        Dim alOrdinal As New ArrayList(alKeys)
+        alKeys.Sort()
+        alOrdinal.Sort(StringComparer.Ordinal)
+        Assert.Equal(saAmounts, alKeys.Cast(Of String)().Select(Function(k) Split(k, moddata.cmChar)(1)).ToArray())
+        Assert.Equal(saAmounts, alOrdinal.Cast(Of String)().Select(Function(k) Split(k, moddata.cmChar)(1)).ToArray())
+    End Sub
+
     ' The option box returns the row picked (double click) by its index, and Cancel as "C".
     <Fact>
     Public Sub OptionBoxReturnsThePickedRowIndex()

@@ -767,6 +767,39 @@ Public Class ReportsTests
         Assert.Equal(1500D, ModAllocate.dmJournalAmount)
     End Sub
 
+    ' The FASB trial balance (USCFASBTB) weights its rates by par: a holding whose EIR is blank
+    ' adds neither its coupon nor its par, so the report total's rate is the other holding's.
+    <Fact>
+    Public Sub TrialBalanceLeavesAHoldingWithABlankRateOutOfTheWeightedRates()
+        StartCompany()
+        moddata.imMaxFields = 63
+        ModDocVALREREL.smUSCchoice = "44"
+        ModAllocate.almJVArray = New ArrayList
+        moddata.bmCancelPBar = False
+        moddata.bmMoreReportsAreComing = False
+        Dim alRecords As New ArrayList
+        For Each sa As String() In {New String() {"B1", "5", "6"}, New String() {"B2", "4", ""}}
+            ReDim moddata.samRecord(moddata.imMaxFields)
+            For i As Integer = 0 To moddata.imMaxFields
+                moddata.samRecord(i) = "0"
+            Next
+            moddata.samRecord(0) = " "
+            moddata.samRecord(30) = sa(0)
+            moddata.samRecord(14) = "100000.00"
+            moddata.samRecord(15) = sa(1)
+            moddata.samRecord(16) = sa(2)
+            moddata.samRecord(11) = "D"
+            alRecords.Add(moddata.modPack())
+        Next
+
+        ModReporting.modReportingSortWork(alRecords, "30", "", "USCFASBTB", False, "January 2026", "")
+
+        Dim sTotal As String = ModCustomer.salPage.Cast(Of Object).Select(Function(o) CStr(o)).Last(Function(s) s.Contains("2 for Report"))
+        Assert.Contains("200,000.00", sTotal)
+        Assert.Contains("6.00000", sTotal)
+        Assert.Contains("5.00000", sTotal)
+    End Sub
+
     ' GLQ's Trial Balance Listing, clicked on the System Menu's Reports list: its Report Options
     ' screen offers the printer icon, and the printed February 2026 listing holds the accounts.
     <Fact>
