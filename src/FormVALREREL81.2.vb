@@ -290,10 +290,14 @@ Partial Public Class FormVALREREL81
             End Try
 
             Dim b = ModCustomer.bmReportPrinter
-            ' The report-printer flag is forced off for this print and restored right after it.
+            ' The report-printer flag is forced off for this print and restored after it, even
+            ' when printing fails.
             ModCustomer.bmReportPrinter = False
-            qsubPrintDocument(imTitleLines, "Schedule", ModCustomer.bmReportPrinter)
-            ModCustomer.bmReportPrinter = b
+            Try
+                qsubPrintDocument(imTitleLines, "Schedule", ModCustomer.bmReportPrinter)
+            Finally
+                ModCustomer.bmReportPrinter = b
+            End Try
 
         Catch ex As Exception
             Dim sMsg = Err.Description & moddata.smFeed & moddata.smFeed
