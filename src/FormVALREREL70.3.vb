@@ -84,7 +84,7 @@ Partial Public Class FormVALREREL70
 
         Dim LV As New ListViewItem("")
         If bShowQuarterlyTotals = True Then
-            sStringForQ = sStringForQ & "Quarter total"
+            sStringForQ = sStringForQ & " Quarter total"
 
             LV = New ListViewItem(sStringForQ)
             ' Per-subitem BackColor is ignored by the ListView unless UseItemStyleForSubItems is
