@@ -490,7 +490,8 @@ Partial Public Class FormVALREREL72Bonds
                                             If iCallPrice < 200 Then
                                                 samRecord(44) = Format(iCallPrice, "#.00000")
                                             Else
-                                                samRecord(44) = Format(iCallPrice / samRecord(2) * 100, "#.00000")
+                                                iCallPrice = iCallPrice / samRecord(2) * 100
+                                                samRecord(44) = Format(iCallPrice, "#.00000")
                                             End If
                                             'did not reset premiumdiscount code 6 if not 100 due to script changes
                                             If iCallPrice <> 100 Then
