@@ -595,7 +595,8 @@ Partial Public Class FormVALREREL72CyleVia
                                                 If iCallPrice < 200 Then
                                                     samRecord(44) = Format(iCallPrice, "#.00000")
                                                 Else
-                                                    samRecord(44) = Format(iCallPrice / CDbl(samRecord(2)) * 100, "#.00000")
+                                                    iCallPrice = iCallPrice / CDbl(samRecord(2)) * 100
+                                                    samRecord(44) = Format(iCallPrice, "#.00000")
                                                 End If
                                                 ' A call price away from par sets the code in field
                                                 ' 6 only while it is not already "P" or "D". Above
