@@ -483,7 +483,8 @@ processdataload:
                                         If dNumber < 200 Then  '2024.03.06 numeric percent view to numeric relative view
                                             samRecord(44) = Format(dNumber, "#.00000")
                                         Else
-                                            samRecord(44) = Format(dNumber / samRecord(2) * 100, "#.00000")
+                                            dNumber = dNumber / samRecord(2) * 100
+                                            samRecord(44) = Format(dNumber, "#.00000")
                                         End If
 
                                         If dNumber <> 100 Then
