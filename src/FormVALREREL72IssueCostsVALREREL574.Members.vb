@@ -1319,10 +1319,10 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                                 If bCostBasisInitialFileImportGenerateYTD Then
                                     Dim iMonth As Integer = CInt(smDate.Substring(0, 2))
                                     Try
-                                        ' Index 11 is the 12-month entry. If selecting it fails,
-                                        ' the flag is cleared so the CashInterest message does not
-                                        ' claim a year-to-date run.
-                                        CBFontSize.SelectedIndex = 11 'this should be the last one
+                                        ' Index iMonth - 1 is January through the calendar month. If
+                                        ' selecting it fails, the flag is cleared so the CashInterest
+                                        ' message does not claim a year-to-date run.
+                                        CBFontSize.SelectedIndex = iMonth - 1
                                         Dim e As New EventArgs
                                         CBFontSize_SelectionChangeCommitted(CBFontSize, e)
 
