@@ -437,10 +437,10 @@ Partial Public Class FormVALREREL72CyleVia
                             If bCostBasisInitialFileImportGenerateYTD Then
                                 Dim iIforMonth As Integer = CInt(moddata.smDate.Substring(0, 2))
                                 Try
-                                    ' Index 11 is 12 months, calculated from the January date set
-                                    ' above. If this fails, the YTD flag is cleared so the message
-                                    ' below does not claim a YTD calculation.
-                                    CBFontSize.SelectedIndex = 11
+                                    ' Index iIforMonth - 1 is January, the date set above, through
+                                    ' the calendar month. If this fails, the YTD flag is cleared so
+                                    ' the message below does not claim a YTD calculation.
+                                    CBFontSize.SelectedIndex = iIforMonth - 1
                                     Dim ea As New System.EventArgs
                                     CBFontSize_SelectionChangeCommitted(CBFontSize, ea)
                                 Catch
