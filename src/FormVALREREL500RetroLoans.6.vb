@@ -343,13 +343,13 @@ Partial Public Class FormVALREREL500RetroLoans
                   Catch
                   End Try
                 End If
-                ' With the same mapping, index 11 selects 12 months starting from the January date
-                ' set earlier. If both blocks run, this selection comes last and wins. A failure
+                ' With the same mapping, index iX - 1 selects the January date set earlier through
+                ' the calendar month. If both blocks run, this selection comes last and wins. A failure
                 ' clears the flag so the later message does not claim year-to-date results.
                 If bCostBasisInitialFileImportGenerateYTD Then
                   Dim iX As Integer = CInt(smDate.Substring(0, 2))
                   Try
-                    CBFontSize.SelectedIndex = 11
+                    CBFontSize.SelectedIndex = iX - 1
                     Dim e As New EventArgs
                     Me.CBFontSize_SelectionChangeCommitted(CBFontSize, e)
                   Catch
