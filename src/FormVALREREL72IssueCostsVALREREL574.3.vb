@@ -1004,6 +1004,7 @@ Private Sub psubFillListViewForBonds()
                                 .SubItems.Add("")
                             End With
                             ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvwAddme)
+                            iAmScheduleTotalLines += 1
                         End If
 
 
