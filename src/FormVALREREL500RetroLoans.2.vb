@@ -1118,6 +1118,7 @@ Partial Public Class FormVALREREL500RetroLoans
 
                             End With
                             ModInvokeListViewAddItem(ListView1, lvi)
+                            iAmScheduleTotalLines += 1
                         End If 'bThereWereErrors = False
                         ModInvokeDelegates.ModInvokeFormStep(Me, Sub()
                             Label1.Visible = True
