@@ -26,6 +26,7 @@ Partial Public Class FormVALREREL81
 			.Add(mMenuF3)
 			mmenuF6 = New MenuItem("&Graph schedule", AddressOf btnf6_Click)
 			mmenuF6.Enabled = False
+			.Add(mmenuF6)
 			.Add("-")
 			mMenuF5 = New MenuItem("&Save Input data", AddressOf btnf5_Click)
 			mMenuF5.Enabled = False
