@@ -522,6 +522,7 @@ Partial Public Class FormVALREREL84ELTALIO
             alModColorChangeFontsForTheseForms = New ArrayList
             alModColorChangeFontsForTheseForms.Add(ListView1)
             psubModColorSetFontSizes()
+            alGraph = New ArrayList
             Cursor = Cursors.Default
             Call qsubMoveCursor(alMoveCursorArray)
         End If
