@@ -138,7 +138,7 @@ Partial Public Class FormVALREREL84
             If bField46Active Then
                 smSort &= ",4,4"
             End If
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 smSort &= ",4,4"
             End If
             smFormReportViewSortStuff = smFormReportViewSortStuff & smSort
@@ -445,9 +445,9 @@ AllDone:
                             alGraph.Add(smB)
                         Next I
                     Next X
-                    ' Totals row: "T", two empty fields, then the record count from almRecords,
-                    ' which includes any records skipped by RB9.
-                    smB = "T" & cmChar & cmChar & cmChar & CStr(almRecords.Count)
+                    ' Totals row: "T", two empty fields, then the number of records graphed, which
+                    ' leaves out any records skipped by RB9.
+                    smB = "T" & cmChar & cmChar & cmChar & CStr(alGraph.Count - 1)
                     For X = 1 To UBound(aR)
                         If X <> 7 And X <> 8 Then
                             smB = smB & cmChar & Format(aR(X), "#,##0.00")
