@@ -163,7 +163,7 @@ Partial Public Class FormVALREREL84ELTALIO
             ' Field46 alone there are 14 format codes and 14 sort codes.
             Dim Sortstuff As String = "9,4,5,8,24,25,26,27,3,22,29,10"
             If bField46Active Then Sortstuff = Sortstuff & ",4,4"
-            If bField47Active Then Sortstuff = Sortstuff & ",4,4"
+            If bField46Active AndAlso bField47Active Then Sortstuff = Sortstuff & ",4,4"
             smFormReportViewSortStuff = smFormReportViewSortStuff & Sortstuff
             smFormReportViewTotals = sScheduleTotalLines
 
@@ -534,8 +534,8 @@ Partial Public Class FormVALREREL84ELTALIO
                         Next kk
                     Next imRec
                     ' The totals line starts with "T", then two empty fields, then the number of
-                    ' records in almRecords.
-                    sGheader = "T" & cmChar & cmChar & cmChar & almRecords.Count
+                    ' records graphed.
+                    sGheader = "T" & cmChar & cmChar & cmChar & (alGraph.Count - 1)
                     For imC = 1 To UBound(dTotal)
                         Select Case imC
                             Case 7, 8
