@@ -171,7 +171,7 @@ Partial Public Class FormVALREREL80
             If bField46Active Then
                 smScheduleTotalsVariable = smScheduleTotalsVariable & ",4,4"
             End If
-            If bField47Active Then
+            If bField46Active AndAlso bField47Active Then
                 smScheduleTotalsVariable = smScheduleTotalsVariable & ",4,4"
             End If
             ' This holds each RF code followed by cmChar, then the totals list, so its order must
