@@ -690,16 +690,19 @@ Public Class SetupEditMyReports
                   sKey2 = modDateYYYY(sFix)
                   iField2 = 8
                ' Money fields take one extra leading character for the sign. The digits are
-               ' right-aligned in the remaining width, so the key keeps its fixed length.
+               ' right-aligned in the remaining width, so the key keeps its fixed length; a
+               ' negative key takes the lower sign and inverted digits (as ModSort's).
                Case Is = 4, Is = 26
                   'cents add a char for sign
                   iField2 += 1
-                  Dim sSign As String = "+"
+                  Dim sSign As String = "1"
                   If InStr(sFix, "-", CompareMethod.Text) Then
-                     sSign = "-"
+                     sSign = "0"
                      sFix = Replace(sFix, "-", " ")
                   End If
-                  sKey2 = sSign & modFormatRight(sFix, iField2 - 1)
+                  sKey2 = modFormatRight(sFix, iField2 - 1)
+                  If sSign = "0" Then sKey2 = ModSort.modSortfunNegativeKey(sKey2)
+                  sKey2 = sSign & sKey2
                Case Is = 30
                   sKey2 = modZeroFill(sFix, 5)
                Case Else
