@@ -273,7 +273,6 @@ Partial Public Class SetupEdit
         Me.Refresh()
         psubSetIncludeNotesMenuItem()
         psubSetSetupEditParams()
-        bmmodIDDisplayNotesOnSetupEdit = True
     End Sub
     Private Sub psubSetIncludeNotesMenuItem()
 		' The menu text offers the opposite of the current setting, so it must be refreshed after
@@ -384,7 +383,11 @@ Partial Public Class SetupEdit
 				Else
 					iClipBoardCount = almRecords.Count - 1
 				End If
-			Catch
+			Catch ex As Exception
+				qsubDoingPBar(QBoxGraph, QBoxPB, 3, "", 1, 999)
+				Me.Cursor = Cursors.Default
+				Me.Refresh()
+				qsubOK("The records could not be copied." & smFeed & ex.Message & smFeed, "Copy not completed")
 			End Try
 		End If
 		bmmodIDExportNotes = False
