@@ -12,9 +12,9 @@ Partial Public Class SetupEdit : Inherits MasterForm
         ' string, and case ranges follow text order, not numeric order.
         smKeyDown = CStr(e.KeyCode)
 
-        ' KeyData includes modifiers, so only unmodified navigation keys and Tab become "00",
-        ' which no case below handles.
-        Select Case e.KeyData
+        ' KeyCode leaves out modifiers, so navigation keys and Tab become "00" with or without
+        ' Shift or Ctrl, and no case below handles them.
+        Select Case e.KeyCode
             Case Keys.Pause, Keys.Prior, Keys.Next, Keys.End, Keys.Home, Keys.PrintScreen, Keys.Scroll
                 smKeyDown = "00"
             Case Keys.Tab
@@ -285,7 +285,7 @@ Partial Public Class SetupEdit : Inherits MasterForm
                                         End If
                                     Next
                                     If qFirst = 0 Then Exit For
-                                    qLast = qFirst
+                                    qLast = Math.Min(qFirst, ListView1.Items.Count - 1)
                                     qFirst = 1
                                 Next
 
