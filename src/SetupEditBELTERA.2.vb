@@ -16,9 +16,9 @@ Partial Public Class SetupEditBELTERA
         smKeyDown = CStr(e.KeyCode)
 
         'disable some standard function key board short cuts
-        Select Case e.KeyData
-            ' These keys become "00", which matches no case and exits at Case Else. KeyData
-            ' includes modifiers, so Shift+Tab does not match Keys.Tab.
+        Select Case e.KeyCode
+            ' These keys become "00", which matches no case and exits at Case Else. KeyCode
+            ' leaves out modifiers, so Shift+Tab or Shift+Home becomes "00" as well.
             Case Keys.Pause, Keys.PageUp, Keys.PageDown, Keys.Prior, Keys.Next, Keys.End, Keys.Home, Keys.Snapshot, Keys.Scroll
                 smKeyDown = "00"
             Case Keys.Tab
@@ -313,6 +313,7 @@ Partial Public Class SetupEditBELTERA
                                     End If
                                 Next
                                 If iStartRow = 0 Then Exit For
+                                If iEndRow < 1 Then Exit For
                                 iEndRow = iStartRow
                                 iStartRow = 1
                             Next
