@@ -9,9 +9,9 @@ Partial Public Class SetupEditGL
         ' case below compares these strings.
         smKeyDown = e.KeyCode
 
-        ' KeyData includes modifiers, so only unmodified presses of these keys become "00". No
-        ' case below matches "00", so they are ignored.
-        Select Case e.KeyData
+        ' KeyCode excludes modifiers, so presses of these keys become "00" even with Shift or Ctrl.
+        ' No case below matches "00", so they are ignored.
+        Select Case e.KeyCode
             Case Keys.Snapshot, Keys.Scroll, Keys.Pause, Keys.Next, Keys.Prior, Keys.Home, Keys.End
                 smKeyDown = "00"
             Case Keys.Tab
@@ -244,6 +244,7 @@ Partial Public Class SetupEditGL
                         Oem = ","
                     Case "189", "109"
                         Oem = "-"
+                        If bShiftKey AndAlso smKeyDown = "189" Then Oem = "_"
                     Case "190", "110"
                         Oem = "."
                     Case "191", "111"
@@ -402,7 +403,7 @@ Partial Public Class SetupEditGL
 
                                 If Start = 0 Then Exit For
 
-                                GoIndex = Start
+                                GoIndex = Math.Min(Start, ListView1.Items.Count - 1)
                                 Start = 1
 
                             Next
