@@ -194,10 +194,12 @@ Module ModDateToDate
 
         'Calculate days from begining of month to this record
         If L13daystomidmonth >= 0 Then
-            ' A record that starts on or after the period's length keeps the full period count
-            ' rather than going to zero or below.
+            ' A record that starts after the period ends is charged zero days rather than going
+            ' below zero.
             If L13daystomidmonth < L13DaystoCharge Then
                 L13DaystoCharge = L13DaystoCharge - L13daystomidmonth
+            Else
+                L13DaystoCharge = 0
             End If
         Else
             'invalid record
