@@ -318,8 +318,8 @@ Partial Module ModExcelFormulas
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(13, 9).value.ToString & cmChar
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(13, 10).value.ToString & cmChar
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(13, 11).value.ToString & cmChar
-                        av.Add(sResult)
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(13, 12).value.ToString & cmChar
+                        av.Add(sResult)
                         Return (av)
                     End If
                     ' If the record's month is on or before the start of the range, a "Matured"
@@ -338,7 +338,6 @@ Partial Module ModExcelFormulas
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 9).value.ToString & cmChar
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 10).value.ToString & cmChar
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 11).value.ToString & cmChar
-                        av.Add(sResult)
                         sResult = sResult & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 12).value.ToString & cmChar
                         av.Add(sResult)
                         Return (av)
