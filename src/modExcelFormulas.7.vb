@@ -302,8 +302,8 @@ Partial Module ModExcelFormulas
                         sptr &= smxlWorkSheet.UsedRange.Cells(13, 9).value.ToString & moddata.cmChar
                         sptr &= smxlWorkSheet.UsedRange.Cells(13, 10).value.ToString & moddata.cmChar
                         sptr &= smxlWorkSheet.UsedRange.Cells(13, 11).value.ToString & moddata.cmChar
-                        alError.Add(sptr)
                         sptr &= smxlWorkSheet.UsedRange.Cells(13, 12).value.ToString & moddata.cmChar
+                        alError.Add(sptr)
                         Return alError
 
                     ElseIf moddata.modDateYYMM(moddata.samRecord(22)) <= moddata.modDateYYMM(sBeginDate) Then
@@ -320,7 +320,6 @@ Partial Module ModExcelFormulas
                         sptr &= smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 9).value.ToString & moddata.cmChar
                         sptr &= smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 10).value.ToString & moddata.cmChar
                         sptr &= smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 11).value.ToString & moddata.cmChar
-                        alError.Add(sptr)
                         sptr &= smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 12).value.ToString & moddata.cmChar
                         alError.Add(sptr)
                         Return alError
