@@ -311,11 +311,9 @@ Partial Module ModExcelFormulas
                                         Case 13 To 14    ' show where the percentages are and set them to percentage format
                                             If iAlInItem < alIn.Count - 1 Then
                                                 smxlWorkSheet.UsedRange.Cells(iAlInItem, iColumns).NumberFormat = "0.00000%"
-                                                ' And evaluates both sides, so asSchedule is indexed
-                                                ' even on the total row. The schedule must then have
-                                                ' a token at alIn.Count - 15, or the handler below
-                                                ' returns the error list.
-                                                If iAlInItem < alIn.Count - 2 And CDbl(asSchedule(iAlInItem - 13)) <> 0.0 Then
+                                                ' AndAlso skips asSchedule on the total row, so the
+                                                ' schedule needs no token at alIn.Count - 15.
+                                                If iAlInItem < alIn.Count - 2 AndAlso CDbl(asSchedule(iAlInItem - 13)) <> 0.0 Then
                                                     smxlWorkSheet.UsedRange.Cells(iAlInItem, iColumns).Interior.Color = ec
                                                 End If
                                             End If
@@ -396,8 +394,8 @@ Partial Module ModExcelFormulas
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(13, 9).value.ToString & moddata.cmChar    ' risk level
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(13, 10).value.ToString & moddata.cmChar    ' rate per 1000
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(13, 11).value.ToString & moddata.cmChar    ' A16
-                        modExcelVALREREL500Original.Add(sXXX)
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(13, 12).value.ToString & moddata.cmChar    ' total coi
+                        modExcelVALREREL500Original.Add(sXXX)
                         Return modExcelVALREREL500Original
                     End If
 
