@@ -244,7 +244,7 @@ Partial Module ModFASBUSCLoans
                     End If
                 End If
             Else
-                alFASBErrors.Add(sbad & "Requested column " & modfunGetSSColumn(iImportColumnNumber) & " does not exist.")
+                alFASBErrors.Add(sbad & "Requested column " & l1(igo) & " does not exist.")
                 Return
             End If
             igo += 1
@@ -591,7 +591,7 @@ continue2:
                                         If UCase(saImportRecord(7)) = "P&I" Then
                                             Dim rPaymentAmount As Double
                                             Try
-                                                rPaymentAmount = CDbl(Trim(saImportRecord(2)))
+                                                rPaymentAmount = CDbl(Trim(samRecord(7)))
                                                 If pfunIsFASBQuarterly(samRecord(20)) = True Then
                                                     rPaymentAmount = rPaymentAmount / (12 / CDbl(samRecord(20)))
                                                 End If
@@ -963,7 +963,7 @@ continue2:
         If MyTestLoanSamRecord(sbad) = True Then
             Select Case sFASBClientCode
                 Case "DORNETEC"
-                    If modfunFASBClientsDORNETEC(sbad, saImportRecord(9)) = False Then
+                    If modfunFASBClientsDORNETEC(sbad, If(UBound(saImportRecord) > 8, saImportRecord(9), "")) = False Then
                         Return
                     End If
             End Select
