@@ -30,11 +30,11 @@ Partial Module ModFASBUSCLoans
 
             alout = New ArrayList
             sDate = sFirstPayDate
-            ' Characters 3-4 of an MM/DD/YYYY date are the day.
-            dPayDay = CDbl(sDate.Substring(3, 2))
             If Trim(sFirstPayDate) <> "" Then
+                ' Characters 3-4 of an MM/DD/YYYY date are the day.
+                dPayDay = CDbl(sDate.Substring(3, 2))
                 sDate = modfunFASBcheckfor28th(sFirstPayDate)
-                sDate = modfunFASBCreateFirstPaidToDate(sFirstPayDate, sFreq)
+                sDate = modfunFASBCreateFirstPaidToDate(sDate, sFreq)
             Else
                 modfunFASBReadPaydownImportFile = modfunFASBReadPaydownImportFile & "Invalid First Payment Date sent to subroutine:  " & sFirstPayDate & smFeed
                 Exit Function
