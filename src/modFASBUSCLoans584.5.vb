@@ -253,7 +253,7 @@ Partial Module ModFASBUSCLoans584
                     End Try
 
                     'if last day of the month - go to the next month
-                    If datMyStartDate.Day >= Date.DaysInMonth(datMyStartDate.Year, datMyStartDate.Month) Then
+                    If datMyStartDate.Day >= Date.DaysInMonth(datMyStartDate.Year, datMyStartDate.Month) AndAlso Not (iM = iMyTotalMonthsToProcess AndAlso datMyStartDate.Day >= datEnd.Day) Then
                         ' Month end reached. The step after the inner loop moves to the next
                         ' month.
                         Exit For
@@ -695,6 +695,7 @@ Partial Module ModFASBUSCLoans584
 
                                 For iD = iStartRow To iTotalTermInDays + iStartRow - 1
                                     If dRetroArray(iD, 2) <> 0 Then
+                                        If iSpecial = 1 Then dResult = Format(dfacevalue, "#0.00")
                                         dRetroArray(iD, 2) = dResult
                                         dRetroArray(iD, 18) = dResult
                                         dfacevalue = dfacevalue - dResult
@@ -720,8 +721,13 @@ Partial Module ModFASBUSCLoans584
 
                             Dim dOverageOrUnderagePymt As Double = dfacevalue - Format(dTotallAmountPAIDSoFarThisMonthOnly, "#0.00")
 
-                            dRetroArray(iTotalTermInDays + iStartRow - 1, 2) += dOverageOrUnderagePymt
-                            dRetroArray(iTotalTermInDays + iStartRow - 1, 18) += dOverageOrUnderagePymt
+                            Dim iLastPayRow As Integer = iTotalTermInDays + iStartRow - 1
+                            Do While iLastPayRow > iStartRow AndAlso dRetroArray(iLastPayRow, 11) = 0
+                                iLastPayRow -= 1
+                            Loop
+
+                            dRetroArray(iLastPayRow, 2) += dOverageOrUnderagePymt
+                            dRetroArray(iLastPayRow, 18) += dOverageOrUnderagePymt
 
                         End If
 
@@ -731,8 +737,9 @@ Partial Module ModFASBUSCLoans584
             End If
 
         Catch ex As Exception
-            ' Any other error ends the routine, leaving the rows written so far.
+            ' Any other error ends the routine and is passed on to the caller.
             ex.ToString()
+            Throw
 
         End Try
 
