@@ -69,7 +69,12 @@ Partial Module ModListView
                     psubmodLVUpdatePbar(2, "", (iiCounter + 1), MyArray.Count)
                     ' Cancelling returns with MLV and MLVColumns already emptied and no summary or
                     ' list lines added.
-                    If bmCancelPBar Then Exit Sub
+                    If bmCancelPBar Then
+                        If bmThreadEnded Then
+                            ModForm.qsubPBarEndThread2014()
+                        End If
+                        Exit Sub
+                    End If
                 End If
 
                 modUnpack((MyArray.Item(iiCounter)))
@@ -528,6 +533,7 @@ Partial Module ModListView
             Next iii
 
             Dim smtitle1 As String
+            Dim iiCopied As Integer = alSub.Count - 1
             If alSub.Count > 0 Then
                 alSub.Add("Copied from Record Listing screen")
 
@@ -551,7 +557,7 @@ Partial Module ModListView
             pbr.Value = pbr.Maximum
 
 
-            sThis = almRecords.Count - 1 & " records have been copied to the Clipboard for pasting elsewhere, such as a spreadsheet." & smFeed
+            sThis = iiCopied & " records have been copied to the Clipboard for pasting elsewhere, such as a spreadsheet." & smFeed
 
             Select Case smAPPU
                 Case "PPQ", "DEQ", "FXQ", "ACR"
@@ -583,7 +589,7 @@ Partial Module ModListView
                 pbox.Visible = False
             Catch ex As Exception
             End Try
-            ' The count shown is almRecords.Count - 1, whatever the number of records excluded.
+            ' The count shown is the number of records placed on the Clipboard.
             ModForm.qsubOK(sThis & ModForm.qfunPadForBiggerMsgBox(500), "Copy records")
 
         End If
