@@ -22,8 +22,8 @@ Module ModLorvilor
         Dim iSuperIndex As Integer
         For iSuperIndex = 1 To almRecords.Count - 1
             modUnpack(almRecords.Item(iSuperIndex))
-            ' Field 9 is expected to hold a base code and a suffix joined by "-". The second piece
-            ' is read without a check.
+            ' Field 9 is expected to hold a base code and a suffix joined by "-". A code without
+            ' a dash is treated as having no suffix.
             Dim alTemp As String() = Split(samRecord(9), "-", -1, CompareMethod.Text)
 
             Dim sSub As String = ""
@@ -63,11 +63,11 @@ Module ModLorvilor
             End Select
             ' Only the base code is kept here, so the old suffix is dropped. For example,
             ' "520000-0040" becomes "724000" and then "724000-1012" below. An unmapped base keeps
-            ' the whole old value, and a new suffix is then appended after it.
+            ' the whole old value, and a new suffix then replaces the old suffix.
             If sSub <> "" Then samRecord(9) = sSub
 
             sSub = ""
-            Select Case alTemp(1)
+            Select Case If(alTemp.Length > 1, alTemp(1), "")
                 Case "0040"
                     sSub = "1012"
                 Case "0001"
@@ -101,7 +101,7 @@ Module ModLorvilor
                 Case Else
                     sSub = ""
             End Select
-            If sSub <> "" Then samRecord(9) &= "-" & sSub
+            If sSub <> "" Then samRecord(9) = Split(samRecord(9), "-", -1, CompareMethod.Text)(0) & "-" & sSub
 
             almRecords.Item(iSuperIndex) = modPack()
 
@@ -129,8 +129,8 @@ Module ModLorvilor
             Dim sThisID As String = samRecord(30)
 
             Dim iLoc As Integer = aloldID.IndexOf(samRecord(30))
-            Dim sold As String = aloldID(1)
-            Dim ssalv As String = alNewID(1)
+            Dim sold As String = If(iLoc >= 0, CStr(aloldID(iLoc)), "")
+            Dim ssalv As String = If(iLoc >= 0, CStr(alNewID(iLoc)), "")
             ' A record changes only when its ID is in the list, its name lacks "MASISA" in any
             ' case, field 26 is nonzero and field 7 is exactly "84". The ID lookup is exact, and
             ' only list entries are trimmed.
