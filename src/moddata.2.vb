@@ -495,7 +495,7 @@ Partial Module moddata
                         If iNumberOfMonthsUsedInPriorYear Then
                             dmThisPeriod2 = Format(((dmCalcAmount * iNumberOfMonthsUsedInPriorYear) / iNumberOfMonthsTotal), "#,##0.00")
                         End If
-                        Dim dmPartial As Decimal = dmCalcAmount - (dmThisPeriod1 - dmThisPeriod2)
+                        Dim dmPartial As Decimal = dmCalcAmount - (dmThisPeriod1 + dmThisPeriod2)
                         If iTheBeginningAndPriorDateAreTheSameYear > 0 Then
                             dmThisPeriod3 = Format((dmPartial / iTheBeginningAndPriorDateAreTheSameYear), "#,##0.00")
                         End If
