@@ -388,6 +388,10 @@ Partial Module moddata
         ' last piece joins normal wrapping.
         For iWord = 0 To UBound(saWords)
             If Len(saWords(iWord)) > iw Then
+                If sText <> "" Then
+                    malMultipleLines.Add(sText)
+                    sText = ""
+                End If
                 Dim sFirst As String = ""
                 Dim sSecond As String = ""
                 While Len(saWords(iWord)) > iw
@@ -398,12 +402,13 @@ Partial Module moddata
                 End While
             End If
             ' The +1 counts the trailing space. For iw 10, "abcde " (6) plus "fgh " (4) makes 10,
-            ' which still fits. Every line keeps a trailing space.
-            If Len(sText) + (Len(saWords(iWord)) + 1) > iw Then
+            ' which still fits. Every line keeps a trailing space unless it is already iw long.
+            If sText <> "" And Len(sText) + (Len(saWords(iWord)) + 1) > iw Then
                 malMultipleLines.Add(sText)
                 sText = ""
             End If
-            sText = sText & saWords(iWord) & " "
+            sText = sText & saWords(iWord)
+            If Len(sText) < iw Then sText = sText & " "
         Next
         If Trim(sText) <> "" Then
             malMultipleLines.Add(sText)
