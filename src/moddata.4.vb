@@ -619,6 +619,9 @@ Partial Module moddata
             End If
             'write back the new "current" date with adjustment to move forwar or not.
             ModDataFunGetFirstDayofPeriod = sdate1
+        Else
+            ' Without a twelve-month year a period is LmDaysInPeriod days, as modCalcPeriod counts.
+            ModDataFunGetFirstDayofPeriod = sdate1.AddDays(iAdd * ModCustomer.LmDaysInPeriod)
         End If
 
     End Function
