@@ -116,7 +116,7 @@ Partial Module moddata
         Dim aLine As String()
         Dim iPos As Integer
         Dim tArray As ArrayList
-        Dim oWeb As WebClient
+        Dim oWeb As WebClient = Nothing
         Dim e As Exception
 
         Try
@@ -139,6 +139,7 @@ Partial Module moddata
             sMsg = Err.Description & smFeed & e.ToString & smFeed
             sMsg = "Problem" & smFeed & smFeed & sqModFullFileName & smFeed & smFeed & sMsg & smFeed 'do not change this line, is used to allow serving of data by web in read of web renewal data
         Finally
+            If oWeb IsNot Nothing Then oWeb.Dispose()
         End Try
     End Function
 
@@ -155,6 +156,10 @@ Partial Module moddata
                 Try
                     aText = Split(ModForm.qfunGetClipboardArray(), smFeed, -1, CompareMethod.Text)
                     If UBound(aText) = 0 Then
+                        If UCase(aText(0)) = "PASTE ERROR" OrElse UCase(aText(0)) = "PASTE NOT TEXT" Then
+                            modDatafunGetClipboardAndSaveToPasteFile = False
+                            Exit Function
+                        End If
                         If UCase(aText(0)) <> "PASTE ERROR" Then
                             If UCase(aText(0)) <> "PASTE NOT TEXT" Then
                                 'is not a multi-string array
@@ -193,6 +198,7 @@ Partial Module moddata
                     Dim sHeader As String = "Problem with saving pasted data to disk file: " & sfilename & smFeed & smFeed
                     sHeader += smFeed & sMsg & smFeed
                     ModForm.qsubFileError(sHeader)
+                    bError = False
                 Finally
                 End Try
             Catch ex As Exception
