@@ -139,9 +139,10 @@ Partial Module moddata
             Exit Sub
         End If
         sFileName = ModDataFunGetUserFolder(sFileName, False)
+        Dim ModFileSave As IO.StreamWriter = Nothing
         Try
             ' CreateText replaces any existing file, and an empty list leaves an empty file.
-            Dim ModFileSave As IO.StreamWriter = IO.File.CreateText(sFileName)
+            ModFileSave = IO.File.CreateText(sFileName)
             If sArrayList.Count > 0 Then
                 For I = 0 To sArrayList.Count - 1
                     Try
@@ -165,6 +166,10 @@ Partial Module moddata
             bmThreadError = True
             smThreadErrorMessage = Err.Description & smFeed
         Finally
+            Try
+                If ModFileSave IsNot Nothing Then ModFileSave.Close()
+            Catch
+            End Try
         End Try
     End Sub
     ''' <summary>
@@ -179,8 +184,9 @@ Partial Module moddata
 
         ModForm.qsubFullFileName(sFileName)
         If IO.File.Exists(sqModFullFileName) Then
+            Dim ModFileOpen As IO.StreamReader = Nothing
             Try
-                Dim ModFileOpen As IO.StreamReader = IO.File.OpenText(sqModFullFileName)
+                ModFileOpen = IO.File.OpenText(sqModFullFileName)
                 Do While ModFileOpen.Peek <> -1
                     almReadFile.Add(ModFileOpen.ReadLine())
                 Loop
@@ -192,6 +198,7 @@ Partial Module moddata
                 sTitle = sTitle & sMessage & smFeed
                 ModForm.qsubFileError(sTitle)
             Finally
+                If ModFileOpen IsNot Nothing Then ModFileOpen.Close()
             End Try
         End If
         Return almReadFile
