@@ -154,7 +154,7 @@ Partial Public Class SetupEdit : Inherits MasterForm
                     Case "186" : sChar = ";"
                     Case "187" : sChar = "="
                     Case "188" : sChar = ","
-                    Case "189" : sChar = "-"
+                    Case "189" : sChar = "-" : If bShiftKey Then sChar = "_"
                     Case "109" : sChar = "-"
 
                     Case "190" : sChar = "."
