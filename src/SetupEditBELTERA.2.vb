@@ -192,7 +192,7 @@ Partial Public Class SetupEditBELTERA
                     Case "186" : sStr = ";"
                     Case "187" : sStr = "="
                     Case "188" : sStr = ","
-                    Case "189" : sStr = "-"
+                    Case "189" : sStr = "-" : If bShiftKey Then sStr = "_"
                     Case "109" : sStr = "-"
                     Case "190" : sStr = "."
                     Case "110" : sStr = "."
