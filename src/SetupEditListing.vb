@@ -1199,7 +1199,6 @@ Public MustInherit Class SetupEditListing
         Me.Refresh()
         psubSetIncludeNotesMenuItem()
         psubSetSetupEditParams()
-        bmmodIDDisplayNotesOnSetupEdit = True
     End Sub
     Friend Sub psubSetIncludeNotesMenuItem()
 		' The menu text offers the opposite of the current setting, so it must be refreshed after
@@ -1310,7 +1309,11 @@ Public MustInherit Class SetupEditListing
 				Else
 					iClipBoardCount = almRecords.Count - 1
 				End If
-			Catch
+			Catch ex As Exception
+				qsubDoingPBar(QBoxGraph, QBoxPB, 3, "", 1, 999)
+				Me.Cursor = Cursors.Default
+				Me.Refresh()
+				qsubOK("The records could not be copied." & smFeed & ex.Message & smFeed, "Copy not completed")
 			End Try
 		End If
 		bmmodIDExportNotes = False
