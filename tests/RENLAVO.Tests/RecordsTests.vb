@@ -301,6 +301,24 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' A value keyed in on a Master File that holds only the Default record: Enter finds nothing
+    ' and says so.
+    <Fact>
+    Public Sub SearchWithOnlyTheDefaultRecordFindsNothing()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   File.WriteAllLines(ModCustomer.sqFileMaster, {File.ReadAllLines(ModCustomer.sqFileMaster)(0)})
+                   Using d As New ScreenDriver
+                       Dim f As SetupEdit = OpenRecordListing()
+                       Assert.Equal(1, f.ListView1.Items.Count)
+                       CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.X))
+                       CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.Return))
+                       Assert.Contains(d.Messages, Function(s) s.Contains("Unable to Find: X"))
+                       CallPrivate(f, "psubEscape")
+                   End Using
+               End Sub)
+    End Sub
+
     ' The demo refuses a record beyond its cap, and the Field Editing screen never opens.
     <Fact>
     Public Sub DemoCapRefusesTheNextRecord()
