@@ -378,6 +378,30 @@ Public Class LedgerTests
         Assert.Equal("02/01/2026", sAcme.Split(ControlChars.Tab)(9))
     End Sub
 
+    ' A value keyed in on a listing whose Master File holds only the Default record: Enter finds
+    ' nothing, and the search value is cleared, on the GL and the FDS listing alike.
+    <Theory>
+    <InlineData(5, "Master5.glq", GetType(SetupEditGL))>
+    <InlineData(6, "Master6.fds", GetType(SetupEditBELTERA))>
+    Public Sub ListingSearchWithOnlyTheDefaultRecordFindsNothing(iCompany As Integer, sMaster As String, tListing As Type)
+        Dim sFile As String = Path.Combine(StartCompany(iCompany), sMaster)
+        File.WriteAllLines(sFile, {File.ReadAllLines(sFile)(0)})
+        RunSta(Sub()
+                   Dim f As SetupEditListing = CType(Activator.CreateInstance(tListing), SetupEditListing)
+                   f.Show()
+                   Application.DoEvents()
+                   Assert.Equal(1, f.ListView1.Items.Count)
+                   Using tmr As System.Windows.Forms.Timer = WhenShown("", Nothing)
+                       CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.X))
+                       Assert.StartsWith(" Find:  X", f.lblKeyin.Text)
+                       CallPrivate(f, "OnKeyDown", New KeyEventArgs(Keys.Return))
+                   End Using
+                   Assert.StartsWith(" Keyin ID to find:", f.lblKeyin.Text)
+                   CallPrivate(f, "psubEscape")
+                   Application.DoEvents()
+               End Sub)
+    End Sub
+
 #End Region
 
 #Region "L1 LSBO records"
