@@ -319,6 +319,24 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' View > Notes on the list chosen three times (include, exclude, include): the choice saved
+    ' is to show them.
+    <Fact>
+    Public Sub NotesIncludedAgainAfterExcludingAreSavedAsShown()
+        RunSta(Sub()
+                   Dim sWork As String = PpqWorkFolder()
+                   Using d As New ScreenDriver
+                       Dim f As SetupEdit = OpenRecordListing()
+                       For i As Integer = 1 To 3
+                           CallPrivate(f, "IncludeNotes_Click", f, EventArgs.Empty)
+                       Next
+                       CallPrivate(f, "psubEscape")
+                   End Using
+                   Dim sFile As String = Directory.GetFiles(sWork, "SetupEditppq1.txt", SearchOption.AllDirectories).Single()
+                   Assert.Equal("Y", File.ReadAllLines(sFile)(1))
+               End Sub)
+    End Sub
+
     ' The demo refuses a record beyond its cap, and the Field Editing screen never opens.
     <Fact>
     Public Sub DemoCapRefusesTheNextRecord()
