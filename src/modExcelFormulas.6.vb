@@ -257,7 +257,7 @@ Partial Module ModExcelFormulas
                                             If ic < alIn.Count - 1 Then
                                                 smxlWorkSheet.UsedRange.Cells(ic, jc).NumberFormat = "0.00000%"
 
-                                                If ic < alIn.Count - 2 And sPostScheduleArr(ic - 13) <> 0 Then
+                                                If ic < alIn.Count - 2 AndAlso sPostScheduleArr(ic - 13) <> 0 Then
                                                     smxlWorkSheet.UsedRange.Cells(ic, jc).Interior.Color = xlColOrange
                                                 End If
                                             End If
