@@ -247,7 +247,7 @@ Partial Module ModExcelFormulas
                                         Case 13, 14
                                             If AL < alIn.Count - 1 Then
                                                 smxlWorkSheet.UsedRange.Cells(AL, d).NumberFormat = "0.00000%"
-                                                If AL < alIn.Count - 2 And sRate(AL - 13) <> 0 Then  'sr015 add second criterion
+                                                If AL < alIn.Count - 2 AndAlso sRate(AL - 13) <> 0 Then  'sr015 add second criterion
                                                     smxlWorkSheet.UsedRange.Cells(AL, d).Interior.Color = cr
                                                 End If
                                             End If
