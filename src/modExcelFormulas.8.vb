@@ -399,8 +399,7 @@ Partial Module ModExcelFormulas
                         Return modExcelVALREREL500Original
                     End If
 
-                    ' Both rows take their figures from the total row alIn.Count - 2, and the
-                    ' second also carries column L.
+                    ' The one Matured row takes its figures from the total row alIn.Count - 2.
                     If moddata.modDateYYMM(samRecord(22)) <= moddata.modDateYYMM(sBeginDate) Then    ' has policy matured on or before beginning of report month
                         ' policy matured
                         sXXX = asSchedule1 & moddata.cmChar
@@ -419,9 +418,8 @@ Partial Module ModExcelFormulas
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 9).value.ToString & moddata.cmChar    ' risk level
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 10).value.ToString & moddata.cmChar    ' rate per 1000
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 11).value.ToString & moddata.cmChar    ' A16
-                        modExcelVALREREL500Original.Add(sXXX)    ' add the matured row with valid month of last line
                         sXXX = sXXX & smxlWorkSheet.UsedRange.Cells(alIn.Count - 2, 12).value.ToString & moddata.cmChar    ' total coi
-                        modExcelVALREREL500Original.Add(sXXX)    ' add the matured row with 0 month of last line
+                        modExcelVALREREL500Original.Add(sXXX)    ' add the matured row of the last line
                         Return modExcelVALREREL500Original
 
                     End If
