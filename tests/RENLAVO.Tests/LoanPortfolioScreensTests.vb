@@ -448,6 +448,29 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' V2 (500): a loan not started by the month asked for, or matured before it, is imported with
+    ' the balances of its loan row or its last month (T500-2: 2,160,000 from 07/2024 to 06/2027).
+    <Theory>
+    <InlineData(2024, 3, 2160000)>
+    <InlineData(2027, 12, 0)>
+    Public Sub RetrospectiveLoanBeforeItsStartOrAfterItsMaturityIsImported(iYear As Integer, iMonth As Integer, dPool As Integer)
+        StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL500RetroLoans
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500Yields.txt", New Date(iYear, iMonth, Date.DaysInMonth(iYear, iMonth)))
+                       Dim sa() As String = Records().First(Function(r) r(30) = "T500-2")
+                       Assert.Equal(CDec(dPool), CDec(sa(42)))
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASB.bmVALREREL72BusinessVersion = False
+            ModFASB.bmVALREREL72IsOmnibus = False
+        End Try
+    End Sub
+
     ' V2 (500): a loan whose PAYMENTS row is left off (its SCHEDULE row the file's last line) is
     ' imported.
     <Fact>
