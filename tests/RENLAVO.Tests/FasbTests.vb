@@ -774,4 +774,36 @@ Public Class FasbTests
         End Try
     End Sub
 
+    ' B2: a loan whose column H is "P&I" takes the payment worked out from its balance, rate and
+    ' term; with a maturity date in column C the term is the months to it (60), so the loan fee
+    ' screen's "Import a file" takes the loan at 2,899.92 a month.
+    <Fact>
+    Public Sub LoanPaymentIsWorkedOutFromTheMaturityDateTerm()
+        Dim sWork As String = StartFasbCompany(1)
+        ModDocVALREREL.smUSCchoice = "10"
+        moddata.bmVALREREL501Retro = False
+        moddata.bmVALREREL502Retro = False
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("10")
+        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        Dim f10 As FormVALREREL10 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL10)
+        Dim t As System.Windows.Forms.Timer = AnswerMessageBoxes(New List(Of String))
+        Try
+            f10.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Dim sFile As String = Path.Combine(sWork, "Loans10.txt")
+            File.WriteAllLines(sFile, {"ID" & vbTab & "Payment Date" & vbTab & "Term", "L3001" & vbTab & "01/01/2024" & vbTab & "01/01/2029" & vbTab & "600.00" & vbTab & "0.00" & vbTab & "150000.00" & vbTab & "6.00000" & vbTab & "P&I" & vbTab & "12" & vbTab & ""})
+            f10.DP1.Value = New Date(2024, 12, 31)
+            GetType(MasterForm).GetField("bqAskFileImportOpenQuestion", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f10, False)
+            f10.OpenFileDialog1.FileName = sFile
+            CType(f10.Controls.OfType(Of System.Windows.Forms.MenuStrip)().First().Items("File"), System.Windows.Forms.ToolStripMenuItem).DropDownItems("MenuFileOpen").PerformClick()
+            Dim d = RecordsById(False)
+            Assert.True(d.ContainsKey("L3001"), f10.RTB2.Text)
+            Assert.Equal(2899.92D, CDec(d("L3001")(2)))
+        Finally
+            t.Stop()
+            t.Dispose()
+            f10.Close()
+        End Try
+    End Sub
+
 End Class
