@@ -2027,7 +2027,7 @@ Module ModFASB
                                 samRecord(idesign) = Trim(asplit(iExcelCol))
                             End If
                         Else
-                            alFASBErrors.Add(sbad & "ErrorCode 021: Insufficient columns.  Requested column " & modfunGetSSColumn(iExcelCol) & " does not exist.")
+                            alFASBErrors.Add(sbad & "ErrorCode 021: Insufficient columns.  Requested column " & modfunGetSSColumn(iExcelCol + 1) & " does not exist.")
                             Exit Sub
                         End If
                     End If
