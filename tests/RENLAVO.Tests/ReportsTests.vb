@@ -172,6 +172,23 @@ Public Class ReportsTests
         Assert.Contains("23,400.00", sAll)
     End Sub
 
+    ' A Method 7 record (30-day months from 01/15/2025 to its review date 03/10/2027: 16 days, 25
+    ' whole months and 9 days, 775 units) takes 1,200.00 * 30 / 775 = 46.45 in a middle month.
+    <Fact>
+    Public Sub TrialBalanceTakesAMethod7RecordsMiddleMonthShare()
+        Dim sWork As String = StartCompany()
+        File.AppendAllText(Path.Combine(sWork, "Master1.ppq"), "Service contract" & vbTab & "Method 7" & vbTab & "01/15/2025" & vbTab & "1200.00" & vbTab & "0.00" & vbTab & "7" & vbTab & "0" & vbTab & vbTab & "6100" & vbTab & "1400" & vbTab & vbTab & "03/10/2027" & vbTab & "SVC" & vbTab & vbTab & "Sample Vendor" & vbTab & vbTab & "HQ" & vbTab & vbTab & "0.00" & vbTab & "0" & vbTab & vbTab & "0.00" & vbTab & vbTab & "0.00" & vbTab & "0.00" & vbTab & "0.00" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "000000000009" & vbCrLf)
+        ModCustomer.imReportNumber = 3
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        Dim alMessages As New List(Of String)
+        Dim alRows As List(Of String) = RunReport("Trial Balance Subsidiary Listing", "READ CW00 SW01 PW01", alMessages)
+        Assert.True(alMessages.Count = 0, String.Join(vbLf, alMessages))
+        Dim sRow As String = alRows.First(Function(s) s.Contains("Service contract"))
+        Assert.Contains("|46.45|", sRow)
+    End Sub
+
     ' The report view's Copy F3 puts its rows on the clipboard; its Populate Excel F5 writes them to
     ' the export file and the workbook, figures as numbers.
     <Fact>
