@@ -517,7 +517,6 @@ Partial Module moddata
             End If
             'must have an active thread or crashing can occur due to access to an iniVariable or more
             Try
-                objWriter.Flush()
                 objWriter.Close()
             Catch
             End Try
