@@ -236,7 +236,6 @@ Partial Module moddata
             ' If CreateText failed, ModFileSave is Nothing; this inner Try swallows the resulting
             ' failure.
             Try
-                ModFileSave.Flush()
                 ModFileSave.Close()
             Catch
             End Try
