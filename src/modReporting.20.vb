@@ -86,7 +86,7 @@ Partial Module ModReporting
                 salPage.Add(modfunListViewJoin("C"))
 
                 ' A second header row that relabels columns 1 to 4. MLVColumns is cleared first,
-                ' so the screen keeps only this second header, while the page keeps both.
+                ' so the screen keeps only this second header, while the page keeps only the first.
                 RD(1) = "Prem/DiscAmortized+"
                 RD(2) = "Prem/DiscForPaydown="
                 RD(3) = sReportTitleLine & "Amortized+Paydown"
