@@ -635,6 +635,8 @@ Partial Module moddata
             ' days, landing on the 29th.
             iDays = System.DateTime.DaysInMonth(sdate1.Year, sdate1.Month) - sdate1.Day
             ModDataFunGetLastDayofPeriod = sdate1.AddDays(iDays)
+        Else
+            ModDataFunGetLastDayofPeriod = sdate1.AddDays(ModCustomer.LmDaysInPeriod - 1)
         End If
 
     End Function
