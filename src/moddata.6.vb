@@ -187,7 +187,6 @@ Partial Module moddata
                     ' Closing is wrapped in its own Try so that a failure while closing is not
                     ' reported as a failed write.
                     Try
-                        writer.Flush()
                         writer.Close()
                     Catch
                         ' Nothing to do if writer is already closed
