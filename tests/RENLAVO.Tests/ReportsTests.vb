@@ -498,6 +498,29 @@ Public Class ReportsTests
         Assert.Matches("2027 Jan +23,401\.20 ", String.Join(vbLf, alRows))
     End Sub
 
+    ' Future Projections without a twelve-month year (System.txt YearTwelveMonths F, DaysInPeriod
+    ' 28): each row is a period of 28 days on from the last, not a row dated 01/01/0001.
+    <Fact>
+    Public Sub FutureProjectionsStepByPeriodsWithoutATwelveMonthYear()
+        RequirePrinter()
+        StartCompany()
+        ModCustomer.imReportNumber = 97
+        ModCustomer.bmReportDetail = True
+        ModCustomer.bmReportPrinter = False
+        bmUseReportView = True
+        ModCustomer.bmIsYearTwelveMonths = False
+        ModCustomer.LmDaysInPeriod = 28
+        Try
+            Dim alRows As List(Of String) = RunReport("Future Projections Report", "READ CW00 FP00 SW01 PW97 FE00", New List(Of String), "12/31/2026")
+            Dim sAll As String = String.Join(vbLf, alRows)
+            Assert.DoesNotContain("0001", sAll)
+            Assert.Matches("2027 Jan +23,400\.00 +1,700\.00 +19,400\.00 +4,000\.00", sAll)
+        Finally
+            ModCustomer.bmIsYearTwelveMonths = True
+            ModCustomer.LmDaysInPeriod = 30
+        End Try
+    End Sub
+
     ' The History Audit report of the sample Reports file, run from the Report Options screen
     ' (months picked with its own buttons, so that it finds the history file of January 2026
     ' from the test data): changes of
