@@ -685,6 +685,18 @@ Public Class FasbTests
         Return t
     End Function
 
+    ' The company and choice the Amortization Schedules menu sets before it opens the loan fee
+    ' screen (menu code 10); returns the working folder.
+    Private Shared Function StartLoanFeeScreen() As String
+        Dim sWork As String = StartFasbCompany(1)
+        ModDocVALREREL.smUSCchoice = "10"
+        moddata.bmVALREREL501Retro = False
+        moddata.bmVALREREL502Retro = False
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("10")
+        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        Return sWork
+    End Function
+
     ' B2 on the calculator's loan fee screen (menu code 10 → FormVALREREL10): opened as the menu
     ' opens it, its File menu's "Import a file" reads the chosen loan file, lists every loan and
     ' the file total, the copy item follows the list, its Methods F9 label opens the allocation
@@ -692,12 +704,7 @@ Public Class FasbTests
     ' rows end at column H: no column I, so monthly payments, as the import reads them).
     <Fact>
     Public Sub LoanFeeScreenImportsAFileFromItsFileMenu()
-        Dim sWork As String = StartFasbCompany(1)
-        ModDocVALREREL.smUSCchoice = "10"
-        moddata.bmVALREREL501Retro = False
-        moddata.bmVALREREL502Retro = False
-        ModDocVALREREL.modsetVALRERELWorkingFileNames("10")
-        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        Dim sWork As String = StartLoanFeeScreen()
         Dim f As System.Windows.Forms.Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
         Assert.IsType(Of FormVALREREL10)(f)
         Dim alTexts As New List(Of String)
@@ -779,12 +786,7 @@ Public Class FasbTests
     ' screen's "Import a file" takes the loan at 2,899.92 a month.
     <Fact>
     Public Sub LoanPaymentIsWorkedOutFromTheMaturityDateTerm()
-        Dim sWork As String = StartFasbCompany(1)
-        ModDocVALREREL.smUSCchoice = "10"
-        moddata.bmVALREREL501Retro = False
-        moddata.bmVALREREL502Retro = False
-        ModDocVALREREL.modsetVALRERELWorkingFileNames("10")
-        ModDocVALREREL.modsubUSCsetSamRecord("10")
+        Dim sWork As String = StartLoanFeeScreen()
         Dim f10 As FormVALREREL10 = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL10)
         Dim t As System.Windows.Forms.Timer = AnswerMessageBoxes(New List(Of String))
         Try
