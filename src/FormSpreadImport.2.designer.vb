@@ -1,4 +1,0 @@
-Partial Class FormSpreadImport
-    Inherits RENLAVO.MasterForm
-
-End Class
