@@ -1,8 +1,0 @@
-Partial Class FormVALREREL81
-
-
-
-
-
-
-End Class
