@@ -1,4 +1,4 @@
-' The one-bond calculators' schedules (issue 9, part h9c): the bond calculator with a constant
+' The one-bond calculators' schedules: the bond calculator with a constant
 ' rate (code 41, FormVALREREL41) filling its list; the omnibus help for changes to Par (the "D"
 ' topics); the accrued interest adjustment an "A" CHANGES row gives the debt calculator
 ' (FormVALREREL71IssueCostsCalculatorVALREREL574).

@@ -1,4 +1,4 @@
-' Bond portfolio and deferral-recognition calculators (issue 11): the import screens of the
+' Bond portfolio and deferral-recognition calculators: the import screens of the
 ' "Amortization Schedules" menu, each run as the program runs it: the screen opened for its menu
 ' code in the sample VALREREL company (18), the rows of a file pasted as a user pastes them (put
 ' on the clipboard, F6), the amounts calculated as of a month, and the journal voucher's

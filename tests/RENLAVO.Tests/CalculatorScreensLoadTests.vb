@@ -1,4 +1,4 @@
-' The one-loan and one-bond calculator screens (issue 9) as the Amortization Schedules menu opens
+' The one-loan and one-bond calculator screens as the Amortization Schedules menu opens
 ' them: the screen made for its menu code in the sample VALREREL company (18), shown, and set up by
 ' its Load (help text in the right panel, its own menu bar or menu strip, saved input or defaults read, the
 ' screen marked loaded).

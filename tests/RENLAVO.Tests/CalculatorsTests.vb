@@ -1,4 +1,4 @@
-' The Amortization Schedules menu and the one-loan / one-bond calculators (issue 9): the dispatch
+' The Amortization Schedules menu and the one-loan / one-bond calculators: the dispatch
 ' that opens a calculator for a menu code (ModRENLAVO.modTHRIFTYGetForm), the loan calculator
 ' (code 001, FormVALREREL01) computing a schedule from typed terms and catching a mistyped box,
 ' the GL posting file's journal consolidation (code 065, FormVALREREL65), and the calculators'

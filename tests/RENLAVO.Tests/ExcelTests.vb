@@ -1,4 +1,4 @@
-' Excel (issue 12): RATE and IRR worked out through Excel, "Populate Excel" (ModFormatExcel), the
+' Excel: RATE and IRR worked out through Excel, "Populate Excel" (ModFormatExcel), the
 ' retrospective workbook of screen 500 (ModExcelFormulas), and the import of .xls/.xlsx worksheets
 ' (ClassOpenAFile). Excel here is the stand-in in stubs/Excel; the workbooks it writes are read back
 ' with ClosedXML.

@@ -1,4 +1,4 @@
-' FASB import-table applications (issue 8): ABQ bonds and PDQ loans, and the bond amortization
+' FASB import-table applications: ABQ bonds and PDQ loans, and the bond amortization
 ' the bond calculators share (ModFASBbondAmortize, ModFASBClients, ModFASBbondCommon,
 ' ModFASBUSCLoans). The sample files are those shipped in data/ for ABQ (company 10) and PDQ (11).
 Imports RENLAVO

@@ -1,4 +1,4 @@
-' General ledger, rentals and leases, LSBO, RTQ and SLQ (issue 7): the GLQ Record Listing
+' General ledger, rentals and leases, LSBO, RTQ and SLQ: the GLQ Record Listing
 ' (SetupEditGL) and its postings, the GL listing of FormReportGL (MTD, YTD, year ago), the FDS
 ' Record Listing (SetupEditBELTERA), and the field layouts and rules of ModLSBO, ModRTQ and ModSLQ.
 ' Each test works on a scratch copy of data/ with the sample company of its application: 5 GLQ,

@@ -1,4 +1,4 @@
-' Loan portfolio screens (issue 10): each screen, chosen by its code as the calculator menu
+' Loan portfolio screens: each screen, chosen by its code as the calculator menu
 ' chooses it (ModRENLAVO.modTHRIFTYGetForm "VALREREL"), opens set up: its Load has run, its
 ' menus are built (what is behind them can be reached) and its help box is filled.
 Imports System.Reflection

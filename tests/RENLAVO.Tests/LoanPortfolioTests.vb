@@ -1,4 +1,4 @@
-' Loan portfolio calculators (issue 10): the retrospective FASB 91 stream of screens 501/502
+' Loan portfolio calculators: the retrospective FASB 91 stream of screens 501/502
 ' (ModFASBUSCLoans501), its CHANGES lookups and effective-rate solver, the merchant cash advance fee
 ' selector (ModVALREREL584) and the posting file of the calculators' journal voucher
 ' (ModJVCustomUpload). The portfolio is tests/RENLAVO.Tests/data/Loans501.txt: three loans and one

@@ -1,4 +1,4 @@
-' Excel (issue 12): the retrospective workbooks of the loan portfolio screens 501, 502 and 584, the
+' Excel: the retrospective workbooks of the loan portfolio screens 501, 502 and 584, the
 ' import of screen 141 and the deals files of screen 584 with their history. Each test imports a
 ' portfolio through the screen's File menu and lets the screen calculate it as of a month (December
 ' 2024; March 2024 for 584); for 501, 502 and 584 it then opens one loan's schedule as

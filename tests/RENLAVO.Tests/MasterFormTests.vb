@@ -1,4 +1,4 @@
-' MasterForm, moddata, the shared dialogs and the help (issue 4): print preferences (C2), the
+' MasterForm, moddata, the shared dialogs and the help: print preferences (C2), the
 ' list font size (C3), help and About (C4), the marketing screen (C5), and the rules these rest on
 ' (master records, their calculation, locks, list sorting, the option box). The modal screens the
 ' program opens are answered by ScreenAnswers, as a user would answer them.

@@ -1,4 +1,4 @@
-' Omnibus packages and indexed-rate screens (issue 10, helper h10b): the monthly changes of an
+' Omnibus packages and indexed-rate screens: the monthly changes of an
 ' Omnibus record (ModFASBbondOmnibus, screens 40/59), and the shared routines of the VALREREL80/83/84
 ' screens (ModVALREREL84): renewal and rate rows, investor portions and the daily schedule.
 Imports RENLAVO

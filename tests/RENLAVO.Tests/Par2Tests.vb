@@ -1,4 +1,4 @@
-' Par2 (issue 9): the par schedule with paydowns and rate changes of the 574 issue-costs screens,
+' Par2: the par schedule with paydowns and rate changes of the 574 issue-costs screens,
 ' built from the P/R rows stored by pfunSetPandRValues, as FormVALREREL72IssueCostsVALREREL574 does.
 Imports RENLAVO
 

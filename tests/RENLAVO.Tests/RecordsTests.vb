@@ -1,4 +1,4 @@
-' Master-file records (issue 5): the Record Listing (SetupEdit) and its Field Editing screen
+' Master-file records: the Record Listing (SetupEdit) and its Field Editing screen
 ' (FieldsABC), spreadsheet import and edit-using (FormSpreadSheet), MyReports, description files
 ' and allocation methods, on a scratch copy of the sample PPQ company (company 1 of data/).
 ' The screens are driven as a user drives them: their routines are called, and the modal screens

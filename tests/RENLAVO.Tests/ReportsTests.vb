@@ -1,4 +1,4 @@
-' Reports (issue 6): the Report Options screen (FormReport) and its task stream, the report view,
+' Reports: the Report Options screen (FormReport) and its task stream, the report view,
 ' monthly posting (history and upload files), the audit comparison, the PDF of a report and the
 ' graph of the master file. The sample company is company 1 (PPQ) of data/, with its own Print
 ' Work presets; a January 2026 history file comes from tests/RENLAVO.Tests/data/.

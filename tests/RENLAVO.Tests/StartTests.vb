@@ -1,4 +1,4 @@
-' The start (issue 3): System.txt, the company table and licence globals of ModCustomer, the
+' The start: System.txt, the company table and licence globals of ModCustomer, the
 ' System Menu (FormSystem) on the sample data shipped in data/, and the licence and demo rules.
 Imports System.Windows.Forms
 Imports RENLAVO
