@@ -197,7 +197,7 @@ Public Class BondDeferralTests
 
 #Region "Jobs"
 
-    ' V11: effective-interest bond portfolio (044): the three good bonds are imported and amortized
+    ' Effective-interest bond portfolio (044): the three good bonds are imported and amortized
     ' as of December 2024; the row whose begin date is no date is refused.
     <Fact>
     Public Sub EffectiveInterestBondPortfolioIsImportedAndAmortized()
@@ -216,7 +216,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V11 (044): more good rows pasted than the import maximum (2 here): the import stops there.
+    ' Code 044: more good rows pasted than the import maximum (2 here): the import stops there.
     <Fact>
     Public Sub BondImportStopsAtTheMaximumCount()
         StartScreen("44")
@@ -233,7 +233,7 @@ Public Class BondDeferralTests
         End Try
     End Sub
 
-    ' V11 (074, opened as the menu opens it): the graph (F11) of the imported bonds gives each
+    ' Code 074 (opened as the menu opens it): the graph (F11) of the imported bonds gives each
     ' row as many columns as its header, eight amounts from the period's through the weighted EIR.
     <Fact>
     Public Sub CostBasisBondGraphRowsMatchTheirHeader()
@@ -257,7 +257,7 @@ Public Class BondDeferralTests
         End Try
     End Sub
 
-    ' V12: straight-line bond portfolio (012): the same file, straight line; the discount bond
+    ' Straight-line bond portfolio (012): the same file, straight line; the discount bond
     ' of 80,000.00 bought at 96 has a 3,200.00 discount to recognize. 049 imports it the same
     ' way, and its Reports (F8) trial balance report (2) writes the posting file.
     <Fact>
@@ -297,7 +297,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V13: deferred revenue, 30-day months (015): each contract's amount is recognized month by
+    ' Deferred revenue, 30-day months (015): each contract's amount is recognized month by
     ' month (recognized + balance = amount); the row whose amount is no number is an ERROR row;
     ' the journal voucher writes the posting file with the SD and SC accounts.
     <Fact>
@@ -356,7 +356,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V14: deferred income with long-term to short-term transfers (017): the contracts are
+    ' Deferred income with long-term to short-term transfers (017): the contracts are
     ' imported and their recognition calculated as of the month.
     <Fact>
     Public Sub DeferredIncomeIsImportedWithItsRecognition()
@@ -378,7 +378,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V15: straight line, percentage and units recognition (018): straight-line rows recognize
+    ' Straight line, percentage and units recognition (018): straight-line rows recognize
     ' their amount over the term as of the month.
     <Fact>
     Public Sub StraightLinePercentageUnitsRecognition()
@@ -395,7 +395,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V16: date-to-date recognition (020): each row is recognized from its begin date up to its
+    ' Date-to-date recognition (020): each row is recognized from its begin date up to its
     ' calculate-to date; the row ending on 02/30/2024 is refused. Calculated for the days of 2024,
     ' both rows are recognized within them: Copy F3, typed once the import's note is answered,
     ' copies the sponsorship's 9,000.00, Reports F2 after the copy's question and note gives the
@@ -435,7 +435,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V17: effective-interest bond import (013): the coupon rate is kept on each bond, so the 5%
+    ' Effective-interest bond import (013): the coupon rate is kept on each bond, so the 5%
     ' discount bond (80,000.00 at 96, yield 5.92633%) recognizes 48.51 in December 2024 (book
     ' 77,318.18 x 5.92633% / 12 less the 333.33 coupon) and 566.69 in the year; its Reports
     ' (F8) trial balance report (2) writes the posting file.
@@ -463,7 +463,7 @@ Public Class BondDeferralTests
                End Sub)
     End Sub
 
-    ' V18: straight-line depreciation import (061): cost less salvage over the term in months, as
+    ' Straight-line depreciation import (061): cost less salvage over the term in months, as
     ' of December 2024; the journal voucher writes the posting file with the SD and SC accounts.
     <Fact>
     Public Sub DepreciationIsImportedAndPosted()
@@ -493,7 +493,7 @@ Public Class BondDeferralTests
 
 #End Region
 
-#Region "Function keys and labels after an import (issue 21)"
+#Region "Function keys and labels after an import"
 
     ' A function label clicked, or a key pressed, as the user does on the screen.
     Private Shared Sub Press(f As Form, ByVal sLabel As String)

@@ -73,7 +73,7 @@ Public Class FasbTests
         ModFASBbondCommon.modsubFASBbondCommon(New System.Windows.Forms.Form, "", sHistory, sCalcThru, False)
     End Sub
 
-    ' B1: the bond reports' records from the import file, then a month later from that history:
+    ' The bond reports' records from the import file, then a month later from that history:
     ' the history month goes on from the prior accumulated amortization to the same amounts a
     ' calculation from the purchase date gives.
     <Fact>
@@ -123,7 +123,7 @@ Public Class FasbTests
         Assert.Contains("Record:B1001 Duplicate Record ID Number.", ModFASB.alFASBErrors.Cast(Of String)())
     End Sub
 
-    ' B2: FASB 91 loan fees from the PDQ import file (ModPDQ, the Report Options screen's import):
+    ' FASB 91 loan fees from the PDQ import file (ModPDQ, the Report Options screen's import):
     ' each loan's deferred fee is recognized over the loan, recognized plus deferred is the fee,
     ' and at payoff all of it is recognized.
     <Fact>
@@ -148,7 +148,7 @@ Public Class FasbTests
         Assert.Equal(0D, CDec(l2End(26)))
     End Sub
 
-    ' B3/B5: a bond's schedule built month by month, each month started from the carrying amount
+    ' A bond's schedule built month by month, each month started from the carrying amount
     ' and accumulated total the month before returned (FormViewABQbonds, FormKENforBonds), equals
     ' the schedule in one run and ends at par with the whole deferral amortized.
     <Fact>
@@ -176,7 +176,7 @@ Public Class FasbTests
         Assert.Equal("0.00", Fields(alWhole(alWhole.Count - 1))(4))
     End Sub
 
-    ' B4: the client's import table. ABQ offers the bond tables, and a loan table name left from
+    ' The client's import table. ABQ offers the bond tables, and a loan table name left from
     ' another company is replaced by the common bond table, which the bond import reads.
     <Fact>
     Public Sub ClientImportTablesOfTheApplication()
@@ -409,7 +409,7 @@ Public Class FasbTests
         End Try
     End Function
 
-    ' B1 on the bond Report Options screen: the monthly posting of the import file prints the
+    ' On the bond Report Options screen: the monthly posting of the import file prints the
     ' trial balance, a row a bond with a general ledger subtotal and the report total, writes
     ' the month's history file (EOM<year>File<company>\<yyyymm><master file>) with every bond, and
     ' the upload file: the month's discount accretion debits 1410 and credits income 4410, the
@@ -437,7 +437,7 @@ Public Class FasbTests
         Next
     End Sub
 
-    ' B1 month after month, the user's way: the Report Options screen, reopened on October 2024
+    ' The bond reports month after month, the user's way: the Report Options screen, reopened on October 2024
     ' (the month an earlier posting saved in FutureOptions10.txt), steps on to November by Next and
     ' posts it; reopened on November, it steps on to December and posts it from November's history
     ' (the month before the screen's month): the premium bond B1002 amortizes one month, 15.72, to
@@ -462,7 +462,7 @@ Public Class FasbTests
         Assert.Equal({"15.72", "495.99"}, {b2(24), b2(25)})
     End Sub
 
-    ' B3: the bond Report Options screen opened as Future Projections (report 97) on November 2024
+    ' The bond Report Options screen opened as Future Projections (report 97) on November 2024
     ' finds that month's history file (data/EOM2024File10); its "View record listing for this
     ' History file  F4" lists the history's
     ' bonds, and double-clicking a bond shows its schedule in the report view.
@@ -531,7 +531,7 @@ Public Class FasbTests
         Assert.EndsWith("|50,000.00|", alSchedule.Last())
     End Sub
 
-    ' B5: the FASB bond listing (System Menu "Lee ---> FASB Bond listing", psubGoto("26")) lists
+    ' The FASB bond listing (System Menu "Lee ---> FASB Bond listing", psubGoto("26")) lists
     ' the bond on its screen a month a row, from the purchase month to maturity, the discount
     ' accreted to par.
     <Fact>
@@ -601,7 +601,7 @@ Public Class FasbTests
         End Try
     End Sub
 
-    ' B2 on the loan Report Options screen: the monthly posting of the PDQ import file prints
+    ' On the loan Report Options screen: the monthly posting of the PDQ import file prints
     ' the loan trial balance, a row a loan and the report total, and writes the upload file: an
     ' expense fee debits its expense and credits its prepaid, an income fee (as deferred revenue)
     ' debits its unearned fees and credits its income.
@@ -635,7 +635,7 @@ Public Class FasbTests
         Assert.DoesNotContain("MyIncome D", asPostings)
     End Sub
 
-    ' B2's upload task cancelled at its question whether to consolidate the postings: no
+    ' The loan monthly posting's upload task cancelled at its question whether to consolidate the postings: no
     ' consolidated journal voucher is shown (a voucher shows in a print preview, read and closed).
     <Fact>
     Public Sub LoanUploadCancelledAtTheConsolidationQuestionShowsNoVoucher()
@@ -697,7 +697,7 @@ Public Class FasbTests
         Return sWork
     End Function
 
-    ' B2 on the calculator's loan fee screen (menu code 10 → FormVALREREL10): opened as the menu
+    ' FASB 91 loan fees on the calculator's loan fee screen (menu code 10 → FormVALREREL10): opened as the menu
     ' opens it, its File menu's "Import a file" reads the chosen loan file, lists every loan and
     ' the file total, the copy item follows the list, its Methods F9 label opens the allocation
     ' methods setup, and a loan's row opens its schedule (the
@@ -781,7 +781,7 @@ Public Class FasbTests
         End Try
     End Sub
 
-    ' B2: a loan whose column H is "P&I" takes the payment worked out from its balance, rate and
+    ' A loan whose column H is "P&I" takes the payment worked out from its balance, rate and
     ' term; with a maturity date in column C the term is the months to it (60), so the loan fee
     ' screen's "Import a file" takes the loan at 2,899.92 a month.
     <Fact>

@@ -107,7 +107,7 @@ Public Class LedgerTests
 
 #End Region
 
-#Region "G1 general-ledger records"
+#Region "General-ledger records"
 
     <Fact>
     Public Sub GlListingDeletesAFlaggedAccountWhenF4UpdatesTheMasterFile()
@@ -201,7 +201,7 @@ Public Class LedgerTests
 
 #End Region
 
-#Region "G2 general-ledger reports"
+#Region "General-ledger reports"
 
     <Fact>
     Public Sub GlListingExportsBeginningMtdYtdBalanceAndYearAgoWithTotals()
@@ -284,7 +284,7 @@ Public Class LedgerTests
 
 #End Region
 
-#Region "F1 rentals and leases records"
+#Region "Rentals and leases records"
 
     <Fact>
     Public Sub FdsListingShowsTheClientsUnderTheirFieldNamesWithoutTheInvoiceLabels()
@@ -404,7 +404,7 @@ Public Class LedgerTests
 
 #End Region
 
-#Region "L1 LSBO records"
+#Region "LSBO records"
 
     <Fact>
     Public Sub LsboLayoutZeroesEachFieldByTypeAndRenamesTheDetailLoanFields()
@@ -432,7 +432,7 @@ Public Class LedgerTests
 
 #End Region
 
-#Region "R1 RTQ general ledgers"
+#Region "RTQ general ledgers"
 
     ' The System Menu on the RTQ company lists its general ledgers (GL, description, offset,
     ' offset description, RCFile, File#); clicking one makes it current with its report code
@@ -478,7 +478,7 @@ Public Class LedgerTests
 
 #End Region
 
-#Region "S1 SLQ records"
+#Region "SLQ records"
 
     <Fact>
     Public Sub SlqReportCodeNamesComeFromTheCompanyFileOrItsDefaults()
@@ -644,7 +644,7 @@ Public Class LedgerTests
         Assert.Equal(9000D, Math.Abs(CDec(sa(25))))
     End Sub
 
-#Region "U02 and U04 after a paste: keys, labels and the Report Options screen (issue 21)"
+#Region "U02 and U04 after a paste: keys, labels and the Report Options screen"
 
     ' U02: after a paste and a row's schedule screen (opened and closed), F2, typed where the
     ' keyboard is, gives the journal voucher (second report), which writes the posting file with

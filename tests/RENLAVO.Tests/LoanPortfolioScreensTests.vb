@@ -236,7 +236,7 @@ Public Class LoanPortfolioScreensTests
         Return dMonth
     End Function
 
-    ' V4 (080): the discounted-proceeds portfolio Loans80.txt imported by the Open Excel F7 label as of December 2024:
+    ' Code 080: the discounted-proceeds portfolio Loans80.txt imported by the Open Excel F7 label as of December 2024:
     ' the three loans are amortized, the row whose maturity is no date is reported and left out;
     ' the trial balance's journal voucher (report 2) writes the month's recognition to the posting
     ' file.
@@ -257,7 +257,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V4 (084): the indexed-rate screen solves each loan's effective rate from its proceeds: the
+    ' Code 084: the indexed-rate screen solves each loan's effective rate from its proceeds: the
     ' same portfolio is amortized and posted as on screen 080, through the labels the import
     ' shows: Reports F8 (trial balance, journal voucher, posting file) and Copy F3.
     <Fact>
@@ -281,7 +281,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V4 (084): Loans84.txt as of December 2026, its third loan beginning on 02/30/2026: K80-1
+    ' Code 084: Loans84.txt as of December 2026, its third loan beginning on 02/30/2026: K80-1
     ' (80,000 bought for 76,000 over 2026-2027) gets the rate 080 gives it and December's
     ' recognition, the bad row is listed as an error.
     <Fact>
@@ -298,7 +298,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V4 (084): the investor report of investors 1 and 2 for December 2026: loan LoanQ1 owned
+    ' Code 084: the investor report of investors 1 and 2 for December 2026: loan LoanQ1 owned
     ' 60/40 and loan LoanQ2 owned by investor 2 alone are two records, LoanQ2 not merged into LoanQ1.
     <Fact>
     Public Sub InvestorReportKeepsALoanOfTheSecondInvestorApart()
@@ -328,7 +328,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V4 (082): the indexed-rate choice opens the 080 screen (ModRENLAVO) for notes with a coupon:
+    ' Code 082: the indexed-rate choice opens the 080 screen (ModRENLAVO) for notes with a coupon:
     ' X82-1, 80,000 at 5% bought for 76,000 over 2026-2027, yields 7.70559 and recognizes 165.97
     ' in December 2026 beside its 333.33 interest; Reports and Copy are offered.
     <Fact>
@@ -348,7 +348,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V6 (059): one record pasted by Paste F6 as Excel copies it: B59-1, 5,000,000 at 5% bought at
+    ' Code 059: one record pasted by Paste F6 as Excel copies it: B59-1, 5,000,000 at 5% bought at
     ' 98 over 2024-2028 (360 days) yields 5.45796%, so January 2024 earns 22,286.67 on 4,900,000
     ' against its 20,833.33 coupon and recognizes 1,453.34; Copy Schedule F3 copies the schedule.
     <Fact>
@@ -369,7 +369,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V4 (084, client ELTALIO): the investor layout (columns through X, column E the share owned):
+    ' Code 084 (client ELTALIO): the investor layout (columns through X, column E the share owned):
     ' a loan owned 80% is taken at 80% of its face value and proceeds; amortized and posted by the
     ' Reports F8 label the import shows.
     <Fact>
@@ -394,7 +394,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V2 (500): the retrospective loans Loans500.txt (each loan with its MONTH, SCHEDULE and
+    ' Code 500: the retrospective loans Loans500.txt (each loan with its MONTH, SCHEDULE and
     ' PAYMENTS rows) imported by F7 as of April 2024: each loan's term runs begin to maturity, its
     ' schedule is worked out in the Excel formulas and the discount (par less price) is split
     ' between what is recognized and what is left; the month's recognition is posted.
@@ -426,7 +426,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V1 (502): the Presets file's field 4 "F" turns "display expense as (negative)" off for the
+    ' Code 502: the Presets file's field 4 "F" turns "display expense as (negative)" off for the
     ' next import; any other value leaves it on.
     <Fact>
     Public Sub Retro502PresetsChooseHowExpenseIsShown()
@@ -448,7 +448,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V2 (500): a loan not started by the month asked for, or matured before it, is imported with
+    ' Code 500: a loan not started by the month asked for, or matured before it, is imported with
     ' the balances of its loan row or its last month (T500-2: 2,160,000 from 07/2024 to 06/2027).
     <Theory>
     <InlineData(2024, 3, 2160000)>
@@ -471,7 +471,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V2 (500): a loan whose PAYMENTS row is left off (its SCHEDULE row the file's last line) is
+    ' Code 500: a loan whose PAYMENTS row is left off (its SCHEDULE row the file's last line) is
     ' imported.
     <Fact>
     Public Sub RetrospectiveLoanWithoutPaymentsRowIsImported()
@@ -491,7 +491,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V2 (500): Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
+    ' Code 500: Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
     ' a month over 2024-2028) yields what its price and its principal and interest give (a monthly
     ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; its label Copy F3 copies the list.
     <Fact>
@@ -520,7 +520,7 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' V20 (099): "Compare 2 directories" takes the list pasted on it: the PDF to write, the line of
+    ' Code 099: "Compare 2 directories" takes the list pasted on it: the PDF to write, the line of
     ' its last page and the pictures to put before that page; its worker routine builds the PDF, a
     ' page a picture sized to it, then the page with the line. The routine is run on the screen's
     ' thread: run as a worker it ends the program when the finished PDF cannot be opened, and this
@@ -560,7 +560,7 @@ Public Class LoanPortfolioScreensTests
 
 #End Region
 
-    ' V6 (040): Omnibus40.txt (Start Jan 2026) imported by Open Excel (F7) as of March 2026: P40-2,
+    ' Code 040: Omnibus40.txt (Start Jan 2026) imported by Open Excel (F7) as of March 2026: P40-2,
     ' 200,000 at 4% bought at 98 on 01/01/2025, carries 2025's stream (730.64 recognized) into its
     ' start and recognizes 64.02 in March, 915.84 in all.
     <Fact>
@@ -575,7 +575,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (140): the Omnibus screen with paydowns entered as balances: Omnibus140.txt's package
+    ' Code 140: the Omnibus screen with paydowns entered as balances: Omnibus140.txt's package
     ' (through column AF) is paid down to a 90,000 balance on February 15 and recognizes 67.95 in
     ' December 2026, its EIR solved again after the paydown.
     <Fact>
@@ -590,7 +590,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (040): Omnibus40.txt imported by the Open Excel label (F7) as of December 2026 shows Reports
+    ' Code 040: Omnibus40.txt imported by the Open Excel label (F7) as of December 2026 shows Reports
     ' F8 and New Year F3; the F8 key's trial balance stream posts the month's 141.69 recognition.
     <Fact>
     Public Sub OmnibusReportsKeyPostsTheMonth()
@@ -605,7 +605,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (040): the Reports label's cash flow projection (report 9, 12 months asked) pays P40-1's
+    ' Code 040: the Reports label's cash flow projection (report 9, 12 months asked) pays P40-1's
     ' 100,000 at 5% off over its 48 remaining months at 2,302.93 a month.
     <Fact>
     Public Sub OmnibusReportsLabelProjectsTheCashFlow()
@@ -622,7 +622,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (040): New Year (F3 label), answered Yes, writes the next worksheet: Start January 2027 in
+    ' Code 040: New Year (F3 label), answered Yes, writes the next worksheet: Start January 2027 in
     ' A2 and P40-1 with its December book value 95,880.91 as its new Start value.
     <Fact>
     Public Sub OmnibusNewYearLabelWritesTheNextWorksheet()
@@ -641,7 +641,7 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' V6 (040): Omnibus40.txt imported as of December 2026 (Start Jan 2026) and the report run by a
+    ' Code 040: Omnibus40.txt imported as of December 2026 (Start Jan 2026) and the report run by a
     ' label's click or its key (sPress, the key's name); the texts shown are returned.
     Friend Shared Function OmnibusDecemberReport(sPress As String, Optional iOptionRow As Integer = -1, Optional sFile As String = "Omnibus40.txt") As String
         Dim sShown As String = ""
@@ -662,13 +662,13 @@ Public Class LoanPortfolioScreensTests
         Return sShown
     End Function
 
-    ' V6 (040): Full View (F2 label) shows the list enlarged: P40-2's December 66.19.
+    ' Code 040: Full View (F2 label) shows the list enlarged: P40-2's December 66.19.
     <Fact>
     Public Sub OmnibusFullViewLabelShowsTheList()
         Assert.Contains("P40-2" & moddata.cmChar & "4.44685" & moddata.cmChar & "4,000.00" & moddata.cmChar & "66.19", OmnibusDecemberReport("F2"))
     End Sub
 
-    ' V6 (040): Graph (F11 label) opens the graph screen on the packages: their premium/discount
+    ' Code 040: Graph (F11 label) opens the graph screen on the packages: their premium/discount
     ' totals -9,000.00; every row has as many columns as the header.
     <Fact>
     Public Sub OmnibusGraphLabelGraphsThePackages()
@@ -678,7 +678,7 @@ Public Class LoanPortfolioScreensTests
         Assert.All(ModListView.alGraph.Cast(Of String)(), Sub(r) Assert.Equal(iColumns, Split(r, CStr(moddata.cmChar)).Length))
     End Sub
 
-    ' V6 (040): the Reports label's recognition breakdown (report 3): December's 141.69 all amortized;
+    ' Code 040: the Reports label's recognition breakdown (report 3): December's 141.69 all amortized;
     ' imported again with P40-1 paid down 10,000 on December 1 (Omnibus40Paydown.txt), its 487.41 is
     ' 67.95 amortized + 419.46 for the paydown (a tenth of its 4,194.59 discount), the two records
     ' listed once.
@@ -688,7 +688,7 @@ Public Class LoanPortfolioScreensTests
         Assert.Contains("Total count=2" & moddata.cmChar & "134.14" & moddata.cmChar & "419.46" & moddata.cmChar & "553.60" & moddata.cmChar & "10,000.00", OmnibusDecemberReport("F8", 3, "Omnibus40Paydown.txt"))
     End Sub
 
-    ' V6 (040): the Reports label's list is the Omnibus one (pfunModReportFASBUSC40Questions): its
+    ' Code 040: the Reports label's list is the Omnibus one (pfunModReportFASBUSC40Questions): its
     ' audit recap (report 13) lists P40-1's twelve months of 2026, 880.91 recognized, all amortized.
     <Fact>
     Public Sub OmnibusReportsLabelRecapsTheYear()

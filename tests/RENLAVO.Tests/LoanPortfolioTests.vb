@@ -46,7 +46,7 @@ Public Class LoanPortfolioTests
         Return d
     End Function
 
-#Region "V1: retrospective loan-fee portfolio (501)"
+#Region "Retrospective loan-fee portfolio (501)"
 
     ' The portfolio file through the 501 stream as of December 2024: each good loan is a record
     ' whose recognized (25) and deferred (26) fee add up to its net fee, some of it recognized;
@@ -190,7 +190,7 @@ Public Class LoanPortfolioTests
 
 #End Region
 
-#Region "V3: merchant cash advances (584)"
+#Region "Merchant cash advances (584)"
 
     ' The deferral selected names itself by its fee columns' heading, "Fee n" without one, and
     ' nothing when none is selected.
@@ -213,7 +213,7 @@ Public Class LoanPortfolioTests
 #End Region
 
 
-#Region "V5: purchased loan pools (141)"
+#Region "Purchased loan pools (141)"
 
     ' The pools file through the 141 stream as of December 2024: each pool with a payment date is a
     ' record with its fee split into recognized and deferred, the row without one is not; a pool of

@@ -1,5 +1,5 @@
-' MasterForm, moddata, the shared dialogs and the help: print preferences (C2), the
-' list font size (C3), help and About (C4), the marketing screen (C5), and the rules these rest on
+' MasterForm, moddata, the shared dialogs and the help: print preferences, the
+' list font size, help and About, the marketing screen, and the rules these rest on
 ' (master records, their calculation, locks, list sorting, the option box). The modal screens the
 ' program opens are answered by ScreenAnswers, as a user would answer them.
 Imports System.Reflection
@@ -93,7 +93,7 @@ Public Class MasterFormTests
 
 #Region "Jobs"
 
-    ' C2: Print Preferences, changed and Finished with "Save changes?" answered Yes, are written to
+    ' Print Preferences, changed and Finished with "Save changes?" answered Yes, are written to
     ' THRIFTYPParams.txt in the file's ten positions and taken into the print globals.
     <Fact>
     Public Sub PrintPreferencesAreSavedToTheParamsFile()
@@ -123,7 +123,7 @@ Public Class MasterFormTests
         Assert.Equal(3, ModGlobals.imSTPixels)
     End Sub
 
-    ' C3: View, Font: Size only, Largest gives the lists of the current screen the largest list
+    ' View, Font: Size only, Largest gives the lists of the current screen the largest list
     ' font and keeps the size in entry 7 of the preferences file.
     <Fact>
     Public Sub ListFontSizeFromTheViewMenuResizesTheListsAndIsKept()
@@ -143,7 +143,7 @@ Public Class MasterFormTests
         End Try
     End Sub
 
-    ' C4: Help, About opens the help window on the About topic.
+    ' Help, About opens the help window on the About topic.
     <Fact>
     Public Sub AboutOpensTheHelpWindowOnTheAboutTopic()
         PpqWorkFolder()
@@ -160,7 +160,7 @@ Public Class MasterFormTests
         Assert.Equal("", moddata.smHelpDescription)
     End Sub
 
-    ' C5: the marketing screen shows the text it is given, editable.
+    ' The marketing screen shows the text it is given, editable.
     <Fact>
     Public Sub MarketingScreenShowsItsTextEditable()
         PpqWorkFolder()

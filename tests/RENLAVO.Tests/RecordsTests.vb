@@ -151,7 +151,7 @@ Public Class RecordsTests
 
 #End Region
 
-#Region "M1 Record Listing"
+#Region "Record Listing"
 
     ' F6: a new record copied from the Default record is saved with the next ID and calculated.
     <Fact>
@@ -455,7 +455,7 @@ Public Class RecordsTests
 
 #End Region
 
-#Region "M2, M3 spreadsheets"
+#Region "Spreadsheets"
 
     Private Shared Sub WriteFieldTable()
         ' Field Table: A description, B begin date, C amount, D method, E term, F and G the GL
@@ -481,7 +481,7 @@ Public Class RecordsTests
         End Using
     End Sub
 
-    ' M2: the worksheet rows (header row skipped) are added with new IDs.
+    ' The worksheet rows (header row skipped) are added with new IDs.
     <Fact>
     Public Sub ImportFromTabTextAddsItsRows()
         RunSta(Sub()
@@ -501,7 +501,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M2: an empty Field Table file (ImportColumns1.txt) is read as no choices: the screen opens
+    ' An empty Field Table file (ImportColumns1.txt) is read as no choices: the screen opens
     ' with the default columns (A description, B begin date, C amount, D term) and imports by them.
     <Fact>
     Public Sub ImportWithAnEmptyFieldTableFileUsesTheDefaultColumns()
@@ -535,7 +535,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M3: records copied out (Step 1 layout), one description changed, read back: that record
+    ' Records copied out (Step 1 layout), one description changed, read back: that record
     ' is updated in place and no record is added.
     <Fact>
     Public Sub EditUsingASpreadsheetUpdatesTheRecordOfTheSameId()
@@ -568,7 +568,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M3: a row cut short after its amount (fewer columns than the fields read) is reported as
+    ' A row cut short after its amount (fewer columns than the fields read) is reported as
     ' short; the other rows are still checked.
     <Fact>
     Public Sub EditUsingASpreadsheetReportsAShortRow()
@@ -617,9 +617,9 @@ Public Class RecordsTests
 
 #End Region
 
-#Region "M9, M10, M12"
+#Region "MyReports, description files and allocation methods"
 
-    ' M9: a new MyReports definition is saved to MyReports.txt.
+    ' A new MyReports definition is saved to MyReports.txt.
     <Fact>
     Public Sub MyReportsDefinitionIsSaved()
         RunSta(Sub()
@@ -640,7 +640,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M9: the Subtotal Fields hold at most five fields (the default limit): six are refused,
+    ' The Subtotal Fields hold at most five fields (the default limit): six are refused,
     ' five are taken.
     <Fact>
     Public Sub MyReportsRefusesMoreSubtotalFieldsThanTheLimit()
@@ -669,7 +669,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M10: a value and description entered in the GL names Description File are saved to it by
+    ' A value and description entered in the GL names Description File are saved to it by
     ' Finished, also after Print Descriptions.
     <Fact>
     Public Sub DescriptionFileIsSaved()
@@ -698,7 +698,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M12: a Method and its Recipients are saved to the Methods and Recipients files.
+    ' A Method and its Recipients are saved to the Methods and Recipients files.
     <Fact>
     Public Sub AllocationMethodAndRecipientsAreSaved()
         RunSta(Sub()
@@ -767,7 +767,7 @@ Public Class RecordsTests
 
 #End Region
 
-#Region "M4, M13, M15"
+#Region "Export, allocation of pasted journal rows and the record view"
 
     ' The rows of a report view (cells joined by "|"), and the view closed.
     Private Shared Function ReadReportView(rows As List(Of String)) As Action(Of Form)
@@ -791,7 +791,7 @@ Public Class RecordsTests
                End Sub
     End Function
 
-    ' M4: Continue Export on the Report Options screen opens the Export Options screen; the
+    ' Continue Export on the Report Options screen opens the Export Options screen; the
     ' fields typed there (ID, Description, Amount), saved with F2, are the columns of the export
     ' file.
     <Fact>
@@ -849,7 +849,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M13: pasted journal rows (A account, B amount, C description) are allocated by the Method
+    ' Pasted journal rows (A account, B amount, C description) are allocated by the Method
     ' in the account and written to the upload file.
     <Fact>
     Public Sub PastedJournalIsAllocatedAndWrittenToTheUploadFile()
@@ -887,7 +887,7 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
-    ' M15: a record chosen on the View a record screen is shown with its fields and its
+    ' A record chosen on the View a record screen is shown with its fields and its
     ' amortization month by month until nothing is left.
     <Fact>
     Public Sub ViewARecordShowsItsFieldsAndItsSchedule()
