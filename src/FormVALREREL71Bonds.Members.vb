@@ -27,7 +27,7 @@ Partial Class FormVALREREL71Bonds
         End If
         sLVdate = sLVdate & "Annual Total"
         Dim iFiscalQuarterToday As Integer
-        iFiscalQuarterToday = modfunGetaFiscalQuarter(CInt(iThisMonth), CInt(iFiscalMonth))
+        iFiscalQuarterToday = modfunGetaFiscalQuarter(iThisMonth, iFiscalMonth)
         If iFiscalQuarterToday > 0 Then
             bAfiscalMonthEnds = True
         End If
