@@ -320,8 +320,7 @@ Partial Public Class FormVALREREL72IssueCosts
                 alPastedArray.AddRange(alReDoArray)
                 alReDoArray = New ArrayList
                 bTheyPasted = False
-                Dim e2 As System.EventArgs = New EventArgs()
-                Me.btnf6_Click(sender, e2)
+                Me.btnf6_Click(sender, New EventArgs())
                 bTheyPasted = True
             End If
         End If
@@ -1436,8 +1435,7 @@ Partial Public Class FormVALREREL72IssueCosts
 
         alReDoArray = New ArrayList
         bTheyPasted = False
-        Dim e2 As System.EventArgs = New EventArgs()
-        Me.btnf6_Click(sender, e2)
+        Me.btnf6_Click(sender, New EventArgs())
         bTheyPasted = True
 
         bThisIsSecondPass = False

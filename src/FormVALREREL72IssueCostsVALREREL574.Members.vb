@@ -3523,8 +3523,7 @@ M00:
 
         alReDoArray = New ArrayList
         bTheyPasted = False
-        Dim e2 As System.EventArgs = New EventArgs()
-        Me.btnf6_Click(sender, e2)
+        Me.btnf6_Click(sender, New EventArgs())
         bTheyPasted = True
 
         bThisIsSecondPass = False
