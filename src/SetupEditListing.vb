@@ -1114,9 +1114,7 @@ Public MustInherit Class SetupEditListing
 	Friend Sub LabelIDList_MouseUp(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles LabelIDList.MouseUp
 		If eventArgs.Button = System.Windows.Forms.MouseButtons.Left Then
 			' A throwaway Button stands in as sender; LabelIDListClick does not use its arguments.
-			Dim Button_Renamed As New System.Windows.Forms.Button
-			Dim e As System.EventArgs = System.EventArgs.Empty
-			LabelIDListClick(Button_Renamed, e)
+			LabelIDListClick(New System.Windows.Forms.Button, System.EventArgs.Empty)
 		End If
 	End Sub
 	Friend Sub LabelIDListClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
