@@ -233,8 +233,7 @@ Partial Class FormVALREREL141
             qsubOK("Reminder ..." & smFeed & "Calculation month is a period spanning " & iSecondPeriodMonths & " months." & smFeed & "Balances are ""as of"" ending month." & smFeed, "Multiple months")
         End If
 
-        Dim sPrompt As String = pfunModReportSetReportQuestions(False)
-        Dim sAns As String = ModForm.qfunOptionBox(Me, sPrompt, "Report Selection", "C", "C", "", True)
+        Dim sAns As String = ModForm.qfunOptionBox(Me, pfunModReportSetReportQuestions(False), "Report Selection", "C", "C", "", True)
         Refresh()
         Dim iChoice As Integer = -1
         If sAns <> "C" Then iChoice = CInt(smHelpDescription)

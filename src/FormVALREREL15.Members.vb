@@ -227,8 +227,7 @@ Partial Public Class FormVALREREL15
         alFormOptionArray = New ArrayList
         alFormOptionArray.Add("Trial Balance: records, calculations and subtotals by general ledger accounts.  Print and sort options")
         alFormOptionArray.Add("Journal Voucher and general ledger posting file (Change level of detail using File menu: " & mMenuF6.Text.Replace("&", "") & ")")
-        Dim smsg As String = smFeed & "Please double click desired report." & smFeed & smFeed & cmChar & "Report"
-        Dim sanswer As String = ModForm.qfunOptionBox(Me, smsg, "Report Selection", "C", "C", "", True)
+        Dim sanswer As String = ModForm.qfunOptionBox(Me, smFeed & "Please double click desired report." & smFeed & smFeed & cmChar & "Report", "Report Selection", "C", "C", "", True)
         Me.Refresh()
         Dim iselect As Integer = -1
         If sanswer <> "C" Then iselect = CInt(smHelpDescription)

@@ -171,8 +171,7 @@ Partial Public Class FormVALREREL20New
         For Each sReport As String In alReports
             alFormOptionArray.Add(Split(sReport, cmChar)(0))
         Next
-        Dim smsg As String = smFeed & "Please double click desired report." & smFeed & smFeed & cmChar & "Report"
-        Dim sanswer As String = ModForm.qfunOptionBox(Me, smsg, "Report Selection", "C", "C", "", True)
+        Dim sanswer As String = ModForm.qfunOptionBox(Me, smFeed & "Please double click desired report." & smFeed & smFeed & cmChar & "Report", "Report Selection", "C", "C", "", True)
         Me.Refresh()
         Dim iselect As Integer = -1
         If sanswer <> "C" Then iselect = CInt(smHelpDescription)

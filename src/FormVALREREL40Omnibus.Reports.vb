@@ -49,8 +49,7 @@ Partial Public Class FormVALREREL40Omnibus
             qsubOK("Reminder ..." & smFeed & "Calculation month is a period spanning " & iSecondPeriodMonths & " months." & smFeed & "Balances are ""as of"" ending month." & smFeed, "Multiple months")
         End If
 
-        Dim sPrompt As String = pfunModReportFASBUSC40Questions()
-        Dim sAns As String = ModForm.qfunOptionBox(Me, sPrompt, "Report Selection", "C", "C", "", True)
+        Dim sAns As String = ModForm.qfunOptionBox(Me, pfunModReportFASBUSC40Questions(), "Report Selection", "C", "C", "", True)
         Refresh()
         Dim iChoice As Integer = -1
         If sAns <> "C" Then iChoice = CInt(smHelpDescription)

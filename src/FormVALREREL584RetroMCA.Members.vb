@@ -302,8 +302,7 @@ Partial Class FormVALREREL584RetroMCA
         bIncludeDetail = True
         bIncludeTheJournal = True
         sExtraReportTitle = ""
-        Dim sPrompt As String = pfunModReportSetReportQuestionsVALREREL584(False)
-        Dim sAns As String = ModForm.qfunOptionBox(Me, sPrompt, "Report Selection", "C", "C", "", True)
+        Dim sAns As String = ModForm.qfunOptionBox(Me, pfunModReportSetReportQuestionsVALREREL584(False), "Report Selection", "C", "C", "", True)
         Refresh()
         Dim iChoice As Integer = -1
         If sAns <> "C" Then iChoice = CInt(smHelpDescription)

@@ -214,8 +214,7 @@ Partial Class FormVALREREL84
             qsubOK("Reminder ..." & smFeed & "Calculation month is a period spanning " & iSecondPeriodMonths & " months." & smFeed & "Balances are ""as of"" ending month." & smFeed, "Multiple months")
         End If
 
-        Dim sTopLine As String = pfunModReportSetBondReportQuestionsSL(bDoingIssueCosts)
-        Dim sResp As String = ModForm.qfunOptionBox(Me, sTopLine, "Report Selection", "C", "C", "", True)
+        Dim sResp As String = ModForm.qfunOptionBox(Me, pfunModReportSetBondReportQuestionsSL(bDoingIssueCosts), "Report Selection", "C", "C", "", True)
         Dim iChoice As Integer = -1
         If sResp <> "C" Then iChoice = CInt(smHelpDescription)
         smHelpDescription = ""
