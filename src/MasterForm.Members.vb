@@ -38,8 +38,7 @@ Partial Public Class MasterForm
             qfunOpenAForm = True
         Catch ex As Exception
             Dim smMessage As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            Dim sError As String = "An error occurred trying to open (or while operating within) module: " & oForm.Name & smFeed
-            qsubInternalError(sError, smMessage)
+            qsubInternalError("An error occurred trying to open (or while operating within) module: " & oForm.Name & smFeed, smMessage)
             qfunOpenAForm = False
         Finally
             oForm.Dispose()
