@@ -937,8 +937,7 @@ CHANGESEndChangeSub:
             bmReportPrinter = bSave
             bmLandscape = bSave2
         Catch ex As Exception
-            Dim sMsg As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(sMsg & qfunPadForBiggerMsgBox(300), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(300), "An error occurred")
         End Try
 EndPrintListView:
         bmAllowPBarToCancel = False
@@ -1194,8 +1193,7 @@ EndPrintListView:
                 End If
 
             Catch ex As System.Exception
-                Dim smSaveMessagestring As String = ex.ToString & smFeed
-                qsubInternalError("An error occurred while building the report." & smFeed, smSaveMessagestring)
+                qsubInternalError("An error occurred while building the report." & smFeed, ex.ToString & smFeed)
                 bmCancelPBar = True
             End Try
         End If

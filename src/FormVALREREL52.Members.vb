@@ -283,8 +283,7 @@ Partial Class FormVALREREL52
                 qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "Copy complete")
             Catch ex As Exception
                 ' Both Err.Description and the full exception text are shown.
-                Dim sError As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-                qsubOK(sError & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
             qsubDoing(False, "")
         End If

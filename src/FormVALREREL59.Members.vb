@@ -572,8 +572,7 @@ Partial Class FormVALREREL59
                     End If
                 End If
             Catch ex As Exception
-                Dim sError = ex.ToString() & smFeed
-                qsubInternalError("An error occurred while building the report." & smFeed, sError)
+                qsubInternalError("An error occurred while building the report." & smFeed, ex.ToString() & smFeed)
                 bmCancelPBar = True
             End Try
         End If

@@ -1337,8 +1337,7 @@ Partial Class FormVALREREL71Bonds
 
             bmReportPrinter = bTemp
         Catch ex As Exception
-            Dim info_data As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(info_data & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
         ' When building a PDF, nothing is printed and salPage is kept for the PDF step. Otherwise
         ' it is cleared.
@@ -1365,8 +1364,7 @@ Partial Class FormVALREREL71Bonds
             Catch ex As Exception 'added *** 4/5/09 because of possible bug on this form (?) requiring debug
 
                 Dim outstr As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-                Dim outstr0 As String = "An error occurred trying to open (or while operating within) module: " & Ftemp.Name & smFeed
-                qsubInternalError(outstr0, outstr)
+                qsubInternalError("An error occurred trying to open (or while operating within) module: " & Ftemp.Name & smFeed, outstr)
 
             Finally
                 Ftemp.Dispose()
@@ -1444,8 +1442,7 @@ Partial Class FormVALREREL71Bonds
         Catch ex As Exception
             Dim Dimension As Integer
             Dimension = alGraph.Count
-            Dim InfoData As String = ex.ToString & smFeed
-            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
@@ -1574,8 +1571,7 @@ Partial Class FormVALREREL71Bonds
                 sMsg = sMsg & smFeed
                 qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "Copy complete")
             Catch ex As Exception
-                Dim info_data As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-                qsubOK(info_data & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
             qsubDoing(False, "")
         End If

@@ -740,8 +740,7 @@ Partial Class FormVALREREL71CyleVia
 
             bmReportPrinter = bTemp
         Catch ex As Exception
-            Dim info_data As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(info_data & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
         ' When building a PDF, nothing is printed and salPage is kept for the PDF step. Otherwise
         ' it is cleared.
@@ -872,8 +871,7 @@ Partial Class FormVALREREL71CyleVia
         Catch ex As Exception
             Dim Dimension As Integer
             Dimension = alGraph.Count
-            Dim InfoData As String = ex.ToString & smFeed
-            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
@@ -1002,8 +1000,7 @@ Partial Class FormVALREREL71CyleVia
                 sMsg = sMsg & smFeed
                 qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "Copy complete")
             Catch ex As Exception
-                Dim info_data As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-                qsubOK(info_data & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
             qsubDoing(False, "")
         End If

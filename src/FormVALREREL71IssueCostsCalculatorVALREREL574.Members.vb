@@ -134,8 +134,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
 
             bmReportPrinter = bTemp
         Catch ex As Exception
-            Dim info_data As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(info_data & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
         ' When building a PDF, nothing is printed and salPage is kept for the PDF step. Otherwise
         ' it is cleared.
@@ -202,8 +201,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
         Catch ex As Exception
             Dim Dimension As Integer
             Dimension = alGraph.Count
-            Dim InfoData As String = ex.ToString & smFeed
-            qsubOK(InfoData & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             ' Hiding LabelF6 makes later calls exit at the first line, so a failing graph dialog
             ' is not offered again.
             LabelF6.Visible = False
@@ -332,8 +330,7 @@ Partial Class FormVALREREL71IssueCostsCalculatorVALREREL574
                 sMsg = sMsg & smFeed
                 qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "Copy complete")
             Catch ex As Exception
-                Dim info_data As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-                qsubOK(info_data & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
             qsubDoing(False, "")
         End If

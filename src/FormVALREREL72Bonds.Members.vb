@@ -1082,8 +1082,7 @@ Partial Public Class FormVALREREL72Bonds
             Catch exError As Exception
                 Dim smError As String = Err.Description & moddata.smFeed &
                     moddata.smFeed & exError.ToString & moddata.smFeed
-                Dim smMessage As String = "An error occurred trying to open (or while operating within) module: " & frm.Name & moddata.smFeed
-                qsubInternalError(smMessage, smError)
+                qsubInternalError("An error occurred trying to open (or while operating within) module: " & frm.Name & moddata.smFeed, smError)
 
             Finally
                 frm.Dispose()

@@ -2449,8 +2449,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
             Catch ex As Exception
                 ' A failure while sorting sets the cancel flag, so nothing after it is shown or
                 ' posted.
-                Dim sMsg As String = ex.ToString & smFeed
-                qsubInternalError("An error occurred while building the report." & smFeed, sMsg)
+                qsubInternalError("An error occurred while building the report." & smFeed, ex.ToString & smFeed)
                 bmCancelPBar = True
             End Try
         End If
@@ -2616,8 +2615,7 @@ M00:
             Catch exError As Exception
                 Dim smError As String = Err.Description & moddata.smFeed &
                     moddata.smFeed & exError.ToString & moddata.smFeed
-                Dim smMessage As String = "An error occurred trying to open (or while operating within) module: " & frm.Name & moddata.smFeed
-                qsubInternalError(smMessage, smError)
+                qsubInternalError("An error occurred trying to open (or while operating within) module: " & frm.Name & moddata.smFeed, smError)
 
             Finally
                 frm.Dispose()

@@ -576,8 +576,7 @@ Partial Class FormVALRERELCompareDirectories
                     End If
                 End If
             Catch ex As Exception
-                Dim sError = ex.ToString() & smFeed
-                qsubInternalError("An error occurred while building the report." & smFeed, sError)
+                qsubInternalError("An error occurred while building the report." & smFeed, ex.ToString() & smFeed)
                 bmCancelPBar = True
             End Try
         End If
