@@ -114,8 +114,7 @@ Partial Class FormVALREREL40Omnibus
         Next
         salPage.Add(modfunListViewJoin("Y"))
         If sFuture <> "" Then
-            Dim sCaption As String = RD(0)
-            RD(0) = sFuture & sCaption
+            RD(0) = sFuture & RD(0)
             MLV(MLV.Count - 1) = Join(RD, cmChar)
         End If
     End Sub

@@ -770,8 +770,7 @@ CHANGESEndChangeSub:
                         Call modDatasubSaveAnyFileNew(sFile, "ReportView", alData, True)
                         ModForm.qsubSetDataObjectFromAFile(sFile)
 
-                        Dim sMsg As String = moddatafunHowToCreateAGraph()
-                        ModForm.qsubOK(sMsg & ModForm.qfunPadForBiggerMsgBox(200), "Open Excel and view a graph")
+                        ModForm.qsubOK(moddatafunHowToCreateAGraph() & ModForm.qfunPadForBiggerMsgBox(200), "Open Excel and view a graph")
                         ' Resetting these stops the next import from adding its months onto
                         ' this period. ReDim drops the old values.
                         bmGraphAccumulateData = False

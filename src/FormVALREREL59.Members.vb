@@ -36,8 +36,7 @@ Partial Class FormVALREREL59
         Next
         salPage.Add(modfunListViewJoin("Y"))
         If sFuture <> "" Then
-            Dim sCaption As String = RD(0)
-            RD(0) = sFuture & sCaption
+            RD(0) = sFuture & RD(0)
             MLV(MLV.Count - 1) = Join(RD, cmChar)
         End If
     End Sub
