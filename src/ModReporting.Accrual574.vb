@@ -406,8 +406,7 @@ Partial Module ModReporting
                 ' just added.
                 RD(4) = "Purchased Int"
 
-                Dim sLine2 As String = modfunListViewJoinSalPageOnly(0, 9)
-                salPage(salPage.Count - 1) = sLine2
+                salPage(salPage.Count - 1) = modfunListViewJoinSalPageOnly(0, 9)
             Case 3 'detail
 
 
