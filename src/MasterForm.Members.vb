@@ -531,8 +531,7 @@ Partial Public Class MasterForm
     ''' Puts the text of a file on the clipboard.
     ''' </summary>
     Friend Sub qsubSetDataObjectFromAFile(ByVal sFileName As String)
-        Dim alLines As ArrayList = modDataFunReadAnyFile(sFileName, "Clipboard file")
-        qsubSetDataObjectFromText(Join(alLines.ToArray(), smFeed))
+        qsubSetDataObjectFromText(Join(modDataFunReadAnyFile(sFileName, "Clipboard file").ToArray(), smFeed))
     End Sub
 
     ''' <summary>
