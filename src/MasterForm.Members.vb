@@ -4,7 +4,7 @@ Imports System.Threading
 Partial Public Class MasterForm
     Inherits System.Windows.Forms.Form
 
-    ' Print range of the print dialog (MasterForm.6 psubAskAboutPrinter) and the pages the last
+    ' Print range of the print dialog (MasterForm.PrintSetup psubAskAboutPrinter) and the pages the last
     ' print run produced.
     Friend imodPageBegin As Integer = 0
     Friend imodPageEnd As Integer = 0
