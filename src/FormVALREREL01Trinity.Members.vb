@@ -87,9 +87,7 @@ Partial Class FormVALREREL01Trinity
             End Try
 
         Catch ex As Exception
-            Dim sMessageString As String = Err.Description & smFeed & smFeed & _
-                                    ex.ToString & smFeed
-            qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
 
         ' When building a PDF, nothing is printed and salPage is kept for the PDF step.
@@ -216,9 +214,7 @@ Partial Class FormVALREREL01Trinity
                 sMsg = sMsg & smFeed
                 Call qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "Copy complete")
             Catch ex As Exception
-                Dim sMessageString As String = Err.Description & smFeed & smFeed & _
-                                        ex.ToString & smFeed
-                Call qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
+                Call qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
 
             Call qsubDoing(False, "")

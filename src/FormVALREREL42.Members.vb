@@ -280,9 +280,7 @@ Partial Class FormVALREREL42
             End Try
 
         Catch ex As Exception
-            Dim sMessageString As String = Err.Description & smFeed & smFeed & _
-                                    ex.ToString & smFeed
-            qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
 
         salPage = New System.Collections.ArrayList

@@ -113,9 +113,7 @@ Partial Class FormVALREREL59
             End Try
 
         Catch ex As Exception
-            Dim sMessageString As String = Err.Description & smFeed & smFeed & _
-                                    ex.ToString & smFeed
-            qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
         End Try
 
         salPage = New System.Collections.ArrayList
@@ -264,9 +262,7 @@ Partial Class FormVALREREL59
                 sMsg = sMsg & smFeed
                 Call qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "Copy complete")
             Catch ex As Exception
-                Dim sMessageString As String = Err.Description & smFeed & smFeed & _
-                                        ex.ToString & smFeed
-                Call qsubOK(sMessageString & qfunPadForBiggerMsgBox(100), "An error occurred")
+                Call qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
 
             Call qsubDoing(False, "")
