@@ -715,8 +715,7 @@ Partial Public Class FormVALREREL17
                 End If
 
             Catch ex As Exception
-                Dim sMsg As String = ex.ToString & smFeed
-                qsubOK(sMsg & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
         End If
         ' bTheFileWasImported is cleared on every path, so it is True only while psubF6 runs for

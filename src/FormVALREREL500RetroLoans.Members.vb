@@ -404,9 +404,7 @@ Partial Class FormVALREREL500RetroLoans
 
         Catch ex As Exception
 
-            Dim msg As String
-            msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(msg & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
 
         End Try
 

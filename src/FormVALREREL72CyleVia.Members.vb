@@ -1009,9 +1009,7 @@ Partial Public Class FormVALREREL72CyleVia
 
                 ' Both Err.Description and the full exception text are shown, because the Catch
                 ' swallows the error.
-                Dim sTitle As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-
-                qsubOK(sTitle & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
 
             End Try
 
@@ -2903,9 +2901,7 @@ M00:
             bmReportPrinter = bSaveReportPrinter
             bmLandscape = bSaveLandscape
 
-            Dim msg As String
-            msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(msg & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
 
         End Try
 

@@ -1723,9 +1723,7 @@ Partial Public Class FormVALREREL72IssueCosts
             bmReportPrinter = bSaveReportPrinter
             bmLandscape = bSaveLandscape
 
-            Dim msg As String
-            msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(msg & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
 
         End Try
 

@@ -565,9 +565,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
 
                 ' Both Err.Description and the full exception text are shown, because the Catch
                 ' swallows the error.
-                Dim sTitle As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-
-                qsubOK(sTitle & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
 
             End Try
 
@@ -3893,9 +3891,7 @@ M00:
             bmReportPrinter = bSaveReportPrinter
             bmLandscape = bSaveLandscape
 
-            Dim msg As String
-            msg = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            qsubOK(msg & qfunPadForBiggerMsgBox(100), "An error occurred")
+            qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
 
         End Try
 
