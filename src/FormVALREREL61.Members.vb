@@ -148,10 +148,7 @@ Partial Class FormVALREREL61
                 imRVWidthReportNumber = 1
                 bmReportPrinter = bReportPrinter
             Catch ex As Exception
-                Dim Err As String
-                Err = Information.Err.Description & smFeed _
-                    & smFeed & ex.ToString & smFeed
-                qsubOK(Err & qfunPadForBiggerMsgBox(100), "An error occurred")
+                qsubOK(Err.Description & smFeed & smFeed & ex.ToString & smFeed & qfunPadForBiggerMsgBox(100), "An error occurred")
             End Try
         Next X
         bmAllowPBarToCancel = False
