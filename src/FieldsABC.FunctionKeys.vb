@@ -588,8 +588,7 @@ Partial Public Class FieldsABC
                 frm.ShowDialog(Me)
             Catch ex1 As Exception
                 Dim PError As String = Err.Description & smFeed & smFeed & ex1.ToString & smFeed
-                Dim sError As String = "An error occurred trying to open (or while operating within) module: " & frm.Name & smFeed
-                qsubInternalError(sError, PError)
+                qsubInternalError("An error occurred trying to open (or while operating within) module: " & frm.Name & smFeed, PError)
             Finally
                 frm.Dispose()
                 Try

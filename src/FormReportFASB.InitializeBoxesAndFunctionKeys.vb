@@ -488,9 +488,7 @@ Partial Public Class FormReportFASB
                 Dim sError As String = Err.Description +
                     ModData.smFeed + ModData.smFeed +
                         ex.ToString + smFeed
-                Dim sResult As String = "An error occurred trying to open (or while operating within) module: " +
-                    sForm + ModData.smFeed
-                qsubInternalError(sResult, sError)
+                qsubInternalError("An error occurred trying to open (or while operating within) module: " + sForm + ModData.smFeed, sError)
             Finally
                 frm.Dispose()
                 ' Refresh and unlock failures are swallowed so the cursor is still reset

@@ -1215,9 +1215,7 @@ Partial Public Class FormVALREREL72IssueCosts
 
             Catch ex2 As Exception
                 Dim sMsg As String = Err.Description & smFeed & smFeed & ex2.ToString & smFeed
-                Dim sMsg2 As String
-                sMsg2 = "An error occurred trying to open (or while operating within) module: " & FormPP.Name & smFeed
-                qsubInternalError(sMsg2, sMsg)
+                qsubInternalError("An error occurred trying to open (or while operating within) module: " & FormPP.Name & smFeed, sMsg)
             Finally
                 ' A form shown with ShowDialog is not disposed when it closes, so it is released
                 ' here on every path.

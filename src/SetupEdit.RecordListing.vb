@@ -466,8 +466,7 @@ Partial Public Class SetupEdit
             NewForm.ShowDialog(Me)
         Catch ex As Exception
             Dim sDebugInformation As String = Err.Description & smFeed & smFeed & ex.ToString & smFeed
-            Dim sMsg As String = "An error occurred trying to open (or while operating within) module: " & NewForm.Name & smFeed
-            qsubInternalError(sMsg, sDebugInformation)
+            qsubInternalError("An error occurred trying to open (or while operating within) module: " & NewForm.Name & smFeed, sDebugInformation)
             bmChanged = False
         Finally
             NewForm.Dispose()
