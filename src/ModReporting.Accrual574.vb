@@ -76,8 +76,7 @@ Partial Module ModReporting
                 RD(10) = "Earn-Accr"  'Works here instead of a second line.
                 ' The first join uses the full labels. Only the last page line is then rebuilt
                 ' with the two shortened labels.
-                Dim s = modfunListViewJoinSalPageOnly(0, 11)
-                salPage(salPage.Count - 1) = s
+                salPage(salPage.Count - 1) = modfunListViewJoinSalPageOnly(0, 11)
             Case 3 'detail line
                 ' samRecord(13) must split into at least 9 fields: 0 accrual date, 5 current
                 ' accrual, 6 running accrued, 7 line type, 8 earned.
