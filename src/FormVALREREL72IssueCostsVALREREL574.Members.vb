@@ -951,8 +951,7 @@ Partial Public Class FormVALREREL72IssueCostsVALREREL574
                     If CInt(smDate.Substring(0, 2)) <> 1 Then
                         If CInt(smDate.Substring(6, 4)) = DP1.Value.Year Then
                             If CInt(smDate.Substring(0, 2)) = DP1.Value.Month Then
-                                Dim sYTDdate As String = "01/01/" & smDate.Substring(6, 4)
-                                DP1.Value = modGetDate(sYTDdate, True)
+                                DP1.Value = modGetDate("01/01/" & smDate.Substring(6, 4), True)
                             Else
                                 bCostBasisInitialFileImportGenerateYTD = False
                             End If
@@ -3311,9 +3310,7 @@ M00:
                         ModForm.qsubSetDataObjectFromAFile(sFile)
                     End If 'bmWeb = False
 
-                    Dim sMsg As String = moddatafunHowToCreateAGraph()
-
-                    ModForm.qsubOK(sMsg & ModForm.qfunPadForBiggerMsgBox(200), "Open Excel or another spreadsheet and view a graph")
+                    ModForm.qsubOK(moddatafunHowToCreateAGraph() & ModForm.qfunPadForBiggerMsgBox(200), "Open Excel or another spreadsheet and view a graph")
 
                     bmGraphAccumulateData = False
                     imGraphPeriodInMonths = 0

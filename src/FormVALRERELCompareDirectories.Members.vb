@@ -540,9 +540,7 @@ Partial Class FormVALRERELCompareDirectories
                 If AmoNetDoneAlreadyArray.Count = 0 Then
                     psubmodLVUpdatePbar(1, "Reading records ...", 1, 10)
                     psubmodLVUpdatePbar(3, "", 11, 0)
-                    Dim sError = "No records meet the requirements." & smFeed
-
-                    qsubOK(sError, "Nothing to report")
+                    qsubOK("No records meet the requirements." & smFeed, "Nothing to report")
                     bmCancelPBar = True
                 Else
                     If bInterestAccrualReport Or bParAmortizationReport Then
