@@ -550,8 +550,7 @@ Partial Public Class FormReportGL
 
                 'error reading and writing master file
                 If imError <> 0 And sReportError <> "" Then
-                    Dim sTitle As String = "Report error"
-                    qfunMsgBox(sReportError, sTitle, "K", "K", "1")
+                    qfunMsgBox(sReportError, "Report error", "K", "K", "1")
                 End If
 
                 If imError = 0 And bmCancelPBar = False Then
