@@ -19,8 +19,7 @@ Partial Public Class SetupEditGL
 			If iaChangeTotals(0) = 0 And (LabelSaveStay.Visible = False) Then
 				psubRunTrialBalance()
 			Else
-				Dim sMsg As String = "The Master File needs to be updated with current changes before the Trial Balance can be run." & smFeed
-				qsubOK(sMsg, "Please Update Master File first")
+				qsubOK("The Master File needs to be updated with current changes before the Trial Balance can be run." & smFeed, "Please Update Master File first")
 			End If
 		End If
 	End Sub
