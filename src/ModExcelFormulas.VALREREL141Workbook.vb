@@ -330,9 +330,6 @@ CancelPopulate:
                         If smxlapp IsNot Nothing Then smxlapp.Quit()
                     Catch
                     End Try
-                    If smxlapp IsNot Nothing Then releaseObject(smxlapp)
-                    If smxlWorkBook IsNot Nothing Then releaseObject(smxlWorkBook)
-                    If smxlWorkSheet IsNot Nothing Then releaseObject(smxlWorkSheet)
                     modExcelCloseVariables()
                     alErrorReport = New ArrayList
                     alErrorReport.Add("Excel interface error" & moddata.smFeed)

@@ -951,10 +951,6 @@ SkipFromExcelError:
 
                     End Try
 
-                    ModFormatExcel.releaseObject(smxlapp)
-                    ModFormatExcel.releaseObject(smxlWorkBook)
-                    ModFormatExcel.releaseObject(smxlWorkSheet)
-
                     modExcelCloseVariables()
 
                     alErrors = New ArrayList
