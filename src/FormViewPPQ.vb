@@ -79,26 +79,29 @@ Public Class FormViewPPQ : Inherits MasterForm
         Dim i As Integer
         alids = New ArrayList
         'build a list of columnheader text 
-        For i = 0 To 5
-            Select Case i
-                Case 0
-                    ListView1.Columns.Item(i).Text = "ID"
-                Case 1
-                    ListView1.Columns.Item(i).Text = moddata.saFName(1)
-                Case 2
-                    ListView1.Columns.Item(i).Text = moddata.saFName(2)
-                Case 3
-                    ListView1.Columns.Item(i).Text = moddata.saFName(3)
-                Case 4
-                    ListView1.Columns.Item(i).Text = moddata.saFName(4)
-                Case 5
-                    If moddata.smAPPU = "DEQ" Then
-                        ListView1.Columns.Item(i).Text = moddata.saFName(10)
-                    Else
-                        ListView1.Columns.Item(i).Text = moddata.saFName(9)
-                    End If
-            End Select
-        Next i
+        ' While the screen loads, the list (not the screen) knows its thread, so the list is invoked.
+        ListView1.Invoke(New MethodInvoker(Sub()
+            For i = 0 To 5
+                Select Case i
+                    Case 0
+                        ListView1.Columns.Item(i).Text = "ID"
+                    Case 1
+                        ListView1.Columns.Item(i).Text = moddata.saFName(1)
+                    Case 2
+                        ListView1.Columns.Item(i).Text = moddata.saFName(2)
+                    Case 3
+                        ListView1.Columns.Item(i).Text = moddata.saFName(3)
+                    Case 4
+                        ListView1.Columns.Item(i).Text = moddata.saFName(4)
+                    Case 5
+                        If moddata.smAPPU = "DEQ" Then
+                            ListView1.Columns.Item(i).Text = moddata.saFName(10)
+                        Else
+                            ListView1.Columns.Item(i).Text = moddata.saFName(9)
+                        End If
+                End Select
+            Next i
+        End Sub))
 
         'add a column so the columns look right
         ModInvokeListViewAddColumn(ListView1, " ", 100, HorizontalAlignment.Left)
@@ -142,15 +145,15 @@ Public Class FormViewPPQ : Inherits MasterForm
         ' Report number 11 must match the number passed to modLVsubReopenAndSaveReportWidths on
         ' close, so saved widths are read back for this screen.
         imRVWidthReportNumber = 11
-        modLVsubgetReportWidths(Me.ListView1)
+        ListView1.Invoke(New MethodInvoker(Sub() modLVsubgetReportWidths(Me.ListView1)))
 
-        LabelExplain.Text = "Double click a record to view."
+        ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, LabelExplain, "Double click a record to view.")
         Try
             ' Sorting is only offered with at least two rows. ListView1_ColumnClick checks the
             ' same condition.
             If ListView1.Items.Count > 1 Then
                 bIsSortingAllowed = True
-                LabelExplain.Text &= moddata.smFeed & "Click any column header to sort on column values."
+                ModInvokeDelegates.ModInvokeChangeProgressBarText(Me, LabelExplain, LabelExplain.Text & moddata.smFeed & "Click any column header to sort on column values.")
             End If
         Catch
         End Try
