@@ -203,7 +203,7 @@ Public Class FormViewPPQ : Inherits MasterForm
                 ' The totals row is taken out so it is not given a sort key. It is added back
                 ' after the rows are rebuilt.
                 If UCase(Trim(ListView1.Items.Item(ListView1.Items.Count - 1).SubItems.Item(0).Text)) = "TOTALS:" Then
-                    ListView1.Items.RemoveAt(ListView1.Items.Count - 1)
+                    ModInvokeDelegates.ModInvokeFormStep(Me, Sub() ListView1.Items.RemoveAt(ListView1.Items.Count - 1))
                 End If
             End If
             qsubPBar(0, ListView1.Items.Count, "Sorting records")
