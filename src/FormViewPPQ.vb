@@ -273,7 +273,7 @@ Public Class FormViewPPQ : Inherits MasterForm
             If smFormReportViewTotals <> "" Then psubmodLVAddTotalsLine(ListView1)
             ModInvokeListViewEndUpdate(ListView1)
             qsubPBarEndoThread()
-            Refresh()
+            ModInvokeDelegates.ModInvokeFormStep(Me, AddressOf Refresh)
         End If
     End Sub
 

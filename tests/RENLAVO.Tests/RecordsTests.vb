@@ -909,6 +909,35 @@ Public Class RecordsTests
                End Sub)
     End Sub
 
+    ' The View a record screen's load and sort workers set its label, list and repaint on the
+    ' screen's thread: a sort with a totals line shown takes the line out and puts it back last.
+    <Fact>
+    Public Sub ViewARecordLoadsAndSortsOnTheScreensThread()
+        RunSta(Sub()
+                   PpqWorkFolder()
+                   ModListView.smFormReportViewTotals = "TOTALS:" & moddata.cmChar & "23,400.00"
+                   Dim f As New FormViewPPQ
+                   Dim iWorkerWrites As Integer = 0
+                   AddHandler f.LabelExplain.TextChanged, Sub() If f.LabelExplain.InvokeRequired Then iWorkerWrites += 1
+                   AddHandler f.ListView1.Invalidated, Sub() If f.ListView1.InvokeRequired Then iWorkerWrites += 1
+                   AddHandler f.Invalidated, Sub() If f.InvokeRequired Then iWorkerWrites += 1
+                   Try
+                       f.Show()
+                       Application.DoEvents()
+                       For Each iCol As Integer In {1, 1}
+                           CallPrivate(f, "ListView1_ColumnClick", f.ListView1, New ColumnClickEventArgs(iCol))
+                       Next
+                       Assert.Equal(4, f.ListView1.Items.Count)
+                       Assert.Equal("TOTALS:", f.ListView1.Items(3).Text)
+                       Assert.Equal("Software maintenance", f.ListView1.Items(0).SubItems(1).Text)
+                       Assert.Equal(0, iWorkerWrites)
+                   Finally
+                       ModListView.smFormReportViewTotals = ""
+                       f.Close()
+                   End Try
+               End Sub)
+    End Sub
+
 #End Region
 
 End Class
