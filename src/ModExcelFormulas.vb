@@ -52,7 +52,10 @@ Partial Module ModExcelFormulas
                 ' RATE(nper, pmt, pv) needs the payment and the amount financed to have opposite
                 ' signs, hence -a2. The result is a rate per period of whatever unit A3 holds.
                 smxlWorkSheet.Cells(4, 1) = "=RATE(a3,-a2,a1)"
-                dCalculatedRate = smxlWorkSheet.UsedRange.Cells(4, 1).Value.ToString
+                ' An error value in the cell (#NUM! when RATE finds no rate) comes back as an Integer
+                ' code, not a rate, and gives the failure value.
+                Dim oRate As Object = smxlWorkSheet.UsedRange.Cells(4, 1).Value
+                If TypeOf oRate Is Integer Then dCalculatedRate = -10000.0 Else dCalculatedRate = oRate.ToString
 
             Catch
                 If icount = 1 Then modExcelCloseVariables()
@@ -94,7 +97,9 @@ Partial Module ModExcelFormulas
                 Next idc
                 istop = irowcnt + 1
                 smxlWorkSheet.Cells(istop, 1) = "=IRR(a1:a" & CStr(istop - 1) & ")"
-                dCalculatedIRR = smxlWorkSheet.UsedRange.Cells(istop, 1).Value.ToString
+                ' As for RATE, an error value comes back as an Integer code and gives the failure value.
+                Dim oIRR As Object = smxlWorkSheet.UsedRange.Cells(istop, 1).Value
+                If TypeOf oIRR Is Integer Then dCalculatedIRR = -10000.0 Else dCalculatedIRR = oIRR.ToString
                 stemp = smxlWorkSheet.UsedRange.Cells(1, 1).Value.ToString & "   |    " &
                 smxlWorkSheet.UsedRange.Cells(istop - 1, 1).Value.ToString
                 Dim sExcelFilePath As String = ""

@@ -107,6 +107,17 @@ Partial Public Class ExcelTests
         End Try
     End Sub
 
+    ' RATE that finds no rate (#NUM! for a term of 0, maturity on the start date) gives the failure
+    ' value.
+    <Fact>
+    Public Sub RateThatFindsNoRateGivesTheFailureValue()
+        Try
+            Assert.Equal(-10000.0, ModExcelFormulas.modExcelCalculateRate("10000", "332.14", 0))
+        Finally
+            ModExcelFormulas.modExcelCloseVariables()
+        End Try
+    End Sub
+
     ' IRR over the retro flows of dRetroArray column 2: a zero flow is left out rather than counted
     ' as a period, and the last row is not read.
     <Fact>
