@@ -66,10 +66,10 @@ Partial Module ModDocumentation
         If bNew Then modRTB.Clear()
         If Trim(sDoc) <> "" Then
             Try
-                ' Maps character positions in the box to 3-character link codes. ReDim without
-                ' Preserve drops all earlier link codes, even when bNew is False and old text
-                ' stays.
-                ReDim smLinks(Len(sDoc))
+                ' Maps character positions in the box to 3-character link codes, so it covers the
+                ' text the box already holds as well as the new text. ReDim without Preserve drops
+                ' all earlier link codes, even when bNew is False and old text stays.
+                ReDim smLinks(Len(modRTB.Text) + Len(sDoc))
                 Dim strDocArray() As String = Split(sDoc, smFeed, -1, CompareMethod.Text) 'break it up into its logical lines
                 '		format of each file is:
                 '					line 1: abs file which contains the Description for each line of documentation

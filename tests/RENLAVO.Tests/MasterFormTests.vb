@@ -160,6 +160,17 @@ Public Class MasterFormTests
         Assert.Equal("", moddata.smHelpDescription)
     End Sub
 
+    ' Help text added after what a box already shows keeps both, and a link in it opens its topic.
+    <Fact>
+    Public Sub HelpTextAddedWithALinkKeepsTheEarlierText()
+        Using rtb As New RichTextBox
+            ModDocumentation.psubModDocCreateRichTextBox(rtb, True, "See the schedule below.")
+            ModDocumentation.psubModDocCreateRichTextBox(rtb, False, moddata.cmLink & "A01More")
+            Assert.Contains("See the schedule below.", rtb.Text)
+            Assert.Equal("A01", moddata.smLinks(rtb.Text.IndexOf("More")))
+        End Using
+    End Sub
+
     ' The marketing screen shows the text it is given, editable.
     <Fact>
     Public Sub MarketingScreenShowsItsTextEditable()
