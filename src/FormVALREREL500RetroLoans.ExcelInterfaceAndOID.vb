@@ -275,7 +275,7 @@ Partial Public Class FormVALREREL500RetroLoans
                     RD(10) = "0.00"
                     RD(11) = "0.00"
                     RD(12) = "0.00"
-                ElseIf False And CDbl(acashfractions(iline)) <> 0 Then
+                ElseIf False AndAlso CDbl(acashfractions(iline)) <> 0 Then
                     Dim igroup As Integer = iline + 13
                     RD(4) = Trim(acashfractions(iline))
                     RD(10) = "=NPV(B8,D" & Format(igroup + 1, "#") & ":D" & Format(icashdates + 13, "#")

@@ -491,6 +491,30 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' Code 500: the worksheet rows of T500-1 (Loans500Yields.txt, 60 months) are built when its
+    ' PAYMENTS list holds only its first three months: the 13 rows above the loan row, the loan row,
+    ' a row a month and the totals.
+    <Fact>
+    Public Sub RetrospectiveLoanWorksheetIsBuiltWithAShortPaymentsList()
+        StartVALREREL("500", "500")
+        ModFASB.bmVALREREL72BusinessVersion = True
+        ModFASB.bmVALREREL72IsOmnibus = True
+        Try
+            RunSta(Sub()
+                       Dim f As New FormVALREREL500RetroLoans
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500Yields.txt", New Date(2026, 12, 31))
+                       moddata.modUnpack(CStr(moddata.almRecords(Records().FindIndex(Function(r) r(30) = "T500-1"))))
+                       moddata.samRecord(74) = Join({"0", "500", "500", "500"}, moddata.smdot)
+                       Dim al As ArrayList = CType(CallPrivate(f, "pfunBuildExcelInterface"), ArrayList)
+                       Assert.True(75 = al.Count, CStr(al(0)))
+                       f.Close()
+                   End Sub)
+        Finally
+            ModFASB.bmVALREREL72BusinessVersion = False
+            ModFASB.bmVALREREL72IsOmnibus = False
+        End Try
+    End Sub
+
     ' Code 500: Loans500Yields.txt as of December 2026: T500-1 (1,200,000 at 5% bought at 98, 20,000
     ' a month over 2024-2028) yields what its price and its principal and interest give (a monthly
     ' 0.48902%, 6.02872% a year) and recognizes 339.77 in December; its label Copy F3 copies the list.
