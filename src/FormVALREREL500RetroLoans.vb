@@ -23,7 +23,7 @@ Partial Public Class FormVALREREL500RetroLoans
     Dim mMenuNETReport As MenuItem
     Dim mMenuNETReport2 As MenuItem
 
-    Dim mMenuFP, mMenuF2, mmenuF8, mMenuF3, mMenuRefresh As MenuItem
+    Dim mMenuFP, mMenuF2, mmenuF8, mMenuF3 As MenuItem, mMenuRefresh As New MenuItem("Assigned")
 
 
     Private Sub psubMyMainMenu()

@@ -448,6 +448,23 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
+    ' Code 500: the Presets file's field 6 "T", saved by File, "Spreadsheet row number: Append to
+    ' description", turns the row numbers on when the screen opens again; "F" leaves them off.
+    <Fact>
+    Public Sub Retro500PresetsKeepTheRowNumberChoice()
+        StartVALREREL("500", "500")
+        RunSta(Sub()
+                   For Each s As String In {"T", "F"}
+                       moddata.samRecord(2) = "1" : moddata.samRecord(3) = "T" : moddata.samRecord(4) = "T" : moddata.samRecord(5) = "T" : moddata.samRecord(6) = s
+                       moddata.modDatasubSaveAnyFileNew(ModDocVALREREL.smVALRERELPresets, "Input Data", New ArrayList From {moddata.modPack()}, True)
+                       Using f As New FormVALREREL500RetroLoans
+                           CallPrivate(f, "psubRefreshInput")
+                           Assert.Equal(s = "T", CBool(f.GetType().GetField("bAppendRowNumber", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)))
+                       End Using
+                   Next
+               End Sub)
+    End Sub
+
     ' Code 500: a loan not started by the month asked for, or matured before it, is imported with
     ' the balances of its loan row or its last month (T500-2: 2,160,000 from 07/2024 to 06/2027).
     <Theory>
