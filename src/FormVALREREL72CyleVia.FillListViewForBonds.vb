@@ -1318,6 +1318,7 @@ Partial Public Class FormVALREREL72CyleVia
                                         .SubItems.Add("")
                                         .SubItems.Add("")
                                         .SubItems.Add("")
+                                        .SubItems.Add("")
                                     End With
                                     ModInvokeDelegates.ModInvokeListViewAddItem(ListView1, lvi)
                                     If sScheduleTotalLines <> "" Then
@@ -1384,6 +1385,7 @@ Partial Public Class FormVALREREL72CyleVia
                                 .SubItems.Add(" ")
                                 .SubItems.Add(" ")
                                 .SubItems.Add(" ")
+                                .SubItems.Add(" ")
 
 
                             End With
@@ -1411,6 +1413,7 @@ Partial Public Class FormVALREREL72CyleVia
                         Else
                             lvi = pfunLVNewWHITEFiller("For a complete analysis, run the Reconciliation Report")
                             With lvi
+                                .SubItems.Add(" ")
                                 .SubItems.Add(" ")
                                 .SubItems.Add(" ")
                                 .SubItems.Add(" ")

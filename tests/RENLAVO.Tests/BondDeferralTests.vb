@@ -815,6 +815,42 @@ Public Class BondDeferralTests
         End Try
     End Sub
 
+    ' Compound interest bonds (072 with issue costs, for the CYLEVIA client), opened as the menu
+    ' opens it: after a paste without errors, the enlarged list (Reports F2) lists the bonds and the
+    ' portfolio line.
+    <Fact>
+    Public Sub CompoundBondListShowsItsTotalLines()
+        StartScreen("44")
+        ModDocVALREREL.modsetVALRERELWorkingFileNames("72")
+        ModDocVALREREL.smUSCchoice = "72"
+        bmVALREREL72isVALREREL72 = True : bmVALREREL72DoingIssueCosts = True : modDocVALREREL.bmBondsAreCompoundInterest = True
+        ModFASBClients.sFASBClientCode = "CYLEVIA"
+        Try
+            RunSta(Sub()
+                       Dim f As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+                       Assert.IsType(Of FormVALREREL72CyleVia)(f)
+                       Using c As New ScreenCloser(f)
+                           f.Show()
+                           Application.DoEvents()
+                       End Using
+                       ImportFile(f, "BondsCompound72.txt")
+                       Assert.DoesNotContain("ERROR", ImportErrorRows(f))
+                       Dim saListed As New List(Of String)
+                       Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) If TypeOf o Is FormReportView Then saListed.AddRange(CType(o, FormReportView).ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))}
+                           CallPrivate(f, "btnf2_Click", f, EventArgs.Empty)
+                           Application.DoEvents()
+                       End Using
+                       Assert.Contains("Compound 5% note", saListed)
+                       Assert.Contains(saListed, Function(s) s.StartsWith("Portfolio   Count: 2"))
+                       f.Close()
+                   End Sub)
+        Finally
+            bmVALREREL72isVALREREL72 = False : bmVALREREL72DoingIssueCosts = False : modDocVALREREL.bmBondsAreCompoundInterest = False
+            ModFASBClients.sFASBClientCode = ""
+            bmVALREREL53IsActive = False : bmCostBasisRateChangeOkay = False : moddata.bmUseCostBasis = False
+        End Try
+    End Sub
+
     ' Issue costs (574): a "C" row is a credit, its amounts are made negative before they are
     ' added to the totals; a blank amount stays blank.
     <Fact>
