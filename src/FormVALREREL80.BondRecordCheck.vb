@@ -313,6 +313,7 @@ Partial Public Class FormVALREREL80
                 dTrackOriginalAndNewProceeds = TboxPayment.Text
             Catch ex As Exception
                 'This could legitimately error if it's zero
+                dTrackOriginalAndNewProceeds = 0
             End Try
             Try
                 'v2022.4 09/09/22 There are other fees : Management Fee, Commission Income and Expense

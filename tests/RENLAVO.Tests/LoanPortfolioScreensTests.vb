@@ -257,6 +257,21 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
+    ' Code 080: Loans80BlankProceeds.txt as of December 2024: M80-2 (70,000) with a blank column F
+    ' after M80-1's 76,000 proceeds is refused for its blank price, not for M80-1's proceeds.
+    <Fact>
+    Public Sub DiscountedProceedsRowWithBlankProceedsIsRefusedForItsPrice()
+        StartVALREREL("80", "44")
+        RunSta(Sub()
+                   Dim f As New FormVALREREL80
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80BlankProceeds.txt", New Date(2024, 12, 31),
+                                   Sub() CallPrivate(f.LabelF7, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+                   Assert.Contains("Invalid Column F Price: ", f.RTB2.Text)
+                   Assert.DoesNotContain("exceeds", f.RTB2.Text)
+                   f.Close()
+               End Sub)
+    End Sub
+
     ' Code 084: the indexed-rate screen solves each loan's effective rate from its proceeds: the
     ' same portfolio is amortized and posted as on screen 080, through the labels the import
     ' shows: Reports F8 (trial balance, journal voucher, posting file) and Copy F3.
