@@ -229,15 +229,15 @@ Partial Public Class FormVALREREL40Omnibus
 
         modsubUSCsetSamRecord(smUSCchoice)
 
-        ' Any exception, such as alPastedArray holding fewer than two rows or row 2 being shorter
-        ' than row 1, skips the rest silently, leaving sOutRow1/sOutRow2 part filled and
-        ' alExcelNextMonthOut possibly empty.
+        ' Any exception skips the rest silently, leaving sOutRow1/sOutRow2 part filled and
+        ' alExcelNextMonthOut possibly empty. A short row 2 is read as blank cells.
         Try
 
             modGetDate(sStartDate, True)
 
             Dim sPasteArray() As String = Split(CStr(alPastedArray(0)), cmChar, -1, CompareMethod.Text)
             Dim sPasteArray2() As String = Split(CStr(alPastedArray(1)), cmChar, -1, CompareMethod.Text)
+            If UBound(sPasteArray2) < UBound(sPasteArray) Then ReDim Preserve sPasteArray2(UBound(sPasteArray))
             iHighestColumnPasted = UBound(sPasteArray)
             Dim sCol6Start As String = "Start"
             Dim ix As Integer
@@ -377,8 +377,6 @@ Partial Public Class FormVALREREL40Omnibus
                 If sPasteArray(ix) <> "" Then
                     sOutRow1(ix) = sPasteArray(ix)
                 End If
-                ' If row 2 is shorter than row 1 here, the exception is caught before either row
-                ' is added to alExcelNextMonthOut.
                 sOutRow2(ix) = sPasteArray2(ix)
             End If
 

@@ -679,13 +679,16 @@ Public Class LoanPortfolioScreensTests
     End Sub
 
     ' Code 040: New Year (F3 label), answered Yes, writes the next worksheet: Start January 2027 in
-    ' A2 and P40-1 with its December book value 95,880.91 as its new Start value.
-    <Fact>
-    Public Sub OmnibusNewYearLabelWritesTheNextWorksheet()
+    ' A2 and P40-1 with its December book value 95,880.91 as its new Start value; also when the
+    ' worksheet's row 2 holds only its Start cell (Omnibus40ShortRow2.txt).
+    <Theory>
+    <InlineData("Omnibus40.txt")>
+    <InlineData("Omnibus40ShortRow2.txt")>
+    Public Sub OmnibusNewYearLabelWritesTheNextWorksheet(sFile As String)
         StartVALREREL("40", "40")
         RunSta(Sub()
                    Dim f As FormVALREREL40Omnibus = CType(ModRENLAVO.modTHRIFTYGetForm("VALREREL"), FormVALREREL40Omnibus)
-                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Omnibus40.txt", New Date(2026, 12, 31))
+                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, sFile, New Date(2026, 12, 31))
                    Using c As New ScreenCloser(f) With {.Answer = "Y"}
                        CallPrivate(f, "LabelF_MouseUp", f.LabelF3, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
                        Application.DoEvents()
