@@ -1022,6 +1022,7 @@ Partial Public Class FormVALREREL17
                                 ' dGrandTotal is the sum of all detail amounts. It is the base for
                                 ' the cancellation percentage.
                                 dGrandTotal += samRecord(4)
+                                dTotalDeferment += samRecord(4)
                                 Dim iInz As Integer = 0
                                 For iInz = 0 To 3
                                     aSDArray(iInz, 0) += 1

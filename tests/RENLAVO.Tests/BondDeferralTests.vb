@@ -366,6 +366,8 @@ Public Class BondDeferralTests
                    Dim l = ContractRecords()
                    Assert.Equal(3, l.Count)
                    Assert.True(l.All(Function(r) Math.Abs(CDec(r(25))) > 0D))
+                   ' The results box totals the three contracts' deferred amounts.
+                   Assert.Contains("Total Deferral: 50,400.00", ImportErrorRows(f))
                    ' A row selected, Copy F3's question answered Cancel: the list has the keyboard back, so F3 is heard again.
                    CType(f.Controls.Find("ListView1", True)(0), ListView).Items(0).Selected = True
                    Using c As New ScreenCloser(f) With {.Seen = Sub(o As Form) moddata.smMsgBox(1) = "C"}
