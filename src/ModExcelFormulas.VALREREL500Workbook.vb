@@ -105,10 +105,10 @@ Partial Module ModExcelFormulas
                     ' Column O holds the copy of column G from the loop above; it must convert to
                     ' a number.
                     dbCurrentRow = smxlWorkSheet.Cells(ic, 15).value.ToString
-                    ' Entry ic-13 of the schedule belongs to row ic, so row 14 uses entry 1. The
-                    ' string is compared as a number, so a non-numeric entry throws and ends the
-                    ' schedule part.
-                    If sPostScheduleArr(ic - 13) <> 0 Then
+                    ' Entry ic-13 of the schedule belongs to row ic, so row 14 uses entry 1; a row
+                    ' past a short list has no entry. The string is compared as a number, so a
+                    ' non-numeric entry throws and ends the schedule part.
+                    If ic - 13 <= UBound(sPostScheduleArr) AndAlso sPostScheduleArr(ic - 13) <> 0 Then
 
                         smxlWorkSheet.Cells(ic, 4) = sPostScheduleArr(ic - 13)
                         ' H is this row's J less the previous row's J plus this row's D, to cents;
@@ -246,7 +246,7 @@ Partial Module ModExcelFormulas
                                             ' Only rows before alIn.Count-2 look up the schedule,
                                             ' the same rows that got balance formulas.
                                             If ic < alIn.Count - 2 Then
-                                                If sPostScheduleArr(ic - 13) <> 0 Then
+                                                If ic - 13 <= UBound(sPostScheduleArr) AndAlso sPostScheduleArr(ic - 13) <> 0 Then
                                                     smxlWorkSheet.UsedRange.Cells(ic, 4).Interior.Color = xlColOrange
                                                     smxlWorkSheet.UsedRange.Cells(ic, 19).Interior.Color = xlColOrange
                                                 End If
@@ -257,7 +257,7 @@ Partial Module ModExcelFormulas
                                             If ic < alIn.Count - 1 Then
                                                 smxlWorkSheet.UsedRange.Cells(ic, jc).NumberFormat = "0.00000%"
 
-                                                If ic < alIn.Count - 2 AndAlso sPostScheduleArr(ic - 13) <> 0 Then
+                                                If ic < alIn.Count - 2 AndAlso ic - 13 <= UBound(sPostScheduleArr) AndAlso sPostScheduleArr(ic - 13) <> 0 Then
                                                     smxlWorkSheet.UsedRange.Cells(ic, jc).Interior.Color = xlColOrange
                                                 End If
                                             End If

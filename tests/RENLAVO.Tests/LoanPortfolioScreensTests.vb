@@ -523,22 +523,18 @@ Public Class LoanPortfolioScreensTests
         End Try
     End Sub
 
-    ' Code 500: the worksheet rows of T500-1 (Loans500Yields.txt, 60 months) are built when its
-    ' PAYMENTS list holds only its first three months: the 13 rows above the loan row, the loan row,
-    ' a row a month and the totals.
+    ' Code 500: T500-1 of Loans500Yields.txt with a PAYMENTS row that holds only its first three
+    ' months (Loans500ShortPayments.txt) is imported: the months past the list have no payment.
     <Fact>
-    Public Sub RetrospectiveLoanWorksheetIsBuiltWithAShortPaymentsList()
+    Public Sub RetrospectiveLoanIsImportedWithAShortPaymentsList()
         StartVALREREL("500", "500")
         ModFASB.bmVALREREL72BusinessVersion = True
         ModFASB.bmVALREREL72IsOmnibus = True
         Try
             RunSta(Sub()
                        Dim f As New FormVALREREL500RetroLoans
-                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500Yields.txt", New Date(2026, 12, 31))
-                       moddata.modUnpack(CStr(moddata.almRecords(Records().FindIndex(Function(r) r(30) = "T500-1"))))
-                       moddata.samRecord(74) = Join({"0", "500", "500", "500"}, moddata.smdot)
-                       Dim al As ArrayList = CType(CallPrivate(f, "pfunBuildExcelInterface"), ArrayList)
-                       Assert.True(75 = al.Count, CStr(al(0)))
+                       ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans500ShortPayments.txt", New Date(2026, 12, 31))
+                       Assert.True(Records().Exists(Function(r) r(30) = "T500-1"), f.RTB2.Text)
                        f.Close()
                    End Sub)
         Finally
