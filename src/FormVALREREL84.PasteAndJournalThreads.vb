@@ -341,6 +341,11 @@ Partial Public Class FormVALREREL84
                         Next
                         Dim sTitle As String
                         sTitle = samCompanies(0, 15)
+                        ' The graph rows go to that file and the clipboard, and the user is told how
+                        ' to graph them in Excel.
+                        moddata.modDatasubSaveAnyFileNew(sTitle, "ReportView", alF6Graph, True)
+                        qsubSetDataObjectFromAFile(sTitle)
+                        qsubOK(moddatafunHowToCreateAGraph() & qfunPadForBiggerMsgBox(200), "Open Excel and view a graph")
 
 
                         ' Accumulation state is reset so the next run starts from empty arrays of

@@ -297,6 +297,11 @@ Partial Public Class FormVALREREL84ELTALIO
             alGraphString.Add(moddata.smGraphRowDescriptions(imx) & moddata.cmChar & _
                         Format(moddata.imGraphMonthlyAmounts(imx) * imsign, "#,##0.00"))
           Next
+          ' The graph rows go to samCompanies(0, 15) and the clipboard, and the user is told how to
+          ' graph them in Excel.
+          moddata.modDatasubSaveAnyFileNew(samCompanies(0, 15), "ReportView", alGraphString, True)
+          qsubSetDataObjectFromAFile(samCompanies(0, 15))
+          qsubOK(moddatafunHowToCreateAGraph() & qfunPadForBiggerMsgBox(200), "Open Excel and view a graph")
 
           ' Graph state is cleared for the next run, and each array gets two elements.
           moddata.bmGraphAccumulateData = False
