@@ -278,7 +278,7 @@ Partial Public Class FormVALREREL84
                 ' das(5) is already scaled by % Owned at this point.
                 dTrackOriginalAndNewProceeds = CDbl(TboxPayment.Text)
             Catch ex As Exception
-
+                dTrackOriginalAndNewProceeds = 0
             End Try
             'check for fee columns 06/12/12
             Try

@@ -390,7 +390,7 @@ Partial Public Class FormVALREREL84ELTALIO
                 ' The original proceeds are taken before any fee case rewrites TboxPayment.
                 dTrackOriginalAndNewProceeds = CDbl(TboxPayment.Text)
             Catch ex As Exception
-
+                dTrackOriginalAndNewProceeds = 0
             End Try
 
             Try

@@ -257,17 +257,20 @@ Public Class LoanPortfolioScreensTests
                End Sub)
     End Sub
 
-    ' Code 080: Loans80BlankProceeds.txt as of December 2024: M80-2 (70,000) with a blank column F
-    ' after M80-1's 76,000 proceeds is refused for its blank price, not for M80-1's proceeds.
-    <Fact>
-    Public Sub DiscountedProceedsRowWithBlankProceedsIsRefusedForItsPrice()
-        StartVALREREL("80", "44")
+    ' Codes 080 and 084: Loans80BlankProceeds.txt as of December 2024: M80-2 (70,000) with a blank
+    ' column F after M80-1's 76,000 proceeds is refused for its blank price, not for M80-1's proceeds.
+    <Theory>
+    <InlineData("80")>
+    <InlineData("84")>
+    Public Sub DiscountedProceedsRowWithBlankProceedsIsRefusedForItsPrice(sCode As String)
+        StartVALREREL(sCode, "44")
         RunSta(Sub()
-                   Dim f As New FormVALREREL80
-                   ImportThroughF7(f, f.DP1, f.OpenFileDialog1, "Loans80BlankProceeds.txt", New Date(2024, 12, 31),
-                                   Sub() CallPrivate(f.LabelF7, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
-                   Assert.Contains("Invalid Column F Price: ", f.RTB2.Text)
-                   Assert.DoesNotContain("exceeds", f.RTB2.Text)
+                   Dim f As Form = ModRENLAVO.modTHRIFTYGetForm("VALREREL")
+                   Dim Part = Function(sName As String) f.GetType().GetProperty(sName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                   ImportThroughF7(f, Part("DP1"), Part("OpenFileDialog1"), "Loans80BlankProceeds.txt", New Date(2024, 12, 31),
+                                   Sub() CallPrivate(Part("LabelF7"), "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+                   Assert.Contains("Invalid Column F Price: ", Part("RTB2").Text)
+                   Assert.DoesNotContain("exceeds", Part("RTB2").Text)
                    f.Close()
                End Sub)
     End Sub
