@@ -223,6 +223,7 @@ Partial Public Class FormVALREREL72CyleVia
                 .SubItems.Add(" ")
                 .SubItems.Add(" ")
                 .SubItems.Add(" ")
+                .SubItems.Add(" ")
                 .SubItems.Add(" ") ';pool amt detail 15, .subitems(14)
             End With
             ModListView.modLVAdd(ListView1, lvDetailLine2)

@@ -818,8 +818,8 @@ Public Class BondDeferralTests
     End Sub
 
     ' Compound interest bonds (072 with issue costs, for the CYLEVIA client), opened as the menu
-    ' opens it: after a paste without errors, the enlarged list (Reports F2) lists the bonds and the
-    ' portfolio line.
+    ' opens it: after a paste without errors, the enlarged list (Reports F2) lists the bonds, the
+    ' recap of their GROUP row and the portfolio line.
     <Fact>
     Public Sub CompoundBondListShowsItsTotalLines()
         StartScreen("44")
@@ -843,6 +843,7 @@ Public Class BondDeferralTests
                            Application.DoEvents()
                        End Using
                        Assert.Contains("Compound 5% note", saListed)
+                       Assert.Contains(saListed, Function(s) s.StartsWith("GROUP Notes: Recap   Count: 2"))
                        Assert.Contains(saListed, Function(s) s.StartsWith("Portfolio   Count: 2"))
                        f.Close()
                    End Sub)
