@@ -107,12 +107,16 @@ Partial Public Class ExcelTests
         End Try
     End Sub
 
-    ' RATE that finds no rate (#NUM! for a term of 0, maturity on the start date) gives the failure
-    ' value.
+    ' RATE or IRR that finds no rate (#NUM! for a term of 0, maturity on the start date, or for retro
+    ' flows that never change sign) gives the failure value.
     <Fact>
-    Public Sub RateThatFindsNoRateGivesTheFailureValue()
+    Public Sub RateOrIrrThatFindsNoRateGivesTheFailureValue()
+        ReDim ModFASBUSCLoans501.dRetroArray(3, 2)
+        ModFASBUSCLoans501.dRetroArray(1, 2) = 100
+        ModFASBUSCLoans501.dRetroArray(2, 2) = 100
         Try
             Assert.Equal(-10000.0, ModExcelFormulas.modExcelCalculateRate("10000", "332.14", 0))
+            Assert.Equal(-10000.0, ModExcelFormulas.modExcelCalculateIRR(1))
         Finally
             ModExcelFormulas.modExcelCloseVariables()
         End Try
