@@ -80,6 +80,8 @@ Partial Module ModExcelFormulas
             'schedule
             Dim sPostScheduleArr() As String
             sPostScheduleArr = Split(samRecord(74), smdot, -1, CompareMethod.Text)
+            ' A list shorter than the worksheet's months is read as no payment in the months past it.
+            If UBound(sPostScheduleArr) < alIn.Count - 14 Then ReDim Preserve sPostScheduleArr(alIn.Count - 14)
             Dim sStr As String = ""
             Try
                 For ic = 14 To alIn.Count - 2 ' - 2 starting after first header and 2 rows used for header
@@ -105,10 +107,10 @@ Partial Module ModExcelFormulas
                     ' Column O holds the copy of column G from the loop above; it must convert to
                     ' a number.
                     dbCurrentRow = smxlWorkSheet.Cells(ic, 15).value.ToString
-                    ' Entry ic-13 of the schedule belongs to row ic, so row 14 uses entry 1; a row
-                    ' past a short list has no entry. The string is compared as a number, so a
-                    ' non-numeric entry throws and ends the schedule part.
-                    If ic - 13 <= UBound(sPostScheduleArr) AndAlso sPostScheduleArr(ic - 13) <> 0 Then
+                    ' Entry ic-13 of the schedule belongs to row ic, so row 14 uses entry 1. The
+                    ' string is compared as a number, so a non-numeric entry throws and ends the
+                    ' schedule part.
+                    If sPostScheduleArr(ic - 13) <> 0 Then
 
                         smxlWorkSheet.Cells(ic, 4) = sPostScheduleArr(ic - 13)
                         ' H is this row's J less the previous row's J plus this row's D, to cents;
@@ -246,7 +248,7 @@ Partial Module ModExcelFormulas
                                             ' Only rows before alIn.Count-2 look up the schedule,
                                             ' the same rows that got balance formulas.
                                             If ic < alIn.Count - 2 Then
-                                                If ic - 13 <= UBound(sPostScheduleArr) AndAlso sPostScheduleArr(ic - 13) <> 0 Then
+                                                If sPostScheduleArr(ic - 13) <> 0 Then
                                                     smxlWorkSheet.UsedRange.Cells(ic, 4).Interior.Color = xlColOrange
                                                     smxlWorkSheet.UsedRange.Cells(ic, 19).Interior.Color = xlColOrange
                                                 End If
@@ -257,7 +259,7 @@ Partial Module ModExcelFormulas
                                             If ic < alIn.Count - 1 Then
                                                 smxlWorkSheet.UsedRange.Cells(ic, jc).NumberFormat = "0.00000%"
 
-                                                If ic < alIn.Count - 2 AndAlso ic - 13 <= UBound(sPostScheduleArr) AndAlso sPostScheduleArr(ic - 13) <> 0 Then
+                                                If ic < alIn.Count - 2 AndAlso sPostScheduleArr(ic - 13) <> 0 Then
                                                     smxlWorkSheet.UsedRange.Cells(ic, jc).Interior.Color = xlColOrange
                                                 End If
                                             End If
